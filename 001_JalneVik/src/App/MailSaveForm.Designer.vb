@@ -1,0 +1,37 @@
+Namespace App
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class MailSaveForm
+    Inherits System.Windows.Forms.Form
+
+#Region "Windows Form Designer generated code "
+    <System.Diagnostics.DebuggerNonUserCode()> Public Sub New()
+        MyBase.New()
+        'This call is required by the Windows Form Designer.
+        InitializeComponent()
+    End Sub
+    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+    'Form overrides dispose to clean up the component list.
+    <System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
+        If Disposing Then
+            If Not components Is Nothing Then
+                components.Dispose()
+            End If
+        End If
+        MyBase.Dispose(Disposing)
+    End Sub
+    'Required by the Windows Form Designer
+    Private components As System.ComponentModel.IContainer
+    Public WithEvents PictureLogo As System.Windows.Forms.PictureBox
+    Public WithEvents SaveButton As System.Windows.Forms.Button
+    Public WithEvents OptionsGroup As System.Windows.Forms.GroupBox
+    Public WithEvents MailButton As System.Windows.Forms.Button
+    Friend WithEvents ParamLabel3 As System.Windows.Forms.Label
+    Friend WithEvents ParamLabel2 As System.Windows.Forms.Label
+    Friend WithEvents ParamLabel1 As System.Windows.Forms.Label
+    Friend WithEvents ParamTextBox1 As System.Windows.Forms.TextBox
+    Friend WithEvents ParamTextBox2 As System.Windows.Forms.TextBox
+    Friend WithEvents ParamTextBox0 As System.Windows.Forms.TextBox
+    Friend WithEvents SaveDialog As System.Windows.Forms.SaveFileDialog
+#End Region
+End Class
+End Namespace

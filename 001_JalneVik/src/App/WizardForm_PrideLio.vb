@@ -1,0 +1,220 @@
+Imports System
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Framework
+Imports System.Windows.Forms
+
+Namespace App
+Partial Friend Class WizardForm
+    Inherits Form
+
+#Region "Properties"
+    Private wizAppMode As Boolean
+    Private clickedRowIndex As Integer
+    Private DirectoryPath As String
+    Private wizCategories As Dictionary(Of String, String)
+    Private expandLinks As Boolean
+    Private bclickCounter As Integer
+    Private activeKey As String
+    Private imageGreen As Image
+    Private imageRed As Image
+    Private imageGrey As Image
+    Private tips As ToolTip
+    Private bigwizWidth As Integer
+    Private bigwizHeight As Integer
+#End Region
+
+    Public Sub New()
+
+        clickedRowIndex = -1
+        DirectoryPath = AppServices.ApplicationInstance.Info.DirectoryPath & ResourceLoader.ane(127195)
+        wizCategories = New Dictionary(Of String, String)
+        bclickCounter = 1
+        activeKey = ResourceLoader.ane(16459)
+        imageGreen = ImageResources.btn15
+        imageRed = ImageResources.btn25
+        imageGrey = ImageResources.btnGrey
+        tips = New ToolTip()
+        bigwizWidth = 100
+        bigwizHeight = 100
+        System.Windows.Forms.Application.DoEvents()
+
+        setDefaultFavButtons()
+
+        initFavouriteButtons()
+        Try
+            expandLinks = SettingsAccessor.Settings.helpDisplay
+            If expandLinks Then
+                BtnExpand.Image = ImageResources.arrows_close
+                tips.SetToolTip(BtnExpand, ResourceLoader.ane(152025))
+            Else
+                BtnExpand.Image = ImageResources.arrows_open
+                tips.SetToolTip(BtnExpand, ResourceLoader.ane(152006))
+            End If
+            tips.SetToolTip(BtnAbout, ResourceLoader.ane(307))
+            tips.SetToolTip(BtnSettings, ResourceLoader.ane(152118))
+            tips.SetToolTip(BtnLog, ResourceLoader.ane(152159))
+
+            ' The register and request labels and tooltips follow the licence state, which is read
+            ' once at construction.
+            If SharedDefinitions.LimitsDisabled Then
+                BtnRequest.Text = ResourceLoader.ane(152192)
+                BtnRegister.Text = ResourceLoader.ane(152207)
+                tips.SetToolTip(BtnRequest, ResourceLoader.ane(152222))
+                tips.SetToolTip(BtnRegister, ResourceLoader.ane(1449))
+            Else
+                BtnRequest.Text = ResourceLoader.ane(152273)
+                BtnRegister.Text = ResourceLoader.ane(1480)
+                tips.SetToolTip(BtnRequest, ResourceLoader.ane(152296))
+                tips.SetToolTip(BtnRegister, ResourceLoader.ane(152337))
+
+            End If
+            LookupTables.acm()
+            NativeMethods.hu()
+
+            Dim sVersion, sInstVersion As String
+            sVersion = String.Empty : sInstVersion = String.Empty
+            wizAppMode = KeyTable.ff()
+            ' A stored index above zero restores the saved category. Zero or a negative value
+            ' keeps the defaults of index 1 and the initial key.
+            If SettingsAccessor.Settings.activeIndex > 0 Then
+                bclickCounter = SettingsAccessor.Settings.activeIndex
+                ' An empty stored category keeps the default key, so the index can be restored
+                ' without its key.
+                If SettingsAccessor.Settings.activeCategory <> String.Empty Then activeKey = SettingsAccessor.Settings.activeCategory
+                fillDataGridView(bclickCounter)
+                clickedRowIndex = -1
+                fillWizardMenu(activeKey)
+                DgvWizards.Dock = DockStyle.Fill
+                DgvWizards.BringToFront()
+                DgvWizards.Refresh()
+                ' No wizard row is left selected after the restore, so no row counts as chosen
+                ' until the user clicks.
+                If DgvWizards.SelectedRows.Count > 0 Then DgvWizards.SelectedRows(0).Selected = False
+                DgvWizards.Refresh()
+                ' An index of -1 means no row has been clicked. It is reset after filling because
+                ' the fill steps run before the click handlers are attached.
+                clickedRowIndex = -1
+            End If
+            Dim bizHelp = ResourceLoader.ane(140482) & DirectoryPath & ResourceLoader.ane(152370)
+            HelpBrowser.Navigate(bizHelp)
+
+            Dim currentScreen = AppServices.ComputerInstance.Screen.Bounds
+            Dim maxScreenWidth As Integer = currentScreen.Width
+            Dim maxScreenHeight As Integer = currentScreen.Height
+            ' The saved left edge is kept only if the whole saved width still fits on the current
+            ' screen; otherwise the window goes to the left edge. For example, on a 1920-wide
+            ' screen with a saved width of 600, any left value above 1320 becomes 0.
+            If (SettingsAccessor.Settings.wizLeft < 0 Or SettingsAccessor.Settings.wizLeft > maxScreenWidth - SettingsAccessor.Settings.wizWidth) Then
+                Me.Left = 0
+            Else
+                Me.Left = SettingsAccessor.Settings.wizLeft
+            End If
+            ' This is the same fit rule for the vertical position. For example, on a 1080-high
+            ' screen with a saved height of 700, any top value above 380 becomes 0.
+            If (SettingsAccessor.Settings.wizTop < 0 Or SettingsAccessor.Settings.wizTop > maxScreenHeight - SettingsAccessor.Settings.wizHeight) Then
+                Me.Top = 0
+            Else
+                Me.Top = SettingsAccessor.Settings.wizTop
+            End If
+            Me.Height = SettingsAccessor.Settings.wizHeight
+
+            If expandLinks Then
+                Me.Width = SettingsAccessor.Settings.wizWidth
+            Else
+                ' When the help pane is collapsed, setting equal minimum and maximum widths locks
+                ' the width at 215. Only the height can change, from 450 to 1500.
+                Me.MaximumSize = New Size(215, 1500)
+                Me.MinimumSize = New Size(215, 450)
+                Me.Width = 215
+                BtnExpand.Image = ImageResources.arrows_open
+                ' This clears every tooltip set above, including those on About, Settings, Log,
+                ' Register and Request. Only the expand button's tooltip is set again.
+                tips.RemoveAll()
+                tips.SetToolTip(BtnExpand, ResourceLoader.ane(152006))
+            End If
+
+        Catch ex As Exception
+            ' Any failure shows its message and skips the rest of the setup steps. The form is
+            ' still created.
+            MsgBox(Err.Description)
+        End Try
+
+        ' The handlers are attached after the Try block, so they are wired even if setup throws.
+        ' Events raised while the saved category is being restored do not reach them.
+        AddHandler Shown, AddressOf WizardForm_Shown
+        AddHandler BtnSettings.Click, AddressOf BtnSettings_Click
+        AddHandler BtnLog.Click, AddressOf BtnLog_Click
+        AddHandler BndPoints.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndPoints.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndPoints.Click, AddressOf BndButton_Click
+        AddHandler BndConvert.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndConvert.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndConvert.Click, AddressOf BndButton_Click
+        AddHandler BndPolygons.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndPolygons.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndPolygons.Click, AddressOf BndButton_Click
+        AddHandler BndPolylines.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndPolylines.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndPolylines.Click, AddressOf BndButton_Click
+        AddHandler DgvWizards.CellMouseLeave, AddressOf DgvWizards_CellMouseLeave
+        AddHandler DgvWizards.CellMouseEnter, AddressOf DgvWizards_CellMouseEnter
+        AddHandler DgvWizards.CellMouseDoubleClick, AddressOf DgvWizards_CellMouseDoubleClick
+        AddHandler DgvWizards.CellMouseClick, AddressOf DgvWizards_CellMouseClick
+        AddHandler DgvWizards.CellEnter, AddressOf DgvWizards_CellEnter
+        AddHandler DgvWizards.KeyDown, AddressOf DgvWizards_KeyDown
+        AddHandler DgvWizards.CellBeginEdit, AddressOf DgvWizards_CellBeginEdit
+        AddHandler BtnGo.Click, AddressOf BtnGo_Click
+        AddHandler BndAllocation.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndAllocation.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndAllocation.Click, AddressOf BndButton_Click
+        AddHandler BndGeoproc.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndGeoproc.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndGeoproc.Click, AddressOf BndButton_Click
+        AddHandler BtnExpand.Click, AddressOf BtnExpand_Click
+        AddHandler BtnAbout.Click, AddressOf BtnAbout_Click
+        AddHandler BtnRegister.MouseEnter, AddressOf BtnRegister_MouseEnter
+        AddHandler BtnRegister.Click, AddressOf BtnRegister_Click
+        AddHandler BtnRequest.MouseEnter, AddressOf BtnRequest_MouseEnter
+        AddHandler BtnRequest.Click, AddressOf BtnRequest_Click
+        AddHandler BndSampling.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndSampling.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndSampling.Click, AddressOf BndButton_Click
+        AddHandler BndFields.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndFields.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndFields.Click, AddressOf BndButton_Click
+        AddHandler BndLinRef.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndLinRef.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndLinRef.Click, AddressOf BndButton_Click
+        AddHandler BndSurface.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndSurface.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndSurface.Click, AddressOf BndButton_Click
+        AddHandler BndBasic.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndBasic.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndBasic.Click, AddressOf BndButton_Click
+        AddHandler BndMisc.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndMisc.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndMisc.Click, AddressOf BndButton_Click
+        AddHandler BndInout.MouseLeave, AddressOf BndButton_MouseLeave
+        AddHandler BndInout.MouseEnter, AddressOf BndButton_MouseEnter
+        AddHandler BndInout.Click, AddressOf BndButton_Click
+    End Sub
+    ''' <summary>
+    ''' This runs every time the window loses activation, not only when it closes. Position, size,
+    ''' category and help-pane state are saved then.
+    ''' </summary>
+    Protected Overrides Sub OnDeactivate(ByVal e As System.EventArgs)
+        MyBase.OnDeactivate(e)
+        SettingsAccessor.Settings.wizLeft = Me.Left
+        SettingsAccessor.Settings.wizTop = Me.Top
+        SettingsAccessor.Settings.wizWidth = Me.Width
+        SettingsAccessor.Settings.wizHeight = Me.Height
+        ' This index and key pair is read back by the restore step in the constructor.
+        SettingsAccessor.Settings.activeIndex = bclickCounter
+        SettingsAccessor.Settings.activeCategory = activeKey
+        SettingsAccessor.Settings.helpDisplay = expandLinks
+        SettingsAccessor.Settings.Save()
+    End Sub
+End Class
+End Namespace

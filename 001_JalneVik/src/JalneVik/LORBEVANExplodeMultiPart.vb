@@ -1,0 +1,524 @@
+Namespace JalneVik
+''' <summary>
+''' Geoprocessing tool that splits multi-part features into single-part ones. Its three parameters
+''' are read by position in both validate and execute: 0 is the input layer, 1 the output feature
+''' class, 2 the field merge table.
+''' </summary>
+Public Class LORBEVANExplodeMultiPart
+    Implements ESRI.ArcGIS.Geoprocessing.IGPFunction, ESRI.ArcGIS.Geoprocessing.IGPToolBackground
+
+#Region "Private variables"
+    Private dpc As ESRI.ArcGIS.Geodatabase.IGPValue
+    Private dpd As ESRI.ArcGIS.esriSystem.IArray
+    Private dpe As ESRI.ArcGIS.Geoprocessing.GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilitiesClass
+#End Region
+
+#Region "IGPFunction Properties"
+    Public Property CanRunInBackground() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground.CanRunInBackground
+        Get
+            ' The framework's setting is ignored, so background execution depends only on the
+            ' native runtime switch.
+            Dim dpg As Boolean = App.NativeMethods.ETRuntimeSwitch()
+            Return dpg
+        End Get
+
+        Set(ByVal value As Boolean)
+        End Set
+    End Property
+
+    Private ReadOnly Property displayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
+        Get
+            Return JalneVik.ModuleConstantEnv.ETFNEnv(3)("ET_ExplodeMultiPart")
+        End Get
+    End Property
+
+    Private ReadOnly Property fullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
+        Get
+            Return DirectCast(App.NameFactory.GPToolArray(105), ESRI.ArcGIS.esriSystem.IName)
+        End Get
+    End Property
+
+    Private ReadOnly Property helpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext
+        Get
+            Return 1053
+        End Get
+    End Property
+
+    Private ReadOnly Property helpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
+        Get
+            Return My.Application.Info.DirectoryPath & "\Explode Multi Part.pdf"
+        End Get
+    End Property
+
+    Private ReadOnly Property metadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
+        Get
+            Return "ETExplodeMultiPart.xml"
+        End Get
+    End Property
+
+    Private ReadOnly Property name() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Name
+        Get
+            Return "ET_ExplodeMultiPart"
+        End Get
+    End Property
+
+    Private Function isLicensed() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.IsLicensed
+        Dim dpg As Boolean = App.KeyTable.ETIsLicensed()
+        Return dpg
+    End Function
+
+    Private ReadOnly Property dialogCLSID() As ESRI.ArcGIS.esriSystem.UID Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DialogCLSID
+        Get
+            ' Returning Nothing lets the geoprocessing framework build its standard dialog from
+            ' parameterInfo.
+            Return Nothing
+        End Get
+    End Property
+
+    Private Function getRenderer(ByVal pParam As ESRI.ArcGIS.Geoprocessing.IGPParameter) As Object Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.GetRenderer
+        Return Nothing
+    End Function
+#End Region
+
+#Region "GP Parameters"
+    ''' <summary>
+    ''' Parameter order here is the contract: validate and execute use indexes 0, 1 and 2 and never
+    ''' look parameters up by name. Inserting or reordering a parameter breaks both.
+    ''' </summary>
+    Private ReadOnly Property parameterInfo() As ESRI.ArcGIS.esriSystem.IArray Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.ParameterInfo
+        Get
+            Dim ddu As ESRI.ArcGIS.esriSystem.UID = New ESRI.ArcGIS.esriSystem.UIDClass
+            Try
+                ddu.Value = "TableControl"
+
+                Dim dev As ESRI.ArcGIS.esriSystem.IArray = New ESRI.ArcGIS.esriSystem.Array
+                Dim dcr As ESRI.ArcGIS.Geoprocessing.IGPParameterEdit
+
+                dcr = New ESRI.ArcGIS.Geoprocessing.GPParameter
+                dcr.DataType = New ESRI.ArcGIS.Geoprocessing.GPFeatureLayerType
+                dcr.Value = New ESRI.ArcGIS.Geoprocessing.GPFeatureLayer
+                dcr.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionInput
+                dcr.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures")
+                dcr.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures")
+                dcr.Enabled = True
+                dcr.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
+                dev.Add(dcr)
+
+                dcr = New ESRI.ArcGIS.Geoprocessing.GPParameter
+                dcr.DataType = New ESRI.ArcGIS.Geodatabase.DEFeatureClassType
+                dcr.Value = New ESRI.ArcGIS.Geodatabase.DEFeatureClass
+                dcr.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionOutput
+                dcr.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("OutputFeatures")
+                dcr.Enabled = True
+                dcr.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("OutputFeatures")
+                dcr.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
+                dev.Add(dcr)
+
+                dcr = New ESRI.ArcGIS.Geoprocessing.GPParameter
+                Dim ded As ESRI.ArcGIS.esriSystem.UID = New ESRI.ArcGIS.esriSystem.UIDClass
+                ded.Value = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
+
+                ' Merge rules offered in the dropdown. Validate also limits each row to rules that
+                ' fit the field's type.
+                Dim def As ESRI.ArcGIS.Geodatabase.IGPCodedValueDomain = New ESRI.ArcGIS.Geoprocessing.GPCodedValueDomain
+                def.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"))
+                def.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha"))
+                def.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum"))
+
+                Dim dee As ESRI.ArcGIS.Geoprocessing.IGPFieldDomain = New ESRI.ArcGIS.Geoprocessing.GPFieldDomain
+                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)
+                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger)
+                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSingle)
+                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
+                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSmallInteger)
+                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
+
+                Dim ded1 As ESRI.ArcGIS.Geoprocessing.IGPFieldDomain = New ESRI.ArcGIS.Geoprocessing.GPFieldDomain
+                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)
+                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger)
+                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSingle)
+                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
+                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSmallInteger)
+
+                Dim dec As ESRI.ArcGIS.Geoprocessing.IGPCompositeDomain = New ESRI.ArcGIS.Geoprocessing.GPCompositeDomain
+                dec.AddDomain(DirectCast(dee, ESRI.ArcGIS.Geodatabase.IGPDomain))
+                dec.AddDomain(DirectCast(def, ESRI.ArcGIS.Geodatabase.IGPDomain))
+
+                ' Two-column value table: column 0 is the field name and column 1 is the merge
+                ' rule. Validate and execute read the columns as GetValue(row, 0) and
+                ' GetValue(row, 1).
+                Dim dex As ESRI.ArcGIS.Geoprocessing.IGPValueTableType = New ESRI.ArcGIS.Geoprocessing.GPValueTableType
+                Dim dey As ESRI.ArcGIS.Geodatabase.IGPDataType = New ESRI.ArcGIS.Geodatabase.FieldType
+                dex.AddDataType(dey, JalneVik.ModuleConstantEnv.ETFNEnv(1)("NameCapital") _
+                , 10, ded)
+                Dim dez As ESRI.ArcGIS.Geodatabase.IGPDataType = New ESRI.ArcGIS.Geoprocessing.GPStringType
+                dex.AddDataType(dez, JalneVik.ModuleConstantEnv.ETFNEnv(10)("MergeRule") _
+                , 10, ded)
+
+                dcr.DataType = DirectCast(dex, ESRI.ArcGIS.Geodatabase.IGPDataType)
+
+                Dim dfc As ESRI.ArcGIS.Geoprocessing.IGPValueTable = New ESRI.ArcGIS.Geoprocessing.GPValueTable
+                dfc.AddDataType(dey)
+                dfc.AddDataType(dez)
+
+                dcr.Value = DirectCast(dfc, ESRI.ArcGIS.Geodatabase.IGPValue)
+                dcr.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionInput
+                dcr.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
+                dcr.Enabled = True
+                ' This string must equal the Name given to parameter 0, or the field list is not
+                ' tied to the input layer.
+                dcr.AddDependency(JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures"))
+                dcr.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
+                dcr.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeOptional
+                ' The TableControl UID shows the value table as an editable grid in the dialog.
+                dcr.ControlCLSID = ddu
+                dcr.Domain = DirectCast(dec, ESRI.ArcGIS.Geodatabase.IGPDomain)
+                dev.Add(dcr)
+
+                Return dev
+            Catch
+                ' A Nothing result makes the later dpd.Count in validate throw. The exception
+                ' lands in validate's Catch, so the user gets a parameter error rather than a
+                ' crash.
+                Return Nothing
+            End Try
+        End Get
+    End Property
+
+    Private Function validate(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal updateValues As Boolean, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager) As ESRI.ArcGIS.Geodatabase.IGPMessages Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Validate
+        Dim dfh As ESRI.ArcGIS.Geodatabase.IGPMessages = New ESRI.ArcGIS.Geodatabase.GPMessages
+        Try
+
+            App.NativeMethods.ETSingleTokenRuntime()
+            ' The parameter template is built once and cached in dpd for later validate calls.
+            If dpd Is Nothing Then
+                dpd = Me.parameterInfo()
+            End If
+            ' InternalValidate returns one message per parameter, in parameter order. GetMessage,
+            ' ReplaceError and ReplaceMessage below use dfi as that index.
+            dfh = Me.dpe.InternalValidate(dpd, paramvalues, updateValues, True, envMgr)
+            Dim dfi As Integer
+
+            For dfi = 0 To dpd.Count - 1
+
+                Dim dfj As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(dpd.Element(dfi), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                Dim dfk As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(dfi), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                ' dpc is shared class state. On the dfi = 2 pass it holds the field merge table
+                ' that is cast below.
+                dpc = dpe.UnpackGPValue(dfk)
+                Dim dfl As ESRI.ArcGIS.Geodatabase.IGPMessage = dfh.GetMessage(dfi)
+
+                If Not dpc.IsEmpty Then
+                    If dfi = 0 Then
+                        If dpe.Exists(dpc) Then
+                            Dim dfm As String = dpc.GetAsText
+                            If dfm.Contains("\") Then
+                                dfm = App.PathNormalizer.getDirectoryName(dfm)
+                            End If
+                        End If
+                    ElseIf dfi = 1 Then
+                        Dim dfm As String = dpc.GetAsText
+                        If dfm.Contains("\") Then
+                            dfm = App.PathNormalizer.getDirectoryName(dfm)
+                        End If
+                        ' The output schema is chosen from the value returned for the output's
+                        ' folder. "keep" copies every field. "alpha" or "drop" goes through the
+                        ' removal helper. Any other value flags parameter 1 and stops validation.
+                        Dim dfn As String = App.FieldHelper.LORBEVANGetName(dfm)
+                        If dfn <> String.Empty Then
+
+                            Dim dff As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                            Dim dfg As ESRI.ArcGIS.Geodatabase.IGPValue = dpe.UnpackGPValue(dff)
+                            Dim dfo As ESRI.ArcGIS.Geodatabase.IDETable = dpe.DecodeDETable(dfg)
+                            ' If the input cannot be decoded, the remaining parameters, including
+                            ' the field table, are not checked in this pass.
+                            If dfo Is Nothing Then Exit For
+                            Dim dfp As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(dfo, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
+                            Dim dfq As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfo.Fields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                            Dim dfr As ESRI.ArcGIS.esriSystem.IClone = DirectCast(dfq, ESRI.ArcGIS.esriSystem.IClone)
+                            ' The input's fields are cloned so that adding ORIG_FID or removing
+                            ' fields changes only the output schema, never the input's
+                            ' description.
+                            Dim dfs As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfr.Clone, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                            Dim dfw As ESRI.ArcGIS.Geodatabase.IFields = Nothing
+                            If dfn = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") Then
+                                dfw = App.FieldHelper.CopyFieldsToEdit(DirectCast(dfs, ESRI.ArcGIS.Geodatabase.IFields), Nothing)
+                            ElseIf dfn = JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha") Or dfn = JalneVik.ModuleConstantEnv.ETFNEnv(11)("drop") Then
+                                Dim dnf As Boolean = True
+                                ' Only a true return with dnf cleared raises DALmsg. A false
+                                ' return, or a true return with dnf still True, continues to the
+                                ' field removal.
+                                If App.FieldHelper.DatasetPrimaryKeyList(dfm, dnf) = True Then
+                                    If dnf = False Then
+                                        dfh.ReplaceError(dfi, 2, dfj.DisplayName & JalneVik.ModuleConstantEnv.ETFNEnv(11)("DALmsg"))
+                                        Exit For
+                                    End If
+                                End If
+                                dfw = App.FieldHelper.RemovedFromFieldsEdit(DirectCast(dfs, ESRI.ArcGIS.Geodatabase.IFields))
+                            Else
+                                dfh.ReplaceError(dfi, 2, dfj.DisplayName & JalneVik.ModuleConstantEnv.ETFNEnv(11)("mrValue"))
+                                Exit For
+                            End If
+                            If Not dfw Is Nothing Then
+                                dfs = DirectCast(dfw, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                            End If
+                            ' ORIG_FID is added only when absent, which avoids a duplicate field
+                            ' name when the copied schema already has one. It is Integer so that
+                            ' each output row can hold its source feature ID.
+                            Dim dft As Integer = dfs.FindField("ORIG_FID")
+                            If dft = -1 Then
+                                Dim dct As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
+                                dct.Name = "ORIG_FID"
+                                dct.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger
+                                dfs.AddField(DirectCast(dct, ESRI.ArcGIS.Geodatabase.IField))
+                            End If
+                            ' The output value is cloned before its shape type and fields are set.
+                            ' The copied shape type makes the output hold the input's geometry
+                            ' type.
+                            dfr = DirectCast(dpc, ESRI.ArcGIS.esriSystem.IClone)
+                            Dim dfu As ESRI.ArcGIS.Geodatabase.IGPValue = DirectCast(dfr.Clone, ESRI.ArcGIS.Geodatabase.IGPValue)
+                            Dim dfv As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(dfu, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
+                            dfv.ShapeType = dfp.ShapeType
+                            dfo = DirectCast(dfv, ESRI.ArcGIS.Geodatabase.IDETable)
+                            dfo.Fields = DirectCast(dfs, ESRI.ArcGIS.Geodatabase.IFields)
+                            dfu = DirectCast(dfo, ESRI.ArcGIS.Geodatabase.IGPValue)
+                            ' Writing the derived schema back into parameter 1 is what lets the
+                            ' dialog and later tools see the output's fields before the tool runs.
+                            dpe.PackGPValue(dfu, dfk)
+                        End If
+
+                    ElseIf dfi = 2 Then
+                        Dim dff As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                        Dim dfk1 As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(1), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                        Dim dfg As ESRI.ArcGIS.Geodatabase.IGPValue = dpe.UnpackGPValue(dff)
+                        Dim dfu As ESRI.ArcGIS.Geodatabase.IGPValue = dpe.UnpackGPValue(dfk1)
+                        Dim dfm As String = dfu.GetAsText
+                        If dfm.Contains("\") Then
+                            dfm = App.PathNormalizer.getDirectoryName(dfm)
+                        End If
+                        Dim dfn As String = App.FieldHelper.LORBEVANGetName(dfm)
+                        Dim dfo As ESRI.ArcGIS.Geodatabase.IDETable = dpe.DecodeDETable(dfg)
+                        If dfo Is Nothing Then Exit For
+                        Dim dfp As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(dfo, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
+                        Dim dfq As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfo.Fields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                        Dim dfr As ESRI.ArcGIS.esriSystem.IClone = DirectCast(dfq, ESRI.ArcGIS.esriSystem.IClone)
+                        Dim dfs As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfr.Clone, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                        Dim dez As ESRI.ArcGIS.Geoprocessing.IGPValueTable = DirectCast(dpc, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
+
+                        Dim djp As String = String.Empty
+                        Dim dfx As Integer
+                        ' A row is removed if its field name is not in the input, if it names the
+                        ' geometry field, or if it names a non-editable field. Rows with an empty
+                        ' name are left unchanged.
+                        For dfx = 0 To dez.RecordCount - 1
+                            Dim dky As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(dfx, 0)
+                            If Not dky.IsEmpty Then
+                                Dim djq As String = dky.GetAsText
+                                Dim djr As Integer = dfs.FindField(djq)
+                                If Not djr = -1 Then
+                                    Dim djs As ESRI.ArcGIS.Geodatabase.IField = dfs.Field(djr)
+                                    If Not djs.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry Then
+                                        If Not djs.Editable Then
+                                            ' RemoveRecord shifts later rows up and lowers
+                                            ' RecordCount while the loop bound stays fixed.
+                                            ' Leaving after one removal keeps dfx from indexing
+                                            ' past the shrunken table, so later rows go unchecked
+                                            ' in this pass.
+                                            dez.RemoveRecord(dfx)
+                                            Exit For
+                                        End If
+                                        Dim dla As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(dfx, 1)
+                                        Dim dlc As ESRI.ArcGIS.Geoprocessing.IGPString = New ESRI.ArcGIS.Geoprocessing.GPString
+                                        ' A row with no rule defaults to "keep", and the
+                                        ' parameter's message is cleared because the row is now
+                                        ' valid.
+                                        If dla.IsEmpty Then
+                                            dlc.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
+                                            dez.SetValue(dfx, 1, DirectCast(dlc, ESRI.ArcGIS.Geodatabase.IGPValue))
+                                            dfh.ReplaceMessage(dfi, "")
+                                        Else
+                                            djp = dla.GetAsText
+                                            ' In esriFieldType, SmallInteger, Integer, Single and
+                                            ' Double have the values 0 to 3. This test therefore
+                                            ' selects the numeric fields, which accept "keep" or
+                                            ' "sum". All other types accept "keep" or "alpha". An
+                                            ' unsuitable rule is reset to "keep" rather than
+                                            ' reported, for example "sum" on a String field.
+                                            If djs.Type <= ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble Then
+                                                If Not djp = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") And Not djp = JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum") Then
+                                                    dlc.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
+                                                    dez.SetValue(dfx, 1, DirectCast(dlc, ESRI.ArcGIS.Geodatabase.IGPValue))
+                                                    dfh.ReplaceMessage(dfi, "")
+                                                End If
+                                            Else
+                                                If Not djp = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") And Not djp = JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha") Then
+                                                    dlc.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
+                                                    dez.SetValue(dfx, 1, DirectCast(dlc, ESRI.ArcGIS.Geodatabase.IGPValue))
+                                                    dfh.ReplaceMessage(dfi, "")
+                                                End If
+                                            End If
+                                        End If
+                                    Else
+                                        dez.RemoveRecord(dfx)
+                                        Exit For
+                                    End If
+                                Else
+                                    dez.RemoveRecord(dfx)
+                                    Exit For
+                                End If
+                            End If
+                        Next dfx
+                    End If
+                End If
+            Next dfi
+
+
+            Return dfh
+        Catch
+            dfh.AddError(2, JalneVik.ModuleConstantEnv.ETFNEnv(2)("InvalidParameters") & Err.Description & JalneVik.ModuleConstantEnv.ETFNEnv(2)("invprm"))
+            Return dfh
+        End Try
+    End Function
+#End Region
+
+#Region "Execute Function"
+    Private Sub execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
+
+        ' dft is declared outside the Try and stays Nothing if the input layer cannot be decoded.
+        Dim dft As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
+        Try
+            dpd = paramvalues
+            Dim dgy As ESRI.ArcGIS.Geoprocessing.IGPParameter
+            Dim dez As ESRI.ArcGIS.Geoprocessing.IGPValueTable
+
+            'read the gp parameters
+            'Input Table
+            dgy = DirectCast(dpd.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+            dpc = dgy.Value
+
+            ' Values supplied as model variables must be unpacked before they are read. The same
+            ' step is repeated for each parameter.
+            If TypeOf dpc Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
+                dpc = dpe.UnpackGPValue(dpc)
+            End If
+            Dim dadh As ESRI.ArcGIS.Geodatabase.IGPValue = dpc
+            ' DecodeFeatureLayer fills dft by reference.
+            dpe.DecodeFeatureLayer(dadh, dft, Nothing)
+
+
+
+            dgy = DirectCast(dpd.Element(1), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+            dpc = dgy.Value
+            If TypeOf dpc Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
+                dpc = dpe.UnpackGPValue(dpc)
+            End If
+
+            Dim eztName As String
+            eztName = dpc.GetAsText
+
+            Dim egc As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = DirectCast(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
+            ' An existing output is deleted only when the environment allows overwriting.
+            If dpe.Exists(dpc) Then
+                If egc.OverwriteOutput Then
+                    message.AddWarning(eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite"))
+                    dpe.Delete(dpc)
+                Else
+                    message.AddError(2, eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite2"))
+                End If
+            End If
+
+            ' Every editable input field starts with "keep". Non-editable fields never get an
+            ' entry, so the table cannot give them a rule.
+            Dim ezus As System.Collections.Generic.Dictionary(Of String, String) = New System.Collections.Generic.Dictionary(Of String, String)
+            Dim ezar As ESRI.ArcGIS.Geodatabase.IFields = dft.Fields
+            For jrx As Integer = 0 To ezar.FieldCount - 1
+                Dim ezas As ESRI.ArcGIS.Geodatabase.IField = ezar.Field(jrx)
+                If ezas.Editable = True Then
+                    ezus.Add(ezas.Name, JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"))
+                End If
+            Next jrx
+
+            dgy = DirectCast(dpd.Element(2), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+            dpc = dgy.Value
+            If TypeOf dpc Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
+                dpc = dpe.UnpackGPValue(dpc)
+            End If
+
+
+            Dim fztDirectParams As New System.Collections.Generic.Dictionary(Of String, String)
+            Dim fzuArray As String = String.Empty
+            dez = DirectCast(dpc, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
+            For jrx As Integer = 0 To dez.RecordCount - 1
+                Dim fztX As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(jrx, 0)
+                If Not fztX.IsEmpty Then
+                    Dim fzuParamName As String = fztX.GetAsText
+                    Dim fztRowCheck As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(jrx, 1)
+                    If Not fztRowCheck.IsEmpty Then
+                        Dim fzuParamValue As String = fztRowCheck.GetAsText
+                        ' Rules are applied only to names already present as editable fields, and
+                        ' other names are ignored. The dictionary uses the default comparer, so
+                        ' the match is case-sensitive: a rule for "name" does not reach a field
+                        ' named "NAME".
+                        If ezus.ContainsKey(fzuParamName) Then
+                            ezus(fzuParamName) = fzuParamValue
+                        End If
+                    End If
+                End If
+            Next jrx
+
+            If Not 2 * App.LookupTables.Offsets(5) + App.LookupTables.Offsets(2) + App.LookupTables.Offsets(9) = 10 Then
+                Dim fzu As Boolean = App.NativeMethods.LORBEVANMsg(JalneVik.ModuleConstantEnv.ETFNEnv(2)("msgE"))
+                Exit Sub
+            End If
+
+            If Not App.KeyTable.GSCheck(App.KeyTable.GSCode()) Then
+                Dim fzu As Boolean = App.NativeMethods.LORBEVANMsg(JalneVik.ModuleConstantEnv.ETFNEnv(2)("msgE"))
+                Exit Sub
+            End If
+
+            ' This dictionary is passed to the exporter empty.
+            Dim fztDEParams As New System.Collections.Generic.Dictionary(Of String, String)
+            Dim fzv As String = JalneVik.ModuleConstantEnv.ETFNEnv(9)("Explode")
+            Dim fzw As String = DisplayName
+            Dim fzx As String = JalneVik.ModuleConstantEnv.ETFNEnv(10)("section")
+            App.DialogHelper.ETBeatTheClock(fzx, fzw, True)
+
+            ' ezus maps each editable field name to its merge rule. The exporter returns Nothing
+            ' on failure, and that case is handled below.
+            Dim fzy As ESRI.ArcGIS.Geodatabase.IFeatureClass = App.FeatureExporter.ETCSExplodeMultiPart(dft, eztName, JalneVik.ModuleConstantEnv.ETFNEnv(12)("ExplodeMultiPart"), JalneVik.ModuleConstantEnv.ETFNEnv(1)("et_geometry"), ezus, fztDEParams, JalneVik.ModuleConstantEnv.ETFNEnv(9)("addSUM"), False, Nothing, False, False)
+
+            Dim dgc As String
+            Dim dgb As Boolean
+            ' On failure an error is added, the status dialog is closed the same way as on
+            ' success, and the method returns.
+            If fzy Is Nothing Then
+                message.AddError(2, JalneVik.ModuleConstantEnv.ETFNEnv(1)("dbcnsvd") & fzw & fzv)
+
+                dgc = JalneVik.ModuleConstantEnv.ETFNEnv(3)("end")
+                dgb = True
+                Dim fzx1 As Boolean = App.DialogHelper.ETBeatTheClock(dgc, fzw, dgb)
+                dgc = App.ResourceLoader.GetString(54036)
+                dgb = False
+                Dim fzx4 As Boolean = App.DialogHelper.ETBeatTheClock(dgc, "", dgb)
+
+                Exit Sub
+            End If
+            dgc = JalneVik.ModuleConstantEnv.ETFNEnv(2)("done")
+            dgb = True
+            Dim fzx2 As Boolean = App.DialogHelper.ETBeatTheClock(dgc, fzw, dgb)
+            dgc = App.ResourceLoader.GetString(54036)
+            dgb = False
+            Dim fzx3 As Boolean = App.DialogHelper.ETBeatTheClock(dgc, "", dgb)
+
+
+
+        Catch
+            ' Any exception is reported as a tool error, with Err.Description appended to the
+            ' message.
+            message.AddError(2, JalneVik.ModuleConstantEnv.ETFNEnv(3)("errExec") & Err.Description)
+        End Try
+    End Sub
+#End Region
+
+End Class
+End Namespace

@@ -1,0 +1,167 @@
+Namespace JalneVik
+<Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
+Partial Class RenodeWizard
+    Inherits System.Windows.Forms.Form
+
+    'Form überschreibt den Löschvorgang, um die Komponentenliste zu bereinigen.
+    <System.Diagnostics.DebuggerNonUserCode()> _
+    Protected Overrides Sub Dispose(ByVal disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
+    'Wird vom Windows Form-Designer benötigt.
+    Private components As System.ComponentModel.IContainer
+
+    'Hinweis: Die folgende Prozedur ist für den Windows Form-Designer erforderlich.
+    'Das Bearbeiten ist mit dem Windows Form-Designer möglich.  
+    'Das Bearbeiten mit dem Code-Editor ist nicht möglich.
+    <System.Diagnostics.DebuggerStepThrough()> _
+    Private Sub InitializeComponent()
+        Dim resources As System.ComponentModel.ComponentResourceManager = New System.ComponentModel.ComponentResourceManager(GetType(RenodeWizard))
+        Me.MainWizard = New NorlaTro.Wizard
+        Me.ResultPage = New NorlaTro.WizardPage
+        Me.cmdResultShape = New System.Windows.Forms.Button
+        Me.txtResult = New System.Windows.Forms.TextBox
+        Me.cmbLay = New System.Windows.Forms.ComboBox
+        Me.labS1 = New System.Windows.Forms.Label
+        Me.labS0 = New System.Windows.Forms.Label
+        Me.MainWizard.SuspendLayout()
+        Me.ResultPage.SuspendLayout()
+        Me.SuspendLayout()
+        '
+        'MainWizard
+        '
+        Me.MainWizard.Controls.Add(Me.ResultPage)
+        Me.MainWizard.HelpTitle = "Clip"
+        Me.MainWizard.Location = New System.Drawing.Point(12, 12)
+        Me.MainWizard.MaximumSize = New System.Drawing.Size(460, 290)
+        Me.MainWizard.MinimumSize = New System.Drawing.Size(460, 290)
+        Me.MainWizard.Name = "Wizard1"
+        Me.MainWizard.Pages.Add(Me.ResultPage)
+        Me.MainWizard.Size = New System.Drawing.Size(460, 290)
+        Me.MainWizard.StartItemIndex = 0
+        Me.MainWizard.TabIndex = 0
+        '
+        'ResultPage
+        '
+        Me.ResultPage.BackEnabled = True
+        Me.ResultPage.Controls.Add(Me.cmdResultShape)
+        Me.ResultPage.Controls.Add(Me.txtResult)
+        Me.ResultPage.Controls.Add(Me.cmbLay)
+        Me.ResultPage.Controls.Add(Me.labS1)
+        Me.ResultPage.Controls.Add(Me.labS0)
+        Me.ResultPage.FinishEnabled = True
+        Me.ResultPage.HelpText = "<P>This command coverts a regular line shape into a geometric network edge-featu" & _
+            "re layer. T" & _
+            "he geometric network data set must be in the same feature dataset as the line sh" & _
+            "ape.</P>"
+        Me.ResultPage.Location = New System.Drawing.Point(0, 50)
+        Me.ResultPage.Name = "WizardPage1"
+        Me.ResultPage.NextEnabled = False
+        Me.ResultPage.Size = New System.Drawing.Size(285, 200)
+        Me.ResultPage.TabIndex = 21
+        Me.ResultPage.TabStop = False
+        '
+        'cmdResultShape
+        '
+        Me.cmdResultShape.BackColor = System.Drawing.SystemColors.Control
+        Me.cmdResultShape.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmdResultShape.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmdResultShape.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.cmdResultShape.Image = CType(resources.GetObject("cmdResultShape.Image"), System.Drawing.Image)
+        Me.cmdResultShape.Location = New System.Drawing.Point(244, 140)
+        Me.cmdResultShape.Name = "cmdResultShape"
+        Me.cmdResultShape.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmdResultShape.Size = New System.Drawing.Size(25, 21)
+        Me.cmdResultShape.TabIndex = 19
+        Me.cmdResultShape.TextAlign = System.Drawing.ContentAlignment.BottomCenter
+        Me.cmdResultShape.UseVisualStyleBackColor = False
+        Me.cmdResultShape.Visible = False
+        '
+        'txtResult
+        '
+        Me.txtResult.AcceptsReturn = True
+        Me.txtResult.BackColor = System.Drawing.SystemColors.Window
+        Me.txtResult.Cursor = System.Windows.Forms.Cursors.IBeam
+        Me.txtResult.Enabled = False
+        Me.txtResult.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.txtResult.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.txtResult.Location = New System.Drawing.Point(18, 140)
+        Me.txtResult.MaxLength = 0
+        Me.txtResult.Name = "txtResult"
+        Me.txtResult.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.txtResult.Size = New System.Drawing.Size(220, 20)
+        Me.txtResult.TabIndex = 18
+        Me.txtResult.Visible = False
+        '
+        'cmbLay
+        '
+        Me.cmbLay.BackColor = System.Drawing.SystemColors.Window
+        Me.cmbLay.Cursor = System.Windows.Forms.Cursors.Default
+        Me.cmbLay.DropDownStyle = System.Windows.Forms.ComboBoxStyle.DropDownList
+        Me.cmbLay.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.cmbLay.ForeColor = System.Drawing.SystemColors.WindowText
+        Me.cmbLay.Location = New System.Drawing.Point(18, 60)
+        Me.cmbLay.Name = "cmbLay"
+        Me.cmbLay.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.cmbLay.Size = New System.Drawing.Size(251, 22)
+        Me.cmbLay.TabIndex = 17
+        '
+        'labS1
+        '
+        Me.labS1.BackColor = System.Drawing.SystemColors.Control
+        Me.labS1.Cursor = System.Windows.Forms.Cursors.Default
+        Me.labS1.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.labS1.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.labS1.Location = New System.Drawing.Point(15, 105)
+        Me.labS1.Name = "labS1"
+        Me.labS1.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.labS1.Size = New System.Drawing.Size(254, 17)
+        Me.labS1.TabIndex = 16
+        Me.labS1.Text = "Specify result name and location"
+        Me.labS1.Visible = False
+        '
+        'labS0
+        '
+        Me.labS0.BackColor = System.Drawing.SystemColors.Control
+        Me.labS0.Cursor = System.Windows.Forms.Cursors.Default
+        Me.labS0.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.labS0.ForeColor = System.Drawing.SystemColors.ControlText
+        Me.labS0.Location = New System.Drawing.Point(15, 25)
+        Me.labS0.Name = "labS0"
+        Me.labS0.RightToLeft = System.Windows.Forms.RightToLeft.No
+        Me.labS0.Size = New System.Drawing.Size(177, 17)
+        Me.labS0.TabIndex = 15
+        Me.labS0.Text = "Specify renode layer"
+        '
+        'RenodeWizard
+        '
+        Me.AutoScaleDimensions = New System.Drawing.SizeF(6.0!, 13.0!)
+        Me.AutoScaleMode = System.Windows.Forms.AutoScaleMode.Font
+        Me.ClientSize = New System.Drawing.Size(484, 308)
+        Me.Controls.Add(Me.MainWizard)
+        Me.FormBorderStyle = System.Windows.Forms.FormBorderStyle.FixedDialog
+        Me.KeyPreview = True
+        Me.Name = "RenodeWizard"
+        Me.Text = "Create Network Nodes from Layer Extent Corners"
+        Me.MainWizard.ResumeLayout(False)
+        Me.ResultPage.ResumeLayout(False)
+        Me.ResultPage.PerformLayout()
+        Me.ResumeLayout(False)
+
+    End Sub
+    Friend WithEvents MainWizard As NorlaTro.Wizard
+    Friend WithEvents ResultPage As NorlaTro.WizardPage
+    Public WithEvents cmdResultShape As System.Windows.Forms.Button
+    Public WithEvents txtResult As System.Windows.Forms.TextBox
+    Public WithEvents cmbLay As System.Windows.Forms.ComboBox
+    Public WithEvents labS1 As System.Windows.Forms.Label
+    Public WithEvents labS0 As System.Windows.Forms.Label
+End Class
+End Namespace

@@ -1,0 +1,664 @@
+Imports System.IO
+Namespace JalneVik
+Partial Public Class Tin
+#Region "Class Level Variables"
+#End Region
+    ''' <summary>
+    ''' Returns 1000098 when the file does not exist and 1000099 after showing an error dialog.
+    ''' Otherwise it returns the result of the last step run. The file length is passed on as the
+    ''' byte limit for reading.
+    ''' </summary>
+    Friend Function ImportFromFile(ByVal ss As String, ByVal wt As Double, ByVal thsDtnp As String, ByVal cvpo As String, ByRef pp As frmRun) As Integer
+        Dim ii As Integer
+        Dim fis1 As FileStream
+        Dim rv As Integer
+        Dim fi1 As System.IO.FileInfo
+        Dim df1 As Long
+        Dim br1 As BinaryReader
+        Try
+            If System.IO.File.Exists(ss) = True Then
+                fi1 = App.AppServices.ComputerInstance.FileSystem.GetFileInfo(ss)
+                df1 = fi1.Length
+                fis1 = New System.IO.FileStream(ss, IO.FileMode.Open, IO.FileAccess.Read)
+                br1 = New System.IO.BinaryReader(fis1)
+                rv = BuildBoundingGrid(br1)
+                ' Topology is read only when the bounding grid returns exactly -1. Any other value
+                ' is kept as the result.
+                If rv = -1 Then
+                    rv = ReadTopology(br1, df1, wt, thsDtnp, cvpo, pp)
+                End If
+                ' The reader and stream are closed before the hull is computed, so that step does
+                ' not read the file.
+                br1.Close()
+                fis1.Close()
+                ' The convex hull is computed for any negative result. This includes a negative
+                ' value from BuildBoundingGrid that skipped ReadTopology.
+                If rv < 0 Then
+                    rv = ComputeConvexHull()
+                End If
+                ii = rv
+            Else
+                ii = 1000098
+            End If
+        Catch ex As Exception
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim sBS As String
+            Dim ct As Boolean
+            sBS = App.ResourceLoader.ane(195356)
+            ct = App.DialogHelper.xo(cts, sBS, False)
+            ii = 1000099
+        End Try
+        Return ii
+    End Function
+    Private Function ReadPointRecords(ByRef br1 As BinaryReader, _
+                            ByVal wt As Double, _
+                            ByVal thsDtnp As Integer, _
+                            ByRef pp As frmRun) As Integer
+        Dim cK As Integer
+        Dim cT As Integer
+        Dim cX As Integer
+        Dim oav As Boolean
+        Dim pf As Boolean
+        Dim pt1 As clsPoint = Nothing
+        oav = False
+        Try
+            ' wt is stored on the instance before any vertex is inserted, and it stays set after
+            ' this function returns.
+            Me._epsilon = wt
+            If (pp Is Nothing = False) Then
+                oav = True
+            End If
+            If (oav = True) Then
+                Dim io As Integer = 100
+                runTIN.GetMagnitudeDivisor(io, cK, cT)
+                pp.initStep(App.ResourceLoader.ane(195383), _
+                            App.ResourceLoader.ane(195418), _
+                            0, cK, cT)
+                ' DoEvents lets the progress form paint before the reading loop starts.
+                pp.Show()
+                System.Windows.Forms.Application.DoEvents()
+            End If
+            Dim iu As Integer = 0
+            Dim iv As Double
+            Dim iv1 As Double
+            Dim pj As Single
+            Dim mo As Integer
+            ' When thsDtnp is 0 the loop does not run, so the division above never sees zero and
+            ' the function returns -1.
+            For i As Integer = 1 To thsDtnp
+                If (oav = True) Then
+                    mo = iu * 100 \ thsDtnp
+                    ' Progress updates only when the whole percent crosses a step of cT past the
+                    ' last reported value. For example, with cT = 5 and cX = 10, a value of 13
+                    ' does nothing and 15 reports 15. Cancel is checked only at these steps.
+                    If (mo - cX >= cT) Then
+                        If (pp.cancelPressed = True) Then
+                            Dim s1 As String = App.ResourceLoader.ane(65830)
+                            Dim s2 As String = App.ResourceLoader.ane(195443)
+                            Dim rt1 As Boolean = App.DialogHelper.xo(s1, s2, False)
+                            ReadPointRecords = 1000001
+                            Exit Function
+                        End If
+                        ' This rounds down to a multiple of cT. For example, with cT = 5 and mo =
+                        ' 17, cX becomes 15.
+                        cX = (mo \ cT) * cT
+                        Dim s As String = cX.ToString
+                        pp.updateProgress("", s & App.ResourceLoader.ane(195470), cX)
+                    End If
+                End If
+                iv = br1.ReadDouble()
+                iv1 = br1.ReadDouble()
+                pj = br1.ReadSingle()
+                If (i = 1) Then
+                    ' When the vertex list holds exactly four entries, the first record resets the
+                    ' range to its own z. Otherwise the range carried over from earlier reads is
+                    ' widened.
+                    If (_vList.Count = 4) Then
+                        _zmin = pj
+                        MaxZ = pj
+                    Else
+                        _zmin = Math.Min(_zmin, pj)
+                        MaxZ = Math.Max(MaxZ, pj)
+                    End If
+                Else
+                    _zmin = Math.Min(_zmin, pj)
+                    MaxZ = Math.Max(MaxZ, pj)
+                End If
+                ' The result may be a triangle, a half-edge, a vertex or an Integer status, and
+                ' each is handled differently below. Any other result, including Nothing, inserts
+                ' nothing, but the record still counts toward progress.
+                Dim cts As Object = Me.LocateContainingTriangle(iv, iv1)
+                pt1 = New clsPoint(iv, iv1, pj)
+                Dim tt As clsTriangle = Nothing
+                Dim thE As clsHEdge = Nothing
+                Dim v1 As clsVertex = Nothing
+                If (TypeOf cts Is clsTriangle) = True Then
+                    tt = cts
+                    If (tt Is Nothing = False) Then
+                        pf = Me.TryInsertPoint(pt1, tt, -1)
+                        If (pf = False) Then
+                            ReadPointRecords = 1000098
+                            Exit Function
+                        End If
+                    End If
+                ElseIf (TypeOf cts Is clsHEdge) = True Then
+                    thE = cts
+                    If (thE Is Nothing = False) Then
+                        pf = Me.TryInsertOnEdge(pt1, thE, -1)
+                        If (pf = False) Then
+                            ReadPointRecords = 1000098
+                            Exit Function
+                        End If
+                    End If
+                ElseIf (TypeOf (cts) Is clsVertex) = True Then
+                    ' A vertex already sits at this location, so no point is inserted. Only
+                    ' _lastTriangle is moved to that vertex's triangle.
+                    v1 = CType(cts, clsVertex)
+                    Me._lastTriangle = v1.Edge.triangle
+                ElseIf (TypeOf cts Is Integer) = True Then
+                    ' An Integer result from the search is returned unchanged as this function's
+                    ' result.
+                    ReadPointRecords = CInt(cts) : Exit Function
+                End If
+                iu = iu + 1
+            Next
+            If (oav = True) Then pp.Hide()
+            ' -1 means every record was read. 1000001 means cancel, 1000098 a failed insertion,
+            ' and 1000099 an exception.
+            ReadPointRecords = -1
+        Catch ex As Exception
+            ' The error is shown to the user in a dialog before the function returns 1000099, so
+            ' callers get a code rather than the exception.
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim sBS As String = App.ResourceLoader.ane(195443)
+            Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
+            ReadPointRecords = 1000099
+        End Try
+    End Function
+    Private Function ReadPointRecordsCounted(ByRef br1 As BinaryReader, _
+                            ByVal wt As Double, _
+                            ByVal thsDtnp As Integer, _
+                            ByRef pp As frmRun) As Integer
+        Dim i As Integer
+        Dim cK As Integer
+        Dim cT As Integer
+        Dim cX As Integer
+        Dim oav As Boolean
+        Dim pf As Boolean
+        Dim pt1 As clsPoint = Nothing
+        i = 0
+        oav = False
+        Try
+            Me._epsilon = wt
+            If (pp Is Nothing = False) Then
+                oav = True
+            End If
+            If (oav = True) Then
+                Dim io As Integer = 100
+                runTIN.GetMagnitudeDivisor(io, cK, cT)
+                pp.initStep(App.ResourceLoader.ane(195383), _
+                            App.ResourceLoader.ane(195418), _
+                            0, cK, cT)
+                pp.Show()
+                System.Windows.Forms.Application.DoEvents()
+            End If
+            Dim iu As Integer = 0
+            Dim iv As Double
+            Dim iv1 As Double
+            Dim pj As Single
+            Dim mo As Integer
+            For ik As Integer = 1 To thsDtnp
+                If (oav = True) Then
+                    mo = iu * 100 \ thsDtnp
+                    If (mo - cX >= cT) Then
+                        If (pp.cancelPressed = True) Then
+                            Dim s1 As String = App.ResourceLoader.ane(65830)
+                            Dim s2 As String = App.ResourceLoader.ane(195443)
+                            App.DialogHelper.xo(s1, s2, False)
+                            ReadPointRecordsCounted = 1000001
+                            Exit Function
+                        End If
+                        cX = (mo \ cT) * cT
+                        Dim s As String = cX.ToString
+                        pp.updateProgress("", s & App.ResourceLoader.ane(195470), cX)
+                    End If
+                End If
+                iv = br1.ReadDouble()
+                iv1 = br1.ReadDouble()
+                pj = br1.ReadSingle()
+                If (ik = 1) Then
+                    If (_vList.Count = 4) Then
+                        _zmin = pj
+                        MaxZ = pj
+                    Else
+                        _zmin = Math.Min(_zmin, pj)
+                        MaxZ = Math.Max(MaxZ, pj)
+                    End If
+                Else
+                    _zmin = Math.Min(_zmin, pj)
+                    MaxZ = Math.Max(MaxZ, pj)
+                End If
+                Dim cts As Object = Me.LocateContainingTriangle(iv, iv1)
+                pt1 = New clsPoint(iv, iv1, pj)
+                Dim tt As clsTriangle = Nothing
+                Dim thE As clsHEdge = Nothing
+                Dim v1 As clsVertex = Nothing
+                If (TypeOf cts Is clsTriangle) = True Then
+                    tt = cts
+                    If (tt Is Nothing = False) Then
+                        pf = Me.TryInsertPoint(pt1, tt, -1) '' check if new point does not exist in the tin
+                        If (pf = False) Then
+                            ReadPointRecordsCounted = 1000098
+                            Exit Function
+                        Else
+                            ' Only points actually inserted into a triangle or onto an edge are
+                            ' counted. Points landing on an existing vertex are not.
+                            i = i + 1
+                        End If
+                    End If
+                ElseIf (TypeOf cts Is clsHEdge) = True Then
+                    thE = cts
+                    If (thE Is Nothing = False) Then
+                        pf = Me.TryInsertOnEdge(pt1, thE, -1)
+                        If (pf = False) Then
+                            ReadPointRecordsCounted = 1000098
+                            Exit Function
+                        Else
+                            i = i + 1
+                        End If
+                    End If
+                ElseIf (TypeOf (cts) Is clsVertex) = True Then
+                    v1 = CType(cts, clsVertex)
+                    Me._lastTriangle = v1.Edge.triangle
+                ElseIf (TypeOf cts Is Integer) = True Then
+                    ReadPointRecordsCounted = CInt(cts) : Exit Function
+                End If
+                iu = iu + 1
+            Next
+            If (oav = True) Then pp.Hide()
+            ' The count is returned negated, so any successful result is 0 or less. Positive
+            ' values are cancel or error codes.
+            ReadPointRecordsCounted = -(i)
+        Catch ex As Exception
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim sBS As String = App.ResourceLoader.ane(195443)
+            Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
+            ReadPointRecordsCounted = 1000099
+        End Try
+    End Function
+    Private Function ReadPointBlocks(ByRef br1 As BinaryReader, _
+                            ByVal df1 As Long, _
+                            ByVal wt As Double, _
+                            ByVal ssa As String, _
+                            ByVal cvpo As String, _
+                            ByRef pp As frmRun) As Integer
+        Dim boo As Boolean
+        Dim v1 As clsVertex = Nothing
+        Dim v2 As clsVertex = Nothing
+        Dim thE As List(Of clsHEdge)
+        Dim vid As Integer
+        Dim iii As Integer
+        Dim fid As Integer
+        Dim pordId As Integer
+        Dim pList As List(Of clsPoint)
+        Dim v As List(Of clsVertex) = Nothing
+        Const eSH As Long = 40
+        ' The byte count starts at 40 and is kept by hand rather than taken from the stream. The
+        ' loop ends once 40 plus the bytes of all blocks read reaches the file length.
+        Dim bytesRead As Long = eSH
+        Dim cK As Integer
+        Dim cT As Integer
+        Dim cX As Integer
+        boo = False
+        Try
+            Me._epsilon = wt
+            ' fid stays 0 if cvpo matches neither resource string. Edges are then marked with edge
+            ' type 0.
+            If (cvpo = App.ResourceLoader.ane(195493)) Then
+                fid = 1
+            ElseIf (cvpo = App.ResourceLoader.ane(195322)) Then
+                fid = 2
+            End If
+            If (pp Is Nothing = False) Then boo = True
+            If (boo = True) Then
+                Dim io As Integer = 100
+                runTIN.GetMagnitudeDivisor(io, cK, cT)
+                pp.initStep(App.ResourceLoader.ane(195383), _
+                            App.ResourceLoader.ane(195418), _
+                            0, cK, cT)
+                pp.Show()
+                System.Windows.Forms.Application.DoEvents()
+            End If
+            Do While (bytesRead < df1)
+                Dim coUnt As Integer
+                If (boo = True) Then
+                    coUnt = (bytesRead * 100) \ df1
+                    If (coUnt - cX >= cT) Then
+                        If (pp.cancelPressed = True) Then
+                            Dim s1 As String = App.ResourceLoader.ane(65830)
+                            Dim s2 As String = App.ResourceLoader.ane(195502)
+                            App.DialogHelper.xo(s1, s2, False)
+                            ReadPointBlocks = 1000001
+                            Exit Function
+                        End If
+                        cX = (coUnt \ cT) * cT
+                        pp.progressMessage = cX.ToString + App.ResourceLoader.ane(195470)
+                        pp.updateProgress("", "", cX)
+                    End If
+                End If
+                pordId = br1.ReadInt32()
+                Dim nf As Integer = br1.ReadInt32()
+                ' Each block starts with two Int32 values, 8 bytes in all. Each point is two
+                ' Doubles and a Single, 20 bytes. A block of 3 points therefore uses 8 + 60 = 68
+                ' bytes. If the file ends partway through a block, the read throws, and the Catch
+                ' returns 1000099.
+                bytesRead = bytesRead + 8
+                ' Edges walked for this block are tagged with pordId + 3 in their index, so the
+                ' loop further down can tell which edges of the collected runs belong to this
+                ' block.
+                iii = pordId + 3
+                pList = New List(Of clsPoint)
+                For iv As Integer = 1 To nf 'Get Point Info
+                    Dim iv1 As Double = br1.ReadDouble()
+                    Dim iv2 As Double = br1.ReadDouble()
+                    Dim pj As Single = br1.ReadSingle()
+                    '
+                    bytesRead = bytesRead + 20
+                    '
+                    'Check Valid Point
+                    If (iv1 <> 0 And iv2 <> 0 And pj <> 2147483648.0F) Then
+                        ' Only points that pass the check above widen the z range.
+                        If iv = 1 Then
+                            If Me._vList.Count = 4 Then
+                                Me._zmin = pj
+                                Me.MaxZ = pj
+                            Else
+                                Me._zmin = Math.Min(Me._zmin, pj)
+                                Me.MaxZ = Math.Max(Me.MaxZ, pj)
+                            End If
+                        Else
+                            Me._zmin = Math.Min(Me._zmin, pj)
+                            Me.MaxZ = Math.Max(Me.MaxZ, pj)
+                        End If
+                    End If
+                    ' Invalid points are still added, so the positions in pList match the
+                    ' positions in v below.
+                    pList.Add(New clsPoint(iv1, iv2, pj))
+                Next
+                Dim i As Integer = 0
+
+                '
+                'CALC VERTICES
+                '
+                v = New List(Of clsVertex)
+                Dim bLoop As Boolean = False
+                Dim pvList As New List(Of clsPoint)
+                Do Until bLoop = True
+                    Dim p As clsPoint = pList(i)
+                    ' This repeats the validity test used above. A failing point adds Nothing to v
+                    ' so the break in the line is kept.
+                    If (p.x <> 0 And p.y <> 0 And p.z <> 2147483648.0F) Then
+                        v1 = Me.cpg(p.x, p.y, p.z) 'creates new vertex if needed
+                        If v1 Is Nothing Then ReadPointBlocks = 1000098 : Exit Function
+                        pvList.Add(p) 'New List to save row info that should match info on v list
+                        v.Add(v1)
+                    Else
+                        v.Add(Nothing)
+                    End If
+                    i = i + 1
+                    If (i = pList.Count) Then bLoop = True
+                Loop
+                '
+                If (v.Count > 1) Then
+                    Dim prvV As clsVertex = Nothing
+                    Dim v0 As New List(Of clsVertex)
+                    ' This collapses consecutive repeats of the same vertex object, so no
+                    ' zero-length segment is walked. Since cpg returns an existing vertex for a
+                    ' repeated point, a block of A, A, B gives A, B. Adjacent Nothing entries also
+                    ' collapse into one gap.
+                    For Each v1 In v
+                        If Not v1 Is prvV Then
+                            v0.Add(v1)
+                            prvV = v1
+                        End If
+                    Next
+                    '
+                    'ADD POLY Or CURVE or sequence of holes
+                    '
+                    thE = New List(Of clsHEdge)
+                    Dim clcThE As New Collection
+                    If (v0.Count > 1) Then
+                        v1 = v0(0)
+                        For iv As Integer = 1 To v0.Count - 1
+                            v2 = v0(iv)
+                            ' A Nothing entry breaks the polyline. The edges walked so far are
+                            ' saved as one run, and the next valid vertex starts a new run instead
+                            ' of joining across the gap.
+                            If Not v2 Is Nothing Then
+                                If Not v1 Is Nothing Then
+                                    If Not v1 Is v2 Then
+                                        vid = Me.WalkBoundary(v1, v2, iii, thE)
+                                        If vid < 0 Then
+                                            ' A negative result from WalkBoundary ends the whole
+                                            ' read and is passed back unchanged as the return
+                                            ' value.
+                                            ReadPointBlocks = vid : Exit Function
+                                        End If
+                                    End If
+                                End If
+                                v1 = v2
+                            Else
+                                v1 = Nothing
+                                If thE.Count > 0 Then
+                                    clcThE.Add(thE)
+                                End If
+                                thE = New List(Of clsHEdge)
+                            End If
+                        Next
+                        '
+                        For Each lEdges As List(Of clsHEdge) In clcThE ' change edge type for pid
+                            If lEdges.Count > 0 Then
+                                For i = 0 To lEdges.Count - 1
+                                    ' Only edges still carrying this block's tag are changed. Each
+                                    ' one's index goes back to 0 and its edge type is set on both
+                                    ' half-edges, so the constraint reads the same from either
+                                    ' side.
+                                    If (lEdges(i).index = iii) Then
+                                        lEdges(i).index = 0 'read
+                                        lEdges(i).edgeType = fid
+                                        lEdges(i).twinHE.edgeType = fid
+                                    End If
+                                Next
+                            End If
+                        Next
+                    End If
+                End If
+            Loop
+            If (boo = True) Then
+                pp.Hide()
+                System.Windows.Forms.Application.DoEvents()
+            End If
+            ' The result is the negated size of the whole vertex list, so it includes vertices
+            ' that existed before this read.
+            ReadPointBlocks = -(_vList.Count)
+        Catch ex As Exception
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim sBS As String = App.ResourceLoader.ane(195502)
+            Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
+            ReadPointBlocks = 1000099
+        End Try
+    End Function
+    Private Function ReadPointBlocksFromFile(ByRef br1 As BinaryReader, _
+                            ByVal df1 As Long, _
+                            ByVal myIfileVertex As Long, _
+                            ByVal wt As Double, _
+                            ByVal ssa As String, _
+                            ByVal cvpo As String, _
+                            ByRef pp As frmRun) As Integer
+        Dim pordId As Integer
+        Dim boo As Boolean
+        Dim v1 As clsVertex = Nothing
+        Dim v2 As clsVertex = Nothing
+        Dim thE As List(Of clsHEdge)
+        Dim vid As Integer
+        Dim iii As Integer
+        Dim fid As Integer
+        Dim pList As List(Of clsPoint)
+        Dim v As List(Of clsVertex) = Nothing
+        Dim cK As Integer
+        Dim cT As Integer
+        boo = False
+        Try
+            Me._epsilon = wt
+            If (cvpo = App.ResourceLoader.ane(195493)) Then
+                fid = 1
+            ElseIf (cvpo = App.ResourceLoader.ane(195322)) Then
+                fid = 2
+            End If
+            If (pp Is Nothing = False) Then boo = True
+            If (boo = True) Then
+                Dim io As Integer = 100
+                runTIN.GetMagnitudeDivisor(io, cK, cT)
+                pp.initStep(App.ResourceLoader.ane(195383), _
+                            App.ResourceLoader.ane(195418), _
+                            0, cK, cT)
+                pp.Show()
+                System.Windows.Forms.Application.DoEvents()
+            End If
+            Dim cX As Integer
+            ' This works like ReadPointBlocks but starts from the byte position the caller passes.
+            ' The position is passed ByVal, so the caller's value does not move.
+            Do While (myIfileVertex < df1)
+                Dim coUnt As Integer
+                If (boo = True) Then
+                    ' The percentage is measured from the start of the file, so the first update
+                    ' already includes the bytes before myIfileVertex.
+                    coUnt = (myIfileVertex * 100) \ df1
+                    If (coUnt - cX >= cT) Then
+                        If (pp.cancelPressed = True) Then
+                            Dim s1 As String = App.ResourceLoader.ane(65830)
+                            Dim s2 As String = App.ResourceLoader.ane(195502)
+                            Dim rt1 As Boolean = App.DialogHelper.xo(s1, s2, False)
+                            ReadPointBlocksFromFile = 1000001
+                            Exit Function
+                        End If
+                        cX = (coUnt \ cT) * cT
+                        pp.progressMessage = cX.ToString + App.ResourceLoader.ane(195470)
+                        pp.updateProgress("", "", cX)
+                    End If
+                End If
+                pordId = br1.ReadInt32()
+                Dim nf As Integer = br1.ReadInt32()
+                myIfileVertex = myIfileVertex + 8
+                iii = pordId + 3
+                pList = New List(Of clsPoint)
+                For iv As Integer = 1 To nf 'Get Point Info
+                    Dim iv1 As Double = br1.ReadDouble()
+                    Dim iv2 As Double = br1.ReadDouble()
+                    Dim pj As Single = br1.ReadSingle()
+                    myIfileVertex = myIfileVertex + 20
+                    'Check Valid Point
+                    If (iv1 <> 0 And iv2 <> 0 And pj <> 2147483648.0F) Then
+                        If iv = 1 Then
+                            If Me._vList.Count = 4 Then
+                                Me._zmin = pj
+                                Me.MaxZ = pj
+                            Else
+                                Me._zmin = Math.Min(Me._zmin, pj)
+                                Me.MaxZ = Math.Max(Me.MaxZ, pj)
+                            End If
+                        Else
+                            Me._zmin = Math.Min(Me._zmin, pj)
+                            Me.MaxZ = Math.Max(Me.MaxZ, pj)
+                        End If
+                    End If
+                    pList.Add(New clsPoint(iv1, iv2, pj))
+                Next
+                Dim i As Integer = 0
+                '
+                'CALC VERTICES
+                '
+                v = New List(Of clsVertex)
+                Dim bLoop As Boolean = False
+                Dim pvList As New List(Of clsPoint)
+                Do Until bLoop = True
+                    Dim p As clsPoint = pList(i)
+                    If (p.x <> 0 And p.y <> 0 And p.z <> 2147483648.0F) Then
+                        v1 = Me.cpg(p.x, p.y, p.z) 'creates new vertex if needed
+                        If v1 Is Nothing Then ReadPointBlocksFromFile = 1000098 : Exit Function
+                        pvList.Add(p) 'New List to save row info that should match info on v list
+                        v.Add(v1)
+                    Else
+                        v.Add(Nothing)
+                    End If
+                    i = i + 1
+                    If (i = pList.Count) Then bLoop = True
+                Loop
+                '
+                If (v.Count > 1) Then
+                    Dim prvV As clsVertex = Nothing
+                    Dim v0 As New List(Of clsVertex)
+                    For Each v1 In v
+                        If Not v1 Is prvV Then
+                            v0.Add(v1)
+                            prvV = v1
+                        End If
+                    Next
+                    '
+                    'ADD POLY Or CURVE or sequence of holes
+                    '
+                    thE = New List(Of clsHEdge)
+                    Dim clcThE As New Collection
+                    If (v0.Count > 1) Then
+                        v1 = v0(0)
+                        For iv As Integer = 1 To v0.Count - 1
+                            v2 = v0(iv)
+                            If Not v2 Is Nothing Then
+                                If Not v1 Is Nothing Then
+                                    If Not v1 Is v2 Then
+                                        vid = Me.WalkBoundary(v1, v2, iii, thE)
+                                        If vid < 0 Then
+                                            ReadPointBlocksFromFile = vid : Exit Function
+                                        End If
+                                    End If
+                                End If
+                                v1 = v2
+                            Else
+                                v1 = Nothing
+                                If thE.Count > 0 Then
+                                    clcThE.Add(thE)
+                                End If
+                                thE = New List(Of clsHEdge)
+                            End If
+                        Next
+                        '
+                        'ASSIGN FILE ID TO EDGE
+                        '
+                        For Each lEdges As List(Of clsHEdge) In clcThE ' change edge type for pid
+                            If lEdges.Count > 0 Then
+                                For i = 0 To lEdges.Count - 1
+                                    If (lEdges(i).index = iii) Then
+                                        lEdges(i).index = 0 'read
+                                        lEdges(i).edgeType = fid
+                                        lEdges(i).twinHE.edgeType = fid
+                                    End If
+                                Next
+                            End If
+                        Next
+                    End If
+                End If
+            Loop
+            If (boo = True) Then
+                pp.Hide()
+                System.Windows.Forms.Application.DoEvents()
+            End If
+            ReadPointBlocksFromFile = -(_vList.Count)
+        Catch ex As Exception
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim sBS As String = App.ResourceLoader.ane(195502)
+            Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
+            ReadPointBlocksFromFile = 1000099
+        End Try
+    End Function
+End Class
+End Namespace
