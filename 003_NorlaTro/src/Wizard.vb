@@ -269,6 +269,31 @@ Public Class Wizard
 
     End Sub
 
+    ''' <summary>
+    ''' Hooks the page collection again after the designer added a page, and shows the current page.
+    ''' </summary>
+    Friend Sub AssembleHandlers()
+        Dim colPages As PageCollection = m_colPages
+        m_colPages = colPages
+        BeginItemSelection("")
+        Me.Invalidate()
+    End Sub
+
+    ''' <summary>
+    ''' Makes the page with that caption or name current; the first page when none has it.
+    ''' </summary>
+    Friend Sub SetActivePage(ByVal sName As String)
+        m_lCurrentItem = 0
+        For i As Integer = 0 To Pages.Count - 1
+            If Pages(i).Text = sName OrElse Pages(i).Name = sName Then
+                m_lCurrentItem = i
+                Exit For
+            End If
+        Next
+        BeginItemSelection("")
+        Me.Invalidate()
+    End Sub
+
     Private Sub EnableDisableButtons()
 
         cmdBack.Enabled = m_lCurrentItem > 0 'If we are on the first page, disable the ability to go back
