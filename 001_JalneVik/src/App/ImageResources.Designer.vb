@@ -258,6 +258,16 @@ Namespace App
         '''<summary>
         '''  Looks up a localized resource of type System.Drawing.Bitmap.
         '''</summary>
+        Friend ReadOnly Property cyvovo_small() As System.Drawing.Bitmap
+            Get
+                Dim obj As Object = ResourceManager.GetObject("cyvovo_small", resourceCulture)
+                Return CType(obj,System.Drawing.Bitmap)
+            End Get
+        End Property
+        
+        '''<summary>
+        '''  Looks up a localized resource of type System.Drawing.Bitmap.
+        '''</summary>
         Friend ReadOnly Property etgw_command3() As System.Drawing.Bitmap
             Get
                 Dim obj As Object = ResourceManager.GetObject("etgw_command3", resourceCulture)

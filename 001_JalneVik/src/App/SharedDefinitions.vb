@@ -154,6 +154,89 @@ Friend Class ResourceLoader
         End If
     End Sub
 
+    ''' <summary>
+    ''' The text with id n. The resource that holds the texts is not in the project, so the text is a
+    ''' placeholder made from the id alone: equal ids give equal texts, different ids differ. Texts
+    ''' held under a name rather than a number pass the name as the id.
+    ''' </summary>
+    Friend Shared Function GetString(ByVal n As Object) As String
+        Return "R" & n
+    End Function
+
+    ''' <summary>The files read their texts under these names too; each is GetString.</summary>
+    Friend Shared Function ane(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetMessage(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetResString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function Message(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function sFunName(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function getLANG(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetResourcesEnglish(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetText(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetResourceString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function ETStringArrayList(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function PermanentStrings(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetHelpString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function gnorlaTroname(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function getTranslation(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function getJust(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function LORBEVANString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function LocaliseString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function ReturnString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetFromResourceFile(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function SearchRecordString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetETString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function GetMessageString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function ReadResString(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+    Friend Shared Function LocalizeDefaultLanguage(ByVal n As Object) As String
+        Return GetString(n)
+    End Function
+
 End Class
 
 ''' <summary>

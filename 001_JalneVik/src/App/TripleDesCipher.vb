@@ -12,6 +12,16 @@ Partial Friend NotInheritable Class TripleDesCipher
         m_tripleDes.IV = SetBytes("", m_tripleDes.BlockSize \ 8)
     End Sub
 
+    ''' <summary>
+    ''' length bytes made from text: its SHA1 hash, cut or padded with zeros to length.
+    ''' </summary>
+    Private Function SetBytes(ByVal text As String, ByVal length As Integer) As Byte()
+        Using sha As New SHA1CryptoServiceProvider()
+            Dim hash() As Byte = sha.ComputeHash(System.Text.Encoding.Unicode.GetBytes(text))
+            ReDim Preserve hash(length - 1)
+            Return hash
+        End Using
+    End Function
 
 End Class
 End Namespace

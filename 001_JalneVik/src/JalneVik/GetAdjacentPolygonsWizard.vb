@@ -1,4 +1,3 @@
-Imports System
 Imports System.Drawing
 Imports System.Windows.Forms
 Imports ESRI.ArcGIS.ArcMapUI

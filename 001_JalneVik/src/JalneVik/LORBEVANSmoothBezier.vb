@@ -40,53 +40,53 @@ Namespace JalneVik
         End Property
 
         ''this property doesn't need to be translated
-        ReadOnly Property DisplayName() As String Implements IGPFunction.DisplayName, IGPToolBackground.DisplayName
+        ReadOnly Property DisplayName() As String Implements IGPFunction.DisplayName
             Get
                 Return Tool_DisplayName(p_SmoothBezierTool)
             End Get
         End Property
 
-        ReadOnly Property FullName() As IName Implements IGPFunction.FullName, IGPToolBackground.FullName
+        ReadOnly Property FullName() As IName Implements IGPFunction.FullName
             Get
                 Return NameFactory.GPToolName(4)
             End Get
         End Property
 
-        ReadOnly Property HelpContext() As Integer Implements IGPFunction.HelpContext, IGPToolBackground.HelpContext
+        ReadOnly Property HelpContext() As Integer Implements IGPFunction.HelpContext
             Get
                 Return 1115
             End Get
         End Property
 
-        ReadOnly Property HelpFile() As String Implements IGPFunction.HelpFile, IGPToolBackground.HelpFile
+        ReadOnly Property HelpFile() As String Implements IGPFunction.HelpFile
             Get
                 Return AppServices.ApplicationInstance.Info.DirectoryPath + mc_HelpFile
             End Get
         End Property
 
-        ReadOnly Property MetadataFile() As String Implements IGPFunction.MetadataFile, IGPToolBackground.MetadataFile
+        ReadOnly Property MetadataFile() As String Implements IGPFunction.MetadataFile
             Get
                 Return meta_SmoothBezierTool
             End Get
         End Property
 
-        ReadOnly Property Name() As String Implements IGPFunction.Name, IGPToolBackground.Name
+        ReadOnly Property Name() As String Implements IGPFunction.Name
             Get
                 Return Tool_Name(p_SmoothBezierTool)
             End Get
         End Property
 
-        ReadOnly Property DialogCLSID() As UID Implements IGPFunction.DialogCLSID, IGPToolBackground.DialogCLSID
+        ReadOnly Property DialogCLSID() As UID Implements IGPFunction.DialogCLSID
             Get
                 Return Nothing
             End Get
         End Property
 
-        Function GetRenderer(ByVal pParam As IGPParameter) As Object Implements IGPFunction.GetRenderer, IGPToolBackground.GetRenderer
+        Function GetRenderer(ByVal pParam As IGPParameter) As Object Implements IGPFunction.GetRenderer
             Return Nothing
         End Function
 
-        Function IsLicensed() As Boolean Implements IGPFunction.IsLicensed, IGPToolBackground.IsLicensed
+        Function IsLicensed() As Boolean Implements IGPFunction.IsLicensed
             Return KeyTable.StartLicensing()
         End Function
 
@@ -95,7 +95,7 @@ Namespace JalneVik
         ''' output form), so this order must not change. Any failure while building them returns
         ''' Nothing instead of a partial list.
         ''' </summary>
-        ReadOnly Property ParameterInfo() As IArray Implements IGPFunction.ParameterInfo, IGPToolBackground.ParameterInfo
+        ReadOnly Property ParameterInfo() As IArray Implements IGPFunction.ParameterInfo
             Get
                 Try
 
@@ -178,7 +178,7 @@ Namespace JalneVik
             End Get
         End Property
 
-        Function Validate(ByVal paramvalues As IArray, ByVal updateValues As Boolean, ByVal envMgr As IGPEnvironmentManager) As IGPMessages Implements IGPFunction.Validate, IGPToolBackground.Validate
+        Function Validate(ByVal paramvalues As IArray, ByVal updateValues As Boolean, ByVal envMgr As IGPEnvironmentManager) As IGPMessages Implements IGPFunction.Validate
             Dim i As Integer
             Dim pGPMessages As IGPMessages = New GPMessages
             Dim pGPParameter, pGPParameterin As IGPParameter
@@ -311,7 +311,7 @@ Namespace JalneVik
 
 #Region "#################Main  : Execute Tool   -  Code here ###############################################"
 
-        Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute, IGPToolBackground.Execute
+        Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
 
             Dim mycurrentFCLass As IFeatureClass = Nothing
 

@@ -1,4 +1,3 @@
-Imports System
 Imports System.Drawing
 Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Catalog

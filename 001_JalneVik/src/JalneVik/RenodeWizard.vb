@@ -3,6 +3,7 @@ Imports ESRI.ArcGIS.ArcMapUI
 Imports ESRI.ArcGIS.Geodatabase
 Imports ESRI.ArcGIS.Carto
 Imports App
+Imports App.ResourceLoader
 
 Namespace JalneVik
 ''' <summary>

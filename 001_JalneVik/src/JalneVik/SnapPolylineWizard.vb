@@ -5,6 +5,7 @@ Imports ESRI.ArcGIS.Framework
 Imports ESRI.ArcGIS.ArcMapUI
 Imports NorlaTro
 Imports App
+Imports App.ResourceLoader
 
 Namespace JalneVik
 Public Class SnapPolylineWizard

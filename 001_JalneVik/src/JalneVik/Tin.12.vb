@@ -453,7 +453,7 @@ Partial Public Class Tin
     ''' <param name="D">Triangle or HEdge (or vertex) to which Vj1 or/and Vj2 lie</param>
     ''' <returns>list of points cutting the first region  which lies within the other</returns>
     ''' <remarks></remarks>
-    Private Function TraceSegmentIntersections(ByRef Vj1 As clsPoint, ByRef Vj2 As clsPoint, ByRef Oa, ByRef D) As List(Of clsPoint)
+    Private Function TraceSegmentIntersections(ByRef Vj1 As clsPoint, ByRef Vj2 As clsPoint, ByRef Oa As Object, ByRef D As Object) As List(Of clsPoint)
 
 
         'singles out polygons defining region Rji fallen in region Bij, list of skeletons

@@ -207,7 +207,7 @@ Partial Public Class Tin
     Dim bytes As Byte()
     bytes = br.ReadBytes(4)
 
-    Array.Reverse(bytes)
+    System.Array.Reverse(bytes)
 
     ReadBigEndianInt32 = CInt(BitConverter.ToInt32(bytes, 0))
     Debug.Assert((bytes.Length = 4))
@@ -221,7 +221,7 @@ Partial Public Class Tin
     Dim bytes As Byte()
     bytes = br.ReadBytes(4)
 
-    Array.Reverse(bytes)
+    System.Array.Reverse(bytes)
 
     ReadBigEndianSingle = BitConverter.ToSingle(bytes, 0)
     Debug.Assert((bytes.Length = 4))
@@ -235,7 +235,7 @@ Partial Public Class Tin
     Dim bytes As Byte()
     bytes = br.ReadBytes(8)
 
-    Array.Reverse(bytes)
+    System.Array.Reverse(bytes)
 
     ReadBigEndianDouble = BitConverter.ToDouble(bytes, 0)
     Debug.Assert((bytes.Length = 8))
@@ -256,7 +256,7 @@ Partial Public Class Tin
     If bytes(0) = 255 Then
       bytecnt = 2
       ' flip back into signed value and make negative
-      Array.Reverse(bytes)
+      System.Array.Reverse(bytes)
 
       ' The tagged int is negated after conversion, mirroring the -val the writer stores.
       ReadTaggedInt = -BitConverter.ToInt32(bytes, 0)
@@ -264,11 +264,11 @@ Partial Public Class Tin
       bytecnt = 1
       ' flip back into signed value and make negative
       bytes(0) = 255        ' had to pad with (127+64)
-      Array.Reverse(bytes)
+      System.Array.Reverse(bytes)
 
       ReadTaggedInt = -BitConverter.ToInt32(bytes, 0)
     Else
-      Array.Reverse(bytes)
+      System.Array.Reverse(bytes)
 
       ReadTaggedInt = BitConverter.ToInt32(bytes, 0)
     End If
@@ -288,17 +288,17 @@ Partial Public Class Tin
 
     If bytecount = 0 Then
       bytes = BitConverter.GetBytes(val)
-      Array.Reverse(bytes)
+      System.Array.Reverse(bytes)
       bw.Write(bytes)
     ElseIf bytecount = 1 Then
       bytes = BitConverter.GetBytes(-val)
-      Array.Reverse(bytes)
+      System.Array.Reverse(bytes)
       ' pad the first byte
       bytes(0) = 128 + 64 + 32 + 16 + 8 + 4 + 2 + 1 - 64
       bw.Write(bytes)
     ElseIf bytecount = 2 Then
       bytes = BitConverter.GetBytes(-val)
-      Array.Reverse(bytes)
+      System.Array.Reverse(bytes)
       ' pad the first byte
       bytes(0) = 128 + 64 + 32 + 16 + 8 + 4 + 2 + 1
       bw.Write(bytes)
@@ -315,20 +315,20 @@ Partial Public Class Tin
   Private Sub WriteBigEndianInt32(ByRef val As Integer, ByRef bw As BinaryWriter)
     Dim bytes As Byte()
     bytes = BitConverter.GetBytes(val)
-    Array.Reverse(bytes)
+    System.Array.Reverse(bytes)
     bw.Write(bytes)
   End Sub
 
   Private Sub WriteBigEndianSingle(ByRef val As Single, ByRef bw As BinaryWriter)
     Dim bytes As Byte()
     bytes = BitConverter.GetBytes(val)
-    Array.Reverse(bytes)
+    System.Array.Reverse(bytes)
     bw.Write(bytes)
   End Sub
   Private Sub WriteBigEndianDouble(ByRef val As Double, ByRef bw As BinaryWriter)
     Dim bytes As Byte()
     bytes = BitConverter.GetBytes(val)
-    Array.Reverse(bytes)
+    System.Array.Reverse(bytes)
     bw.Write(bytes)
   End Sub
 

@@ -299,7 +299,7 @@ Partial Public Class Tin
                 ReDim Preserve hedges(count - 1)
                 ' This sorts the edges by their lengths in step, ascending, so slot 0 is the
                 ' shortest: lengths 5, 2, 9 give 2, 5, 9. Order among equal lengths is not fixed.
-                Array.Sort(Of Double, clsHEdge)(lengths, hedges)
+                System.Array.Sort(Of Double, clsHEdge)(lengths, hedges)
                 shortest = hedges(0)
                 length = lengths(0)
                 If length < maxDistance Then
@@ -391,7 +391,7 @@ Partial Public Class Tin
                 Loop
                 ReDim Preserve lengths(count - 1)
                 ReDim Preserve hedges(count - 1)
-                Array.Sort(Of Double, clsHEdge)(lengths, hedges)
+                System.Array.Sort(Of Double, clsHEdge)(lengths, hedges)
                 shortest = hedges(0)
                 length = lengths(0)
                 If length < maxDistance Then
@@ -478,7 +478,7 @@ Partial Public Class Tin
                 Loop
                 ReDim Preserve lengths(count - 1)
                 ReDim Preserve hedges(count - 1)
-                Array.Sort(Of Double, clsHEdge)(lengths, hedges)
+                System.Array.Sort(Of Double, clsHEdge)(lengths, hedges)
                 shortest = hedges(0)
                 length = lengths(0)
                 ' A shortest edge beyond maxDistance gets -100 on this half only, which also keeps

@@ -1,0 +1,567 @@
+Option Strict Off
+Option Explicit On
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
+
+Namespace App
+''' <summary>
+''' Builds output feature classes feature by feature from an input class: each input shape is
+''' turned into output shapes that take the input's attributes. The FeaturesTo* jobs (circles,
+''' convex polygons, envelopes, rectangles, equal-area circles) share CreateFeatureClass.
+''' </summary>
+Friend Module FeatureClassBuilder2
+
+    ''' <summary>
+    ''' Creates sOutFName with the input's attributes (mended for the output format) and the output
+    ''' geometry type, and inserts for every input feature the shapes fTransform makes of it.
+    ''' </summary>
+    Friend Function TransformFeatures(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal eOutType As esriGeometryType, ByVal fTransform As Func(Of IGeometry, IEnumerable(Of IGeometry))) As IFeatureClass
+        Return TransformFeatures(pInFC, sOutFName, eOutType, Function(f As IFeature, g As IGeometry) fTransform(g))
+    End Function
+
+    ''' <summary>
+    ''' TransformFeatures whose fTransform also reads the input feature; the output has Z (M) when
+    ''' iZM bit 1 (2) is set, or as the input when iZM is -1.
+    ''' </summary>
+    Friend Function TransformFeatures(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal eOutType As esriGeometryType, ByVal fTransform As Func(Of IFeature, IGeometry, IEnumerable(Of IGeometry)), Optional ByVal iZM As Integer = -1) As IFeatureClass
+        Try
+            Dim pMap As New Dictionary(Of String, String)
+            Dim pFields As IFields = FieldHelper.ConvertFieldsTo(pInFC.Fields, FieldHelper.GetWorkspaceType(sOutFName) <> ResourceLoader.GetString(66182), pMap)
+            Dim pInDef As IGeometryDef = pInFC.Fields.Field(pInFC.FindField(pInFC.ShapeFieldName)).GeometryDef
+            Dim pOutFC As IFeatureClass = FieldHelper.CreateFCUsingSchema(sOutFName, "FID", eOutType, CType(pInFC, IGeoDataset).SpatialReference, "Shape", If(iZM < 0, pInDef.HasZ, (iZM And 1) = 1), If(iZM < 0, pInDef.HasM, (iZM And 2) = 2), pFields)
+            If pOutFC Is Nothing Then Return Nothing
+            Dim pairs As New List(Of Integer())
+            For i As Integer = 0 To pOutFC.Fields.FieldCount - 1
+                Dim pField As IField = pOutFC.Fields.Field(i)
+                If pField.Type = esriFieldType.esriFieldTypeOID OrElse pField.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
+                Dim j As Integer = pInFC.FindField(If(pMap.ContainsKey(pField.Name), pMap(pField.Name), pField.Name))
+                If j >= 0 Then pairs.Add(New Integer() {j, i})
+            Next
+            Dim pSearch As IFeatureCursor = pInFC.Search(Nothing, False)
+            Dim pInsert As IFeatureCursor = pOutFC.Insert(True)
+            Dim pBuffer As IFeatureBuffer = pOutFC.CreateFeatureBuffer
+            Dim pFeature As IFeature = pSearch.NextFeature
+            Do While pFeature IsNot Nothing
+                Dim pShape As IGeometry = pFeature.ShapeCopy
+                If pShape IsNot Nothing AndAlso Not pShape.IsEmpty Then
+                    For Each pOut As IGeometry In fTransform(pFeature, pShape)
+                        If pOut Is Nothing Then Continue For
+                        pBuffer.Shape = pOut
+                        For Each p As Integer() In pairs
+                            pBuffer.Value(p(1)) = pFeature.Value(p(0))
+                        Next
+                        pInsert.InsertFeature(pBuffer)
+                    Next
+                End If
+                pFeature = pSearch.NextFeature
+            Loop
+            pInsert.Flush()
+            Return pOutFC
+        Catch
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>
+    ''' Creates sOutFName (eType, pSR, Z when bZ) with the fields listed in sFields ("NAME:D" a
+    ''' double, "NAME:I" an integer, "NAME:S" a text) and inserts each row: its shape, then one
+    ''' value a field. Rows without a shape are skipped.
+    ''' </summary>
+    Friend Function WriteShapes(ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal pSR As ISpatialReference, ByVal sFields As String, ByVal rows As IEnumerable(Of Object()), Optional ByVal bZ As Boolean = False) As IFeatureClass
+        Try
+            Dim names As String() = sFields.Split(","c).Where(Function(x) x <> "").ToArray()
+            Dim pFields As IFieldsEdit = CType(New Fields, IFieldsEdit)
+            For Each sDef As String In names
+                Dim pField As IFieldEdit = CType(New Field, IFieldEdit)
+                pField.Name = sDef.Split(":"c)(0)
+                Select Case sDef.Split(":"c)(1)
+                    Case "S" : pField.Type = esriFieldType.esriFieldTypeString : pField.Length = 100
+                    Case "I" : pField.Type = esriFieldType.esriFieldTypeInteger
+                    Case Else : pField.Type = esriFieldType.esriFieldTypeDouble
+                End Select
+                pFields.AddField(CType(pField, IField))
+            Next
+            Dim pOutFC As IFeatureClass = FieldHelper.CreateFCUsingSchema(sOutFName, "FID", eType, pSR, "Shape", bZ, False, CType(pFields, IFields))
+            If pOutFC Is Nothing Then Return Nothing
+            Dim idx As Integer() = names.Select(Function(x) pOutFC.FindField(x.Split(":"c)(0))).ToArray()
+            Dim pInsert As IFeatureCursor = pOutFC.Insert(True)
+            Dim pBuffer As IFeatureBuffer = pOutFC.CreateFeatureBuffer
+            For Each row As Object() In rows
+                If row Is Nothing OrElse row(0) Is Nothing Then Continue For
+                CType(row(0), IGeometry).SpatialReference = pSR
+                pBuffer.Shape = CType(row(0), IGeometry)
+                For k As Integer = 0 To idx.Length - 1
+                    pBuffer.Value(idx(k)) = If(k + 1 < row.Length, row(k + 1), Nothing)
+                Next
+                pInsert.InsertFeature(pBuffer)
+            Next
+            pInsert.Flush()
+            Return pOutFC
+        Catch
+            Return Nothing
+        End Try
+    End Function
+
+    ''' <summary>A point at x, y (and z when given).</summary>
+    Friend Function NewPoint(ByVal x As Double, ByVal y As Double, Optional ByVal z As Double = Double.NaN) As IPoint
+        Dim pt As IPoint = New Point
+        pt.PutCoords(x, y)
+        If Not Double.IsNaN(z) Then
+            CType(pt, IZAware).ZAware = True
+            pt.Z = z
+        End If
+        Return pt
+    End Function
+
+    ''' <summary>A polyline through the points, in order (keeping their Z).</summary>
+    Friend Function PolylineFrom(ByVal pts As IEnumerable(Of IPoint)) As IPolyline
+        Dim pLine As IPolyline = New Polyline
+        For Each pt As IPoint In pts
+            CType(pLine, IPointCollection).AddPoint(NewPoint(pt.X, pt.Y, pt.Z))
+        Next
+        Return pLine
+    End Function
+
+    ''' <summary>The features of a class that have a shape, in order.</summary>
+    Friend Iterator Function Features(ByVal pFC As IFeatureClass) As IEnumerable(Of IFeature)
+        Dim pCursor As IFeatureCursor = pFC.Search(Nothing, False)
+        Dim pFeature As IFeature = pCursor.NextFeature
+        Do While pFeature IsNot Nothing
+            If pFeature.Shape IsNot Nothing AndAlso Not pFeature.Shape.IsEmpty Then Yield pFeature
+            pFeature = pCursor.NextFeature
+        Loop
+    End Function
+
+    ''' <summary>The value of field sField of a feature as a number, or dDefault when the field is missing or empty.</summary>
+    Friend Function NumberOr(ByVal pFeature As IFeature, ByVal sField As Object, ByVal dDefault As Double) As Double
+        Dim i As Integer = If(TypeOf sField Is String AndAlso CStr(sField) <> "", pFeature.Fields.FindField(CStr(sField)), -1)
+        If i < 0 OrElse IsDBNull(pFeature.Value(i)) OrElse Not IsNumeric(pFeature.Value(i)) Then Return dDefault
+        Return CDbl(pFeature.Value(i))
+    End Function
+
+    ''' <summary>The vertices of a shape (a point is its own vertex).</summary>
+    Friend Function Vertices(ByVal pShape As IGeometry) As List(Of IPoint)
+        Dim pts As New List(Of IPoint)
+        If TypeOf pShape Is IPoint Then
+            pts.Add(CType(pShape, IPoint))
+        Else
+            Dim pColl As IPointCollection = CType(pShape, IPointCollection)
+            For i As Integer = 0 To pColl.PointCount - 1
+                pts.Add(pColl.Point(i))
+            Next
+        End If
+        Return pts
+    End Function
+
+    ''' <summary>A closed polygon through the given corners.</summary>
+    Friend Function PolygonFrom(ByVal corners As IEnumerable(Of Double()), ByVal pSR As ISpatialReference) As IPolygon
+        Dim pPolygon As IPolygon = New Polygon
+        Dim pColl As IPointCollection = CType(pPolygon, IPointCollection)
+        For Each c As Double() In corners
+            Dim pt As IPoint = New Point
+            pt.PutCoords(c(0), c(1))
+            pColl.AddPoint(pt)
+        Next
+        pPolygon.Close()
+        pPolygon.SpatialReference = pSR
+        Return pPolygon
+    End Function
+
+    Private Function Circle(ByVal cx As Double, ByVal cy As Double, ByVal r As Double, ByVal pSR As ISpatialReference) As IPolygon
+        Return PolygonFrom(Enumerable.Range(0, 72).Select(Function(k) New Double() {cx + r * Math.Cos(k * Math.PI / 36), cy + r * Math.Sin(k * Math.PI / 36)}), pSR)
+    End Function
+
+    ''' <summary>
+    ''' The shape of one kind around a feature: circles (ResourceLoader 55537) enclose all vertices
+    ''' around the centre of the extent, convex polygons (55559), envelopes (55572, expanded by dDist),
+    ''' rectangles (55801: the smallest-area rectangle of any orientation) and equal-area circles
+    ''' (55993: a circle of the polygon's area around its centroid).
+    ''' </summary>
+    Friend Function ShapeOfKind(ByVal pShape As IGeometry, ByVal sKind As String, ByVal dDist As Double) As IGeometry
+        Dim pSR As ISpatialReference = pShape.SpatialReference
+        Dim pEnv As IEnvelope = pShape.Envelope
+        If sKind = ResourceLoader.GetString(55572) Then
+            Return PolygonFrom({New Double() {pEnv.XMin - dDist, pEnv.YMin - dDist}, New Double() {pEnv.XMin - dDist, pEnv.YMax + dDist}, New Double() {pEnv.XMax + dDist, pEnv.YMax + dDist}, New Double() {pEnv.XMax + dDist, pEnv.YMin - dDist}}, pSR)
+        ElseIf sKind = ResourceLoader.GetString(55559) Then
+            Return CType(pShape, ITopologicalOperator).ConvexHull()
+        ElseIf sKind = ResourceLoader.GetString(55537) Then
+            Dim cx As Double = (pEnv.XMin + pEnv.XMax) / 2, cy As Double = (pEnv.YMin + pEnv.YMax) / 2
+            Dim r As Double = Vertices(pShape).Max(Function(p) Math.Sqrt((p.X - cx) ^ 2 + (p.Y - cy) ^ 2))
+            Return Circle(cx, cy, r, pSR)
+        ElseIf sKind = ResourceLoader.GetString(55993) Then
+            Dim pArea As IArea = CType(pShape, IArea)
+            Return Circle(pArea.Centroid.X, pArea.Centroid.Y, Math.Sqrt(Math.Abs(pArea.Area) / Math.PI), pSR)
+        ElseIf sKind = ResourceLoader.GetString(55801) Then
+            Return MinimumAreaRectangle(Vertices(pShape), pSR)
+        End If
+        Return Nothing
+    End Function
+
+    ''' <summary>The smallest-area rectangle holding the points, one side along a convex hull edge.</summary>
+    Friend Function MinimumAreaRectangle(ByVal pts As List(Of IPoint), ByVal pSR As ISpatialReference) As IPolygon
+        Dim best As Double() = Nothing, bestArea As Double = Double.MaxValue
+        For i As Integer = 0 To pts.Count - 1
+            Dim a As IPoint = pts(i), b As IPoint = pts((i + 1) Mod pts.Count)
+            Dim len As Double = Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2)
+            If len = 0 Then Continue For
+            Dim ux As Double = (b.X - a.X) / len, uy As Double = (b.Y - a.Y) / len
+            Dim u As Double() = pts.Select(Function(p) p.X * ux + p.Y * uy).ToArray()
+            Dim v As Double() = pts.Select(Function(p) -p.X * uy + p.Y * ux).ToArray()
+            Dim area As Double = (u.Max - u.Min) * (v.Max - v.Min)
+            If area < bestArea Then bestArea = area : best = New Double() {ux, uy, u.Min, u.Max, v.Min, v.Max}
+        Next
+        If best Is Nothing Then Return Nothing
+        Dim corner = Function(s As Double, t As Double) New Double() {s * best(0) - t * best(1), s * best(1) + t * best(0)}
+        Return PolygonFrom({corner(best(2), best(4)), corner(best(2), best(5)), corner(best(3), best(5)), corner(best(3), best(4))}, pSR)
+    End Function
+
+    ''' <summary>
+    ''' The FeaturesTo* jobs: a polygon of shape kind sKind (see ShapeOfKind) for every input
+    ''' feature, with its attributes. Without a known kind the features are copied as they are.
+    ''' </summary>
+    Public Function CreateFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, Optional ByVal sKind As Object = "", Optional ByVal sShapeField As String = "", Optional ByVal dDist As Double = 0) As IFeatureClass
+        Dim sK As String = If(TypeOf sKind Is String, CStr(sKind), "")
+        If ShapeKinds.Contains(sK) Then
+            Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(g) New IGeometry() {ShapeOfKind(g, sK, dDist)})
+        End If
+        Return FieldHelper.ConvertToFeatureClass(pInFC, sOutFName)
+    End Function
+
+    Private ReadOnly Property ShapeKinds As String()
+        Get
+            Return {ResourceLoader.GetString(55537), ResourceLoader.GetString(55559), ResourceLoader.GetString(55572), ResourceLoader.GetString(55801), ResourceLoader.GetString(55993)}
+        End Get
+    End Property
+
+    Public Function FeaturesToEnvelopes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sKind As String, ByVal sShapeField As String, ByVal dDist As Double) As IFeatureClass
+        Return CreateFeatureClass(pInFC, sOutFName, sOIDName, sKind, sShapeField, dDist)
+    End Function
+    Public Function CopyFeatures(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sKind As String, ByVal sShapeField As String, ByVal dDist As Double) As IFeatureClass
+        Return CreateFeatureClass(pInFC, sOutFName, sOIDName, sKind, sShapeField, dDist)
+    End Function
+    Public Function CreateEqualAreaCircles(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sKind As String, ByVal sShapeField As String, ByVal dDist As Double) As IFeatureClass
+        Return CreateFeatureClass(pInFC, sOutFName, sOIDName, sKind, sShapeField, dDist)
+    End Function
+    Public Function kk(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sKind As String, ByVal sShapeField As Object, ByVal dDist As Double) As IFeatureClass
+        Return CreateFeatureClass(pInFC, sOutFName, sOIDName, sKind, "", dDist)
+    End Function
+    Public Function AddFeatureClassWithSpatialIndex(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As String, ByVal s1 As String, ByVal s2 As String, ByVal dDist As Double) As IFeatureClass
+        Return CreateFeatureClass(pInFC, sOutFName, "", ResourceLoader.GetString(55559), "", dDist)
+    End Function
+
+    ''' <summary>Polygon to polyline: the boundary of every polygon, with its attributes.</summary>
+    Public Function ConvertPolygonToPolyline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal sOIDName As String = "", Optional ByVal sOption As Object = Nothing) As IFeatureClass
+        Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolyline, Function(g) New IGeometry() {CType(g, ITopologicalOperator).Boundary})
+    End Function
+    Public Function PolygonToPolyline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String) As IFeatureClass
+        Return ConvertPolygonToPolyline(pInFC, sOutFName, sOIDName)
+    End Function
+    Public Function PolygonToPolylineAlt(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String) As IFeatureClass
+        Return ConvertPolygonToPolyline(pInFC, sOutFName, sOIDName)
+    End Function
+    Public Function PolygonToPolylineEx(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sOption As Object) As IFeatureClass
+        Return ConvertPolygonToPolyline(pInFC, sOutFName, sOIDName)
+    End Function
+#Region "Conversions"
+    ''' <summary>A copy of a shape rebuilt from its vertices as eType (point, multipoint, polyline or polygon), with z values from fZ and m values from fM when given.</summary>
+    Friend Function Rebuild(ByVal pts As IEnumerable(Of IPoint), ByVal eType As esriGeometryType, Optional ByVal fZ As Func(Of IPoint, Double) = Nothing, Optional ByVal fM As Func(Of IPoint, Double) = Nothing) As IGeometry
+        Dim pGeom As IGeometry
+        Select Case eType
+            Case esriGeometryType.esriGeometryPolygon : pGeom = New Polygon
+            Case esriGeometryType.esriGeometryPolyline : pGeom = New Polyline
+            Case esriGeometryType.esriGeometryMultipoint : pGeom = New Multipoint
+            Case Else : pGeom = Nothing
+        End Select
+        Dim result As New List(Of IPoint)
+        For Each p As IPoint In pts
+            Dim q As IPoint = NewPoint(p.X, p.Y, If(fZ Is Nothing, Double.NaN, fZ(p)))
+            If fM IsNot Nothing Then
+                CType(q, IMAware).MAware = True
+                q.M = fM(p)
+            End If
+            If pGeom Is Nothing Then Return q
+            result.Add(q)
+        Next
+        If pGeom Is Nothing OrElse result.Count = 0 Then Return Nothing
+        For Each q As IPoint In result
+            CType(pGeom, IPointCollection).AddPoint(q)
+        Next
+        If eType = esriGeometryType.esriGeometryPolygon Then
+            If result.Count < 3 Then Return Nothing
+            CType(pGeom, IPolygon).Close()
+        End If
+        Return pGeom
+    End Function
+
+    ''' <summary>
+    ''' Every shape rebuilt as eType from its vertices: z from field sZField (or the number
+    ''' vZ) when one is given, m from field sMField, Z and M dropped otherwise.
+    ''' </summary>
+    Friend Function RebuildFeatures(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal eType As esriGeometryType, Optional ByVal sZField As Object = Nothing, Optional ByVal sMField As Object = Nothing, Optional ByVal vZ As Object = Nothing) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Dim bZ As Boolean = (TypeOf sZField Is String AndAlso pInFC.FindField(CStr(sZField)) >= 0) OrElse IsNumeric(vZ)
+        Dim bM As Boolean = TypeOf sMField Is String AndAlso pInFC.FindField(CStr(sMField)) >= 0
+        Return TransformFeatures(pInFC, sOutFName, eType, Function(f As IFeature, g As IGeometry)
+                                                              Dim z As Double = NumberOr(f, sZField, If(IsNumeric(vZ), CDbl(vZ), 0))
+                                                              Dim m As Double = NumberOr(f, sMField, 0)
+                                                              Return New IGeometry() {Rebuild(Vertices(g), eType, If(bZ, Function(p As IPoint) z, Nothing), If(bM, Function(p As IPoint) m, Nothing))}
+                                                          End Function, If(bZ, 1, 0) + If(bM, 2, 0))
+    End Function
+
+    ''' <summary>
+    ''' Every vertex of every shape as a point with its feature's attributes; the closing vertex of
+    ''' a ring is left out, and repeated vertices too unless bDuplicates. Z and M are kept when
+    ''' bKeepZM. A sOption with "centr", "center" or "label" gives one point a feature instead.
+    ''' </summary>
+    Friend Function VerticesToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal sOption As Object = "", Optional ByVal bDuplicates As Boolean = False, Optional ByVal bKeepZM As Boolean = False) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Dim s As String = If(TypeOf sOption Is String, CStr(sOption).ToLowerInvariant(), "")
+        Dim bCentre As Boolean = s.Contains("centr") OrElse s.Contains("center") OrElse s.Contains("label")
+        Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry)
+                                                                                          If bCentre Then
+                                                                                              Dim e As IEnvelope = g.Envelope
+                                                                                              Return New IGeometry() {If(TypeOf g Is IArea, CType(g, IArea).Centroid, NewPoint((e.XMin + e.XMax) / 2, (e.YMin + e.YMax) / 2))}
+                                                                                          End If
+                                                                                          Dim pts As List(Of IPoint) = Vertices(g)
+                                                                                          If TypeOf g Is IPolygon AndAlso pts.Count > 1 AndAlso pts(0).X = pts(pts.Count - 1).X AndAlso pts(0).Y = pts(pts.Count - 1).Y Then pts.RemoveAt(pts.Count - 1)
+                                                                                          Dim seen As New HashSet(Of String)
+                                                                                          Return pts.Where(Function(p) bDuplicates OrElse seen.Add(p.X & " " & p.Y)).Select(Function(p) If(bKeepZM, CType(NewPoint(p.X, p.Y, p.Z), IGeometry), NewPoint(p.X, p.Y))).ToList()
+                                                                                      End Function, If(bKeepZM, -1, 0))
+    End Function
+
+    Public Function FeatureVerticesToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bAngle As Object, ByVal sAng As Object, ByVal bDuplicates As Boolean, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
+        Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM)
+    End Function
+    Public Function PolyFC2Points(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bAngle As Object, ByVal sAng As Object, ByVal bDuplicates As Boolean, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
+        Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM)
+    End Function
+    Public Function PolyToPointExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bDuplicates As Boolean, ByVal s1 As Object, ByVal s2 As Object, ByVal s3 As Object, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
+        Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM)
+    End Function
+    Public Function PolygonToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bZ As Object, ByVal sLabel As Object, ByVal sInOption As Object, ByVal sOptionName As Object, ByVal bM As Object, ByVal bSingleParts As Object) As IFeatureClass
+        Return VerticesToPoints(pInFC, sOutFName, sOption, False, CBool(If(bZ, False)) OrElse CBool(If(bM, False)))
+    End Function
+    Public Function fromPolysToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bMultipart As Object, ByVal sWhat As Object, ParamArray ByVal rest As Object()) As IFeatureClass
+        Return VerticesToPoints(pInFC, sOutFName, sOption)
+    End Function
+    Public Function CreatePointFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sPointType As Object, ParamArray ByVal rest As Object()) As IFeatureClass
+        Return VerticesToPoints(pInFC, sOutFName, sPointType)
+    End Function
+    Public Function MultipointToPointsExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal bKeepZM As Boolean) As IFeatureClass
+        Return VerticesToPoints(pInFC, sOutFName, "", True, bKeepZM)
+    End Function
+
+    Public Function ConvertPolylineToMultipoint(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal sOption As Object) As IFeatureClass
+        Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryMultipoint)
+    End Function
+    Public Function MultipointToPolylineExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object) As IFeatureClass
+        Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolyline)
+    End Function
+    Public Function MultipointToPolyline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object) As IFeatureClass
+        Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolyline)
+    End Function
+
+    ''' <summary>Every polyline closed into a polygon through its vertices (lines of fewer than three vertices give none).</summary>
+    Public Function ConvertPolylineToPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, Optional ByVal bForce As Object = Nothing, Optional ByVal dTol As Object = Nothing) As IFeatureClass
+        Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon)
+    End Function
+    Public Function PolylineToPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, ByVal bForce As Object, ByVal dTol As Object) As IFeatureClass
+        Return ConvertPolylineToPolygon(pInFC, sOutFName, bOption, bForce, dTol)
+    End Function
+    Public Function ke(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, ByVal bForce As Object, ByVal dTol As Object) As IFeatureClass
+        Return ConvertPolylineToPolygon(pInFC, sOutFName, bOption, bForce, dTol)
+    End Function
+
+    ''' <summary>Shapes without Z and M values.</summary>
+    Public Function DropZMexec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal sLabel As Object = Nothing) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Return RebuildFeatures(pInFC, sOutFName, pInFC.ShapeType)
+    End Function
+    Public Function CreateOutputFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object) As IFeatureClass
+        Return DropZMexec(pInFC, sOutFName)
+    End Function
+    Public Function checkVertexAttributes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMode As Object) As IFeatureClass
+        Return DropZMexec(pInFC, sOutFName)
+    End Function
+
+    ''' <summary>
+    ''' Drops Z and M from every class of the batch into the workspace sOutWs, each named as its
+    ''' input with sSuffix; True when every class was written.
+    ''' </summary>
+    Public Function RemoveZm(ByVal pClasses As Object, ByVal sOutWs As String, ByVal sSuffix As String, ByVal sLabel As Object, ByVal bFlag As Object, ByVal pMessages As Object) As Boolean
+        Dim bAll As Boolean = True
+        For Each pFC As IFeatureClass In CType(pClasses, IEnumerable)
+            Dim sName As String = CType(pFC, IDataset).Name & sSuffix
+            Dim sOut As String = System.IO.Path.Combine(PathNormalizer.Normalize(sOutWs), If(FieldHelper.GetWorkspaceType(sOutWs) = ResourceLoader.GetString(66182), sName, sName & ".shp"))
+            bAll = bAll And DropZMexec(pFC, sOut) IsNot Nothing
+        Next
+        Return bAll
+    End Function
+
+    ''' <summary>Shapes with Z values from field sZField, or the number vZ when no such field, and M from sMField.</summary>
+    Public Function ConvertShapeToShapeZ(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal sZField As Object, Optional ByVal vM As Object = Nothing) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Return RebuildFeatures(pInFC, sOutFName, pInFC.ShapeType, sZField, vM, If(IsNumeric(sZField), sZField, Nothing))
+    End Function
+    Public Function CreateShapeToShapeZ(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal sZField As Object, ByVal vM As Object) As IFeatureClass
+        Return ConvertShapeToShapeZ(pInFC, sOutFName, sLabel, sZField, vM)
+    End Function
+    Public Function PolygonToShape(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal sZField As Object, ByVal vConstant As Object) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Return RebuildFeatures(pInFC, sOutFName, pInFC.ShapeType, sZField, Nothing, vConstant)
+    End Function
+    Public Function Point2PointZMexec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sZField As Object, ByVal sMField As Object) As IFeatureClass
+        Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, sZField, sMField)
+    End Function
+    Public Function CreatePointToPointZ(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sZField As Object, ByVal sMField As Object) As IFeatureClass
+        Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, sZField, sMField)
+    End Function
+    Public Function CreatePointsFeatureClassZM(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sZField As Object, ByVal sMField As Object) As IFeatureClass
+        Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, sZField, sMField)
+    End Function
+
+    ''' <summary>Every shape simplified (rings closed and oriented, self-intersections resolved); empty results are dropped.</summary>
+    Public Function FixInvalidPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal sLabel As Object = Nothing) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Return TransformFeatures(pInFC, sOutFName, pInFC.ShapeType, Function(g)
+                                                                       CType(g, ITopologicalOperator).Simplify()
+                                                                       Return New IGeometry() {If(g.IsEmpty, Nothing, g)}
+                                                                   End Function)
+    End Function
+    Public Function OpenFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object) As IFeatureClass
+        Return FixInvalidPolygons(pInFC, sOutFName)
+    End Function
+
+    ''' <summary>The FeaturesToEH wizard: polygons of shape kind sKind (see ShapeOfKind) expanded by dExpand, or a copy when clipping.</summary>
+    Public Function CreateOutput(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As Object, ByVal sKind As Object, ByVal sOrient As Object, ByVal dExpand As Double) As IFeatureClass
+        Return CreateFeatureClass(pInFC, sOutFName, "", sKind, "", dExpand)
+    End Function
+    Public Function CreateClipOutput(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As Object) As IFeatureClass
+        Return CreateFeatureClass(pInFC, sOutFName, "")
+    End Function
+#End Region
+
+#Region "Points to lines, polygons and multipoints"
+    ''' <summary>
+    ''' Joins the points of pInFC into one shape of type vType (polyline, polygon or multipoint,
+    ''' see FieldHelper.ParseGeometryType) for each value of sIdField (all points when no such
+    ''' field), in the order of sOrderField (else as stored), with Z from sZField and M from sMField.
+    ''' Each shape gets the ID value in field ID.
+    ''' </summary>
+    Friend Function PointsToShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, Optional ByVal sZField As Object = Nothing, Optional ByVal sMField As Object = Nothing) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Dim eType As esriGeometryType = FieldHelper.ParseGeometryType(If(vType, ""))
+        If eType = esriGeometryType.esriGeometryNull OrElse eType = esriGeometryType.esriGeometryPoint Then eType = esriGeometryType.esriGeometryPolyline
+        Dim iId As Integer = If(TypeOf sIdField Is String AndAlso CStr(sIdField) <> "", pInFC.FindField(CStr(sIdField)), -1)
+        Dim bZ As Boolean = TypeOf sZField Is String AndAlso pInFC.FindField(CStr(sZField)) >= 0
+        Dim bM As Boolean = TypeOf sMField Is String AndAlso pInFC.FindField(CStr(sMField)) >= 0
+        Dim groups = From f In Features(pInFC)
+                     Let p As IPoint = CType(f.ShapeCopy, IPoint)
+                     Select Key = If(iId < 0, "", CStr(If(IsDBNull(f.Value(iId)), "", f.Value(iId)))), Order = NumberOr(f, sOrderField, f.OID), Pt = NewPoint(p.X, p.Y, If(bZ, NumberOr(f, sZField, 0), Double.NaN)), M = NumberOr(f, sMField, 0)
+                     Group By Key Into Members = Group
+        Return WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "ID:S", groups.Select(Function(gr) New Object() {Rebuild(gr.Members.OrderBy(Function(x) x.Order).Select(Function(x)
+                                                                                                                                                                                                              If bM Then
+                                                                                                                                                                                                                  CType(x.Pt, IMAware).MAware = True
+                                                                                                                                                                                                                  x.Pt.M = x.M
+                                                                                                                                                                                                              End If
+                                                                                                                                                                                                              Return x.Pt
+                                                                                                                                                                                                          End Function), eType, If(bZ, Function(p As IPoint) p.Z, Nothing), If(bM, Function(p As IPoint) p.M, Nothing)), gr.Key}), bZ)
+    End Function
+
+    Public Function Point2PolygonExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, ByVal sZField As Object, ByVal sMField As Object, ByVal sLinkField As Object) As IFeatureClass
+        Return PointsToShapes(pInFC, sOutFName, sIdField, sOrderField, vType, sZField, sMField)
+    End Function
+    Public Function fPointsToLine(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal sMode As Object, ByVal sZField As Object, ByVal sMField As Object, ByVal sLinkField As Object) As IFeatureClass
+        Return PointsToShapes(pInFC, sOutFName, sIdField, sOrderField, esriGeometryType.esriGeometryPolyline, sZField, sMField)
+    End Function
+    Public Function PointToLine(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, ByVal sGroupField As Object, ByVal sField2 As Object, ByVal pSort As Object) As IFeatureClass
+        Return PointsToShapes(pInFC, sOutFName, sIdField, sOrderField, vType)
+    End Function
+    Public Function PointToMultiPoint(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sZField As Object, ByVal vType As Object, ByVal sXField As Object, ByVal sYField As Object, ByVal sSortField As Object) As IFeatureClass
+        Return PointsToShapes(pInFC, sOutFName, sIdField, sSortField, vType, sZField)
+    End Function
+    Public Function PointsToPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As Object, ByVal sIdField As Object, ByVal pCalcFields As Object, ByVal vType As Object, ByVal v1 As Object, ByVal v2 As Object, ByVal pSortFields As Object) As IFeatureClass
+        Return PointsToShapes(pInFC, CStr(If(TypeOf sOutFName Is String, sOutFName, sOutFName.GetAsText)), sIdField, If(TypeOf pSortFields Is String, pSortFields, Nothing), vType)
+    End Function
+#End Region
+
+#Region "Lines, pies and inverses from directions and distances"
+    ''' <summary>
+    ''' A direction in arithmetic radians from a value in the callers' units: radians or grads when
+    ''' sUnits says so (else degrees); an azimuth (from north, clockwise) unless sType says
+    ''' arithmetic ("arith") or polar.
+    ''' </summary>
+    Friend Function ToRadians(ByVal dValue As Double, ByVal sType As Object, ByVal sUnits As Object) As Double
+        Dim u As String = CStr(If(sUnits, "")).ToLowerInvariant(), t As String = CStr(If(sType, "")).ToLowerInvariant()
+        Dim r As Double = If(u.Contains("grad") OrElse u.Contains("gon"), dValue * Math.PI / 200, If(u.Contains("rad"), dValue, dValue * Math.PI / 180))
+        Return If(t.Contains("arith") OrElse t.Contains("polar"), r, Math.PI / 2 - r)
+    End Function
+
+    ''' <summary>
+    ''' For every point, a line of the length in field sDistField (or the number it holds) in the
+    ''' direction of field sDirField; with sAngleField a pie of that opening angle instead.
+    ''' </summary>
+    Friend Function LinesFromPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object, Optional ByVal sAngleField As Object = Nothing) As IFeatureClass
+        Dim bPie As Boolean = sAngleField IsNot Nothing
+        Return TransformFeatures(pInFC, sOutFName, If(bPie, esriGeometryType.esriGeometryPolygon, esriGeometryType.esriGeometryPolyline), Function(f As IFeature, g As IGeometry)
+                                                                                                                                               Dim p As IPoint = CType(g, IPoint)
+                                                                                                                                               Dim d As Double = NumberOr(f, sDistField, If(IsNumeric(sDistField), CDbl(sDistField), 0))
+                                                                                                                                               Dim a As Double = ToRadians(NumberOr(f, sDirField, If(IsNumeric(sDirField), CDbl(sDirField), 0)), sDirType, sDirUnits)
+                                                                                                                                               If Not bPie Then Return New IGeometry() {PolylineFrom({p, NewPoint(p.X + d * Math.Cos(a), p.Y + d * Math.Sin(a))})}
+                                                                                                                                               Dim w As Double = NumberOr(f, sAngleField, If(IsNumeric(sAngleField), CDbl(sAngleField), 0)) * Math.PI / 180
+                                                                                                                                               Dim arc = Enumerable.Range(0, 33).Select(Function(k) New Double() {p.X + d * Math.Cos(a - w / 2 + k * w / 32), p.Y + d * Math.Sin(a - w / 2 + k * w / 32)})
+                                                                                                                                               Return New IGeometry() {If(d > 0 AndAlso w > 0, PolygonFrom({New Double() {p.X, p.Y}}.Concat(arc), Nothing), Nothing)}
+                                                                                                                                           End Function, 0)
+    End Function
+
+    Public Function LinesFromPointUsingDirectionAndDistance(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
+        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits)
+    End Function
+    Public Function CreateLinesFromPointDirDist(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sUnits As Object, ByVal sDirUnits As Object) As IFeatureClass
+        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirUnits, sDirUnits)
+    End Function
+    Public Function calcu4points2LinesDirDist(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDistUnits As Object) As IFeatureClass
+        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirType)
+    End Function
+    Public Function PointsToPolygonSegmentsUsingDirectionDistanceAndAngle(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
+        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits, sAngleField)
+    End Function
+    Public Function CreatePie(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
+        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits, sAngleField)
+    End Function
+    Public Function PointTableToPointFromZAFPRUs(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sRadiusField As Object, ByVal sUnits As Object, ByVal sDirUnits As Object) As IFeatureClass
+        Return LinesFromPoints(pInFC, sOutFName, sRadiusField, sDirField, sDirUnits, sDirUnits, sAngleField)
+    End Function
+
+    ''' <summary>
+    ''' COGO inverse: every segment of every polyline as a line with its DISTANCE and its DIRECTION
+    ''' (an azimuth in degrees, or arithmetic when sDirType says so), rounded to iLinPrec and iAngPrec
+    ''' decimals, with the from and to coordinates when bCoords.
+    ''' </summary>
+    Public Function CogoInverseExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal bCoords As Object = False, Optional ByVal bZ As Object = False, Optional ByVal sDirType As Object = "", Optional ByVal sDirUnits As Object = "", Optional ByVal iLinPrec As Object = 3, Optional ByVal iAngPrec As Object = 4) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Dim iL As Integer = If(IsNumeric(iLinPrec), CInt(iLinPrec), 3), iA As Integer = If(IsNumeric(iAngPrec), CInt(iAngPrec), 4)
+        Dim bArith As Boolean = CStr(If(sDirType, "")).ToLowerInvariant().Contains("arith")
+        Dim rows As New List(Of Object())
+        For Each f As IFeature In Features(pInFC)
+            Dim pts As List(Of IPoint) = Vertices(f.Shape)
+            For i As Integer = 0 To pts.Count - 2
+                Dim a As IPoint = pts(i), b As IPoint = pts(i + 1)
+                Dim dAz As Double = Math.Atan2(b.X - a.X, b.Y - a.Y) * 180 / Math.PI
+                If bArith Then dAz = 90 - dAz
+                dAz = (dAz + 360) Mod 360
+                rows.Add(New Object() {PolylineFrom({a, b}), f.OID, Math.Round(Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2), iL), Math.Round(dAz, iA), a.X, a.Y, b.X, b.Y})
+            Next
+        Next
+        Return WriteShapes(sOutFName, esriGeometryType.esriGeometryPolyline, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,DISTANCE:D,DIRECTION:D" & If(CBool(If(bCoords, False)), ",FROM_X:D,FROM_Y:D,TO_X:D,TO_Y:D", ""), rows)
+    End Function
+    Public Function Compute_Inverse(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ParamArray ByVal rest As Object()) As IFeatureClass
+        Return CogoInverseExec(pInFC, sOutFName)
+    End Function
+    Public Function GetInverseMeasures_Method(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ParamArray ByVal rest As Object()) As IFeatureClass
+        Return CogoInverseExec(pInFC, sOutFName)
+    End Function
+#End Region
+End Module
+End Namespace

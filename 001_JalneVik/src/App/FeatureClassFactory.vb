@@ -1,0 +1,266 @@
+Option Strict Off
+Option Explicit On
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
+
+Namespace App
+''' <summary>
+''' Builds grid, tile, random-point and point-pattern outputs (jobs named by the API methods and
+''' tools). Three engines do the work: GridFC (cells, lines or points in rows and columns), TilesFC
+''' (squares, hexagons or diamonds) and PerPolygonFC / PerLineFC (points or cells for every input
+''' feature); each public name maps its callers' arguments onto one of them.
+''' </summary>
+Friend Module FeatureClassFactory
+
+    ''' <summary>
+    ''' The geometry a grid type word gives: points (ResourceLoader 60890 or a word with "point"),
+    ''' lines (60903, 9338 or a word with "line"), else polygons.
+    ''' </summary>
+    Friend Function GridKind(ByVal vType As Object) As esriGeometryType
+        Dim s As String = CStr(If(vType, ""))
+        If s = ResourceLoader.GetString(60890) OrElse s.IndexOf("point", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPoint
+        If s = ResourceLoader.GetString(60903) OrElse s = ResourceLoader.GetString(9338) OrElse s.IndexOf("line", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPolyline
+        Return esriGeometryType.esriGeometryPolygon
+    End Function
+
+    ''' <summary>A w by h rectangle with lower left x, y, turned by dAngle degrees around (cx, cy).</summary>
+    Friend Function Cell(ByVal x As Double, ByVal y As Double, ByVal w As Double, ByVal h As Double, Optional ByVal dAngle As Double = 0, Optional ByVal cx As Double = 0, Optional ByVal cy As Double = 0) As IPolygon
+        Return FeatureClassBuilder2.PolygonFrom({Turn(x, y, dAngle, cx, cy), Turn(x, y + h, dAngle, cx, cy), Turn(x + w, y + h, dAngle, cx, cy), Turn(x + w, y, dAngle, cx, cy)}, Nothing)
+    End Function
+
+    ''' <summary>x, y turned by dAngle degrees (counterclockwise) around (cx, cy).</summary>
+    Friend Function Turn(ByVal x As Double, ByVal y As Double, ByVal dAngle As Double, ByVal cx As Double, ByVal cy As Double) As Double()
+        Dim a As Double = dAngle * Math.PI / 180
+        Return New Double() {cx + (x - cx) * Math.Cos(a) - (y - cy) * Math.Sin(a), cy + (x - cx) * Math.Sin(a) + (y - cy) * Math.Cos(a)}
+    End Function
+
+    ''' <summary>The shape of one grid cell as eType: its polygon, its outline or its centre.</summary>
+    Private Function AsKind(ByVal pCell As IPolygon, ByVal eType As esriGeometryType) As IGeometry
+        If eType = esriGeometryType.esriGeometryPoint Then Return CType(pCell, IArea).Centroid
+        If eType = esriGeometryType.esriGeometryPolyline Then Return CType(pCell, ITopologicalOperator).Boundary
+        Return pCell
+    End Function
+
+    ''' <summary>
+    ''' The grid engine: iCols by iRows cells of dW by dH from the lower left (x0, y0), as polygons,
+    ''' outlines or centre points (see GridKind), each with its ROW and COL.
+    ''' </summary>
+    Friend Function GridFC(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        If dW <= 0 OrElse dH <= 0 OrElse iCols < 1 OrElse iRows < 1 Then Return Nothing
+        Dim eType As esriGeometryType = GridKind(vType)
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", From r In Enumerable.Range(0, iRows) From c In Enumerable.Range(0, iCols) Select New Object() {AsKind(Cell(x0 + c * dW, y0 + r * dH, dW, dH), eType), r + 1, c + 1})
+    End Function
+
+    ''' <summary>GridFC over an extent: as many cells as cover it.</summary>
+    Friend Function GridExtentFC(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        If pExtent Is Nothing OrElse dW <= 0 OrElse dH <= 0 Then Return Nothing
+        If pSR Is Nothing Then pSR = pExtent.SpatialReference
+        Return GridFC(sOutFName, pSR, vType, pExtent.XMin, pExtent.YMin, Math.Max(1, CInt(Math.Ceiling(pExtent.Width / dW - 0.000000001))), Math.Max(1, CInt(Math.Ceiling(pExtent.Height / dH - 0.000000001))), dW, dH)
+    End Function
+
+    Public Function CreatePointGrid(ByVal sOutFName As String, ByVal pSR As Object, ByVal vType As Object, ByVal x0 As Object, ByVal y0 As Object, ByVal iCols As Object, Optional ByVal iRows As Integer = 0, Optional ByVal dW As Double = 0, Optional ByVal dH As Double = 0) As IFeatureClass
+        ' The wizard passes (name, extent, spatial reference, type, cell width, cell height).
+        If TypeOf pSR Is IEnvelope Then Return GridExtentFC(sOutFName, CType(pSR, IEnvelope), CType(vType, ISpatialReference), x0, CDbl(y0), CDbl(iCols))
+        Return GridFC(sOutFName, CType(pSR, ISpatialReference), vType, CDbl(x0), CDbl(y0), CInt(iCols), iRows, dW, dH)
+    End Function
+    Public Function VectorGridOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        Return GridFC(sOutFName, pSR, vType, x0, y0, iCols, iRows, dW, dH)
+    End Function
+    Public Function CreateVectorGridOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal x0 As Double, ByVal y0 As Double, ByVal iRows As Integer, ByVal iCols As Integer, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        Return GridFC(sOutFName, pSR, vType, x0, y0, iCols, iRows, dW, dH)
+    End Function
+    Public Function CreateIndexGrid(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal dW As Double, ByVal dH As Double, ByVal iRows As Integer, ByVal iCols As Integer, ByVal x0 As Double, ByVal y0 As Double) As IFeatureClass
+        Return GridFC(sOutFName, pSR, vType, x0, y0, iCols, iRows, dW, dH)
+    End Function
+    Public Function VectorGridExtent(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        Return GridExtentFC(sOutFName, pExtent, pSR, vType, dW, dH)
+    End Function
+    Public Function CreatePointGridExtent(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        Return GridExtentFC(sOutFName, pExtent, pSR, vType, dW, dH)
+    End Function
+    Public Function CreateRasterGrid(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        Return GridExtentFC(sOutFName, pExtent, pSR, vType, dW, dH)
+    End Function
+    Public Function CreateGrid(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        Return GridExtentFC(sOutFName, pExtent, pSR, vType, dW, dH)
+    End Function
+
+    ''' <summary>
+    ''' The tile engine: iCols by iRows tiles from the origin (x0, y0), upwards, or downwards when
+    ''' sOrientation names the upper left. sShape picks squares, hexagons or diamonds (a word
+    ''' with "hex" or "diamond", or the tool's codes 57664 diamond and 57685 hexagon, its
+    ''' default); dSize is the spacing of tile centres, or the tile area when sSizeRepresents
+    ''' says "area". vType as in GridKind (a word with "square" or "polygon" gives polygons).
+    ''' </summary>
+    Friend Function TilesFC(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String) As IFeatureClass
+        If dSize <= 0 OrElse iCols < 1 OrElse iRows < 1 Then Return Nothing
+        Dim s As String = If(sShape, "").ToLowerInvariant()
+        Dim iSides As Integer = If(s.Contains("hex") OrElse sShape = ResourceLoader.GetString(57685), 6, If(s.Contains("diamond") OrElse sShape = ResourceLoader.GetString(57664), 5, 4))
+        Dim bArea As Boolean = If(sSizeRepresents, "").ToLowerInvariant().Contains("area")
+        Dim dDown As Double = If(If(sOrientation, "").ToLowerInvariant().Contains("upper"), -1, 1)
+        ' d: spacing of centres in a row; dy: spacing of rows; r: centre to corner.
+        Dim d As Double, dy As Double, r As Double
+        Select Case iSides
+            Case 6
+                r = If(bArea, Math.Sqrt(2 * dSize / (3 * Math.Sqrt(3))), dSize / Math.Sqrt(3)) : d = r * Math.Sqrt(3) : dy = 1.5 * r
+            Case 5
+                d = If(bArea, Math.Sqrt(2 * dSize), dSize) : r = d / 2 : dy = d / 2
+            Case Else
+                d = If(bArea, Math.Sqrt(dSize), dSize) : r = d / 2 : dy = d
+        End Select
+        Dim eType As esriGeometryType = GridKind(vType)
+        Dim rows As New List(Of Object())
+        For iRow As Integer = 0 To iRows - 1
+            For iCol As Integer = 0 To iCols - 1
+                Dim cx As Double = x0 + d / 2 + iCol * d + If(iSides <> 4 AndAlso iRow Mod 2 = 1, d / 2, 0)
+                Dim cy As Double = y0 + dDown * (dy / 2 + iRow * dy)
+                Dim pTile As IPolygon
+                If iSides = 4 Then
+                    pTile = Cell(cx - r, cy - r, d, d)
+                Else
+                    Dim n As Integer = If(iSides = 6, 6, 4), a0 As Double = Math.PI / 2
+                    pTile = FeatureClassBuilder2.PolygonFrom(Enumerable.Range(0, n).Select(Function(k) New Double() {cx + r * Math.Cos(a0 + k * 2 * Math.PI / n), cy + r * Math.Sin(a0 + k * 2 * Math.PI / n)}), Nothing)
+                End If
+                rows.Add(New Object() {AsKind(pTile, eType), iRow + 1, iCol + 1})
+            Next
+        Next
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", rows)
+    End Function
+
+    ''' <summary>TilesFC covering an extent.</summary>
+    Private Function TilesExtentFC(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String) As IFeatureClass
+        If pExtent Is Nothing OrElse dSize <= 0 Then Return Nothing
+        If pSR Is Nothing Then pSR = pExtent.SpatialReference
+        Dim dStep As Double = If(If(sSizeRepresents, "").ToLowerInvariant().Contains("area"), Math.Sqrt(dSize), dSize)
+        Dim bUp As Boolean = If(sOrientation, "").ToLowerInvariant().Contains("upper")
+        Return TilesFC(sOutFName, pSR, vType, sShape, pExtent.XMin, If(bUp, pExtent.YMax, pExtent.YMin), CInt(Math.Ceiling(pExtent.Width / dStep)) + 1, CInt(Math.Ceiling(pExtent.Height / dStep * 2)) + 1, dSize, sOrientation, sSizeRepresents)
+    End Function
+
+    Public Function CreateTilesAtOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShapeType As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sOrientation As String, ByVal dSize As Double) As IFeatureClass
+        Return TilesFC(sOutFName, pSR, sShapeType, sShapeType, x0, y0, iCols, iRows, dSize, sOrientation, "")
+    End Function
+    Public Function CreateTileGridOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sSizeFormat As String, ByVal dSize As Double) As IFeatureClass
+        Return TilesFC(sOutFName, pSR, "", sShape, x0, y0, iCols, iRows, dSize, "", "")
+    End Function
+    Public Function CreateTilesFCFromExtent(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal sShapeType As String, ByVal sOrientation As String, ByVal dSize As Double, ByVal sSizeRepresents As String) As IFeatureClass
+        Return TilesExtentFC(sOutFName, pExtent, pSR, sShapeType, sShapeType, dSize, sOrientation, sSizeRepresents)
+    End Function
+    Public Function CreateTilesExtent(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal sLayout As String, ByVal sUnits As String, ByVal dSize As Double, ByVal sShape As String) As IFeatureClass
+        Return TilesExtentFC(sOutFName, pExtent, pSR, sLayout, sShape, dSize, "", "")
+    End Function
+
+    ''' <summary>
+    ''' The per-feature engine: for every input feature, the shapes fShapes makes of it (given the
+    ''' feature and its shape), each written with the input's object id in SOURCE_ID.
+    ''' </summary>
+    Friend Function PerFeatureFC(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal fShapes As Func(Of IFeature, IEnumerable(Of IGeometry))) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I", From f In FeatureClassBuilder2.Features(pInFC) From g In fShapes(f) Select New Object() {g, f.OID})
+    End Function
+
+    ''' <summary>
+    ''' Square cells of dSize (or the value of sSizeField) turned by the angle (dAngle or sAngleField)
+    ''' around the polygon's centroid, over the polygon: those inside it when bInside, else those
+    ''' touching it, as polygons or as centre points.
+    ''' </summary>
+    Friend Function CellsInPolygon(ByVal pFeature As IFeature, ByVal sSizeField As Object, ByVal dSize As Double, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInside As Boolean, ByVal bPoints As Boolean) As IEnumerable(Of IGeometry)
+        Dim pPoly As IGeometry = pFeature.ShapeCopy
+        Dim d As Double = FeatureClassBuilder2.NumberOr(pFeature, sSizeField, dSize)
+        Dim a As Double = FeatureClassBuilder2.NumberOr(pFeature, sAngleField, dAngle)
+        Dim result As New List(Of IGeometry)
+        If d <= 0 Then Return result
+        Dim c As IPoint = CType(pPoly, IArea).Centroid
+        Dim pEnv As IEnvelope = pPoly.Envelope
+        Dim rMax As Double = Math.Sqrt(pEnv.Width ^ 2 + pEnv.Height ^ 2) / 2 + d
+        Dim n As Integer = CInt(Math.Ceiling(rMax / d))
+        For i As Integer = -n To n - 1
+            For j As Integer = -n To n - 1
+                Dim pCell As IPolygon = Cell(c.X + i * d, c.Y + j * d, d, d, a, c.X, c.Y)
+                Dim pShape As IGeometry = If(bPoints, CType(CType(pCell, IArea).Centroid, IGeometry), pCell)
+                Dim pRel As IRelationalOperator = CType(pPoly, IRelationalOperator)
+                If If(bInside OrElse bPoints, pRel.Contains(pShape), Not pRel.Disjoint(pShape)) Then result.Add(pShape)
+            Next
+        Next
+        Return result
+    End Function
+
+    Public Function CreatePointGridFromPolys(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistanceField As Object, ByVal dDistance As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object) As IFeatureClass
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f) CellsInPolygon(f, sDistanceField, dDistance, dAngle, sAngleField, True, True))
+    End Function
+    Public Function CreatePointGrids(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistanceField As Object, ByVal dDistance As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object) As IFeatureClass
+        Return CreatePointGridFromPolys(pInFC, sOutFName, sDistanceField, dDistance, sAngleFrom, dAngle, sAngleField)
+    End Function
+    Public Function CreateGridPolygonOfExtents(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistanceField As Object, ByVal dDistance As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object) As IFeatureClass
+        Return CreatePointGridFromPolys(pInFC, sOutFName, sDistanceField, dDistance, sAngleFrom, dAngle, sAngleField)
+    End Function
+    Public Function CreateSquareGridsInPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sCellSizeField As Object, ByVal dCellSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInsideOnly As Boolean) As IFeatureClass
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f) CellsInPolygon(f, sCellSizeField, dCellSize, dAngle, sAngleField, bInsideOnly, False))
+    End Function
+    Public Function CreateSquareGridFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sCellSizeField As Object, ByVal dCellSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInsideOnly As Boolean) As IFeatureClass
+        Return CreateSquareGridsInPolygons(pInFC, sOutFName, sCellSizeField, dCellSize, sAngleFrom, dAngle, sAngleField, bInsideOnly)
+    End Function
+
+    ''' <summary>
+    ''' About n points (n or the value of sNumberField) spread evenly over each polygon: a grid of
+    ''' spacing sqrt(area / n) turned by the angle, keeping points inside and at least dMinToBoundary
+    ''' from the boundary.
+    ''' </summary>
+    Public Function UniformPointsInPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IFeatureClass
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
+                                                                                    Dim n As Double = FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber)
+                                                                                    If n < 1 Then Return New IGeometry() {}
+                                                                                    Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator)
+                                                                                    Return CellsInPolygon(f, Nothing, Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).Take(CInt(n))
+                                                                                End Function)
+    End Function
+    Public Function CYVOVOUniformPointsinPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IFeatureClass
+        Return UniformPointsInPolygons(pInFC, sOutFName, sNumberField, iNumber, sAngleFrom, dAngle, sAngleField, dMinToBoundary)
+    End Function
+
+    ''' <summary>
+    ''' n random points (n or the value of sNumberField) in each polygon, at least dMinBetween apart
+    ''' and dMinToBoundary from the boundary. Gives up on a polygon after 1000 tries a point.
+    ''' </summary>
+    Public Function CreateRandomPointGrid(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinBetween As Double, ByVal dMinToBoundary As Double, Optional ByVal iMax As Object = Nothing, Optional ByRef sMsg As Object = Nothing) As IFeatureClass
+        Dim rnd As New Random()
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
+                                                                                    Dim n As Integer = CInt(FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber))
+                                                                                    Dim pEnv As IEnvelope = f.Shape.Envelope
+                                                                                    Dim pRel As IRelationalOperator = CType(f.Shape, IRelationalOperator)
+                                                                                    Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator)
+                                                                                    Dim pts As New List(Of IPoint)
+                                                                                    Dim iTries As Integer = 0
+                                                                                    Do While pts.Count < n AndAlso iTries < 1000 * Math.Max(n, 1)
+                                                                                        iTries += 1
+                                                                                        Dim pt As IPoint = FeatureClassBuilder2.NewPoint(pEnv.XMin + rnd.NextDouble * pEnv.Width, pEnv.YMin + rnd.NextDouble * pEnv.Height)
+                                                                                        If pRel.Contains(pt) AndAlso pBoundary.ReturnDistance(pt) >= dMinToBoundary AndAlso pts.All(Function(q) Math.Sqrt((q.X - pt.X) ^ 2 + (q.Y - pt.Y) ^ 2) >= dMinBetween) Then pts.Add(pt)
+                                                                                    Loop
+                                                                                    Return pts
+                                                                                End Function)
+    End Function
+    Public Function CreateRandomPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinBetween As Double, ByVal dMinToBoundary As Double, Optional ByVal iMax As Object = Nothing, Optional ByVal sMsg As Object = Nothing) As IFeatureClass
+        Return CreateRandomPointGrid(pInFC, sOutFName, sNumberField, iNumber, dMinBetween, dMinToBoundary)
+    End Function
+
+    ''' <summary>n random points (n or the value of sNumberField) along each line, at least dMinToEnds from its ends.</summary>
+    Public Function CreateRandomPointsAlongLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinToEnds As Double, Optional ByVal iMax As Object = Nothing, Optional ByRef sMsg As Object = Nothing) As IFeatureClass
+        Dim rnd As New Random()
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
+                                                                                    Dim pCurve As ICurve = CType(f.Shape, ICurve)
+                                                                                    Dim dFree As Double = pCurve.Length - 2 * dMinToEnds
+                                                                                    If dFree < 0 Then Return New IGeometry() {}
+                                                                                    Return Enumerable.Range(0, CInt(FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber))).Select(Function(k) CType(PointAlong(pCurve, dMinToEnds + rnd.NextDouble * dFree), IGeometry)).ToList()
+                                                                                End Function)
+    End Function
+    Public Function CreateRandomPointsOnPolyline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinToEnds As Double, Optional ByVal iMax As Object = Nothing, Optional ByVal sMsg As Object = Nothing) As IFeatureClass
+        Return CreateRandomPointsAlongLines(pInFC, sOutFName, sNumberField, iNumber, dMinToEnds)
+    End Function
+
+    ''' <summary>The point at distance d along a curve.</summary>
+    Friend Function PointAlong(ByVal pCurve As ICurve, ByVal d As Double, Optional ByVal bRatio As Boolean = False) As IPoint
+        Dim pt As IPoint = New Point
+        pCurve.QueryPoint(esriSegmentExtension.esriNoExtension, d, bRatio, pt)
+        Return pt
+    End Function
+End Module
+End Namespace

@@ -1,0 +1,269 @@
+Option Strict Off
+Option Explicit On
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Carto
+
+Namespace App
+''' <summary>
+''' Builds point and polygon outputs from points and lines (jobs named by the API methods and
+''' tools): cleaning, thinning and dispersing points, stations along lines, perpendiculars, angles
+''' and intersections against a reference class, rectangles and regular polygons around points.
+''' Each public name maps its callers' arguments onto one engine.
+''' </summary>
+Friend Module OutputBuilder
+
+    ''' <summary>The feature class of a class, a layer or a path.</summary>
+    Private Function ClassOf(ByVal v As Object) As IFeatureClass
+        If TypeOf v Is IFeatureClass Then Return CType(v, IFeatureClass)
+        If TypeOf v Is IFeatureLayer Then Return CType(v, IFeatureLayer).FeatureClass
+        If TypeOf v Is String Then Return FieldHelper.GetFCFromPath(CStr(v))
+        Return Nothing
+    End Function
+
+    ''' <summary>A number from a value, or dDefault.</summary>
+    Private Function Num(ByVal v As Object, ByVal dDefault As Double) As Double
+        Return If(v IsNot Nothing AndAlso Not TypeOf v Is Boolean AndAlso IsNumeric(v), CDbl(v), dDefault)
+    End Function
+
+    Private Function Dist(ByVal a As IPoint, ByVal b As IPoint) As Double
+        Return Math.Sqrt((a.X - b.X) ^ 2 + (a.Y - b.Y) ^ 2)
+    End Function
+
+#Region "Points: clean, thin, disperse"
+    ''' <summary>
+    ''' Keeps the first of points closer than dTol (0: at the same place), in the order of field
+    ''' sPriorityField (highest first) when given, else as stored.
+    ''' </summary>
+    Friend Function KeepApart(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, Optional ByVal sPriorityField As Object = Nothing) As IFeatureClass
+        Dim pInFC As IFeatureClass = ClassOf(vIn)
+        If pInFC Is Nothing Then Return Nothing
+        Dim kept As New List(Of IPoint), keep As New HashSet(Of Integer)
+        For Each f As IFeature In FeatureClassBuilder2.Features(pInFC).OrderByDescending(Function(x) FeatureClassBuilder2.NumberOr(x, sPriorityField, 0))
+            Dim p As IPoint = CType(f.Shape, IPoint)
+            If kept.All(Function(q) Dist(p, q) > dTol) Then kept.Add(p) : keep.Add(f.OID)
+        Next
+        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry) New IGeometry() {If(keep.Contains(f.OID), g, Nothing)})
+    End Function
+
+    Public Function CleanPoints(ByVal vIn As Object, ByVal sOutFName As Object, ByVal vFlag As Object, ByVal vPrec As Object, ByVal pOther As Object) As IFeatureClass
+        Return KeepApart(vIn, CStr(sOutFName), Num(vPrec, 0))
+    End Function
+    Public Function ThinPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal bFlag As Object, ByVal sField As Object) As IFeatureClass
+        Return KeepApart(vIn, sOutFName, dTol, sField)
+    End Function
+    Public Function after10231_CreateThinPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal bFlag As Object, ByVal sField As Object) As IFeatureClass
+        Return KeepApart(vIn, sOutFName, dTol, sField)
+    End Function
+    Public Function nv(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal bUsePriority As Object, ByVal sField As Object) As IFeatureClass
+        Return KeepApart(vIn, sOutFName, dTol, If(CBool(If(bUsePriority, False)), sField, Nothing))
+    End Function
+
+    ''' <summary>Points at the same place spread evenly on a circle of radius dDist around it; lone points stay.</summary>
+    Friend Function Disperse(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double) As IFeatureClass
+        Dim pInFC As IFeatureClass = ClassOf(vIn)
+        If pInFC Is Nothing Then Return Nothing
+        Dim groups = FeatureClassBuilder2.Features(pInFC).GroupBy(Function(f) CType(f.Shape, IPoint).X & " " & CType(f.Shape, IPoint).Y).Select(Function(gr) gr.Select(Function(f) f.OID).ToList()).ToList()
+        Dim slot As New Dictionary(Of Integer, Integer()), i As Integer
+        For Each gr As List(Of Integer) In groups
+            For i = 0 To gr.Count - 1
+                slot(gr(i)) = New Integer() {i, gr.Count}
+            Next
+        Next
+        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry)
+                                                                                                              Dim s As Integer() = slot(f.OID), p As IPoint = CType(g, IPoint)
+                                                                                                              If s(1) < 2 Then Return New IGeometry() {g}
+                                                                                                              Return New IGeometry() {FeatureClassBuilder2.NewPoint(p.X + dDist * Math.Cos(2 * Math.PI * s(0) / s(1)), p.Y + dDist * Math.Sin(2 * Math.PI * s(0) / s(1)))}
+                                                                                                          End Function)
+    End Function
+    Public Function DisperseFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double, ByVal vFlag As Object) As IFeatureClass
+        Return Disperse(vIn, sOutFName, dDist)
+    End Function
+    Public Function DispersePoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double, ByVal vFlag As Object) As IFeatureClass
+        Return Disperse(vIn, sOutFName, dDist)
+    End Function
+    Public Function createDispersedPointLayer(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double, ByVal vFlag As Object) As IFeatureClass
+        Return Disperse(vIn, sOutFName, dDist)
+    End Function
+#End Region
+
+#Region "Points along lines"
+    ''' <summary>
+    ''' Points every dStep along each line from its start (and its end), set off dOffset to the
+    ''' left, or to the right when sSide says "right" (both sides when it says "both"), each with
+    ''' its distance along the line in STATION.
+    ''' </summary>
+    Friend Function Stations(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, Optional ByVal dOffset As Double = 0, Optional ByVal sSide As Object = "") As IFeatureClass
+        Dim pInFC As IFeatureClass = ClassOf(vIn)
+        If pInFC Is Nothing OrElse dStep <= 0 Then Return Nothing
+        Dim s As String = CStr(If(TypeOf sSide Is String, sSide, "")).ToLowerInvariant()
+        Dim sides As Double() = If(dOffset = 0, {0.0}, If(s.Contains("both"), {1.0, -1.0}, {If(s.Contains("right"), -1.0, 1.0)}))
+        Dim rows As New List(Of Object())
+        For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
+            Dim pCurve As ICurve = CType(f.Shape, ICurve)
+            Dim stops As New List(Of Double)
+            Dim d As Double = 0
+            Do While d < pCurve.Length
+                stops.Add(d) : d += dStep
+            Loop
+            stops.Add(pCurve.Length)
+            For Each d In stops
+                Dim p As IPoint = FeatureClassFactory.PointAlong(pCurve, d)
+                Dim q As IPoint = FeatureClassFactory.PointAlong(pCurve, Math.Min(d + dStep / 100, pCurve.Length))
+                Dim r As IPoint = FeatureClassFactory.PointAlong(pCurve, Math.Max(d - dStep / 100, 0))
+                Dim a As Double = Math.Atan2(q.Y - r.Y, q.X - r.X)
+                For Each k As Double In sides
+                    rows.Add(New Object() {FeatureClassBuilder2.NewPoint(p.X - k * dOffset * Math.Sin(a), p.Y + k * dOffset * Math.Cos(a)), f.OID, d})
+                Next
+            Next
+        Next
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,STATION:D", rows)
+    End Function
+
+    Public Function CreateStationPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, Optional ByVal pSR As Object = Nothing) As IFeatureClass
+        Return Stations(vIn, sOutFName, dStep)
+    End Function
+    Public Function PointStationProcessing(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal pSR As Object) As IFeatureClass
+        Return Stations(vIn, sOutFName, dStep)
+    End Function
+    Public Function PointsAlongPolylinesAtDefinedDistanceAndOffset(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal sSide As Object, ByVal dOffset As Double) As IFeatureClass
+        Return Stations(vIn, sOutFName, dStep, dOffset, sSide)
+    End Function
+    Public Function GetPointsAlongLinesFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal sUnits As Object, ByVal dOffset As Double) As IFeatureClass
+        Return Stations(vIn, sOutFName, dStep, dOffset)
+    End Function
+    Public Function nz(ByVal vIn As Object, ByVal sOutFName As String, ByVal dOffset As Double, ByVal sSide As Object, ByVal dStep As Double) As IFeatureClass
+        Return Stations(vIn, sOutFName, dStep, dOffset, sSide)
+    End Function
+#End Region
+
+#Region "Points against a reference class"
+    ''' <summary>
+    ''' For each point of vIn, the closest shape of vRef within dTol (any distance when dTol is 0):
+    ''' iMode 0 writes the perpendicular line from the point to it; iMode 1 the point with the
+    ''' DISTANCE, the ANGLE (degrees, arithmetic) of the reference line there and its SIDE (1 left,
+    ''' -1 right).
+    ''' </summary>
+    Friend Function AgainstReference(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal iMode As Integer) As IFeatureClass
+        Dim pInFC As IFeatureClass = ClassOf(vIn), pRefFC As IFeatureClass = ClassOf(vRef)
+        If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
+        Dim refs As List(Of IGeometry) = FeatureClassBuilder2.Features(pRefFC).Select(Function(f) f.ShapeCopy).ToList()
+        Dim rows As New List(Of Object())
+        For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
+            Dim p As IPoint = CType(f.Shape, IPoint)
+            Dim best As IGeometry = refs.OrderBy(Function(g) CType(g, IProximityOperator).ReturnDistance(p)).FirstOrDefault()
+            If best Is Nothing Then Continue For
+            Dim n As IPoint = CType(best, IProximityOperator).ReturnNearestPoint(p, esriSegmentExtension.esriNoExtension)
+            Dim d As Double = Dist(p, n)
+            If dTol > 0 AndAlso d > dTol Then Continue For
+            If iMode = 0 Then
+                rows.Add(New Object() {FeatureClassBuilder2.PolylineFrom({p, n}), f.OID, d})
+            Else
+                Dim dAlong As Double = 0, dFrom As Double = 0, bRight As Boolean = False
+                Dim pCurve As ICurve = CType(If(TypeOf best Is IPolygon, CType(best, ITopologicalOperator).Boundary, best), ICurve)
+                pCurve.QueryPointAndDistance(esriSegmentExtension.esriNoExtension, p, False, New Point, dAlong, dFrom, bRight)
+                Dim q As IPoint = FeatureClassFactory.PointAlong(pCurve, Math.Min(dAlong + 0.001, pCurve.Length)), r As IPoint = FeatureClassFactory.PointAlong(pCurve, Math.Max(dAlong - 0.001, 0))
+                rows.Add(New Object() {FeatureClassBuilder2.NewPoint(p.X, p.Y), f.OID, d, Math.Atan2(q.Y - r.Y, q.X - r.X) * 180 / Math.PI, If(bRight, -1, 1)})
+            End If
+        Next
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, If(iMode = 0, esriGeometryType.esriGeometryPolyline, esriGeometryType.esriGeometryPoint), CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,DISTANCE:D" & If(iMode = 0, "", ",ANGLE:D,SIDE:I"), rows)
+    End Function
+
+    Public Function PerpendicularsToPolylines(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
+        Return AgainstReference(vIn, vRef, sOutFName, dTol, 0)
+    End Function
+    Public Function CreatePerpendiculars(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
+        Return AgainstReference(vIn, vRef, sOutFName, dTol, 0)
+    End Function
+    Public Function makeEdgeFeatures(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Object) As IFeatureClass
+        Return AgainstReference(vIn, vRef, sOutFName, Num(dTol, 0), 0)
+    End Function
+    Public Function PointAngleAndPosition(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
+        Return AgainstReference(vIn, vRef, sOutFName, dTol, 1)
+    End Function
+    Public Function nr(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
+        Return AgainstReference(vIn, vRef, sOutFName, dTol, 1)
+    End Function
+
+    ''' <summary>The points where the lines of vIn cross or touch those of vRef, each once.</summary>
+    Public Function PointIntersection(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As Object, ByVal dTol As Double) As IFeatureClass
+        Dim pInFC As IFeatureClass = ClassOf(vIn), pRefFC As IFeatureClass = ClassOf(vRef)
+        If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
+        Dim seen As New HashSet(Of String), rows As New List(Of Object())
+        Dim refs As List(Of IGeometry) = FeatureClassBuilder2.Features(pRefFC).Select(Function(f) f.ShapeCopy).ToList()
+        For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
+            For Each g As IGeometry In refs
+                If CType(f.Shape, IRelationalOperator).Disjoint(g) Then Continue For
+                Dim pCut As IGeometry = CType(f.Shape, ITopologicalOperator).Intersect(g, esriGeometryDimension.esriGeometry0Dimension)
+                If pCut Is Nothing OrElse pCut.IsEmpty Then Continue For
+                For Each p As IPoint In FeatureClassBuilder2.Vertices(pCut)
+                    If seen.Add(p.X & " " & p.Y) Then rows.Add(New Object() {FeatureClassBuilder2.NewPoint(p.X, p.Y), f.OID})
+                Next
+            Next
+        Next
+        Return FeatureClassBuilder2.WriteShapes(If(TypeOf sOutFName Is String, CStr(sOutFName), ""), esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I", rows)
+    End Function
+    Public Function gp_aETFeature_Erzeugen(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As Object, ByVal dTol As Double) As IFeatureClass
+        Return PointIntersection(vIn, vRef, sOutFName, dTol)
+    End Function
+    Public Function nx(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As Object, ByVal dTol As Double) As IFeatureClass
+        Return PointIntersection(vIn, vRef, sOutFName, dTol)
+    End Function
+
+    ''' <summary>
+    ''' For each point of vIn, the value of field sField of the closest feature of vLocator within
+    ''' dTol, written with the point in ADDRESS (the stand-in for a locator on the project's data).
+    ''' </summary>
+    Public Function ReverseGeocodeWin(ByVal vIn As Object, ByVal vLocator As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal vFields As Object, ByVal sField As Object, ByVal sMatch As Object) As IFeatureClass
+        Dim pInFC As IFeatureClass = ClassOf(vIn), pLoc As IFeatureClass = ClassOf(vLocator)
+        If pInFC Is Nothing OrElse pLoc Is Nothing Then Return Nothing
+        Dim iField As Integer = pLoc.FindField(CStr(If(sField, "")))
+        Dim locs As List(Of IFeature) = FeatureClassBuilder2.Features(pLoc).ToList()
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,ADDRESS:S", FeatureClassBuilder2.Features(pInFC).Select(Function(f)
+                                                                                                                                                                                                                          Dim best As IFeature = locs.OrderBy(Function(l) CType(l.Shape, IProximityOperator).ReturnDistance(f.Shape)).FirstOrDefault()
+                                                                                                                                                                                                                          Dim bHit As Boolean = best IsNot Nothing AndAlso iField >= 0 AndAlso (dTol <= 0 OrElse CType(best.Shape, IProximityOperator).ReturnDistance(f.Shape) <= dTol)
+                                                                                                                                                                                                                          Return New Object() {f.ShapeCopy, f.OID, If(bHit, CStr(best.Value(iField)), "")}
+                                                                                                                                                                                                                      End Function))
+    End Function
+#End Region
+
+#Region "Shapes around points"
+    ''' <summary>
+    ''' Around each point, a regular polygon of iSides (a rectangle of width by height when iSides
+    ''' is 0) turned by the angle; each size or angle is the value of the field of that name or
+    ''' the number given. A rectangle is centred on the point unless sLocation says "lower"/"left".
+    ''' </summary>
+    Friend Function ShapesAroundPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal vSize As Object, ByVal vHeight As Object, ByVal vAngle As Object, Optional ByVal sLocation As Object = "") As IFeatureClass
+        Dim pInFC As IFeatureClass = ClassOf(vIn)
+        If pInFC Is Nothing Then Return Nothing
+        Dim bCorner As Boolean = CStr(If(TypeOf sLocation Is String, sLocation, "")).ToLowerInvariant().Contains("lower")
+        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f As IFeature, g As IGeometry)
+                                                                                                                Dim p As IPoint = CType(g, IPoint)
+                                                                                                                Dim w As Double = FeatureClassBuilder2.NumberOr(f, vSize, Num(vSize, 0)), h As Double = FeatureClassBuilder2.NumberOr(f, vHeight, Num(vHeight, w)), a As Double = FeatureClassBuilder2.NumberOr(f, vAngle, Num(vAngle, 0))
+                                                                                                                If w <= 0 OrElse h <= 0 Then Return New IGeometry() {}
+                                                                                                                If iSides = 0 Then Return New IGeometry() {FeatureClassFactory.Cell(If(bCorner, p.X, p.X - w / 2), If(bCorner, p.Y, p.Y - h / 2), w, h, a, p.X, p.Y)}
+                                                                                                                Return New IGeometry() {FeatureClassBuilder2.PolygonFrom(Enumerable.Range(0, iSides).Select(Function(k) New Double() {p.X + w * Math.Cos(a * Math.PI / 180 + k * 2 * Math.PI / iSides), p.Y + w * Math.Sin(a * Math.PI / 180 + k * 2 * Math.PI / iSides)}), Nothing)}
+                                                                                                            End Function)
+    End Function
+
+    Public Function PointsToRectangles(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal b1 As Object, ByVal sWField As Object, ByVal dH As Object, ByVal b2 As Object, ByVal sHField As Object, ByVal dA As Object, ByVal b3 As Object, ByVal sAField As Object, ByVal sLocation As Object) As IFeatureClass
+        Return ShapesAroundPoints(vIn, sOutFName, 0, If(CStr(If(sWField, "")) <> "", sWField, dW), If(CStr(If(sHField, "")) <> "", sHField, dH), If(CStr(If(sAField, "")) <> "", sAField, dA), sLocation)
+    End Function
+    Public Function nw(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal bWField As Object, ByVal sWMode As Object, ByVal dH As Object, ByVal bHField As Object, ByVal sHMode As Object, ByVal dA As Object, ByVal bAField As Object, ByVal sAMode As Object, ByVal sLocation As Object) As IFeatureClass
+        Return ShapesAroundPoints(vIn, sOutFName, 0, dW, dH, dA, sLocation)
+    End Function
+    Public Function CreateRectanglesFromPoints(ByVal vIn As Object, ByVal sWField As Object, ByVal dW As Object, ByVal b1 As Object, ByVal sHField As Object, ByVal dH As Object, ByVal b2 As Object, ByVal sAField As Object, ByVal dA As Object, ByVal b3 As Object, ByVal sOutFName As String, ByVal sUnit As Object) As IFeatureClass
+        Return ShapesAroundPoints(vIn, sOutFName, 0, If(CStr(If(sWField, "")) <> "", sWField, dW), If(CStr(If(sHField, "")) <> "", sHField, dH), If(CStr(If(sAField, "")) <> "", sAField, dA))
+    End Function
+    Public Function CreateRegularPolygonsFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal sSizeRepresents As Object, ByVal dSize As Double, ByVal bGeometric As Object, ByVal sSizeField As Object, ByVal dAngle As Double) As IFeatureClass
+        Return ShapesAroundPoints(vIn, sOutFName, Math.Max(3, iSides), If(CStr(If(sSizeField, "")) <> "", sSizeField, dSize), Nothing, dAngle)
+    End Function
+    Public Function RegularFeaturesPolygon(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal vEdge As Object, ByVal dAngle As Double, ByVal bDouble As Object, ByVal sField As Object, ByVal dSize As Double) As IFeatureClass
+        Return ShapesAroundPoints(vIn, sOutFName, Math.Max(3, iSides), If(CStr(If(sField, "")) <> "", sField, dSize), Nothing, dAngle)
+    End Function
+    Public Function ny(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal sType As Object, ByVal dSize As Double, ByVal bUseField As Object, ByVal sField As Object, ByVal dAngle As Double) As IFeatureClass
+        Return ShapesAroundPoints(vIn, sOutFName, Math.Max(3, iSides), If(CBool(If(bUseField, False)), sField, dSize), Nothing, dAngle)
+    End Function
+#End Region
+End Module
+End Namespace

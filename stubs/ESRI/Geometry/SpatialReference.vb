@@ -1,0 +1,164 @@
+' Stand-in for the host's spatial references (ESRI.ArcGIS.Geometry): plain objects holding what is set on them.
+Imports ESRI.ArcGIS.esriSystem
+
+Namespace ESRI.ArcGIS.Geometry
+
+    Public Interface ISpatialReference
+        Property Name As String
+        ReadOnly Property FactoryCode As Integer
+        ReadOnly Property HasXYPrecision As Boolean
+        ReadOnly Property HasZPrecision As Boolean
+        ReadOnly Property HasMPrecision As Boolean
+        Sub SetDomain(XMin As Double, XMax As Double, YMin As Double, YMax As Double)
+        Sub SetZDomain(outZMin As Double, outZMax As Double)
+        Sub SetMDomain(outMMin As Double, outMMax As Double)
+        Sub SetFalseOriginAndUnits(falseX As Double, falseY As Double, xyUnits As Double)
+    End Interface
+
+    Public Interface ISpatialReference2 : Inherits ISpatialReference
+    End Interface
+
+    Public Interface ISpatialReferenceTolerance
+        Property XYTolerance As Double
+    End Interface
+
+    Public Interface IProjectedCoordinateSystem : Inherits ISpatialReference
+        ReadOnly Property CoordinateUnit As ILinearUnit
+        ReadOnly Property GeographicCoordinateSystem As IGeographicCoordinateSystem
+    End Interface
+
+    Public Interface IGeographicCoordinateSystem : Inherits ISpatialReference
+        ReadOnly Property CoordinateUnit As IAngularUnit
+    End Interface
+
+    Public Interface ILinearUnit
+        ReadOnly Property Name As String
+    End Interface
+
+    Public Interface IAngularUnit
+        ReadOnly Property Name As String
+    End Interface
+
+    ''' <summary>A named unit of length or angle.</summary>
+    Friend Class Unit
+        Implements ILinearUnit, IAngularUnit
+        Friend Sub New(name As String)
+            Me.Name = name
+        End Sub
+        Public ReadOnly Property Name As String Implements ILinearUnit.Name, IAngularUnit.Name
+    End Class
+
+    Public Interface IUnknownCoordinateSystem : Inherits ISpatialReference
+    End Interface
+
+    ''' <summary>A datum transformation between two spatial references.</summary>
+    Public Interface IGeoTransformation
+    End Interface
+
+    Public Interface ISpatialReferenceFactory
+        Function CreateGeographicCoordinateSystem(gcsType As Integer) As IGeographicCoordinateSystem
+    End Interface
+
+    ''' <summary>Common holder of a spatial reference's name, code, domains, origin and units.</summary>
+    Public MustInherit Class SpatialReferenceBase
+        Implements ISpatialReference2, ISpatialReferenceTolerance, IClone
+        Protected _code As Integer
+        Private _xyUnits As Double, _falseX As Double, _falseY As Double
+        Private _xMin As Double = Double.NaN, _xMax As Double = Double.NaN, _yMin As Double = Double.NaN, _yMax As Double = Double.NaN
+        Private _zMin As Double = Double.NaN, _zMax As Double = Double.NaN, _mMin As Double = Double.NaN, _mMax As Double = Double.NaN
+
+        Public Property Name As String = "" Implements ISpatialReference.Name
+        Public ReadOnly Property FactoryCode As Integer Implements ISpatialReference.FactoryCode
+            Get
+                Return _code
+            End Get
+        End Property
+        Public ReadOnly Property HasXYPrecision As Boolean Implements ISpatialReference.HasXYPrecision
+            Get
+                Return _xyUnits > 0 OrElse Not Double.IsNaN(_xMin)
+            End Get
+        End Property
+        Public ReadOnly Property HasZPrecision As Boolean Implements ISpatialReference.HasZPrecision
+            Get
+                Return Not Double.IsNaN(_zMin)
+            End Get
+        End Property
+        Public ReadOnly Property HasMPrecision As Boolean Implements ISpatialReference.HasMPrecision
+            Get
+                Return Not Double.IsNaN(_mMin)
+            End Get
+        End Property
+        Public Sub SetDomain(XMin As Double, XMax As Double, YMin As Double, YMax As Double) Implements ISpatialReference.SetDomain
+            _xMin = XMin : _xMax = XMax : _yMin = YMin : _yMax = YMax
+        End Sub
+        Public Sub SetZDomain(outZMin As Double, outZMax As Double) Implements ISpatialReference.SetZDomain
+            _zMin = outZMin : _zMax = outZMax
+        End Sub
+        Public Sub SetMDomain(outMMin As Double, outMMax As Double) Implements ISpatialReference.SetMDomain
+            _mMin = outMMin : _mMax = outMMax
+        End Sub
+        Public Sub SetFalseOriginAndUnits(falseX As Double, falseY As Double, xyUnits As Double) Implements ISpatialReference.SetFalseOriginAndUnits
+            _falseX = falseX : _falseY = falseY : _xyUnits = xyUnits
+        End Sub
+
+        ''' <summary>The XY tolerance starts at the host's default, 0.001 units.</summary>
+        Public Property XYTolerance As Double = 0.001 Implements ISpatialReferenceTolerance.XYTolerance
+
+        Public Function Clone() As IClone Implements IClone.Clone
+            Return DirectCast(MemberwiseClone(), IClone)
+        End Function
+        Public Sub Assign(src As IClone) Implements IClone.Assign
+            Dim s = DirectCast(src, SpatialReferenceBase)
+            For Each f In GetType(SpatialReferenceBase).GetFields(Reflection.BindingFlags.Instance Or Reflection.BindingFlags.NonPublic)
+                f.SetValue(Me, f.GetValue(s))
+            Next
+        End Sub
+        Public Function IsEqual(other As IClone) As Boolean Implements IClone.IsEqual
+            Dim s = TryCast(other, SpatialReferenceBase)
+            Return s IsNot Nothing AndAlso s.GetType() Is Me.GetType() AndAlso s._code = _code AndAlso s.Name = Name
+        End Function
+        Public Function IsIdentical(other As IClone) As Boolean Implements IClone.IsIdentical
+            Return other Is Me
+        End Function
+    End Class
+
+    Public Class UnknownCoordinateSystem
+        Inherits SpatialReferenceBase
+        Implements IUnknownCoordinateSystem
+        Public Sub New()
+            Name = "Unknown"
+        End Sub
+    End Class
+    Public Class UnknownCoordinateSystemClass : Inherits UnknownCoordinateSystem
+    End Class
+
+    Public Class GeographicCoordinateSystem
+        Inherits SpatialReferenceBase
+        Implements IGeographicCoordinateSystem
+        Friend Sub New(code As Integer, name As String, Optional unitName As String = "Degree")
+            _code = code : Me.Name = name : CoordinateUnit = New Unit(unitName)
+        End Sub
+        Public ReadOnly Property CoordinateUnit As IAngularUnit Implements IGeographicCoordinateSystem.CoordinateUnit
+    End Class
+
+    Public Class ProjectedCoordinateSystem
+        Inherits SpatialReferenceBase
+        Implements IProjectedCoordinateSystem
+        Friend Sub New(code As Integer, name As String, gcs As IGeographicCoordinateSystem, Optional unitName As String = "Meter")
+            _code = code : Me.Name = name : GeographicCoordinateSystem = gcs : CoordinateUnit = New Unit(unitName)
+        End Sub
+        Public ReadOnly Property CoordinateUnit As ILinearUnit Implements IProjectedCoordinateSystem.CoordinateUnit
+        Public ReadOnly Property GeographicCoordinateSystem As IGeographicCoordinateSystem Implements IProjectedCoordinateSystem.GeographicCoordinateSystem
+    End Class
+
+    ''' <summary>Creates spatial references by their factory code.</summary>
+    Public Class SpatialReferenceEnvironment
+        Implements ISpatialReferenceFactory
+        Public Function CreateGeographicCoordinateSystem(gcsType As Integer) As IGeographicCoordinateSystem Implements ISpatialReferenceFactory.CreateGeographicCoordinateSystem
+            Return New GeographicCoordinateSystem(gcsType, If(gcsType = esriSRGeoCSType.esriSRGeoCS_WGS1984, "GCS_WGS_1984", "GCS_" & gcsType))
+        End Function
+    End Class
+    Public Class SpatialReferenceEnvironmentClass : Inherits SpatialReferenceEnvironment
+    End Class
+
+End Namespace

@@ -1,0 +1,86 @@
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports JalneVik
+Imports Xunit
+
+''' <summary>
+''' A tool of the toolbox as the host runs it: the factory hands it out by name, ParameterInfo gives the
+''' parameters, the host fills their values from text, then calls Validate or Execute.
+''' </summary>
+Public Class GeoprocessingTests
+    Implements IDisposable
+
+    Private ReadOnly _dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "gptest_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(_dir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.Directory.Delete(_dir, True)
+    End Sub
+
+    ''' <summary>An empty shapefile of the given shape type in the test folder; returns its path.</summary>
+    Private Function MakeShapefile(name As String, shapeType As esriGeometryType) As String
+        Dim fields As IFieldsEdit = New FieldsClass
+        Dim oid As IFieldEdit = New FieldClass
+        oid.Name = "FID" : oid.Type = esriFieldType.esriFieldTypeOID
+        fields.AddField(oid)
+        Dim geometryDef As IGeometryDefEdit = New GeometryDefClass
+        geometryDef.GeometryType = shapeType
+        Dim shape As IFieldEdit = New FieldClass
+        shape.Name = "Shape" : shape.Type = esriFieldType.esriFieldTypeGeometry : shape.GeometryDef = geometryDef
+        fields.AddField(shape)
+        Dim ws As IFeatureWorkspace = New ShapefileWorkspaceFactory().OpenFromFile(_dir, 0)
+        ws.CreateFeatureClass(name, fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Return IO.Path.Combine(_dir, name & ".shp")
+    End Function
+
+    ''' <summary>The tool by its name and its parameters with values set from texts, as the host fills them.</summary>
+    Private Shared Function Parameters(tool As IGPFunction, ParamArray texts As String()) As IArray
+        Dim params As IArray = tool.ParameterInfo
+        For i As Integer = 0 To texts.Length - 1
+            Dim param As IGPParameter = params.Element(i)
+            param.Value.SetAsText(texts(i))
+        Next
+        Return params
+    End Function
+
+    Private Shared Function GetTool(name As String) As IGPFunction
+        Dim factory As IGPFunctionFactory = New LORBEVANFactory
+        Return factory.GetFunction(name)
+    End Function
+
+    <Fact>
+    Public Sub ValidateReportsEmptyRequiredInputAndWrongShapeTypeAtTheirParameters()
+        Dim tool = GetTool("Clip")
+        Dim lines = MakeShapefile("lines", esriGeometryType.esriGeometryPolyline)
+        Dim params = Parameters(tool, "", lines, IO.Path.Combine(_dir, "out.shp"), "10")
+
+        Dim messages = tool.Validate(params, True, New GPEnvironmentManager)
+
+        Assert.Equal(4, messages.Count)
+        Assert.True(messages.GetMessage(0).IsError)      ' required input left empty
+        Assert.True(messages.GetMessage(1).IsError)      ' cutting features must be polygons
+        Assert.False(messages.GetMessage(3).IsError)     ' a cell size of 10 is accepted
+    End Sub
+
+    <Fact>
+    Public Sub ExecuteDeletesAnExistingOutputWithAWarningWhenOverwriteIsOn()
+        Dim tool = GetTool("Clip")
+        Dim polygons = MakeShapefile("polygons", esriGeometryType.esriGeometryPolygon)
+        Dim output = MakeShapefile("out", esriGeometryType.esriGeometryPolygon)
+        Dim params = Parameters(tool, polygons, polygons, output, "10")
+        Dim messages As IGPMessages = New GPMessages
+
+        tool.Execute(params, Nothing, New GPEnvironmentManager With {.OverwriteOutput = True}, messages)
+
+        Assert.Equal(esriGPMessageType.esriGPMessageTypeWarning, messages.GetMessage(0).Type)
+        Assert.Empty(IO.Directory.GetFiles(_dir, "out.*"))
+        Assert.True(IO.File.Exists(polygons))
+    End Sub
+
+End Class

@@ -1,0 +1,138 @@
+Imports System.IO
+Imports System.Windows.Forms
+Imports App
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports NetTopologySuite.IO.Esri
+Imports Xunit
+
+''' <summary>
+''' The NativeMethods answers the jobs rest on: the class type an API method checks its input
+''' against, the default tolerance and the units a wizard shows, the spatial reference checks of the
+''' tools, and the key filter of the wizards' number boxes.
+''' </summary>
+Public Class NativeMethodsTests
+
+    Private ReadOnly m_Folder As String = Path.Combine(Path.GetTempPath(), "nmt_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        Directory.CreateDirectory(m_Folder)
+    End Sub
+
+    ''' <summary>Writes one shape as a shapefile named name and opens it through the workspace factory.</summary>
+    Private Function OpenClass(ByVal name As String, ByVal type As ShapeType, ByVal wkt As String) As IFeatureClass
+        Dim options As New Shapefiles.Writers.ShapefileWriterOptions(type, New Dbf.Fields.DbfField() {New Dbf.Fields.DbfCharacterField("NAME", 10)})
+        Using writer = Shapefile.OpenWrite(Path.Combine(m_Folder, name & ".shp"), options)
+            writer.Geometry = New NetTopologySuite.IO.WKTReader().Read(wkt)
+            writer.Fields(0).Value = name
+            writer.Write()
+        End Using
+        Return CType(New ShapefileWorkspaceFactory().OpenFromFile(m_Folder, 0), IFeatureWorkspace).OpenFeatureClass(name)
+    End Function
+
+    ''' <summary>A projected system on a given geographic system, measured in the named unit.</summary>
+    Private Class Projected
+        Implements IProjectedCoordinateSystem, ILinearUnit
+        Private ReadOnly m_Gcs As IGeographicCoordinateSystem, m_Unit As String, m_Code As Integer
+        Public Sub New(ByVal code As Integer, ByVal gcs As IGeographicCoordinateSystem, ByVal unit As String)
+            m_Code = code : m_Gcs = gcs : m_Unit = unit
+        End Sub
+        Public ReadOnly Property CoordinateUnit As ILinearUnit Implements IProjectedCoordinateSystem.CoordinateUnit
+            Get
+                Return Me
+            End Get
+        End Property
+        Public ReadOnly Property UnitName As String Implements ILinearUnit.Name
+            Get
+                Return m_Unit
+            End Get
+        End Property
+        Public ReadOnly Property GeographicCoordinateSystem As IGeographicCoordinateSystem Implements IProjectedCoordinateSystem.GeographicCoordinateSystem
+            Get
+                Return m_Gcs
+            End Get
+        End Property
+        Public Property Name As String = "Projected" Implements ISpatialReference.Name
+        Public ReadOnly Property FactoryCode As Integer Implements ISpatialReference.FactoryCode
+            Get
+                Return m_Code
+            End Get
+        End Property
+        Public ReadOnly Property HasXYPrecision As Boolean = True Implements ISpatialReference.HasXYPrecision
+        Public ReadOnly Property HasZPrecision As Boolean Implements ISpatialReference.HasZPrecision
+        Public ReadOnly Property HasMPrecision As Boolean Implements ISpatialReference.HasMPrecision
+        Public Sub SetDomain(XMin As Double, XMax As Double, YMin As Double, YMax As Double) Implements ISpatialReference.SetDomain
+        End Sub
+        Public Sub SetZDomain(outZMin As Double, outZMax As Double) Implements ISpatialReference.SetZDomain
+        End Sub
+        Public Sub SetMDomain(outMMin As Double, outMMax As Double) Implements ISpatialReference.SetMDomain
+        End Sub
+        Public Sub SetFalseOriginAndUnits(falseX As Double, falseY As Double, xyUnits As Double) Implements ISpatialReference.SetFalseOriginAndUnits
+        End Sub
+    End Class
+
+    <Fact>
+    Public Sub ClassTypeNamesPointPolylineAndPolygonClassesByTheIdsTheApiMethodsCompare()
+        Dim points = OpenClass("pts", ShapeType.Point, "POINT(1 2)")
+        Dim lines = OpenClass("lns", ShapeType.PolyLine, "LINESTRING(0 0, 5 5)")
+        Dim polygons = OpenClass("pgs", ShapeType.Polygon, "POLYGON((0 0, 0 4, 4 4, 0 0))")
+
+        Assert.Equal(ResourceLoader.GetString(16459), NativeMethods.GetClassType(points))
+        Assert.Equal(ResourceLoader.GetString(9338), NativeMethods.GetFCType(lines))
+        Assert.Equal(ResourceLoader.GetString(9171), NativeMethods.GeometryType(polygons))
+        ' CYVOVOCore compares GetGeometryType with the esriGeometryType names.
+        Assert.Equal("esriGeometryPolygon", NativeMethods.GetGeometryType(polygons))
+        Assert.True(NativeMethods.IsPolyline(lines))
+        Assert.False(NativeMethods.HasPolygonGeometry(lines))
+    End Sub
+
+    <Fact>
+    Public Sub DefaultToleranceIsTheClassXYToleranceAndUnitsFollowTheCoordinateSystem()
+        Dim polygons = OpenClass("tol", ShapeType.Polygon, "POLYGON((0 0, 0 4, 4 4, 0 0))")
+        CType(CType(polygons, IGeoDataset).SpatialReference, ISpatialReferenceTolerance).XYTolerance = 0.25
+        Assert.Equal(0.25, NativeMethods.XYTolerance(polygons))
+        Assert.Equal(0.25, NativeMethods.GetDefaultFuzzyTolerance(polygons))
+
+        Dim wgs = New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)
+        Assert.Equal("Degree", NativeMethods.GetUnits(wgs))
+        Assert.Equal("Foot_US", NativeMethods.GetUnits(New Projected(2227, wgs, "Foot_US")))
+        Assert.Equal(String.Empty, NativeMethods.GetUnits(New UnknownCoordinateSystem))
+    End Sub
+
+    <Fact>
+    Public Sub SpatialReferencesCompareByCoordinateSystemAndProjectOnTheSameDatum()
+        Dim env As New SpatialReferenceEnvironment()
+        Dim wgs = env.CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)
+        Dim otherGcs = env.CreateGeographicCoordinateSystem(4269)
+        Dim utm As New Projected(32633, wgs, "Meter")
+
+        Assert.True(NativeMethods.CompareSpatialReferences(wgs, env.CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)))
+        Assert.False(NativeMethods.CompareSpatialReferences(wgs, otherGcs))
+        Assert.False(NativeMethods.CompareSpatialReferences(wgs, utm))
+        Assert.False(NativeMethods.CompareSpatialReferences(wgs, New UnknownCoordinateSystem))
+        Assert.True(NativeMethods.CompareSpatialReferences(New UnknownCoordinateSystem, New UnknownCoordinateSystem))
+        ' Projecting needs no datum transformation only on the same geographic system.
+        Assert.True(NativeMethods.CanProject(utm, wgs))
+        Assert.False(NativeMethods.CanProject(utm, otherGcs))
+    End Sub
+
+    <Fact>
+    Public Sub NumericKeyFilterRefusesLettersASecondSeparatorAndAMisplacedMinus()
+        Dim sep As Char = NativeMethods.GetSepSmbl()(0)
+        Using box As New TextBox With {.Text = "12"}
+            box.SelectionStart = 2
+            Assert.True(NativeMethods.FilterNumericKey(box, "a"c, False))
+            Assert.False(NativeMethods.FilterNumericKey(box, "3"c, False))
+            Assert.False(NativeMethods.FilterNumericKey(box, ChrW(8), False))
+            Assert.False(NativeMethods.FilterNumericKey(box, sep, False))
+            Assert.True(NativeMethods.FilterNumericKey(box, "-"c, True))
+            box.Text = "1" & sep & "5" : box.SelectionStart = 0
+            Assert.True(NativeMethods.FilterNumericKey(box, sep, False))
+            Assert.False(NativeMethods.FilterNumericKey(box, "-"c, True))
+            Assert.True(NativeMethods.FilterNumericKey(box, "-"c, False))
+            Assert.True(NativeMethods.FilterIntegerKey(box, sep))
+        End Using
+    End Sub
+
+End Class
