@@ -115,7 +115,7 @@ Public Class LORBEVANRotateShapes
 
     Private Function IGPFunction_IsLicensed() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.IsLicensed
         'return true if the function is ready to run (e.g. has a valid license etc.)
-        Return CheckLicence()
+        Return App.KeyTable.CheckLicence()
 
     End Function
 
@@ -488,7 +488,7 @@ Public Class LORBEVANRotateShapes
 
             ' The licence is checked again at run time. Failure is shown in a message box, not
             ' added to the geoprocessing messages.
-            If CheckLicence() = False Then
+            If App.KeyTable.CheckLicence() = False Then
                 MessageBox.Show(GetResourceManager.GetString("LORBEVANTool_Error_LocationLicence"))
                 Exit Sub
             End If

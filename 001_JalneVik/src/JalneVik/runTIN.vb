@@ -96,7 +96,7 @@ Public Module runTIN
             Dim sCap As String = getString(200381)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             ' 1000098 is the value every job returns when an exception is caught. Callers can tell
             ' it apart from the codes the loads and exports return.
             tiCreateESRITin = 1000098
@@ -145,7 +145,7 @@ Public Module runTIN
             Dim sCap As String = getString(200412)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiCreatePolygonZTin = 1000098
 
         End Try
@@ -197,7 +197,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiESRITin2PolygonZTin = 1000098
 
         End Try
@@ -242,7 +242,7 @@ Public Module runTIN
             Dim sCap As String = getString(200573)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiPolygonZTin2ESRITin = 1000098
 
         End Try
@@ -291,7 +291,7 @@ Public Module runTIN
             Dim sCap As String = getString(200616)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiCreateConcaveHull = 1000098
 
         End Try
@@ -341,7 +341,7 @@ Public Module runTIN
             Dim sCap As String = getString(200655)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiCreateClusterPolygons = 1000098
 
         End Try
@@ -392,7 +392,7 @@ Public Module runTIN
             Dim sCap As String = getString(200616)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiCreateThiessen = 1000098
 
         End Try
@@ -444,7 +444,7 @@ Public Module runTIN
                 Dim sCap As String = getString(200702)
                 Dim bDisplay As Boolean = False
 
-                Call showMessage(sMsg, sCap, bDisplay)
+                Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
                 tiAggregatePolygons = 1000098
 
             End Try
@@ -506,7 +506,7 @@ Public Module runTIN
             Dim sCap As String = getString(200739)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiCreateCenterlines = 1000098
 
         Finally
@@ -561,7 +561,7 @@ Public Module runTIN
             Dim sMsg = ex.Message
             Dim sCap As String = getString(200778)
             Dim bDisplay As Boolean = False
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiBuildPolygonsP = 1000098
 
         End Try
@@ -610,7 +610,7 @@ Public Module runTIN
             Dim sCap As String = getString(200778)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiBuildPolygonsN = 1000098
 
         Finally
@@ -662,7 +662,7 @@ Public Module runTIN
             Dim sCap As String = getString(200702)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiCleanPolygonGaps = 1000098
 
         Finally
@@ -709,7 +709,7 @@ Public Module runTIN
                 Dim sCap As String = getString(200909)
                 Dim bDisplay As Boolean = False
 
-                showMessage(sMsg, sCap, bDisplay)
+                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             End If
 
             ' If the TIN failed to load, or breakType matched none of the three choices, nRet is
@@ -722,7 +722,7 @@ Public Module runTIN
                 Dim sCap As String = getString(200909)
                 Dim bDisplay As Boolean = False
 
-                showMessage(sMsg, sCap, bDisplay)
+                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             End If
 
             ' Only a negative hull result lets the TIN be written. Otherwise the hull code is
@@ -734,7 +734,7 @@ Public Module runTIN
                 Dim sCap As String = getString(200909)
                 Dim bDisplay As Boolean = False
 
-                showMessage(sMsg, sCap, bDisplay)
+                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             End If
 
             If bP = True Then
@@ -752,7 +752,7 @@ Public Module runTIN
             Dim sCap As String = getString(200909)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiModifyESRITin = 1000098
 
         End Try
@@ -793,7 +793,7 @@ Public Module runTIN
                 Dim sCap As String = getString(201123)
                 Dim bDisplay As Boolean = False
 
-                showMessage(sMsg, sCap, bDisplay)
+                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             End If
 
             If nRet < 0 Then
@@ -803,7 +803,7 @@ Public Module runTIN
                 Dim sCap As String = getString(201123)
                 Dim bDisplay As Boolean = False
 
-                showMessage(sMsg, sCap, bDisplay)
+                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             End If
 
             If bP = True Then
@@ -821,7 +821,7 @@ Public Module runTIN
             Dim sCap As String = getString(201123)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiModifyPolygonZTin = 1000098
 
         End Try
@@ -876,7 +876,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiNodesFromESRITin = 1000098
 
         End Try
@@ -931,7 +931,7 @@ Public Module runTIN
             Dim sCap As String = getString(201300)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiNodesFromPolygonZTin = 1000098
 
         End Try
@@ -984,7 +984,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiPeaksAndSinksFromESRITin = 1000098
 
         End Try
@@ -1037,7 +1037,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiPeaksAndSinksFromPolygonZTin = 1000098
 
         End Try
@@ -1088,7 +1088,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiEdgesFromESRITin = 1000098
 
         End Try
@@ -1141,7 +1141,7 @@ Public Module runTIN
             Dim sCap As String = getString(201562)
             Dim bDisplay As Boolean = False
 
-            Call showMessage(sMsg, sCap, bDisplay)
+            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
             tiEdgesFromPolygonZTin = 1000098
 
         End Try

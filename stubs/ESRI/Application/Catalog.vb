@@ -1,4 +1,4 @@
-' Stand-in for the host's ESRI.ArcGIS.Catalog and ESRI.ArcGIS.CatalogUI: catalog objects and the browse dialog (GxDialog), shown as a Windows Forms file or folder dialog.
+' Stand-in for the host's ESRI.ArcGIS.Catalog and ESRI.ArcGIS.CatalogUI: catalog objects, the browse dialog (GxDialog, a Windows Forms file or folder dialog) and the spatial reference dialog.
 Imports System.IO
 
 Namespace ESRI.ArcGIS.Catalog
@@ -140,6 +140,22 @@ Namespace ESRI.ArcGIS.CatalogUI
         End Function
     End Class
     Public Class GxDialogClass : Inherits GxDialog
+    End Class
+
+    Public Interface ISpatialReferenceDialog
+        Function DoModalEdit(spatialReference As ESRI.ArcGIS.Geometry.ISpatialReference, editXY As Boolean, editZ As Boolean, editM As Boolean, editXYResolution As Boolean, editZMResolution As Boolean, hParent As Integer) As ESRI.ArcGIS.Geometry.ISpatialReference
+    End Interface
+
+    ''' <summary>The spatial reference dialog: shows the reference's name and edits nothing; OK gives the reference back, Cancel gives Nothing.</summary>
+    Public Class SpatialReferenceDialog
+        Implements ISpatialReferenceDialog
+        Public Function DoModalEdit(spatialReference As ESRI.ArcGIS.Geometry.ISpatialReference, editXY As Boolean, editZ As Boolean, editM As Boolean, editXYResolution As Boolean, editZMResolution As Boolean, hParent As Integer) As ESRI.ArcGIS.Geometry.ISpatialReference Implements ISpatialReferenceDialog.DoModalEdit
+            Dim text = If(spatialReference Is Nothing, "Unknown", spatialReference.Name)
+            If MessageBox.Show(text, "Spatial Reference Properties", MessageBoxButtons.OKCancel) <> DialogResult.OK Then Return Nothing
+            Return spatialReference
+        End Function
+    End Class
+    Public Class SpatialReferenceDialogClass : Inherits SpatialReferenceDialog
     End Class
 
 End Namespace
