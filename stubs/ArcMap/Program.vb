@@ -1,6 +1,112 @@
 ' The host's part: the program's start. It stands in for the desktop GIS that loads the extension.
-Module Program
-    Public Function Main(ByVal args() As String) As Integer
+Imports System.IO
+Imports System.Windows.Forms
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.SystemUI
+Imports ESRI.ArcGIS.ADF.BaseClasses
+
+Public Module Program
+    ''' <summary>The extension's command bars and commands, by class, as the host has them registered.</summary>
+    Private ReadOnly Bars() As String = {"ETGWToolbar", "ETGWMenu"}
+    Private ReadOnly Commands() As String = {"CYVOVOCommand", "CYVOVOAbout", "CYVOVOAlternative", "ETGWHelp", "ETGWPurchase", "ETGWRegister", "ETGWRequest", "ETGWSettings", "ETGWViewLog"}
+
+    ''' <summary>
+    ''' No arguments or shapefiles: the main window. "tools": the factory's tool names. "tool NAME
+    ''' value...": runs one tool and prints its messages; the result is 1 when a message is an error.
+    ''' </summary>
+    <STAThread()> Public Function Main(ByVal args() As String) As Integer
+        If args.Length = 1 AndAlso args(0) = "tools" Then Return ListTools()
+        If args.Length > 1 AndAlso args(0) = "tool" Then Return RunTool(args(1), args.Skip(2).ToArray())
+        Application.Run(MainWindow(args))
         Return 0
+    End Function
+
+    ''' <summary>Creates an extension class by name, as the host creates a registered class; Nothing when it is not in the build.</summary>
+    Private Function Create(ByVal className As String) As Object
+        Dim t As Type = Type.GetType("JalneVik." & className & ", App")
+        If t Is Nothing Then Console.Error.WriteLine(className & " is not in the build") : Return Nothing
+        Return Activator.CreateInstance(t)
+    End Function
+
+    ''' <summary>The map's layers in a list, a bar with the command bars' captions, a button a command and the embedded tool control.</summary>
+    Private Function MainWindow(ByVal shapefiles() As String) As Form
+        Dim app As New AppRef
+        Dim map As IMap = CType(app.Document, IMxDocument).FocusMap
+        Dim win As New Form With {.Text = "ArcMap", .Width = 900, .Height = 600}
+        Dim bar As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
+        Dim toc As New ListBox With {.Dock = DockStyle.Left, .Width = 250}
+        For Each f In shapefiles
+            Dim ws = CType(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(Path.GetDirectoryName(Path.GetFullPath(f)), 0), IFeatureWorkspace)
+            Dim layer As New FeatureLayer With {.FeatureClass = ws.OpenFeatureClass(Path.GetFileNameWithoutExtension(f))}
+            layer.Name = layer.FeatureClass.AliasName
+            map.AddLayer(layer)
+            toc.Items.Add(layer.Name)
+        Next
+        For Each name In Bars
+            Dim cmdBar = CType(Create(name), BaseCommandBar)
+            If cmdBar IsNot Nothing Then bar.Controls.Add(New Label With {.Text = cmdBar.Caption, .AutoSize = True})
+        Next
+        For Each name In Commands
+            Dim cmd = CType(Create(name), ICommand)
+            If cmd Is Nothing Then Continue For
+            cmd.OnCreate(app)
+            Dim btn As New Button With {.Text = cmd.Caption, .Image = cmd.Bitmap, .AutoSize = True, .Enabled = cmd.Enabled}
+            AddHandler btn.Click, Sub() cmd.OnClick()
+            bar.Controls.Add(btn)
+            If TypeOf cmd Is IToolControl Then
+                Dim hWnd As Integer = CType(cmd, IToolControl).hWnd
+                If hWnd <> 0 Then bar.Controls.Add(Control.FromHandle(New IntPtr(hWnd)))
+            End If
+        Next
+        win.Controls.Add(toc)
+        win.Controls.Add(bar)
+        Return win
+    End Function
+
+    ''' <summary>Prints the name of each tool the factory lists.</summary>
+    Private Function ListTools() As Integer
+        Dim factory = CType(Create("LORBEVANFactory"), IGPFunctionFactory)
+        If factory Is Nothing Then Return 1
+        Dim names = CType(factory.GetFunctionNames(), IArray)
+        For i = 0 To names.Count - 1
+            Console.WriteLine(CType(names.Element(i), IGPName).Name)
+        Next
+        Return 0
+    End Function
+
+    ''' <summary>Fills the tool's parameters from the values in order, validates, executes when valid, and prints the messages.</summary>
+    Private Function RunTool(ByVal name As String, ByVal values() As String) As Integer
+        Dim factory = CType(Create("LORBEVANFactory"), IGPFunctionFactory)
+        Dim tool As IGPFunction = If(factory Is Nothing, Nothing, factory.GetFunction(name))
+        If tool Is Nothing Then Console.WriteLine("No tool " & name) : Return 1
+        Dim params As IArray = tool.ParameterInfo
+        For i = 0 To Math.Min(values.Length, params.Count) - 1
+            Dim p = CType(params.Element(i), IGPParameter)
+            If p.Value Is Nothing Then CType(p, IGPParameterEdit).Value = p.DataType.CreateValue(values(i)) Else p.Value.SetAsText(values(i))
+        Next
+        Dim env As New GPEnvironmentManager
+        Dim messages As IGPMessages = tool.Validate(params, True, env)
+        If Not Print(messages) Then
+            messages = New GPMessages
+            tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, env, messages)
+            If Not Print(messages) Then Return 0
+        End If
+        Return 1
+    End Function
+
+    ''' <summary>Prints the messages; True when one is an error.</summary>
+    Private Function Print(ByVal messages As IGPMessages) As Boolean
+        Dim anyError As Boolean
+        For i = 0 To If(messages Is Nothing, 0, messages.Count) - 1
+            Dim m = messages.GetMessage(i)
+            Console.WriteLine(If(m.IsError, "ERROR " & m.ErrorCode & ": ", If(m.Type = esriGPMessageType.esriGPMessageTypeWarning, "WARNING: ", "")) & m.Description)
+            anyError = anyError Or m.IsError
+        Next
+        Return anyError
     End Function
 End Module

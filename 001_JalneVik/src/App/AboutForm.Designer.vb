@@ -40,5 +40,9 @@ Namespace App
     Friend WithEvents SupportLabel As System.Windows.Forms.Label
     Friend WithEvents OkButton As System.Windows.Forms.Button
 #End Region
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -26,5 +26,9 @@ Namespace App
     Friend WithEvents SecondsList As System.Windows.Forms.ComboBox
     Friend WithEvents MinutesList As System.Windows.Forms.ComboBox
 #End Region
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -1,4 +1,17 @@
+Imports System.IO
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports JalneVik
+
 Namespace App
+''' <summary>
+''' The builders behind the TIN tools. Each exports its input to a binary file the TIN engine reads
+''' (PointExporter for points, line records for lines and polygon outlines), runs the matching
+''' runTIN.ti* job and reads the job's output file into a new feature class. Also the step-progress
+''' dialog the exporters and the engine open and close.
+''' </summary>
 Module AppPaths
 
     ''' <summary>
@@ -6,6 +19,565 @@ Module AppPaths
     ''' </summary>
     Private m_DataPath As String = My.Application.Info.DirectoryPath & ResourceLoader.ane(66068)
     Private m_Loaded As Boolean = False
+
+    ''' <summary>The point cap of the unregistered product, the same the point tools pass (20000).</summary>
+    Private Const c_MaxPoints As Long = 20000
+
+#Region "Progress dialog"
+    ''' <summary>
+    ''' Creates a step-progress dialog tied to a new cancel tracker: range 0..iMax, step iStep, the
+    ''' title and message given, cancellable when bCancel. Returns True when it is shown.
+    ''' </summary>
+    Public Function ShowProgressDialog(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel,
+                                       ByVal iMax As Integer, ByVal iStep As Integer, ByVal sTitle As String, ByVal sMessage As String, ByVal bCancel As Boolean) As Boolean
+        pTrkC = New ESRI.ArcGIS.Display.CancelTracker
+        pStepPr = New ProgressDialogFactory().Create(pTrkC, 0)
+        pProgD = CType(pStepPr, IProgressDialog2)
+        pProgD.CancelEnabled = bCancel
+        pProgD.Title = sTitle
+        pProgD.Description = sMessage
+        pProgD.Animation = esriProgressAnimationTypes.esriProgressSpiral
+        pStepPr.MinRange = 0
+        pStepPr.MaxRange = Math.Max(iMax, 1)
+        pStepPr.StepValue = Math.Max(iStep, 1)
+        pStepPr.Message = sMessage
+        Return pProgD.ShowDialog()
+    End Function
+    Public Function InitProgressDialog(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel, ByVal iMax As Integer, ByVal iStep As Integer, ByVal sTitle As String, ByVal sMessage As String, ByVal bCancel As Boolean) As Boolean
+        Return ShowProgressDialog(pProgD, pStepPr, pTrkC, iMax, iStep, sTitle, sMessage, bCancel)
+    End Function
+    Public Function InitProgressor(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel, ByVal iMax As Integer, ByVal iStep As Integer, ByVal sTitle As String, ByVal sMessage As String, ByVal bCancel As Boolean) As Boolean
+        Return ShowProgressDialog(pProgD, pStepPr, pTrkC, iMax, iStep, sTitle, sMessage, bCancel)
+    End Function
+    Public Function ix(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel, ByVal iMax As Integer, ByVal iStep As Integer, ByVal sTitle As String, ByVal sMessage As String, ByVal bCancel As Boolean) As Boolean
+        Return ShowProgressDialog(pProgD, pStepPr, pTrkC, iMax, iStep, sTitle, sMessage, bCancel)
+    End Function
+
+    ''' <summary>Hides the dialog and lets go of the three objects. True when there was a dialog.</summary>
+    Public Function CloseProgressDialog(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel) As Boolean
+        Dim bWas As Boolean = pProgD IsNot Nothing
+        If pStepPr IsNot Nothing Then pStepPr.Hide()
+        If pProgD IsNot Nothing Then pProgD.HideDialog()
+        pProgD = Nothing
+        pStepPr = Nothing
+        pTrkC = Nothing
+        Return bWas
+    End Function
+    Public Function ShutProgressor(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel) As Boolean
+        Return CloseProgressDialog(pProgD, pStepPr, pTrkC)
+    End Function
+    Public Function iy(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel) As Boolean
+        Return CloseProgressDialog(pProgD, pStepPr, pTrkC)
+    End Function
+#End Region
+
+#Region "Engine files"
+    ''' <summary>
+    ''' Writes the parts of the lines (or polygon rings) of pFC as the line records the engine reads
+    ''' (ReadPointBlocks, ReadTopology): the 40-byte extent header, then per part an Int32 part
+    ''' number (from 1), an Int32 point count and X, Y (Double), Z (Single) per point. With bTopology
+    ''' the records are segments for clsTopology.createTopology instead: no header, Int32 id, Int32
+    ''' count, X, Y (Double) and an Int16 type 0 per point. Returns the number of parts written.
+    ''' </summary>
+    Friend Function WriteLineRecords(ByVal pFC As IFeatureClass, ByVal sFile As String, Optional ByVal bTopology As Boolean = False) As Integer
+        Dim n As Integer = 0
+        Using bw As New BinaryWriter(File.Open(sFile, FileMode.Create))
+            If Not bTopology Then
+                Dim pEnv As IEnvelope = CType(pFC, IGeoDataset).Extent
+                bw.Write(pEnv.XMin) : bw.Write(pEnv.YMin) : bw.Write(0.0F)
+                bw.Write(pEnv.XMax) : bw.Write(pEnv.YMax) : bw.Write(0.0F)
+            End If
+            For Each pF As IFeature In FeatureClassBuilder2.Features(pFC)
+                Dim pParts As IGeometryCollection = CType(pF.ShapeCopy, IGeometryCollection)
+                For i As Integer = 0 To pParts.GeometryCount - 1
+                    Dim pPts As IPointCollection = CType(pParts.Geometry(i), IPointCollection)
+                    If pPts.PointCount < 2 Then Continue For
+                    n += 1
+                    bw.Write(n)
+                    bw.Write(pPts.PointCount)
+                    For k As Integer = 0 To pPts.PointCount - 1
+                        Dim pt As IPoint = pPts.Point(k)
+                        bw.Write(pt.X) : bw.Write(pt.Y)
+                        If bTopology Then bw.Write(CShort(0)) Else bw.Write(If(Double.IsNaN(pt.Z), 0.0F, CSng(pt.Z)))
+                    Next
+                Next
+            Next
+        End Using
+        Return n
+    End Function
+
+    ''' <summary>
+    ''' Reads the shape records the engine's exports write: an Int32 count N, then N X, Y pairs (Double)
+    ''' where a (0, 0) pair ends a part. bIdHeader skips the Int32 that ExportMesh writes first.
+    ''' Returns each record as its parts, a part as its X, Y pairs.
+    ''' </summary>
+    Friend Function ReadShapeRecords(ByVal sFile As String, Optional ByVal bIdHeader As Boolean = False) As List(Of List(Of List(Of Double())))
+        Dim recs As New List(Of List(Of List(Of Double())))
+        Using br As New BinaryReader(File.OpenRead(sFile))
+            If bIdHeader AndAlso br.BaseStream.Length >= 4 Then br.ReadInt32()
+            Do While br.BaseStream.Position + 4 <= br.BaseStream.Length
+                Dim n As Integer = br.ReadInt32()
+                Dim parts As New List(Of List(Of Double()))
+                Dim part As New List(Of Double())
+                For k As Integer = 1 To n
+                    Dim x As Double = br.ReadDouble(), y As Double = br.ReadDouble()
+                    If x = 0 AndAlso y = 0 Then
+                        If part.Count > 0 Then parts.Add(part)
+                        part = New List(Of Double())
+                    Else
+                        part.Add(New Double() {x, y})
+                    End If
+                Next
+                If part.Count > 0 Then parts.Add(part)
+                recs.Add(parts)
+            Loop
+        End Using
+        Return recs
+    End Function
+
+    ''' <summary>
+    ''' Reads clsTopology.createPolygons' file: an Int32 polygon count, then per polygon an Int32
+    ''' point count and X, Y (Double), type (Int16) per point, where a (0, 0, -1) point ends a ring.
+    ''' </summary>
+    Friend Function ReadTopologyPolygons(ByVal sFile As String) As List(Of List(Of List(Of Double())))
+        Dim recs As New List(Of List(Of List(Of Double())))
+        Using br As New BinaryReader(File.OpenRead(sFile))
+            Dim nPolys As Integer = br.ReadInt32()
+            For i As Integer = 1 To nPolys
+                Dim n As Integer = br.ReadInt32()
+                Dim parts As New List(Of List(Of Double()))
+                Dim part As New List(Of Double())
+                For k As Integer = 1 To n
+                    Dim x As Double = br.ReadDouble(), y As Double = br.ReadDouble(), t As Short = br.ReadInt16()
+                    If t = -1 Then
+                        If part.Count > 0 Then parts.Add(part)
+                        part = New List(Of Double())
+                    Else
+                        part.Add(New Double() {x, y})
+                    End If
+                Next
+                recs.Add(parts)
+            Next
+        End Using
+        Return recs
+    End Function
+
+    ''' <summary>A polygon of the first part less the parts after it (the engine writes the outer ring first).</summary>
+    Friend Function PolygonOfParts(ByVal parts As List(Of List(Of Double())), ByVal pSR As ISpatialReference) As IPolygon
+        Dim pPolygon As IPolygon = Nothing
+        For Each part As List(Of Double()) In parts
+            If part.Count < 3 Then Continue For
+            Dim pRing As IPolygon = FeatureClassBuilder2.PolygonFrom(part, pSR)
+            CType(pRing, ITopologicalOperator).Simplify()
+            If pPolygon Is Nothing Then
+                pPolygon = pRing
+            Else
+                pPolygon = CType(CType(pPolygon, ITopologicalOperator).Difference(pRing), IPolygon)
+            End If
+        Next
+        If pPolygon Is Nothing OrElse pPolygon.IsEmpty Then Return Nothing
+        pPolygon.SpatialReference = pSR
+        Return pPolygon
+    End Function
+
+    ''' <summary>A polyline with one path a part.</summary>
+    Friend Function PolylineOfParts(ByVal parts As List(Of List(Of Double())), ByVal pSR As ISpatialReference) As IPolyline
+        Dim pLine As IPolyline = New Polyline
+        For Each part As List(Of Double()) In parts
+            If part.Count < 2 Then Continue For
+            Dim pPart As IPolyline = FeatureClassBuilder2.PolylineFrom(part.Select(Function(c) FeatureClassBuilder2.NewPoint(c(0), c(1))))
+            CType(pLine, IGeometryCollection).AddGeometry(CType(pPart, IGeometryCollection).Geometry(0))
+        Next
+        If pLine.IsEmpty Then Return Nothing
+        pLine.SpatialReference = pSR
+        Return pLine
+    End Function
+
+    ''' <summary>"ID:I" and the attribute fields of pFC (when given) in WriteShapes' notation.</summary>
+    Private Function FieldList(ByVal pFC As IFeatureClass) As String
+        Dim s As String = "ID:I"
+        If pFC Is Nothing Then Return s
+        For Each i As Integer In AttributeIndexes(pFC)
+            Dim pField As IField = pFC.Fields.Field(i)
+            Select Case pField.Type
+                Case esriFieldType.esriFieldTypeDouble, esriFieldType.esriFieldTypeSingle : s &= "," & pField.Name & ":D"
+                Case esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeSmallInteger : s &= "," & pField.Name & ":I"
+                Case Else : s &= "," & pField.Name & ":S"
+            End Select
+        Next
+        Return s
+    End Function
+
+    Private Function AttributeIndexes(ByVal pFC As IFeatureClass) As List(Of Integer)
+        Dim idx As New List(Of Integer)
+        For i As Integer = 0 To pFC.Fields.FieldCount - 1
+            Dim pField As IField = pFC.Fields.Field(i)
+            If pField.Type = esriFieldType.esriFieldTypeOID OrElse pField.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
+            If String.Equals(pField.Name, "ID", StringComparison.OrdinalIgnoreCase) Then Continue For
+            idx.Add(i)
+        Next
+        Return idx
+    End Function
+
+    ''' <summary>A WriteShapes row: the shape, the id, then the attributes of pF (or empty ones).</summary>
+    Private Function RowOf(ByVal pShape As IGeometry, ByVal id As Integer, ByVal pFC As IFeatureClass, ByVal pF As IFeature) As Object()
+        Dim row As New List(Of Object) From {pShape, id}
+        If pFC IsNot Nothing Then
+            For Each i As Integer In AttributeIndexes(pFC)
+                row.Add(If(pF Is Nothing, Nothing, pF.Value(i)))
+            Next
+        End If
+        Return row.ToArray()
+    End Function
+
+    ''' <summary>The first feature of pFC whose shape lies in pPolygon, or Nothing.</summary>
+    Private Function FeatureWithin(ByVal pFC As IFeatureClass, ByVal pPolygon As IPolygon) As IFeature
+        If pFC Is Nothing Then Return Nothing
+        For Each pF As IFeature In FeatureClassBuilder2.Features(pFC)
+            If CType(pPolygon, IRelationalOperator).Contains(pF.Shape) Then Return pF
+        Next
+        Return Nothing
+    End Function
+
+    ''' <summary>
+    ''' Runs one engine job: exports pInFC to a temporary file (points with PointExporter, Z from
+    ''' sZField; otherwise line records, as topology segments when bTopology), runs fJob(input,
+    ''' output) and returns its code. A failed export or a job code of 1000000 and above leaves
+    ''' sMsg set and returns Nothing; otherwise the output file's name.
+    ''' </summary>
+    Private Function RunJob(ByVal pInFC As IFeatureClass, ByVal fJob As Func(Of String, String, Integer), ByRef sMsg As String,
+                            Optional ByVal bPoints As Boolean = False, Optional ByVal sZField As String = Nothing, Optional ByVal bTopology As Boolean = False) As String
+        Dim sIn As String = Path.GetTempFileName()
+        Dim sOut As String = Path.GetTempFileName()
+        Try
+            Dim n As Integer
+            If bPoints Then
+                n = PointExporter.ETM_WritePointCoords(pInFC, sIn, If(sZField, ResourceLoader.GetString(65553)), Nothing, 0, c_MaxPoints, pInFC.AliasName, sMsg)
+            Else
+                n = WriteLineRecords(pInFC, sIn, bTopology)
+            End If
+            If n <= 0 Then Return Nothing
+            Dim nRet As Integer = fJob(sIn, sOut)
+            If nRet >= 1000000 Then
+                sMsg = nRet.ToString()
+                Return Nothing
+            End If
+            Return sOut
+        Finally
+            File.Delete(sIn)
+        End Try
+    End Function
+
+    ''' <summary>Writes the polygons (or polylines) of the records into a new class sOutFName; the records' file is deleted.</summary>
+    Private Function WriteRecords(ByVal sFile As String, ByVal recs As List(Of List(Of List(Of Double()))), ByVal sOutFName As String,
+                                  ByVal pSR As ISpatialReference, ByVal bLines As Boolean, Optional ByVal dMinHole As Double = 0) As IFeatureClass
+        File.Delete(sFile)
+        Dim rows As New List(Of Object())
+        For Each parts As List(Of List(Of Double())) In recs
+            Dim pShape As IGeometry
+            If bLines Then
+                pShape = PolylineOfParts(parts, pSR)
+            Else
+                pShape = PolygonOfParts(parts.Where(Function(p, k) k = 0 OrElse Math.Abs(CType(FeatureClassBuilder2.PolygonFrom(p, pSR), IArea).Area) >= dMinHole).ToList(), pSR)
+            End If
+            If pShape IsNot Nothing Then rows.Add(RowOf(pShape, rows.Count + 1, Nothing, Nothing))
+        Next
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, If(bLines, esriGeometryType.esriGeometryPolyline, esriGeometryType.esriGeometryPolygon), pSR, "ID:I", rows)
+    End Function
+
+    Private Function SpatialRef(ByVal pFC As IFeatureClass) As ISpatialReference
+        Return CType(pFC, IGeoDataset).SpatialReference
+    End Function
+#End Region
+
+#Region "Polygons from lines"
+    ''' <summary>
+    ''' Builds the polygons the lines of pInFC enclose. With bCleanPolylines the lines are put into a
+    ''' triangulation as constraints (tiBuildPolygonsN with dFuzzy), so crossing and overlapping lines
+    ''' are handled; otherwise they are taken as clean (noded) and their topology is built
+    ''' (tiBuildPolygonsP). A polygon takes the attributes of the first point of pLabelFC it holds.
+    ''' </summary>
+    Public Function BuildPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bCleanPolylines As Boolean,
+                                  ByVal dFuzzy As Double, ByVal pLabelFC As IFeatureClass, ByRef sMsg As String) As IFeatureClass
+        Try
+            Dim sOut As String
+            If bCleanPolylines Then
+                sOut = RunJob(pInFC, Function(i, o) runTIN.tiBuildPolygonsN(i, o, dFuzzy, False, 0), sMsg)
+            Else
+                sOut = RunJob(pInFC, Function(i, o) runTIN.tiBuildPolygonsP(i, o, False, 0), sMsg, bTopology:=True)
+            End If
+            If sOut Is Nothing Then Return Nothing
+            Dim recs = If(bCleanPolylines, ReadShapeRecords(sOut), ReadTopologyPolygons(sOut))
+            File.Delete(sOut)
+            Dim pSR As ISpatialReference = SpatialRef(pInFC)
+            Dim rows As New List(Of Object())
+            For Each parts As List(Of List(Of Double())) In recs
+                Dim pPolygon As IPolygon = PolygonOfParts(parts, pSR)
+                If pPolygon Is Nothing Then Continue For
+                rows.Add(RowOf(pPolygon, rows.Count + 1, pLabelFC, FeatureWithin(pLabelFC, pPolygon)))
+            Next
+            Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPolygon, pSR, FieldList(pLabelFC), rows)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function CreatePolygonFromLine(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bCleanPolylines As Boolean, ByVal dFuzzy As Double, ByVal pLabelFC As IFeatureClass, ByRef sMsg As String) As IFeatureClass
+        Return BuildPolygons(pInFC, sOutFName, bCleanPolylines, dFuzzy, pLabelFC, sMsg)
+    End Function
+    Public Function CreatePolygonFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bCleanPolylines As Boolean, ByVal dFuzzy As Double, ByVal pLabelFC As IFeatureClass, ByRef sMsg As String) As IFeatureClass
+        Return BuildPolygons(pInFC, sOutFName, bCleanPolylines, dFuzzy, pLabelFC, sMsg)
+    End Function
+#End Region
+
+#Region "Thiessen polygons"
+    ''' <summary>
+    ''' Builds the Thiessen (Voronoi) cell of every point of pInFC (tiCreateThiessen), clipped to the
+    ''' points' extent enlarged by dBuffer. With bAttach a cell takes the attributes of its point.
+    ''' </summary>
+    Public Function BuildThiessen(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dBuffer As Double, ByVal bAttach As Boolean, ByRef sMsg As String) As IFeatureClass
+        Try
+            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreateThiessen(i, o, dFuzzy, dBuffer, False, 0), sMsg, bPoints:=True)
+            If sOut Is Nothing Then Return Nothing
+            Dim recs = ReadShapeRecords(sOut)
+            File.Delete(sOut)
+            Dim pSR As ISpatialReference = SpatialRef(pInFC)
+            Dim pAttrFC As IFeatureClass = If(bAttach, pInFC, Nothing)
+            Dim byXY As New Dictionary(Of String, IFeature)
+            If bAttach Then
+                For Each pF As IFeature In FeatureClassBuilder2.Features(pInFC)
+                    Dim pt As IPoint = CType(pF.Shape, IPoint)
+                    byXY(pt.X & "," & pt.Y) = pF
+                Next
+            End If
+            Dim rows As New List(Of Object())
+            For Each parts As List(Of List(Of Double())) In recs
+                If parts.Count = 0 OrElse parts(0).Count < 4 Then Continue For
+                ' The first pair of a cell record is its point; the cell's corners follow.
+                Dim gen As Double() = parts(0)(0)
+                Dim pPolygon As IPolygon = PolygonOfParts(New List(Of List(Of Double())) From {parts(0).Skip(1).ToList()}, pSR)
+                If pPolygon Is Nothing Then Continue For
+                Dim pF As IFeature = Nothing
+                If bAttach Then byXY.TryGetValue(gen(0) & "," & gen(1), pF)
+                rows.Add(RowOf(pPolygon, rows.Count + 1, pAttrFC, pF))
+            Next
+            Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPolygon, pSR, FieldList(pAttrFC), rows)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function BuildTheissenPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dBuffer As Double, ByVal bAttach As Boolean, ByRef sMsg As String) As IFeatureClass
+        Return BuildThiessen(pInFC, sOutFName, dBuffer, bAttach, sMsg)
+    End Function
+    Public Function Thiessenpolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dBuffer As Double, ByVal bAttach As Boolean, ByRef sMsg As String) As IFeatureClass
+        Return BuildThiessen(pInFC, sOutFName, dBuffer, bAttach, sMsg)
+    End Function
+#End Region
+
+#Region "Polygon Z TIN"
+    ''' <summary>
+    ''' Reads the triangles of a PolygonZ TIN file (Tin.WriteFile: 40-byte header, then per triangle
+    ''' three X, Y (Double), Z (Single)) into 3D polygons with their SLOPE and ASPECT (degrees) and the
+    ''' HILLSHADE (0-255) under a light from dAzimuth, dAltitude.
+    ''' </summary>
+    Private Function WriteTriangles(ByVal sFile As String, ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal dAzimuth As Double, ByVal dAltitude As Double) As IFeatureClass
+        Dim rows As New List(Of Object())
+        Using br As New BinaryReader(File.OpenRead(sFile))
+            br.BaseStream.Position = 40
+            Do While br.BaseStream.Position + 60 <= br.BaseStream.Length
+                Dim p(2) As IPoint
+                For k As Integer = 0 To 2
+                    p(k) = FeatureClassBuilder2.NewPoint(br.ReadDouble(), br.ReadDouble(), br.ReadSingle())
+                Next
+                Dim pPolygon As IPolygon = New Polygon
+                CType(pPolygon, IZAware).ZAware = True
+                For k As Integer = 0 To 3
+                    CType(pPolygon, IPointCollection).AddPoint(p(k Mod 3))
+                Next
+                ' The triangle's normal gives its slope and the downhill direction (aspect).
+                Dim ux As Double = p(1).X - p(0).X, uy As Double = p(1).Y - p(0).Y, uz As Double = p(1).Z - p(0).Z
+                Dim vx As Double = p(2).X - p(0).X, vy As Double = p(2).Y - p(0).Y, vz As Double = p(2).Z - p(0).Z
+                Dim nx As Double = uy * vz - uz * vy, ny As Double = uz * vx - ux * vz, nz As Double = ux * vy - uy * vx
+                If nz < 0 Then nx = -nx : ny = -ny : nz = -nz
+                Dim slope As Double = Math.Atan2(Math.Sqrt(nx * nx + ny * ny), nz)
+                Dim aspect As Double = (Math.Atan2(nx, ny) * 180 / Math.PI + 360) Mod 360
+                Dim zen As Double = (90 - dAltitude) * Math.PI / 180
+                Dim shade As Double = Math.Cos(zen) * Math.Cos(slope) + Math.Sin(zen) * Math.Sin(slope) * Math.Cos((dAzimuth - aspect) * Math.PI / 180)
+                rows.Add(New Object() {pPolygon, rows.Count + 1, slope * 180 / Math.PI, aspect, CInt(Math.Max(0, 255 * shade))})
+            Loop
+        End Using
+        File.Delete(sFile)
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPolygon, pSR, "ID:I,SLOPE:D,ASPECT:D,HILLSHADE:I", rows, True)
+    End Function
+
+    ''' <summary>
+    ''' Triangulates the points or vertices of pInFC with Z from sElevationField (a field, or the
+    ''' resource names of the shape's own Z or zero; tiCreatePolygonZTin) and writes the triangles
+    ''' as 3D polygons (WriteTriangles).
+    ''' </summary>
+    Public Function BuildPolygonZTIN(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sElevationField As String,
+                                     ByVal dLightAzimuth As Double, ByVal dLightAltitude As Double, ByRef sErrMsg As String) As IFeatureClass
+        Try
+            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreatePolygonZTin(i, o, dFuzzy, False, 0), sErrMsg, bPoints:=True, sZField:=sElevationField)
+            If sOut Is Nothing Then Return Nothing
+            Return WriteTriangles(sOut, sOutFName, SpatialRef(pInFC), dLightAzimuth, dLightAltitude)
+        Catch ex As Exception
+            sErrMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function BuildPolyTIN_Tool_Execute_GP_Version(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sElevationField As String, ByVal dLightAzimuth As Double, ByVal dLightAltitude As Double, ByRef sErrMsg As String) As IFeatureClass
+        Return BuildPolygonZTIN(pInFC, sOutFName, sElevationField, dLightAzimuth, dLightAltitude, sErrMsg)
+    End Function
+    ''' <summary>BuildPolygonZTIN with the tool's argument order: Z source, light azimuth, light altitude.</summary>
+    Public Function MakeTinPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sElevationField As String, ByVal dLightAzimuth As Double, ByVal dLightAltitude As Double, ByRef sErrMsg As String) As IFeatureClass
+        Return BuildPolygonZTIN(pInFC, sOutFName, sElevationField, dLightAzimuth, dLightAltitude, sErrMsg)
+    End Function
+
+    ''' <summary>Converts the host TIN sTinName into 3D triangle polygons (tiESRITin2PolygonZTin, WriteTriangles).</summary>
+    Public Function GMTinToPolygonZ(ByVal sTinName As String, ByVal pSR As ISpatialReference, ByVal sOutFName As String,
+                                    ByVal dLightAzimuth As Double, ByVal dLightAltitude As Double, ByRef sErrMsg As String) As IFeatureClass
+        Try
+            Dim sOut As String = Path.GetTempFileName()
+            Dim nRet As Integer = runTIN.tiESRITin2PolygonZTin(sTinName, sOut, False, 0)
+            If nRet >= 1000000 Then
+                sErrMsg = nRet.ToString()
+                File.Delete(sOut)
+                Return Nothing
+            End If
+            Return WriteTriangles(sOut, sOutFName, pSR, dLightAzimuth, dLightAltitude)
+        Catch ex As Exception
+            sErrMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function CreateTinToPoly3D(ByVal sTinName As String, ByVal pSR As ISpatialReference, ByVal sOutFName As String, ByVal dLightAzimuth As Double, ByVal dLightAltitude As Double, ByRef sErrMsg As String) As IFeatureClass
+        Return GMTinToPolygonZ(sTinName, pSR, sOutFName, dLightAzimuth, dLightAltitude, sErrMsg)
+    End Function
+#End Region
+
+#Region "Hulls and clusters"
+    ''' <summary>The concave hull of the points of pInFC: the convex hull with outline edges longer than dDist cut in (tiCreateConcaveHull).</summary>
+    Public Function CreateConcaveHull(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByRef sMsg As String) As IFeatureClass
+        Try
+            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreateConcaveHull(i, o, dFuzzy, dDist, False, 0), sMsg, bPoints:=True)
+            If sOut Is Nothing Then Return Nothing
+            Return WriteRecords(sOut, ReadShapeRecords(sOut), sOutFName, SpatialRef(pInFC), False)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function ik(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByRef sMsg As String) As IFeatureClass
+        Return CreateConcaveHull(pInFC, sOutFName, dDist, sMsg)
+    End Function
+
+    ''' <summary>
+    ''' The polygons around the clusters of points of pInFC closer than dDist (tiCreateClusterPolygons);
+    ''' bRemoveHoles keeps the outer rings only.
+    ''' </summary>
+    Public Function CreateClusterPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByVal bRemoveHoles As Boolean, ByRef sMsg As String) As IFeatureClass
+        Try
+            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreateClusterPolygons(i, o, dFuzzy, dDist, bRemoveHoles, False, 0), sMsg, bPoints:=True)
+            If sOut Is Nothing Then Return Nothing
+            Return WriteRecords(sOut, ReadShapeRecords(sOut), sOutFName, SpatialRef(pInFC), False)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function fClusterPol(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByVal bRemoveHoles As Boolean, ByRef sMsg As String) As IFeatureClass
+        Return CreateClusterPolygons(pInFC, sOutFName, dDist, bRemoveHoles, sMsg)
+    End Function
+#End Region
+
+#Region "Centerlines"
+    ''' <summary>
+    ''' The centerlines of the polygons of pInFC for widths dMin to dMax (tiCreateCenterlines); sType
+    ''' is one of the two centerline types (resources 58136, 58149). bSmooth smooths the lines.
+    ''' </summary>
+    Public Function CreateCenterlines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dMin As Double, ByVal dMax As Double,
+                                      ByVal sType As String, ByVal bSmooth As Boolean, ByRef sMsg As String) As IFeatureClass
+        Try
+            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreateCenterlines(i, o, dFuzzy, dMin, dMax, sType, False, 0), sMsg)
+            If sOut Is Nothing Then Return Nothing
+            Dim recs = ReadShapeRecords(sOut)
+            If bSmooth Then
+                ' Each inner vertex moves to the mean of itself and its two neighbours.
+                For Each parts In recs
+                    For p As Integer = 0 To parts.Count - 1
+                        Dim q As List(Of Double()) = parts(p)
+                        parts(p) = q.Select(Function(c, k) If(k = 0 OrElse k = q.Count - 1, c, New Double() {(q(k - 1)(0) + c(0) + q(k + 1)(0)) / 3, (q(k - 1)(1) + c(1) + q(k + 1)(1)) / 3})).ToList()
+                    Next
+                Next
+            End If
+            Return WriteRecords(sOut, recs, sOutFName, SpatialRef(pInFC), True)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function DoCenterline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dMin As Double, ByVal dMax As Double, ByVal sType As String, ByVal bSmooth As Boolean, ByRef sMsg As String) As IFeatureClass
+        Return CreateCenterlines(pInFC, sOutFName, dMin, dMax, sType, bSmooth, sMsg)
+    End Function
+    ''' <summary>
+    ''' The tool's centerlines: widths from the XY tolerance dXYTol up to any width, of the type named
+    ''' by sAngleDirection; dMaxAngle and bAddAngleLayers are not used by the engine.
+    ''' </summary>
+    Public Function ETCreateCenterlines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dMaxAngle As Double, ByVal dXYTol As Double,
+                                        ByVal sAngleDirection As String, ByVal bAddAngleLayers As Boolean, ByRef sMsg As String) As IFeatureClass
+        Dim pEnv As IEnvelope = CType(pInFC, IGeoDataset).Extent
+        Return CreateCenterlines(pInFC, sOutFName, dXYTol, pEnv.Width + pEnv.Height, sAngleDirection, False, sMsg)
+    End Function
+#End Region
+
+#Region "Aggregate and clean gaps"
+    ''' <summary>
+    ''' Joins the polygons of pInFC that lie closer than dAggTol (tiAggregatePolygons); holes smaller
+    ''' than dAreaTol are filled.
+    ''' </summary>
+    Public Function PolyAggregate(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dAggTol As Double, ByVal dAreaTol As Double, ByRef sMsg As String) As IFeatureClass
+        Try
+            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiAggregatePolygons(i, o, dFuzzy, dAggTol, False, 0), sMsg)
+            If sOut Is Nothing Then Return Nothing
+            Return WriteRecords(sOut, ReadShapeRecords(sOut), sOutFName, SpatialRef(pInFC), False, dAreaTol)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function AggregatePolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dAggTol As Double, ByVal dAreaTol As Double, ByRef sMsg As String) As IFeatureClass
+        Return PolyAggregate(pInFC, sOutFName, dAggTol, dAreaTol, sMsg)
+    End Function
+    Public Function CreateOverlappingRegionsOrSplitAreas(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dAggTol As Double, ByVal dAreaTol As Double, ByRef sMsg As String) As IFeatureClass
+        Return PolyAggregate(pInFC, sOutFName, dAggTol, dAreaTol, sMsg)
+    End Function
+
+    ''' <summary>The regions of the polygons of pInFC with the gaps narrower than dFuzzy closed (tiCleanPolygonGaps, ExportMesh).</summary>
+    Public Function RemSlivers(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
+        Try
+            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCleanPolygonGaps(i, o, dFuzzy, False, 0), sMsg)
+            If sOut Is Nothing Then Return Nothing
+            Return WriteRecords(sOut, ReadShapeRecords(sOut, True), sOutFName, SpatialRef(pInFC), False)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+    Public Function getCleanGapsfClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
+        Return RemSlivers(pInFC, sOutFName, dFuzzy, sMsg)
+    End Function
+    Public Function MethodNotDoChangeSet(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
+        Return RemSlivers(pInFC, sOutFName, dFuzzy, sMsg)
+    End Function
+#End Region
 
 End Module
 End Namespace

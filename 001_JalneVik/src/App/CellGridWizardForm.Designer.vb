@@ -55,5 +55,9 @@ Partial Class CellGridWizardForm
     Friend WithEvents C2Label As System.Windows.Forms.Label
     Friend WithEvents OutCSButton As System.Windows.Forms.Button
     Friend WithEvents C1Label As System.Windows.Forms.Label
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -40,5 +40,9 @@ Partial Friend Class FieldLayoutForm
     Public WithEvents FourthButton As System.Windows.Forms.Button
     Public WithEvents ThirdButton As System.Windows.Forms.Button
     Public WithEvents SecondLayoutCombo As System.Windows.Forms.ComboBox
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -54,6 +54,16 @@ Partial Friend Class FieldLayoutForm
     End Sub
 
 
+    ''' <summary>Keeps the new instance in the shared list of open forms.</summary>
+    Private Shared Sub ShowChildForm(ByVal form As Form)
+        s_colForms.Add(New WeakReference(form))
+    End Sub
+
+    ''' <summary>The designer's InitializeComponent under the name the constructor calls.</summary>
+    Private Sub LoadETResources()
+        InitializeComponent()
+    End Sub
+
 #End Region
 
 End Class

@@ -4,6 +4,7 @@ Imports System.Math
 Imports System
 Imports System.Collections.Generic
 Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
 Imports System.Windows.Forms
 Imports JalneVik
 
@@ -211,6 +212,99 @@ Module LineRasterizer
         Catch ex As Exception
             Return Nothing
         End Try
+    End Function
+
+    ''' <summary>
+    ''' Writes, for each polygon of pInFC, the centre of its largest inscribed circle as a point with
+    ''' the circle's RADIUS. The polygon's extent is cut into at most iMaxCells square cells, the
+    ''' outline is rasterized into them (ETR_BrezLine), a chamfer distance from the outline cells is
+    ''' taken and the inside cell farthest from the outline is the centre.
+    ''' </summary>
+    Public Function PolygonsToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As String, ByVal sTitle As String, Optional ByVal iMaxCells As Integer = 20000) As IFeatureClass
+        Try
+            Dim rows As New List(Of Object())
+            Dim pCursor As IFeatureCursor = pInFC.Search(Nothing, False)
+            Dim pF As IFeature = pCursor.NextFeature
+            Do While pF IsNot Nothing
+                Dim pPolygon As IPolygon = CType(pF.ShapeCopy, IPolygon)
+                If pPolygon IsNot Nothing AndAlso Not pPolygon.IsEmpty Then
+                    Dim pCentre As IPoint = InscribedCentre(pPolygon, Math.Max(iMaxCells, 4))
+                    If pCentre IsNot Nothing Then
+                        Dim pBoundary As IGeometry = CType(pPolygon, ITopologicalOperator).Boundary
+                        rows.Add(New Object() {pCentre, pF.OID, CType(pBoundary, IProximityOperator).ReturnDistance(pCentre)})
+                    End If
+                End If
+                pF = pCursor.NextFeature
+            Loop
+            Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "POLY_ID:I,RADIUS:D", rows)
+        Catch ex As Exception
+            Return Nothing
+        End Try
+    End Function
+    Public Function FeatureToPointExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As String, ByVal sTitle As String, Optional ByVal iMaxCells As Integer = 20000) As IFeatureClass
+        Return PolygonsToPoints(pInFC, sOutFName, sOption, sTitle, iMaxCells)
+    End Function
+    Public Function fromPolysCentersIn2(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As String, ByVal sTitle As String, Optional ByVal iMaxCells As Integer = 20000) As IFeatureClass
+        Return PolygonsToPoints(pInFC, sOutFName, sOption, sTitle, iMaxCells)
+    End Function
+    Public Function MaxInscribedCircleFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As String, ByVal sTitle As String) As IFeatureClass
+        Return PolygonsToPoints(pInFC, sOutFName, sOption, sTitle)
+    End Function
+    Public Function CreateInscribedCirclesPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As String, ByVal sTitle As String) As IFeatureClass
+        Return PolygonsToPoints(pInFC, sOutFName, sOption, sTitle)
+    End Function
+    Public Function createFC(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As String, ByVal sTitle As String) As IFeatureClass
+        Return PolygonsToPoints(pInFC, sOutFName, sOption, sTitle)
+    End Function
+
+    ''' <summary>The centre of the inside cell farthest (3-4 chamfer distance) from the rasterized outline, or Nothing.</summary>
+    Private Function InscribedCentre(ByVal pPolygon As IPolygon, ByVal iMaxCells As Integer) As IPoint
+        Dim pEnv As IEnvelope = pPolygon.Envelope
+        Dim cell As Double = Math.Sqrt(pEnv.Width * pEnv.Height / iMaxCells)
+        If cell <= 0 Then cell = Math.Max(pEnv.Width, pEnv.Height) / iMaxCells
+        If cell <= 0 Then Return Nothing
+        Dim nx As Integer = CInt(Math.Ceiling(pEnv.Width / cell)) + 1, ny As Integer = CInt(Math.Ceiling(pEnv.Height / cell)) + 1
+        Dim d(nx - 1, ny - 1) As Integer
+        For i As Integer = 0 To nx - 1
+            For j As Integer = 0 To ny - 1
+                d(i, j) = Integer.MaxValue \ 2
+            Next
+        Next
+        Dim pParts As IGeometryCollection = CType(pPolygon, IGeometryCollection)
+        For r As Integer = 0 To pParts.GeometryCount - 1
+            Dim pPts As IPointCollection = CType(pParts.Geometry(r), IPointCollection)
+            For k As Integer = 1 To pPts.PointCount - 1
+                Dim a As IPoint = pPts.Point(k - 1), b As IPoint = pPts.Point(k)
+                For Each c As Point3D In ETR_BrezLine(CInt(Floor((a.X - pEnv.XMin) / cell)), CInt(Floor((a.Y - pEnv.YMin) / cell)), CInt(Floor((b.X - pEnv.XMin) / cell)), CInt(Floor((b.Y - pEnv.YMin) / cell)))
+                    If c.X >= 0 AndAlso c.X < nx AndAlso c.Y >= 0 AndAlso c.Y < ny Then d(c.X, c.Y) = 0
+                Next
+            Next
+        Next
+        ' Forward and backward chamfer passes (3 straight, 4 diagonal).
+        For pass As Integer = 0 To 1
+            For jj As Integer = 0 To ny - 1
+                For ii As Integer = 0 To nx - 1
+                    Dim i As Integer = If(pass = 0, ii, nx - 1 - ii), j As Integer = If(pass = 0, jj, ny - 1 - jj), s As Integer = If(pass = 0, -1, 1)
+                    For Each o As Integer() In {New Integer() {s, 0, 3}, New Integer() {0, s, 3}, New Integer() {s, s, 4}, New Integer() {-s, s, 4}}
+                        Dim i2 As Integer = i + o(0), j2 As Integer = j + o(1)
+                        If i2 >= 0 AndAlso i2 < nx AndAlso j2 >= 0 AndAlso j2 < ny Then d(i, j) = Math.Min(d(i, j), d(i2, j2) + o(2))
+                    Next
+                Next
+            Next
+        Next
+        Dim pBest As IPoint = Nothing
+        Dim iBest As Integer = -1
+        For i As Integer = 0 To nx - 1
+            For j As Integer = 0 To ny - 1
+                If d(i, j) <= iBest Then Continue For
+                Dim pt As IPoint = FeatureClassBuilder2.NewPoint(pEnv.XMin + (i + 0.5) * cell, pEnv.YMin + (j + 0.5) * cell)
+                If CType(pPolygon, IRelationalOperator).Contains(pt) Then
+                    pBest = pt
+                    iBest = d(i, j)
+                End If
+            Next
+        Next
+        Return pBest
     End Function
 End Module
 End Namespace

@@ -27,5 +27,9 @@ Partial Class LogForm
     Public WithEvents CloseButton As System.Windows.Forms.Button
     Public WithEvents LogTextBox As System.Windows.Forms.TextBox
     Friend WithEvents Panel1 As System.Windows.Forms.Panel
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -33,5 +33,9 @@ Partial Class MailSaveForm
     Friend WithEvents ParamTextBox0 As System.Windows.Forms.TextBox
     Friend WithEvents SaveDialog As System.Windows.Forms.SaveFileDialog
 #End Region
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

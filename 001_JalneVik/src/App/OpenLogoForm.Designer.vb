@@ -25,5 +25,9 @@ Partial Class OpenLogoForm
     Public WithEvents OptionsGroup As System.Windows.Forms.GroupBox
     Friend WithEvents LogoFileDialog As System.Windows.Forms.OpenFileDialog
 #End Region
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -456,5 +456,72 @@ Partial Module PointConnectionTools
     End Function
 
 
+    Public Function FindClosestPoint(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dCutOff As Double) As IFeatureClass
+        Return ET_ConnectToClosestPoint(pInFC, sOutFName, dCutOff)
+    End Function
+    Public Function FindClosestPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dCutOff As Double) As IFeatureClass
+        Return ET_ConnectToClosestPoint(pInFC, sOutFName, dCutOff)
+    End Function
+    Public Function ET_ConnectPointsToClosestLine(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dCutOff As Double) As IFeatureClass
+        Return ET_ConnectToClosestPoint(pInFC, sOutFName, dCutOff)
+    End Function
+
+    ''' <summary>
+    ''' Writes the TIN edges in hEdges as two-point lines with sfid (order), fromnode and tonode (the
+    ''' TIN vertex numbers) and length. bDirected keeps each line in its half-edge's direction;
+    ''' without bBothHalves an edge whose twin was already written is skipped.
+    ''' </summary>
+    Private Function ConnectRoadPtsFeatClass(ByVal pTin As Tin, ByVal hEdges As List(Of clsHEdge), ByVal sOutFName As String, ByVal sr As ISpatialReference,
+                                             ByVal bDirected As Boolean, ByVal bBothHalves As Boolean) As IFeatureClass
+        Dim done As New HashSet(Of clsHEdge)
+        Dim rows As New List(Of Object())
+        For Each he As clsHEdge In hEdges
+            If he Is Nothing OrElse he.twinHE Is Nothing OrElse done.Contains(he) Then Continue For
+            If Not bBothHalves Then done.Add(he.twinHE)
+            done.Add(he)
+            Dim pLine As IPolyline = pTin.BuildEdgePolyline(he, bDirected)
+            If pLine Is Nothing Then Continue For
+            Dim iFrom As Integer = If(bDirected, he.twinHE.TargetVertex, he.TargetVertex)
+            Dim iTo As Integer = If(bDirected, he.TargetVertex, he.twinHE.TargetVertex)
+            rows.Add(New Object() {pLine, rows.Count, iFrom, iTo, pLine.Length})
+        Next
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPolyline, sr, "sfid:I,fromnode:I,tonode:I,length:D", rows)
+    End Function
+
+    ''' <summary>
+    ''' Writes the TIN's data points and, along each edge in hEdges, new points no more than dMinGap
+    ''' apart (ADDED 1 marks them).
+    ''' </summary>
+    Private Function densifyPointsFeatClass(ByVal pTin As Tin, ByVal hEdges As List(Of clsHEdge), ByVal sOutFName As String, ByVal sr As ISpatialReference, ByVal dMinGap As Double) As IFeatureClass
+        Dim rows As List(Of Object()) = VertexRows(pTin)
+        Dim done As New HashSet(Of clsHEdge)
+        For Each he As clsHEdge In hEdges
+            If he Is Nothing OrElse he.twinHE Is Nothing OrElse done.Contains(he) Then Continue For
+            done.Add(he) : done.Add(he.twinHE)
+            Dim a As clsVertex = pTin.vList(he.twinHE.TargetVertex - 1), b As clsVertex = pTin.vList(he.TargetVertex - 1)
+            Dim n As Integer = If(dMinGap > 0, CInt(Math.Ceiling(Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2) / dMinGap)), 1)
+            For k As Integer = 1 To n - 1
+                Dim t As Double = k / n
+                rows.Add(New Object() {FeatureClassBuilder2.NewPoint(a.X + t * (b.X - a.X), a.Y + t * (b.Y - a.Y), a.Z + t * (b.Z - a.Z)), 1})
+            Next
+        Next
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, sr, "ADDED:I", rows, True)
+    End Function
+
+    ''' <summary>Writes the data points left in the TIN after weeding.</summary>
+    Private Function formConnectFC(ByVal pTin As Tin, ByVal sOutFName As String, ByVal sr As ISpatialReference) As IFeatureClass
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, sr, "ADDED:I", VertexRows(pTin), True)
+    End Function
+
+    ''' <summary>A 3D point row (ADDED 0) for each data vertex of the TIN (the first four are its frame).</summary>
+    Private Function VertexRows(ByVal pTin As Tin) As List(Of Object())
+        Dim rows As New List(Of Object())
+        For i As Integer = 4 To pTin.vList.Count - 1
+            Dim v As clsVertex = pTin.vList(i)
+            If v.Edge IsNot Nothing Then rows.Add(New Object() {FeatureClassBuilder2.NewPoint(v.X, v.Y, v.Z), 0})
+        Next
+        Return rows
+    End Function
+
 End Module
 End Namespace 'App

@@ -22,5 +22,9 @@ Namespace App
     Public WithEvents PreviewGroup As System.Windows.Forms.GroupBox
     Friend WithEvents PreviewTextBox As System.Windows.Forms.TextBox
 #End Region
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

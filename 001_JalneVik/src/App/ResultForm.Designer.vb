@@ -34,5 +34,9 @@ Partial Class ResultForm
     Public Shadows WithEvents CancelButton As Button
     Public WithEvents OkButton As Button
     Friend WithEvents CloseMainCheckBox As CheckBox
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -28,5 +28,9 @@ Partial Class ResultLogoForm
     Friend WithEvents LogoPanel As System.Windows.Forms.Panel
     Friend WithEvents LogCheckBox As System.Windows.Forms.CheckBox
     Public _helpTips As System.Windows.Forms.ToolTip
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -33,5 +33,9 @@ Partial Friend Class ResultOptionsForm
     Friend WithEvents SecondPage As NorlaTro.WizardPage
     Friend WithEvents FieldsListBox As System.Windows.Forms.ListBox
     Friend WithEvents TitleLabel As System.Windows.Forms.Label
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

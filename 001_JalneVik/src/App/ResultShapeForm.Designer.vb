@@ -41,5 +41,9 @@ Partial Class ResultShapeForm
     Public WithEvents TitleLabel As System.Windows.Forms.Label
     Public WithEvents ResetButton As System.Windows.Forms.Button
     Public WithEvents PreviousStepButton As System.Windows.Forms.Button
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

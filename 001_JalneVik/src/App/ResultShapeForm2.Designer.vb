@@ -43,5 +43,9 @@ Partial Class ResultShapeForm2
     Friend WithEvents GridColumn2 As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents PairedFieldColumn As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents GridColumn3 As System.Windows.Forms.DataGridViewTextBoxColumn
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -42,5 +42,9 @@ Partial Class ResultWizardForm
     Friend WithEvents FromLabel As System.Windows.Forms.Label
     Friend WithEvents YLabel As System.Windows.Forms.Label
     Friend WithEvents Label3Property As System.Windows.Forms.Label
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

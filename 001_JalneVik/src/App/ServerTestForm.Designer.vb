@@ -32,5 +32,9 @@ Partial Class ServerTestForm
     Friend WithEvents ResultLabel As System.Windows.Forms.Label
     Public Shadows WithEvents CancelButton As System.Windows.Forms.Button
     Public WithEvents OkButton As System.Windows.Forms.Button
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

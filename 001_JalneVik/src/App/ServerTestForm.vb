@@ -30,5 +30,31 @@ Namespace App
     Public Declare Ansi Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
 
 #End Region
+    ''' <summary>Shows what the two boxes take.</summary>
+    Private Sub ServerTestForm_Load(ByVal sender As Object, ByVal e As EventArgs)
+        DescriptionLabel.Text = SharedDefinitions.LicenseServerHelp
+    End Sub
+
+    Private Sub ServerTestForm_FormClosed(ByVal sender As Object, ByVal e As FormClosedEventArgs)
+        ResultLabel.Text = String.Empty
+    End Sub
+
+    ''' <summary>Asks the licence server for a licence; the server's stand-in refuses, and the refusal is shown.</summary>
+    Private Sub TestButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ResultLabel.Text = If(KeyTable.ExtensionCheckedOut(), String.Empty, SharedDefinitions.NoServerShortMessage)
+        If ResultLabel.Text <> String.Empty Then MsgBox(SharedDefinitions.NoServerMessage)
+    End Sub
+
+    Private Sub ResetButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        ServerBox.Text = String.Empty : TcpPortBox.Text = String.Empty : ResultLabel.Text = String.Empty
+    End Sub
+
+    Private Sub CancelButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Me.Close()
+    End Sub
+
+    Private Sub OkButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Me.Close()
+    End Sub
 End Class
 End Namespace

@@ -37,5 +37,9 @@ Partial Class ShapeWizardForm
     Friend WithEvents GridColumnTwo As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents GridColumnThree As System.Windows.Forms.DataGridViewTextBoxColumn
     Friend WithEvents GridColumnFour As System.Windows.Forms.DataGridViewTextBoxColumn
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

@@ -53,5 +53,9 @@ Partial Friend Class ShapeWizardForm2
     Friend WithEvents PointyRadioButton As System.Windows.Forms.RadioButton
     Friend WithEvents FlatRadioButton As System.Windows.Forms.RadioButton
     Friend WithEvents ShapePictureBox As System.Windows.Forms.PictureBox
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

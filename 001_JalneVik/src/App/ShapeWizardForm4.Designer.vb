@@ -41,5 +41,9 @@ Partial Class ShapeWizardForm4
     Friend WithEvents FromLabel As System.Windows.Forms.Label
     Friend WithEvents YLabel As System.Windows.Forms.Label
     Friend WithEvents Label3 As System.Windows.Forms.Label
+    ''' <summary>Creates and lays out the controls declared here (DesignerLayout).</summary>
+    Private Sub InitializeComponent()
+        DesignerLayout.Build(Me)
+    End Sub
 End Class
 End Namespace

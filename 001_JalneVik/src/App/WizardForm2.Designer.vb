@@ -103,7 +103,7 @@ Namespace App
         Me.PageOne.Controls.Add(Me.SecondListBox)
         Me.PageOne.Controls.Add(Me.FirstListBox)
         Me.PageOne.Controls.Add(Me.OptionsHeaderLabel)
-        Me.PageOne.Description = "Select the field data to extract layer"
+        Me.PageOne.HelpText = "Select the field data to extract layer"
         Me.PageOne.Location = New System.Drawing.Point(0, 0)
         Me.PageOne.Name = "PageOne"
         Me.PageOne.Size = New System.Drawing.Size(456, 269)
@@ -117,7 +117,7 @@ Namespace App
         Me.PageTwo.Controls.Add(Me.HeaderLabel)
         Me.PageTwo.Controls.Add(Me.ButtonFour)
         Me.PageTwo.Controls.Add(Me.ButtonThree)
-        Me.PageTwo.Description = "Select dissolve and/or Stat fields"
+        Me.PageTwo.HelpText = "Select dissolve and/or Stat fields"
         Me.PageTwo.Location = New System.Drawing.Point(0, 0)
         Me.PageTwo.Name = "PageTwo"
         Me.PageTwo.Size = New System.Drawing.Size(456, 269)

@@ -15,6 +15,7 @@ Partial Friend Class WizardForm2
     Inherits System.Windows.Forms.Form
 
     Private m_DatasetInfo As AppContext.DatasetNameInfo
+    Private m_sOutputName As String
     Private bMainForm As Boolean
     Private m_iRow As Integer
     Private m_iCol As Integer

@@ -39,6 +39,7 @@ Partial Friend Class WizardForm
         bigwizWidth = 100
         bigwizHeight = 100
         System.Windows.Forms.Application.DoEvents()
+        InitializeComponent()
 
         setDefaultFavButtons()
 
@@ -216,5 +217,184 @@ Partial Friend Class WizardForm
         SettingsAccessor.Settings.helpDisplay = expandLinks
         SettingsAccessor.Settings.Save()
     End Sub
+
+#Region "Wizard list"
+    ''' <summary>
+    ''' The wizards of each category, in the order of the category buttons (see bndButtons), by class
+    ''' name without the "Wizard" ending. The category index bclickCounter counts from 1.
+    ''' </summary>
+    Private Shared ReadOnly wizGroups() As String = {
+        "CleanPoint DispersePoints PointAngleAndPosition PointIntersection SnapPoints ThinPoints ConnectPoints ClosestPoints MultipointToPoint Points2LinesDirDist Points2Pies PointsToPointsZM PointsToPolylinesZM PointsToRectangles PointsToRegularPolygons SpiderDiagram SpiderAttributes",
+        "PolygonToPolyline PolygonToPolylineAdvanced PolygonsToPoints PolylinesToPoints PolylinesToPolygons FeaturesTo3D FeaturesToEHPolygons ShapesToShapesZ ZMToPlain ESRITINToPolygonZ",
+        "CleanPolygon AggregatePolygons DissolvePolygons EliminatePolygons FillPolygonHoles GeneralizePolygons SmoothPolygons SnapPolygons PolygonCharacteristics PolygonToMaxInscribed PartitionPolygonsWithPolylines GetAdjacentPolygons TransferPolygonAttributes CleanGaps",
+        "CleanPolyline CleanDangle CleanPseudo Generalize SmoothPolylines SnapPolyline SplitPolyline SplitPolylineBasic FlipPolylines FlipPolylineZ PolylineCharacteristics Perpendiculars BufferPolylines Densify Renode CreateCenterlines CleanContours",
+        "Allocate NearFeature FeatureDistance CreateClusterPolygons",
+        "ClipErase MergeLayers AdvancedMerge SplitByAttributes SplitByLocation BuildConvexHull CreateConcaveHull BuildThiessen BuildPolygons",
+        "PointGrid PointGridsInPolygons RandomPointsInPolygons RandomPointsOnPolyline PointsOnPolylines StationPoints StationLines",
+        "MarkDuplicates RemoveExactDuplicates",
+        "CalibrateRoutes CreateRoutes DissolveEvents OverlayEvents LocatePoints LocatePolygons",
+        "AnalizeTIN BuildPolygonZTIN InterpolateContours InterpolateZforPoints ZChars",
+        "ExportNodes CogoInverse",
+        "ReverseGeocode Generate",
+        "ExportToGoogle ImportFromGoogle Ungenerate"}
+
+    Private Function bndButtons() As Button()
+        Return New Button() {BndPoints, BndConvert, BndPolygons, BndPolylines, BndAllocation, BndGeoproc, BndSampling, BndFields, BndLinRef, BndSurface, BndBasic, BndMisc, BndInout}
+    End Function
+
+    ''' <summary>The wizard class of a listed name; Nothing when it is not in the build.</summary>
+    Private Shared Function wizardType(ByVal wizName As String) As Type
+        Return GetType(WizardForm).Assembly.GetType("JalneVik." & wizName & "Wizard")
+    End Function
+
+    Private Sub setDefaultFavButtons()
+        For Each b In bndButtons()
+            b.Image = imageGrey
+        Next
+    End Sub
+
+    ''' <summary>Numbers the category buttons from 1 (their Tag) and keeps each key (the button's name) with its caption.</summary>
+    Private Sub initFavouriteButtons()
+        Dim i As Integer
+        For Each b In bndButtons()
+            i += 1 : b.Tag = i : wizCategories(b.Name) = b.Text
+        Next
+    End Sub
+
+    ''' <summary>Lists the wizards of a category; a wizard whose class is not in the build gets the grey image.</summary>
+    Private Sub fillDataGridView(ByVal index As Integer)
+        DgvWizards.Rows.Clear()
+        For Each entry In wizGroups(index - 1).Split(" "c)
+            DgvWizards.Rows.Add(entry, If(wizardType(entry) Is Nothing, imageGrey, imageGreen))
+        Next
+    End Sub
+
+    ''' <summary>Stacks the category buttons up to the active one at the top and the rest at the bottom, the list between them.</summary>
+    Private Sub fillWizardMenu(ByVal key As String)
+        Dim bands = bndButtons()
+        Dim active = System.Array.FindIndex(bands, Function(b) b.Name = key)
+        PnlWizards.Controls.Clear()
+        PnlWizards.Controls.Add(DgvWizards)
+        For i = active + 1 To bands.Length - 1
+            bands(i).Dock = DockStyle.Bottom : bands(i).Image = imageGrey : PnlWizards.Controls.Add(bands(i))
+        Next
+        For i = active To 0 Step -1
+            bands(i).Dock = DockStyle.Top : bands(i).Image = If(i = active, imageRed, imageGrey) : PnlWizards.Controls.Add(bands(i))
+        Next
+    End Sub
+
+    ''' <summary>Opens the wizard of a row, modal.</summary>
+    Private Sub openWizard(ByVal rowIndex As Integer)
+        If rowIndex < 0 Or rowIndex >= DgvWizards.Rows.Count Then Exit Sub
+        Dim t = wizardType(CStr(DgvWizards.Rows(rowIndex).Cells(0).Value))
+        If t Is Nothing Then Exit Sub
+        Try
+            CType(Activator.CreateInstance(t), Form).ShowDialog(Me)
+        Catch ex As System.Reflection.TargetInvocationException
+            MsgBox(ex.InnerException.Message)
+        End Try
+    End Sub
+
+    Private Sub BndButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        bclickCounter = CInt(CType(sender, Button).Tag)
+        activeKey = CType(sender, Button).Name
+        fillDataGridView(bclickCounter)
+        fillWizardMenu(activeKey)
+        DgvWizards.Dock = DockStyle.Fill
+        DgvWizards.BringToFront()
+        DgvWizards.ClearSelection()
+        clickedRowIndex = -1
+    End Sub
+
+    Private Sub BndButton_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+        CType(sender, Button).Image = imageGreen
+    End Sub
+
+    Private Sub BndButton_MouseLeave(ByVal sender As Object, ByVal e As EventArgs)
+        CType(sender, Button).Image = If(CType(sender, Button).Name = activeKey, imageRed, imageGrey)
+    End Sub
+
+    ''' <summary>The grid selects its first row when shown; no row counts as chosen until the user clicks.</summary>
+    Private Sub WizardForm_Shown(ByVal sender As Object, ByVal e As EventArgs)
+        DgvWizards.ClearSelection()
+        clickedRowIndex = -1
+    End Sub
+
+    Private Sub DgvWizards_CellMouseEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+        If e.ColumnIndex = WizRun.Index Then DgvWizards.Cursor = Cursors.Hand
+    End Sub
+
+    Private Sub DgvWizards_CellMouseLeave(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+        DgvWizards.Cursor = Cursors.Default
+    End Sub
+
+    Private Sub DgvWizards_CellMouseClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs)
+        clickedRowIndex = e.RowIndex
+        If e.ColumnIndex = WizRun.Index Then openWizard(e.RowIndex)
+    End Sub
+
+    Private Sub DgvWizards_CellMouseDoubleClick(ByVal sender As Object, ByVal e As DataGridViewCellMouseEventArgs)
+        openWizard(e.RowIndex)
+    End Sub
+
+    Private Sub DgvWizards_CellEnter(ByVal sender As Object, ByVal e As DataGridViewCellEventArgs)
+        clickedRowIndex = e.RowIndex
+    End Sub
+
+    Private Sub DgvWizards_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If e.KeyCode = Keys.Enter Then e.Handled = True : openWizard(clickedRowIndex)
+    End Sub
+
+    Private Sub DgvWizards_CellBeginEdit(ByVal sender As Object, ByVal e As DataGridViewCellCancelEventArgs)
+        e.Cancel = True
+    End Sub
+
+    Private Sub BtnGo_Click(ByVal sender As Object, ByVal e As EventArgs)
+        openWizard(clickedRowIndex)
+    End Sub
+
+    ''' <summary>Shows or hides the help pane, with the same width rule as the constructor.</summary>
+    Private Sub BtnExpand_Click(ByVal sender As Object, ByVal e As EventArgs)
+        expandLinks = Not expandLinks
+        If expandLinks Then
+            Me.MaximumSize = Size.Empty : Me.MinimumSize = New Size(215 + bigwizWidth, 450)
+            Me.Width = Math.Max(SettingsAccessor.Settings.wizWidth, Me.MinimumSize.Width)
+            BtnExpand.Image = ImageResources.arrows_close
+            tips.SetToolTip(BtnExpand, ResourceLoader.ane(152025))
+        Else
+            Me.MaximumSize = New Size(215, 1500) : Me.MinimumSize = New Size(215, 450) : Me.Width = 215
+            BtnExpand.Image = ImageResources.arrows_open
+            tips.SetToolTip(BtnExpand, ResourceLoader.ane(152006))
+        End If
+    End Sub
+
+    Private Sub BtnAbout_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Call New JalneVik.CYVOVOAbout().OnClick()
+    End Sub
+
+    Private Sub BtnSettings_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Call New JalneVik.ETGWSettings().OnClick()
+    End Sub
+
+    Private Sub BtnLog_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Call New JalneVik.ETGWViewLog().OnClick()
+    End Sub
+
+    Private Sub BtnRegister_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Call New JalneVik.ETGWRegister().OnClick()
+    End Sub
+
+    Private Sub BtnRequest_Click(ByVal sender As Object, ByVal e As EventArgs)
+        Call New JalneVik.ETGWRequest().OnClick()
+    End Sub
+
+    Private Sub BtnRegister_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+        BtnRegister.Cursor = Cursors.Hand
+    End Sub
+
+    Private Sub BtnRequest_MouseEnter(ByVal sender As Object, ByVal e As EventArgs)
+        BtnRequest.Cursor = Cursors.Hand
+    End Sub
+#End Region
 End Class
 End Namespace

@@ -123,8 +123,8 @@ Public NotInheritable Class CYVOVOCommand
 
             pHandle = AppContext.GeoWizardCommand.Handle
             pFormHwnd = pHandle.ToInt32()
-            ' The returned handle belongs to MainPanel, not to the GeoWizardCommand form itself.
-            pHandle = AppContext.GeoWizardCommand.MainPanel.Handle
+            ' The returned handle belongs to EtgwPanel, not to the GeoWizardCommand form itself.
+            pHandle = AppContext.GeoWizardCommand.EtgwPanel.Handle
             hWnd = pHandle.ToInt32()
         End Get
     End Property

@@ -21,7 +21,7 @@ Namespace JalneVik
 ''' helper, then log success or failure. None of them throw. An exception returns False or Nothing
 ''' and skips the closing log lines.
 ''' </summary>
-Public Class CYVOVOCore
+Partial Public Class CYVOVOCore
 
 #Region "functions from fc toolbar"
 #Region "Geometry"

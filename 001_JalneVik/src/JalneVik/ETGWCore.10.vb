@@ -43,7 +43,7 @@ Namespace JalneVik
                 If pInFC Is Nothing Then
                     DialogHelper.AddGenMessage("No input feature layer selected.", sProcName, True)
                     Return Nothing
-                ElseIf NativeMethods.GeometryType(pInFC) <> "Polygons" Then
+                ElseIf NativeMethods.GeometryType(pInFC) <> ResourceLoader.GetString(9171) Then
                     DialogHelper.AddGenMessage("Input feature class geometry type must be Polygon.", sProcName, True)
                     Return Nothing
                 ElseIf (sAngleFrom = "Fixed in degrees, Clockwise from North") Or (sAngleFrom = "Field") _
@@ -272,7 +272,7 @@ Namespace JalneVik
                 If pInFC Is Nothing Then
                     DialogHelper.AddGenMessage("No input feature layer selected.", sProcName, True)
                     Return Nothing
-                ElseIf NativeMethods.GeometryType(pInFC) <> "Polygons" Then
+                ElseIf NativeMethods.GeometryType(pInFC) <> ResourceLoader.GetString(9171) Then
                     DialogHelper.AddGenMessage("Input feature class geometry type must be Polygon.", sProcName, True)
                     Return Nothing
                 ElseIf NativeMethods.FCHasTriangularFaces(pInFC) = False Then
@@ -327,7 +327,7 @@ Namespace JalneVik
                 If pInFC Is Nothing Then
                     DialogHelper.AddGenMessage("No input feature layer selected.", sProcName, True)
                     Return Nothing
-                ElseIf NativeMethods.GeometryType(pInFC) <> "Polygons" Then
+                ElseIf NativeMethods.GeometryType(pInFC) <> ResourceLoader.GetString(9171) Then
                     DialogHelper.AddGenMessage("Input feature class geometry type must be Polygon.", sProcName, True)
                     Return Nothing
                 ElseIf NativeMethods.FCHasTriangularFaces(pInFC) = False Then
@@ -384,7 +384,7 @@ Namespace JalneVik
                 ElseIf pTinFC Is Nothing Then
                     DialogHelper.AddGenMessage("No input feature layer selected.", sProcName, True)
                     Return Nothing
-                ElseIf NativeMethods.GeometryType(pTinFC) <> "Polygons" Then
+                ElseIf NativeMethods.GeometryType(pTinFC) <> ResourceLoader.GetString(9171) Then
                     DialogHelper.AddGenMessage("Input feature class geometry type must be Polygon.", sProcName, True)
                     Return Nothing
                 ElseIf NativeMethods.FCHasTriangularFaces(pTinFC) = False Then

@@ -9,6 +9,9 @@ Imports ESRI.ArcGIS.Geoprocessor
 Namespace JalneVik
 Partial Public Class Tin
 #Region "Binary parser"
+    Private Const cprocessing As String = "section index file exported"
+    Private Const cpercentcom As String = " % Done"
+    Private Const cHeaderBinFileReadError As String = "Error Exporting Section Index: "
     ''' <summary>
     ''' Reads line records until rootlen reaches filelen. Returns minus the number of points counted
     ''' (valid points plus inserted ones), 1000001 on cancel, or 1000099 on any exception.

@@ -12,6 +12,10 @@ Public Class clsHEdge
     Protected _triangle As clsTriangle
     Protected _index As Integer
     Protected _edgeType As Integer
+    ''' <summary>edgeType 0: an edge that no line constrains.</summary>
+    Public Enum enumHEdgeType3
+        None = 0
+    End Enum
     Public Sub New(ByVal ver1 As Integer, ByVal ver2 As Integer)
         _destVertex = ver2
         _nextHE = Nothing

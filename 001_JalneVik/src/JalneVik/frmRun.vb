@@ -28,6 +28,8 @@ Public Class frmRun
     Public stepValue As Integer
     Public curPosition As Integer
     Public cancelPressed As Boolean
+    ''' <summary>Description shown while a line file is simplified (Tin.SimplifyToFile).</summary>
+    Friend Const cProgress As String = "Exporting section index ..."
 
     ''' <summary>
     ''' Copies the public fields onto the controls, so set them before showing the form.
@@ -76,7 +78,7 @@ Public Class frmRun
         End Try
     End Sub
 
-    Sub updateProgress(ByVal desc As String, ByVal mess As String, ByVal newValue As Integer)
+    Sub updateProgress(Optional ByVal desc As String = "", Optional ByVal mess As String = "", Optional ByVal newValue As Integer = 0)
 
         Try
             Me.curPosition = newValue

@@ -1,0 +1,176 @@
+Option Strict Off
+Option Explicit On
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
+
+Namespace App
+''' <summary>
+''' Overlays and merges of feature classes: clip, erase, symmetrical difference, batch clip and
+''' erase, merge and advanced merge, attribute transfer and clean gaps.
+''' </summary>
+Friend Module FeatureMerger
+
+#Region "Clip, erase, symmetrical difference"
+    ''' <summary>The part of a shape inside (bInside) or outside the other shape; points are kept or dropped whole.</summary>
+    Private Function Cut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean) As IGeometry
+        If pOther Is Nothing Then Return If(bInside, Nothing, g)
+        If TypeOf g Is IPoint Then Return If(CType(g, IRelationalOperator).Disjoint(pOther) Xor bInside, g, Nothing)
+        If bInside Then Return CType(g, ITopologicalOperator).Intersect(pOther, g.Dimension)
+        Return CType(g, ITopologicalOperator).Difference(pOther)
+    End Function
+
+    ''' <summary>The input's features cut to the clip polygons, with their attributes.</summary>
+    Public Function Clip(ByVal pInFC As IFeatureClass, ByVal pClipFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, Optional ByVal s1 As Object = Nothing, Optional ByVal s2 As Object = Nothing, Optional ByVal s3 As Object = Nothing) As IFeatureClass
+        Return GeometryHelper.Overlay(pInFC, pClipFC, sOutFName, Function(g, o) Cut(g, o, True))
+    End Function
+    Public Function DoClip(ByVal pInFC As IFeatureClass, ByVal pClipFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByVal s1 As Object, ByVal s2 As Object, ByVal s3 As Object) As IFeatureClass
+        Return Clip(pInFC, pClipFC, sOutFName, dFuzzy)
+    End Function
+    Public Function ClipFeaturesWithFuzzyMatchFromLayer(ByVal pInFC As IFeatureClass, ByVal pClipFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByVal s1 As Object, ByVal s2 As Object, ByVal s3 As Object) As IFeatureClass
+        Return Clip(pInFC, pClipFC, sOutFName, dFuzzy)
+    End Function
+    Public Function PointInVectorPoygon(ByVal pInFC As IFeatureClass, ByVal pClipFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
+        Return Clip(pInFC, pClipFC, sOutFName, dFuzzy)
+    End Function
+
+    ''' <summary>The input's features less the erase polygons, with their attributes.</summary>
+    Public Function Erase1(ByVal pInFC As IFeatureClass, ByVal pEraseFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
+        Return GeometryHelper.Overlay(pInFC, pEraseFC, sOutFName, Function(g, o) Cut(g, o, False))
+    End Function
+    Public Function EraseFeatures(ByVal pInFC As IFeatureClass, ByVal pEraseFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
+        Return Erase1(pInFC, pEraseFC, sOutFName, dFuzzy)
+    End Function
+    Public Function EraseFuzzyTolerence(ByVal pInFC As IFeatureClass, ByVal pEraseFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
+        Return Erase1(pInFC, pEraseFC, sOutFName, dFuzzy)
+    End Function
+
+    ''' <summary>The parts of either class's features that the other class does not cover, with their attributes.</summary>
+    Public Function SymmetricalDifference(ByVal pInFC As IFeatureClass, ByVal pRefFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
+        If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
+        Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pRefFC)
+        Dim ua As IGeometry = GeometryHelper.UnionAll(a.Select(Function(f) f.ShapeCopy)), ub As IGeometry = GeometryHelper.UnionAll(b.Select(Function(f) f.ShapeCopy))
+        Return GeometryHelper.Emit(pInFC, sOutFName, pInFC.ShapeType, a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, False), f}).Concat(b.Select(Function(f) New Object() {Cut(f.ShapeCopy, ua, False), f})))
+    End Function
+
+    ''' <summary>
+    ''' Clips (or, with sOp 56406, erases) every class of the list with pOtherFC into the workspace
+    ''' sWs, each named sPrefix + its name + sSuffix. True when every output was written.
+    ''' </summary>
+    Friend Function Batch(ByVal classes As IEnumerable(Of IFeatureClass), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal sPrefix As String, ByVal sSuffix As String, ByVal bErase As Boolean) As Boolean
+        Dim ok As Boolean = pOtherFC IsNot Nothing
+        For Each pFC As IFeatureClass In classes.Where(Function(c) c IsNot Nothing)
+            If Not ok Then Exit For
+            Dim sOut As String = GeometryHelper.OutPath(sWs, sPrefix & CType(pFC, IDataset).Name & sSuffix)
+            ok = If(bErase, Erase1(pFC, pOtherFC, sOut, 0), Clip(pFC, pOtherFC, sOut, 0)) IsNot Nothing
+        Next
+        Return ok
+    End Function
+    Public Function BatchOverlay(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal dFuzzy As Double, ByVal sSuffix As String, ByVal sGdb As Object, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
+        Return Batch(classes, pOtherFC, sWs, "", sSuffix, CStr(sOp) = ResourceLoader.GetString(56406))
+    End Function
+    Public Function ClipLayers(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal dFuzzy As Double, ByVal sSuffix As String, ByVal sInvSuffix As Object, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
+        Return Batch(classes, pOtherFC, sWs, "", sSuffix, False)
+    End Function
+    Public Function BatchErase(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sConnection As String, ByVal dFuzzy As Double, ByVal sPrefix As String, ByVal sWs As String, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
+        Return Batch(classes, pOtherFC, If(String.IsNullOrEmpty(sWs), sConnection, sWs), sPrefix, "", True)
+    End Function
+#End Region
+
+#Region "Merge"
+    ''' <summary>All features of the classes in one new class with the fields of the first (values matched by field name).</summary>
+    Friend Function MergeAll(ByVal classes As IEnumerable(Of IFeatureClass), ByVal sOutFName As String) As IFeatureClass
+        Dim l As List(Of IFeatureClass) = classes.Where(Function(c) c IsNot Nothing).Distinct().ToList()
+        If l.Count = 0 OrElse l.Any(Function(c) c.ShapeType <> l(0).ShapeType) Then Return Nothing
+        Return GeometryHelper.Emit(l(0), sOutFName, l(0).ShapeType, l.SelectMany(Function(c) GeometryHelper.FeatureList(c)).Select(Function(f) New Object() {f.ShapeCopy, f}))
+    End Function
+    Public Function MergeTwo(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal s1 As Object = Nothing, Optional ByVal s2 As Object = Nothing, Optional ByVal s3 As Object = Nothing) As IFeatureClass
+        Return MergeAll({pInFC, pMergeFC}, sOutFName)
+    End Function
+    Public Function Merge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal s1 As Object, ByVal s2 As Object, ByVal s3 As Object) As IFeatureClass
+        Return MergeAll({pInFC, pMergeFC}, sOutFName)
+    End Function
+    Public Function MergeMultiple(ByVal classes As IFeatureClass(), ByVal pInFC As IFeatureClass, ByVal sOutFName As String) As IFeatureClass
+        Return MergeAll({pInFC}.Concat(classes), sOutFName)
+    End Function
+    Public Function MergeFeatureClasses_Multi(ByVal classes As IFeatureClass(), ByVal pInFC As IFeatureClass, ByVal sOutFName As String) As IFeatureClass
+        Return MergeAll({pInFC}.Concat(classes), sOutFName)
+    End Function
+    Public Function mergeLayers(ByVal classes As IFeatureClass(), ByVal sLayer As Object, ByVal sOutFName As String) As IFeatureClass
+        Return MergeAll({GeometryHelper.AsClass(sLayer)}.Concat(classes), sOutFName)
+    End Function
+
+    ''' <summary>
+    ''' Merges two polygon classes where they overlap by priority: 0 the first class keeps the
+    ''' overlaps, 1 the second, 2 overlaps become features of their own (with the first's
+    ''' attributes); any other value merges them as they are.
+    ''' </summary>
+    Public Function AdvancedMerge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByVal iPriority As Integer) As IFeatureClass
+        If pInFC Is Nothing OrElse pMergeFC Is Nothing Then Return Nothing
+        If iPriority < 0 OrElse iPriority > 2 Then Return MergeAll({pInFC, pMergeFC}, sOutFName)
+        Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pMergeFC)
+        Dim ua As IGeometry = GeometryHelper.UnionAll(a.Select(Function(f) f.ShapeCopy)), ub As IGeometry = GeometryHelper.UnionAll(b.Select(Function(f) f.ShapeCopy))
+        Dim rows = a.Select(Function(f) New Object() {If(iPriority = 0, f.ShapeCopy, Cut(f.ShapeCopy, ub, False)), f}).Concat(b.Select(Function(f) New Object() {If(iPriority = 1, f.ShapeCopy, Cut(f.ShapeCopy, ua, False)), f}))
+        If iPriority = 2 Then rows = rows.Concat(a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, True), f}))
+        Return GeometryHelper.Emit(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, rows.ToList())
+    End Function
+    Public Function Advanced_Merge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Object, ByVal vPriority As Object) As IFeatureClass
+        Return AdvancedMerge(pInFC, pMergeFC, sOutFName, GeometryHelper.Num(dFuzzy), CInt(GeometryHelper.Num(vPriority, 0)))
+    End Function
+    Public Function mDoAdvancedMerge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Object, ByVal vPriority As Object) As IFeatureClass
+        Return AdvancedMerge(pInFC, pMergeFC, sOutFName, GeometryHelper.Num(dFuzzy), CInt(GeometryHelper.Num(vPriority, 0)))
+    End Function
+#End Region
+
+#Region "Transfer attributes, clean gaps"
+    ''' <summary>
+    ''' The target's features with fields of the source polygon that holds each one's centre (or
+    ''' touches it): every source field of the dictionary's keys, named by its value (the key when
+    ''' empty).
+    ''' </summary>
+    Public Function TransferAttributes(ByVal pTargetFC As IFeatureClass, ByVal pSourceFC As IFeatureClass, ByVal sOutFName As String, ByVal transfer As Dictionary(Of String, String)) As IFeatureClass
+        If pTargetFC Is Nothing OrElse pSourceFC Is Nothing OrElse transfer Is Nothing Then Return Nothing
+        Dim src As List(Of IFeature) = GeometryHelper.FeatureList(pSourceFC)
+        Dim keys As List(Of String) = transfer.Keys.Where(Function(k) pSourceFC.FindField(k) >= 0).ToList()
+        Dim sDefs As String = String.Join(",", keys.Select(Function(k)
+                                                                Dim t As esriFieldType = pSourceFC.Fields.Field(pSourceFC.FindField(k)).Type
+                                                                Return Left(If(String.IsNullOrEmpty(transfer(k)), k, transfer(k)), 10) & ":" & If(t = esriFieldType.esriFieldTypeString, "S", If(t = esriFieldType.esriFieldTypeInteger OrElse t = esriFieldType.esriFieldTypeSmallInteger, "I", "D"))
+                                                            End Function))
+        If sDefs = "" Then Return Nothing
+        Return GeometryHelper.EmitWith(pTargetFC, sOutFName, pTargetFC.ShapeType, sDefs, GeometryHelper.FeatureList(pTargetFC).Select(Function(f)
+                                                                                                                                             Dim c As IPoint = If(TypeOf f.Shape Is IArea, CType(f.Shape, IArea).LabelPoint, FeatureClassBuilder2.Vertices(f.Shape)(0))
+                                                                                                                                             Dim s As IFeature = src.FirstOrDefault(Function(x) Not CType(x.Shape, IRelationalOperator).Disjoint(c))
+                                                                                                                                             Return New Object() {f.ShapeCopy, f}.Concat(keys.Select(Function(k) If(s Is Nothing, Nothing, s.Value(s.Fields.FindField(k))))).ToArray()
+                                                                                                                                         End Function))
+    End Function
+    Public Function TransferPolygons(ByVal pTargetFC As IFeatureClass, ByVal pSourceFC As IFeatureClass, ByVal sOutFName As String, ByVal transfer As Dictionary(Of String, String)) As IFeatureClass
+        Return TransferAttributes(pTargetFC, pSourceFC, sOutFName, transfer)
+    End Function
+
+    ''' <summary>Cleans polygons (see PolygonGeneralizer.CleanPolygons): valid shapes, overlaps given to the earlier feature.</summary>
+    Public Function CleanPoly(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
+        Return PolygonGeneralizer.CleanPolygons(pInFC, sOutFName, "", dFuzzy, "", True, False, "", Nothing)
+    End Function
+
+    ''' <summary>
+    ''' Clean gaps: every gap between the polygons (a hole of their union) of an area up to dTol
+    ''' (any area when dTol is 0 or less) is merged into the polygon it shares the longest border with.
+    ''' </summary>
+    Public Function getCleanGapsfClassOnly(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
+        Dim pAll As IGeometry = GeometryHelper.UnionAll(GeometryHelper.FeatureList(pInFC).Select(Function(f) f.ShapeCopy))
+        If pAll Is Nothing Then Return Nothing
+        Dim gaps As New List(Of IGeometry)
+        Dim pColl As IGeometryCollection = CType(pAll, IGeometryCollection)
+        For i As Integer = 0 To pColl.GeometryCount - 1
+            Dim pRing As IRing = CType(pColl.Geometry(i), IRing)
+            If pRing.IsExterior Then Continue For
+            Dim pGap As IGeometry = FeatureClassBuilder2.Rebuild(FeatureClassBuilder2.Vertices(pRing), esriGeometryType.esriGeometryPolygon)
+            If pGap IsNot Nothing AndAlso (dTol <= 0 OrElse Math.Abs(CType(pGap, IArea).Area) <= dTol) Then gaps.Add(pGap)
+        Next
+        Return PolygonGeneralizer.Absorb(pInFC, sOutFName, Function(f) False, gaps, "LONGEST")
+    End Function
+    Public Function RemoveCrossGaps(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
+        Return getCleanGapsfClassOnly(pInFC, sOutFName, dTol)
+    End Function
+#End Region
+End Module
+End Namespace
