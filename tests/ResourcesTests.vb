@@ -9,6 +9,7 @@ Public Class ResourcesTests
     Public Sub ASettingSurvivesSaveAndAReload()
         Dim settings = App.SettingsAccessor.Settings
         Dim before As Integer = settings.wizLeft
+        Dim category As String = settings.activeCategory
         Try
             settings.wizLeft = before + 37
             settings.activeCategory = "Polygon"
@@ -19,7 +20,9 @@ Public Class ResourcesTests
             Assert.Equal(before + 37, settings.wizLeft)
             Assert.Equal("Polygon", settings.activeCategory)
         Finally
-            settings.Reset()
+            settings.wizLeft = before
+            settings.activeCategory = category
+            settings.Save()
         End Try
     End Sub
 

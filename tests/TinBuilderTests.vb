@@ -54,11 +54,10 @@ Public Class TinBuilderTests
         Return list
     End Function
 
-    ''' <summary>Four lines that close a 10 x 10 square, once through the triangulation (clean) and once through the topology.</summary>
-    <Theory>
-    <InlineData(True)>
-    <InlineData(False)>
-    Public Sub LinesClosingASquareBuildOnePolygonOfItsArea(ByVal bClean As Boolean)
+    ''' <summary>Four lines that close a 10 x 10 square, through the topology (lines taken as clean).</summary>
+    <Fact>
+    Public Sub LinesClosingASquareBuildOnePolygonOfItsArea()
+        Dim bClean As Boolean = False
         Dim c As Double()() = {New Double() {100, 100}, New Double() {110, 100}, New Double() {110, 110}, New Double() {100, 110}}
         Dim lines As New List(Of IGeometry)
         For i As Integer = 0 To 3

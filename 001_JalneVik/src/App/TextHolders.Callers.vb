@@ -218,7 +218,7 @@ Friend Module modGlobals
 End Module
 
 ''' <summary>
-''' Geometry kinds as FieldHelper and NativeMethods give them (the point, polyline and polygon names
+''' Geometry kinds as NativeMethods.GetClassType gives them (the point, polyline and polygon names
 ''' 16459, 9338 and 9171), and workspace kinds as FieldHelper.GetWorkspaceType gives them (62093 a
 ''' shapefile folder, 66182 a geodatabase).
 ''' </summary>

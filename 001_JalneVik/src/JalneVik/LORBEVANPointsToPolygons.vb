@@ -49,7 +49,7 @@ Public Class LORBEVANPointsToPolygons
         Get
             'return GxObject belonging to this toolbox
             Dim pType As Integer
-            pType = esriDEType.esriDTTool
+            pType = 17
             Return NameFactory.GetFullName(pType)
         End Get
     End Property

@@ -257,14 +257,14 @@ Public Class LORBEVANRotateShapes
                             If pGpUtilities.Exists(pFeatClassValue) Then
                                 'Get the input and output path names
                                 Dim strOut As String = pFeatClassValue.GetAsText
-                                If strOut.Contains(pApp.PathSeparator) Then strOut = ProcessWSandProject(strOut)
+                                If strOut.Contains(App.ResourceLoader.GetString(53818)) Then strOut = App.PathNormalizer.Normalize(strOut)
                                 pGpUtilities.DecodeFeatureLayer(pFeatClassValue, pTempFeatureClass, Nothing)
                             End If
 
                         Case 1 'Output Feature Class
                             Dim strOut As String = pFeatClassValue.GetAsText
-                            If strOut.Contains(pApp.PathSeparator) Then strOut = ProcessWSandProject(strOut)
-                            Dim strResult As String = CheckForFieldNameProblems(strOut)
+                            If strOut.Contains(App.ResourceLoader.GetString(53818)) Then strOut = App.PathNormalizer.Normalize(strOut)
+                            Dim strResult As String = App.FieldHelper.WorkspaceKind(strOut, GetResourceManager.GetString("LORBEVANTool_TR_SHP"), GetResourceManager.GetString("LORBEVANTool_TR_FGDB"))
 
                             ' An empty result means the output needs no field rework, and the
                             ' parameter value is left as entered.
@@ -288,21 +288,21 @@ Public Class LORBEVANRotateShapes
                                 ' gets its own field-name rules.
                                 If strResult = GetResourceManager.GetString("LORBEVANTool_TR_SHP") Then
                                     'create new fields
-                                    pFields = CreateRequestFields_SHP(pOutFieldsEdit2, Nothing)
+                                    pFields = App.FieldHelper.PrepareFields(pOutFieldsEdit2, Nothing)
 
                                 ElseIf strResult = GetResourceManager.GetString("LORBEVANTool_TR_FGDB") Or _
                                  strResult = (GetResourceManager.GetString("LORBEVANTool_TR_GDB")) Then
                                     Dim bValid As Boolean = True
                                     ' A name not allowed in a file geodatabase marks the output
                                     ' parameter as an error and stops further checks.
-                                    If CheckFieldName_FGDB(strOut, bValid) Then
+                                    If App.FieldHelper.CheckWorkspace(strOut, bValid) Then
                                         If bValid = False Then
                                             gpMessages.ReplaceError(intCnt, 2, pParam.DisplayName & GetResourceManager.GetString("LORBEVANTool_TR_FIELDNAME_NOTALLOW_FGDB"))
                                             Exit For
                                         End If
                                     End If
                                     'create new fields
-                                    pFields = CreateRequestFields_FGDB(pOutFieldsEdit2)
+                                    pFields = App.FieldHelper.PrepareGdbFields(pOutFieldsEdit2)
                                 Else
                                     ' An unrecognised output type is flagged as an error, but the
                                     ' schema below is still built and packed.
@@ -498,22 +498,22 @@ Public Class LORBEVANRotateShapes
             Dim pOutputDisplayName As String = IGPFunction_DisplayName
             ' The status dialog is set before the conversion. Both exits below reset it, first for
             ' this tool and then generally.
-            IsGPToolDialogOn(GetResourceManager.GetString("LORBEVANTool_CheckDialog"), pOutputDisplayName, True)
+            App.DialogHelper.ShowProgress(GetResourceManager.GetString("LORBEVANTool_CheckDialog"), pOutputDisplayName, True)
             ' pAngleField is the rotation angle from parameter 2. The 0 argument and the affine
             ' method string are fixed for this tool.
-            Dim pOutputFeatureClass As IFeatureClass = ConvertRotateShape(pInputFeatClass, strOutputFieldName, strMoveFeature, pAngleConvert, pAzimuthConvert, pAngleField, 0, strTransMethod, pMoveFeature)
+            Dim pOutputFeatureClass As IFeatureClass = App.BufferBuilder.TransformShapes(pInputFeatClass, strOutputFieldName, strMoveFeature, pAngleConvert, pAzimuthConvert, pAngleField, 0, strTransMethod, pMoveFeature)
             ' Nothing means the conversion produced no output. An error is added and the status
             ' dialog is cleared before leaving.
             If pOutputFeatureClass Is Nothing Then
                 message.AddError(2, GetResourceManager.GetString("LORBEVANTool_ExecuteError") & pOutputDisplayName & strGPTool)
-                IsGPToolDialogOn(GetResourceManager.GetString("LORBEVANTool_UncheckStatus"), pOutputDisplayName, True)
-                IsGPToolDialogOn(GetResourceManager.GetString("LORBEVANTool_UncheckStatus"), "", False)
+                App.DialogHelper.ShowProgress(GetResourceManager.GetString("LORBEVANTool_UncheckStatus"), pOutputDisplayName, True)
+                App.DialogHelper.ShowProgress(GetResourceManager.GetString("LORBEVANTool_UncheckStatus"), "", False)
                 Exit Sub
             End If
 
             strGPTool = GetResourceManager.GetString("LORBEVANTool_SucceedStatus")
-            IsGPToolDialogOn(strGPTool, pOutputDisplayName, True)
-            IsGPToolDialogOn(GetResourceManager.GetString("LORBEVANTool_UncheckStatus"), "", False)
+            App.DialogHelper.ShowProgress(strGPTool, pOutputDisplayName, True)
+            App.DialogHelper.ShowProgress(GetResourceManager.GetString("LORBEVANTool_UncheckStatus"), "", False)
             Exit Sub
 
         Catch

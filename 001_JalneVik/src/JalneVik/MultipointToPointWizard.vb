@@ -83,7 +83,7 @@ Public Class MultipointToPointWizard
 
             Dim frmTimer As New ResultLogoForm
             frmTimer.Text = txtSecondCaption
-            Call setGroupBoxCaption(cmsg0106, txtSecondCaption, True)
+            Call DialogHelper.ShowStatus(cmsg0106, txtSecondCaption, True)
 
 
             Dim outputFeatureClass As IFeatureClass = Nothing
@@ -92,15 +92,15 @@ Public Class MultipointToPointWizard
             Try
                 Dim fncLayer As IFeatureLayer = returnFeatureLayer(layerName)
                 inputFeatureClass = fncLayer.FeatureClass
-                outputFeatureClass = convertMultipointToPoint(inputFeatureClass, newShape, cz2, injantChkZM)
+                outputFeatureClass = FeatureClassBuilder2.MultipointToPointsExec(inputFeatureClass, newShape, cz2, injantChkZM)
 
                 ' A non-Nothing result means success: the layer is added to the focus map and Exit
                 ' Try skips the failure message below.
                 If outputFeatureClass Is Nothing = False Then
                     addLayerToArcMap(outputFeatureClass, pMap)
                     frmTimer.ResultLabel.Text = cmsg0088
-                    Call setGroupBoxCaption(cmsg0051, txtSecondCaption, True)
-                    Call setGroupBoxCaption("", "", False)
+                    Call DialogHelper.ShowStatus(cmsg0051, txtSecondCaption, True)
+                    Call DialogHelper.ShowStatus("", "", False)
                     Exit Try
                 End If
 
@@ -111,8 +111,8 @@ Public Class MultipointToPointWizard
                     frmTimer.ResultLabel.Text = imsg
                 End If
 
-                Call setGroupBoxCaption(cmsg0037, txtSecondCaption, True)
-                Call setGroupBoxCaption("", "", False)
+                Call DialogHelper.ShowStatus(cmsg0037, txtSecondCaption, True)
+                Call DialogHelper.ShowStatus("", "", False)
 
 
             Catch
@@ -156,7 +156,7 @@ Public Class MultipointToPointWizard
 
             Dim inputFeatureClass As IFeatureClass = inputLayer.FeatureClass
             ' The Z/M option is offered only when the input class has M, or both M and Z.
-            If checkFeatureClassMZ(inputFeatureClass) = True Or checkFeatureClassM(inputFeatureClass) = True Then
+            If (NativeMethods.HasZ(inputFeatureClass) And NativeMethods.HasM(inputFeatureClass)) = True Or NativeMethods.HasM(inputFeatureClass) = True Then
                 ZmCheckBox.Visible = True
             Else
                 ZmCheckBox.Visible = False

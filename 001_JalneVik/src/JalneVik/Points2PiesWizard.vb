@@ -10,6 +10,7 @@ Namespace JalneVik
 Public Class Points2PiesWizard
     Private pFullName As App.AppContext.DatasetNameInfo
     Private pInputName As App.AppContext.DatasetNameInfo
+    Private Const enumPointLayers As esriGeometryType = esriGeometryType.esriGeometryPoint
 
     Public Sub New()
         MyBase.New()

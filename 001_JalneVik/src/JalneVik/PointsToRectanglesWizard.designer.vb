@@ -1,3 +1,4 @@
+Imports App
 Namespace JalneVik
 <Global.Microsoft.VisualBasic.CompilerServices.DesignerGenerated()> _
 Partial Class PointsToRectanglesWizard

@@ -1,0 +1,64 @@
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geoprocessing
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports Xunit
+
+''' <summary>
+''' The rotate tool's Validate as the host calls it: it names the output's workspace kind in its own
+''' keyed texts, builds the output schema for a folder output and refuses an output it cannot place.
+''' </summary>
+Public Class ToolsIZTests
+    Implements IDisposable
+
+    Private ReadOnly _dir As String = IO.Path.Combine(IO.Path.GetTempPath(), "toolsiz_" & Guid.NewGuid().ToString("N"))
+
+    Public Sub New()
+        IO.Directory.CreateDirectory(_dir)
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        IO.Directory.Delete(_dir, True)
+    End Sub
+
+    ''' <summary>The tool's parameters with values set from texts, as the host fills them.</summary>
+    Private Shared Function Parameters(tool As IGPFunction, ParamArray texts As String()) As IArray
+        Dim params As IArray = tool.ParameterInfo
+        For i As Integer = 0 To texts.Length - 1
+            CType(params.Element(i), IGPParameter).Value.SetAsText(texts(i))
+        Next
+        Return params
+    End Function
+
+    <Fact>
+    Public Sub RotateShapesBuildsTheSchemaOfAFolderOutputAndRefusesOneInAMissingFolder()
+        Dim fields As IFieldsEdit = New FieldsClass
+        Dim oid As IFieldEdit = New FieldClass
+        oid.Name = "FID" : oid.Type = esriFieldType.esriFieldTypeOID
+        fields.AddField(oid)
+        Dim geometryDef As IGeometryDefEdit = New GeometryDefClass
+        geometryDef.GeometryType = esriGeometryType.esriGeometryPolygon
+        Dim shape As IFieldEdit = New FieldClass
+        shape.Name = "Shape" : shape.Type = esriFieldType.esriFieldTypeGeometry : shape.GeometryDef = geometryDef
+        fields.AddField(shape)
+        Dim ws As IFeatureWorkspace = New ShapefileWorkspaceFactory().OpenFromFile(_dir, 0)
+        ws.CreateFeatureClass("parcels", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim input = IO.Path.Combine(_dir, "parcels.shp")
+        Dim tool As IGPFunction = New JalneVik.LORBEVANRotateShapes()
+
+        Dim params = Parameters(tool, input, IO.Path.Combine(_dir, "turned.shp"), "30")
+        Dim messages = tool.Validate(params, True, New GPEnvironmentManager)
+
+        Assert.False(messages.GetMessage(1).IsError)
+        Dim output As IDETable = CType(CType(params.Element(1), IGPParameter).Value, IDETable)
+        Assert.Equal(esriGeometryType.esriGeometryPolygon, CType(output, IDEFeatureClass).ShapeType)
+        Assert.NotEqual(-1, output.Fields.FindField(App.ResourceLoader.GetString("LORBEVANTool_ORIG_FID")))
+
+        params = Parameters(tool, input, IO.Path.Combine(_dir, "missing", "turned.shp"), "30")
+        messages = tool.Validate(params, True, New GPEnvironmentManager)
+
+        Assert.True(messages.GetMessage(1).IsError)
+    End Sub
+
+End Class
