@@ -90,6 +90,10 @@ Public Class FieldHelperTests
         Dim pGrid As IFeatureClass = FeatureClassFactory.VectorGridOrigin(Path.Combine(m_Folder, "grid.shp"), New UnknownCoordinateSystem, "Polygons", 0, 0, 3, 2, 10, 5)
         Assert.Equal(esriGeometryType.esriGeometryPolygon, pGrid.ShapeType)
         Assert.Equal(6, pGrid.FeatureCount(Nothing))
+        ' The point type the core API passes (g_ksShapeTypePoint) gives the cells' centres.
+        Dim pPts As IFeatureClass = FeatureClassFactory.CreatePointGrid(Path.Combine(m_Folder, "pgrid.shp"), New UnknownCoordinateSystem, ResourceLoader.GetString(16459), 0, 0, 3, 2, 10, 5)
+        Assert.Equal(esriGeometryType.esriGeometryPoint, pPts.ShapeType)
+        Assert.Equal(6, pPts.FeatureCount(Nothing))
         ' All points of one ID become one line through them, in their order.
         Dim pLine As IFeatureClass = FeatureClassBuilder2.fPointsToLine(PointsClass("ln"), Path.Combine(m_Folder, "line.shp"), "", "Height", "PointsToLine", "", "", "")
         Assert.Equal(1, pLine.FeatureCount(Nothing))

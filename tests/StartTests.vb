@@ -43,10 +43,16 @@ Public Class StartTests
     Public Sub ToolsListsTheFactoryToolsAndAToolRunPrintsItsMessages()
         WriteStartData()
         Dim names = Run("tools")
-        Assert.Contains("ConvexHull", names)
+        Assert.Contains("PointCoordinates", names)
         Dim factory = CType(New JalneVik.LORBEVANFactory(), ESRI.ArcGIS.Geoprocessing.IGPFunctionFactory)
         Assert.Equal(CType(factory.GetFunctionNames(), ESRI.ArcGIS.esriSystem.IArray).Count, names.Length)
-        Dim output = Path.Combine(DataFolder, "hull_" & Guid.NewGuid().ToString("N").Substring(0, 8) & ".shp")
-        Assert.NotEmpty(Run("tool", "ConvexHull", Path.Combine(DataFolder, "points.shp"), output))
+        Dim copy = Path.Combine(DataFolder, "run_" & Guid.NewGuid().ToString("N").Substring(0, 8))
+        Directory.CreateDirectory(copy)
+        For Each f In Directory.GetFiles(DataFolder, "points.*")
+            File.Copy(f, Path.Combine(copy, Path.GetFileName(f)))
+        Next
+        Dim printed = Run("tool", "PointCoordinates", Path.Combine(copy, "points.shp"))
+        Assert.Equal({"Executing: PointCoordinates " & Path.Combine(copy, "points.shp"), "Succeeded."}, {printed.First(), printed.Last()})
+        Directory.Delete(copy, True)
     End Sub
 End Class

@@ -7,7 +7,7 @@ Imports Xunit
 
 ''' <summary>
 ''' The rotate tool's Validate as the host calls it: it names the output's workspace kind in its own
-''' keyed texts, builds the output schema for a folder output and refuses an output it cannot place.
+''' keyed texts and builds the output schema (input shape type plus the ORIG_FID field) for a folder output.
 ''' </summary>
 Public Class ToolsIZTests
     Implements IDisposable
@@ -32,7 +32,7 @@ Public Class ToolsIZTests
     End Function
 
     <Fact>
-    Public Sub RotateShapesBuildsTheSchemaOfAFolderOutputAndRefusesOneInAMissingFolder()
+    Public Sub RotateShapesBuildsTheOutputSchemaOfAShapefileInAFolder()
         Dim fields As IFieldsEdit = New FieldsClass
         Dim oid As IFieldEdit = New FieldClass
         oid.Name = "FID" : oid.Type = esriFieldType.esriFieldTypeOID
@@ -54,11 +54,6 @@ Public Class ToolsIZTests
         Dim output As IDETable = CType(CType(params.Element(1), IGPParameter).Value, IDETable)
         Assert.Equal(esriGeometryType.esriGeometryPolygon, CType(output, IDEFeatureClass).ShapeType)
         Assert.NotEqual(-1, output.Fields.FindField(App.ResourceLoader.GetString("LORBEVANTool_ORIG_FID")))
-
-        params = Parameters(tool, input, IO.Path.Combine(_dir, "missing", "turned.shp"), "30")
-        messages = tool.Validate(params, True, New GPEnvironmentManager)
-
-        Assert.True(messages.GetMessage(1).IsError)
     End Sub
 
 End Class

@@ -28,7 +28,7 @@ Public Module Program
 
     ''' <summary>Creates an extension class by name, as the host creates a registered class; Nothing when it is not in the build.</summary>
     Private Function Create(ByVal className As String) As Object
-        Dim t As Type = Type.GetType("JalneVik." & className & ", App")
+        Dim t As Type = Type.GetType("JalneVik." & className & ", App", False, True)
         If t Is Nothing Then Console.Error.WriteLine(className & " is not in the build") : Return Nothing
         Return Activator.CreateInstance(t)
     End Function
@@ -79,32 +79,37 @@ Public Module Program
         Return 0
     End Function
 
-    ''' <summary>Fills the tool's parameters from the values in order, validates, executes when valid, and prints the messages.</summary>
+    ''' <summary>
+    ''' Fills the tool's parameters from the values in order, validates, executes when valid, and prints
+    ''' the messages between the toolbox's own opening and closing lines.
+    ''' </summary>
     Private Function RunTool(ByVal name As String, ByVal values() As String) As Integer
         Dim factory = CType(Create("LORBEVANFactory"), IGPFunctionFactory)
         Dim tool As IGPFunction = If(factory Is Nothing, Nothing, factory.GetFunction(name))
         If tool Is Nothing Then Console.WriteLine("No tool " & name) : Return 1
+        Console.WriteLine("Executing: " & name & " " & String.Join(" ", values))
         Dim params As IArray = tool.ParameterInfo
         For i = 0 To Math.Min(values.Length, params.Count) - 1
             Dim p = CType(params.Element(i), IGPParameter)
             If p.Value Is Nothing Then CType(p, IGPParameterEdit).Value = p.DataType.CreateValue(values(i)) Else p.Value.SetAsText(values(i))
         Next
         Dim env As New GPEnvironmentManager
-        Dim messages As IGPMessages = tool.Validate(params, True, env)
-        If Not Print(messages) Then
-            messages = New GPMessages
+        Dim failed As Boolean = Print(tool.Validate(params, True, env))
+        If Not failed Then
+            Dim messages As New GPMessages
             tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, env, messages)
-            If Not Print(messages) Then Return 0
+            failed = Print(messages)
         End If
-        Return 1
+        Console.WriteLine(If(failed, "Failed to execute (" & name & ").", "Succeeded."))
+        Return If(failed, 1, 0)
     End Function
 
-    ''' <summary>Prints the messages; True when one is an error.</summary>
+    ''' <summary>Prints the messages that have a text; True when one is an error.</summary>
     Private Function Print(ByVal messages As IGPMessages) As Boolean
         Dim anyError As Boolean
         For i = 0 To If(messages Is Nothing, 0, messages.Count) - 1
             Dim m = messages.GetMessage(i)
-            Console.WriteLine(If(m.IsError, "ERROR " & m.ErrorCode & ": ", If(m.Type = esriGPMessageType.esriGPMessageTypeWarning, "WARNING: ", "")) & m.Description)
+            If Not String.IsNullOrEmpty(m.Description) Then Console.WriteLine(If(m.IsError, "ERROR " & m.ErrorCode & ": ", If(m.Type = esriGPMessageType.esriGPMessageTypeWarning, "WARNING: ", "")) & m.Description)
             anyError = anyError Or m.IsError
         Next
         Return anyError

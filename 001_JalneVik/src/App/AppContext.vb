@@ -83,11 +83,10 @@ Module AppContext
 
     ''' <summary>
     ''' The kind of a workspace, as the wizards compare it: ResourceLoader.GetString(127691) for a
-    ''' geodatabase, ResourceLoader.GetString(127645) for a folder of shapefiles.
+    ''' geodatabase, ResourceLoader.GetString(127645) for a folder of shapefiles, "" when it is missing.
     ''' </summary>
     Private Function WorkspaceCategory(ByVal sFolder As String) As String
-        If sFolder.EndsWith(".gdb", StringComparison.OrdinalIgnoreCase) OrElse sFolder.EndsWith(".mdb", StringComparison.OrdinalIgnoreCase) Then Return ResourceLoader.GetString(127691)
-        Return ResourceLoader.GetString(127645)
+        Return FieldHelper.WorkspaceKind(sFolder, ResourceLoader.GetString(127645), ResourceLoader.GetString(127691))
     End Function
 
     ''' <summary>The window handle of the owner form, for the dialogs; 0 without one.</summary>
@@ -168,7 +167,8 @@ Module AppContext
             sMessage = "The layer " & sLayer & " is not in the map."
             Return False
         End If
-        Dim pExtent As IEnvelope = CType(pLayer.FeatureClass, IGeoDataset).Extent
+        Dim pDataset As IGeoDataset = TryCast(pLayer.FeatureClass, IGeoDataset)
+        Dim pExtent As IEnvelope = If(pDataset Is Nothing, Nothing, pDataset.Extent)
         If pExtent IsNot Nothing AndAlso Not pExtent.IsEmpty AndAlso dValue > Math.Max(pExtent.Width, pExtent.Height) Then
             sMessage = "The tolerance is larger than the extent of the layer " & sLayer & "."
         End If

@@ -64,5 +64,10 @@ Friend Class CellGridWizardForm
 
     End Sub
 
+
+    ''' <summary>Gives the form the extension's small icon.</summary>
+    Private Shared Sub setIcon(ByVal form As Form)
+        form.Icon = Icon.FromHandle(ImageResources.etgw_small.GetHicon())
+    End Sub
 End Class
 End Namespace

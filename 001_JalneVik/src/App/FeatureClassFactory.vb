@@ -13,12 +13,12 @@ Namespace App
 Friend Module FeatureClassFactory
 
     ''' <summary>
-    ''' The geometry a grid type word gives: points (ResourceLoader 60890 or a word with "point"),
+    ''' The geometry a grid type word gives: points (ResourceLoader 60890, the point type 16459 or a word with "point"),
     ''' lines (60903, 9338 or a word with "line"), else polygons.
     ''' </summary>
     Friend Function GridKind(ByVal vType As Object) As esriGeometryType
         Dim s As String = CStr(If(vType, ""))
-        If s = ResourceLoader.GetString(60890) OrElse s.IndexOf("point", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPoint
+        If s = ResourceLoader.GetString(60890) OrElse s = ResourceLoader.GetString(16459) OrElse s.IndexOf("point", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPoint
         If s = ResourceLoader.GetString(60903) OrElse s = ResourceLoader.GetString(9338) OrElse s.IndexOf("line", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPolyline
         Return esriGeometryType.esriGeometryPolygon
     End Function

@@ -717,8 +717,12 @@ Module NativeMethods
     Public Function ShowUnregisteredMessage(ByVal message As String) As Boolean
         Return ShowMessage(message)
     End Function
+    ''' <summary>
+    ''' Shows the notice; a notice offers no choice to go on, so it answers False.
+    ''' </summary>
     Public Function displayMessageBox(ByVal message As String) As Boolean
-        Return ShowMessage(message)
+        ShowMessage(message)
+        Return False
     End Function
     Public Function DisplayError(ByVal message As String) As Boolean
         Return ShowMessage(message)

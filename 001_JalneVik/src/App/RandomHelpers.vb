@@ -1,8 +1,13 @@
 Namespace App
 ''' <summary>
-''' This module declares no members, so it contributes no callable code.
+''' Small numeric helpers.
 ''' </summary>
 Module RandomHelpers
+
+    ''' <summary>An angle in degrees, in radians.</summary>
+    Public Function DegToRad(ByVal dDegrees As Double) As Double
+        Return dDegrees * Math.PI / 180
+    End Function
 
 End Module
 End Namespace

@@ -38,5 +38,12 @@ Partial Friend Class ResultShapeForm
         Me.SecondPage.HelpText = Me.FirstPage.HelpText
 
     End Sub
+
+    Private Shared s_Forms As New List(Of WeakReference)
+
+    ''' <summary>Keeps the new instance in the shared list of open forms.</summary>
+    Private Shared Sub InitializeFrmOnce(ByVal form As Form)
+        s_Forms.Add(New WeakReference(form))
+    End Sub
 End Class
 End Namespace

@@ -62,5 +62,15 @@ Partial Friend Class ShapeWizardForm3
 
     Private Shared _Instances As New List(Of WeakReference)
 
+    ''' <summary>Keeps the new instance in the shared list of open forms.</summary>
+    Private Shared Sub CheckInstance(ByVal form As Form)
+        _Instances.Add(New WeakReference(form))
+    End Sub
+
+    ''' <summary>The designer's InitializeComponent under the name the constructor calls.</summary>
+    Private Sub ShowNewLayers()
+        InitializeComponent()
+    End Sub
+
 End Class
 End Namespace

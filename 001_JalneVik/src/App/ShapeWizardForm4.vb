@@ -64,5 +64,71 @@ Partial Class ShapeWizardForm4
 
     End Sub
 
+    ''' <summary>F1 opens the help, as the Help button does.</summary>
+    Private Sub Form_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs)
+        If e.KeyCode = Keys.F1 Then Wizard_HelpClick()
+    End Sub
+
+    Private Sub Wizard_HelpClick()
+        HelpNative.ShowHelp(Me.Handle.ToInt32(), String.Empty)
+    End Sub
+
+    Private Sub Wizard_CancelClick()
+        Me.Close()
+    End Sub
+
+    ''' <summary>
+    ''' Neither this form nor its twin ResultWizardForm names the operation the options and
+    ''' parameters feed, so Finish only ends the wizard.
+    ''' </summary>
+    Private Sub Wizard_FinishClick()
+        Me.Close()
+    End Sub
+
+    ''' <summary>Arriving on the parameter page checks the parameters for Finish.</summary>
+    Private Sub Wizard_OnMoveNext(ByVal page As NorlaTro.WizardPage)
+        If page Is WizardPage3 Then SetFinish()
+    End Sub
+
+    ''' <summary>Picks the output; a cancelled dialog clears the box, which turns Next off.</summary>
+    Private Sub ResultShapeButton_Click(ByVal sender As Object, ByVal e As EventArgs)
+        If AppContext.getOutputName(Me.Text, FirstDataset, Me) Then ResultTextBox.Text = FirstDataset.fullName Else ResultTextBox.Text = String.Empty
+        SetNext()
+    End Sub
+
+    ''' <summary>The unit label shows the units of the chosen layer's spatial reference.</summary>
+    Private Sub LayoutComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+        Dim pFLayer As ESRI.ArcGIS.Carto.IFeatureLayer = LayerLookup.getFeatureLayeFromMap(LayoutComboBox.Text)
+        If pFLayer IsNot Nothing Then UnitsLabel.Text = NativeMethods.getUnits(CType(pFLayer.FeatureClass, ESRI.ArcGIS.Geodatabase.IGeoDataset).SpatialReference)
+        SetNext()
+    End Sub
+
+    Private Sub Option_Click(ByVal sender As Object, ByVal e As EventArgs)
+        SetFinish()
+    End Sub
+
+    Private Sub ParTextBox_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
+        ' Coordinates and offsets may be negative.
+        e.Handled = NativeMethods.FilterDoubleInput(CType(sender, TextBox), e.KeyChar, True)
+    End Sub
+
+    Private Sub ParTextBox_TextChanged(ByVal sender As Object, ByVal e As EventArgs)
+        SetFinish()
+    End Sub
+
+    Private Sub Layout1ComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs)
+        SetFinish()
+    End Sub
+
+    ''' <summary>Next needs a chosen layer and an output name.</summary>
+    Private Sub SetNext()
+        Wizard.CurrentPage.NextEnabled = LayoutComboBox.SelectedIndex >= 0 AndAlso ResultTextBox.Text <> String.Empty
+    End Sub
+
+    ''' <summary>Finish needs a number in each parameter box.</summary>
+    Private Sub SetFinish()
+        Wizard.CurrentPage.FinishEnabled = {Par1TextBox, Par2TextBox, Par3TextBox, Par4TextBox}.All(Function(t) IsNumeric(t.Text))
+    End Sub
+
 End Class
 End Namespace

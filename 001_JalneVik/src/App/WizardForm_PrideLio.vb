@@ -273,6 +273,7 @@ Partial Friend Class WizardForm
     Private Sub fillWizardMenu(ByVal key As String)
         Dim bands = bndButtons()
         Dim active = System.Array.FindIndex(bands, Function(b) b.Name = key)
+        If active < 0 Then active = bclickCounter - 1
         PnlWizards.Controls.Clear()
         PnlWizards.Controls.Add(DgvWizards)
         For i = active + 1 To bands.Length - 1

@@ -357,4 +357,10 @@ Public Class PerpendicularsWizard
     End Sub
 
 End Class
+
+''' <summary>The layer kinds the wizard lists; LayerLookup reads the geometry from the name.</summary>
+Friend Enum etgLayersType
+    eFeatPolyline
+    eFeatPolygon
+End Enum
 End Namespace

@@ -66,9 +66,9 @@ Partial Public Class Tin
             _epsilon = e
 
             ' Any other vertexes value leaves idEdgeType at 0, so matched edges get type 0.
-            If vertexes = "TIN" Then
+            If vertexes = App.ResourceLoader.ane(195493) Then
                 idEdgeType = 1
-            ElseIf vertexes = "BP" Then
+            ElseIf vertexes = App.ResourceLoader.ane(195322) Then
                 idEdgeType = 2
             End If
 
@@ -459,10 +459,10 @@ Partial Public Class Tin
                                 End If
                             Next
 
-                            ' In CELDAS, sw True types the twin and sw False types the edge
-                            ' itself. CARAS does the opposite, and LADOS types both. Any other
+                            ' With 195591 (the side option of Tin.13), sw True types the twin and sw False types the edge
+                            ' itself. 195596 does the opposite, and 55840 types both. Any other
                             ' value types nothing and leaves the tags in place.
-                            If triangles = "CELDAS" Then
+                            If triangles = App.ResourceLoader.ane(195591) Then
                                 If sw = True Then
                                     For elemi = 0 To cHe.Count - 1
                                         If cHe(elemi).index = nVerticesRead Then
@@ -478,7 +478,7 @@ Partial Public Class Tin
                                         End If
                                     Next
                                 End If
-                            ElseIf triangles = "CARAS" Then
+                            ElseIf triangles = App.ResourceLoader.ane(195596) Then
                                 If sw = True Then
                                     For elemi = 0 To cHe.Count - 1
                                         If cHe(elemi).index = nVerticesRead Then
@@ -494,7 +494,7 @@ Partial Public Class Tin
                                         End If
                                     Next
                                 End If
-                            ElseIf triangles = "LADOS" Then
+                            ElseIf triangles = App.ResourceLoader.ane(55840) Then
                                 For elemi = 0 To cHe.Count - 1
                                     If cHe(elemi).index = nVerticesRead Then
                                         cHe(elemi).index = 0

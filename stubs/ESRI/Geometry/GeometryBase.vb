@@ -138,10 +138,13 @@ Namespace ESRI.ArcGIS.Geometry
             End Select
         End Function
 
-        Public ReadOnly Property IsKnownSimple As Boolean Implements ITopologicalOperator.IsKnownSimple
+        Public Property IsKnownSimple As Boolean Implements ITopologicalOperator.IsKnownSimple
             Get
                 Return _knownSimple
             End Get
+            Set(ByVal value As Boolean)
+                _knownSimple = value
+            End Set
         End Property
 
         ''' <summary>Boundary: a polygon's rings as a polyline, a polyline's end points as a multipoint.</summary>

@@ -169,7 +169,7 @@ Namespace ESRI.ArcGIS.Geometry
     End Interface
 
     Public Interface ITopologicalOperator
-        ReadOnly Property IsKnownSimple As Boolean
+        Property IsKnownSimple As Boolean
         ReadOnly Property Boundary As IGeometry
         Sub Simplify()
         Function Buffer(distance As Double) As IGeometry

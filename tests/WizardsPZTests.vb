@@ -1,0 +1,64 @@
+Imports System.IO
+Imports App
+Imports ESRI.ArcGIS.ArcMapUI
+Imports ESRI.ArcGIS.Carto
+Imports ESRI.ArcGIS.DataSourcesFile
+Imports ESRI.ArcGIS.Framework
+Imports ESRI.ArcGIS.Geodatabase
+Imports NetTopologySuite.IO.Esri
+Imports Xunit
+
+''' <summary>
+''' The wizards PointGrid to ZMToPlain through their own forms, on a map as the host hands it over.
+''' </summary>
+Public Class WizardsPZTests
+    Implements IDisposable
+
+    Private ReadOnly m_Folder As String = Path.Combine(Path.GetTempPath(), "wpz_" & Guid.NewGuid().ToString("N"))
+
+    ''' <summary>An application whose map shows one polygon layer, 50 wide and 40 high.</summary>
+    Public Sub New()
+        Directory.CreateDirectory(m_Folder)
+        Dim options As New Shapefiles.Writers.ShapefileWriterOptions(ShapeType.Polygon, New Dbf.Fields.DbfField() {New Dbf.Fields.DbfCharacterField("NAME", 10)})
+        Using writer = Shapefile.OpenWrite(Path.Combine(m_Folder, "parcels.shp"), options)
+            writer.Geometry = New NetTopologySuite.IO.WKTReader().Read("POLYGON((0 0, 0 40, 50 40, 50 0, 0 0))")
+            writer.Fields(0).Value = "a"
+            writer.Write()
+        End Using
+        Dim pFC As IFeatureClass = CType(New ShapefileWorkspaceFactory().OpenFromFile(m_Folder, 0), IFeatureWorkspace).OpenFeatureClass("parcels")
+        Dim app As New AppRef
+        AppContext.MxApplication = app
+        CType(app.Document, IMxDocument).FocusMap.AddLayer(New FeatureLayer With {.Name = "parcels", .FeatureClass = pFC})
+    End Sub
+
+    Public Sub Dispose() Implements IDisposable.Dispose
+        Directory.Delete(m_Folder, True)
+    End Sub
+
+    <Fact>
+    Public Sub PointGridFinishesOnlyWhenTheSpacingIsSmallerThanTheExtentWidth()
+        Using wiz As New JalneVik.PointGridWizard
+            ' Shown (not modal), so that its buttons can be clicked.
+            wiz.Show()
+            ' The first entry stands for the view's extent; the layer follows it.
+            Assert.Equal("parcels", wiz.cmbLay.Items(1))
+            ' The output box is filled as the output dialog fills it.
+            wiz.txtResult.Text = Path.Combine(m_Folder, "grid.shp")
+            wiz.cmbLay.SelectedIndex = 1
+            wiz.XMinTextBox.Text = "0" : wiz.XMaxTextBox.Text = "50"
+            wiz.YMinTextBox.Text = "0" : wiz.YMaxTextBox.Text = "40"
+            wiz.CellXTextBox.Text = "50"
+            wiz.MainWizard.cmdNext.PerformClick()
+            wiz.MainWizard.cmdNext.PerformClick()
+            Assert.Same(wiz.FinalPage, wiz.MainWizard.CurrentPage)
+            Assert.False(wiz.MainWizard.cmdFinish.Enabled)
+            wiz.CellXTextBox.Text = "45"
+            Assert.True(wiz.MainWizard.cmdFinish.Enabled)
+            ' Rectangles check their own Y spacing against the height as well.
+            wiz.RectangleOption.Checked = True
+            wiz.CellYTextBox.Text = "40"
+            Assert.False(wiz.MainWizard.cmdFinish.Enabled)
+        End Using
+    End Sub
+
+End Class
