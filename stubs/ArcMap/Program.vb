@@ -11,9 +11,14 @@ Imports ESRI.ArcGIS.SystemUI
 Imports ESRI.ArcGIS.ADF.BaseClasses
 
 Public Module Program
-    ''' <summary>The extension's command bars and commands, by class, as the host has them registered.</summary>
-    Private ReadOnly Bars() As String = {"ETGWToolbar", "ETGWMenu"}
-    Private ReadOnly Commands() As String = {"CYVOVOCommand", "CYVOVOAbout", "CYVOVOAlternative", "ETGWHelp", "ETGWPurchase", "ETGWRegister", "ETGWRequest", "ETGWSettings", "ETGWViewLog"}
+    ''' <summary>The extension's command bars and commands, created by their classes as the host creates its registered ones.</summary>
+    Private Function Bars() As BaseCommandBar()
+        Return {New JalneVik.ETGWToolbar, New JalneVik.ETGWMenu}
+    End Function
+    Private Function Commands() As ICommand()
+        Return {New JalneVik.CYVOVOCommand, New JalneVik.CYVOVOAbout, New JalneVik.CYVOVOAlternative, New JalneVik.ETGWHelp, New JalneVik.ETGWPurchase,
+                New JalneVik.ETGWRegister, New JalneVik.ETGWRequest, New JalneVik.ETGWSettings, New JalneVik.ETGWViewLog}
+    End Function
 
     ''' <summary>
     ''' No arguments or shapefiles: the main window. "tools": the factory's tool names. "tool NAME
@@ -24,13 +29,6 @@ Public Module Program
         If args.Length > 1 AndAlso args(0) = "tool" Then Return RunTool(args(1), args.Skip(2).ToArray())
         Application.Run(MainWindow(args))
         Return 0
-    End Function
-
-    ''' <summary>Creates an extension class by name, as the host creates a registered class; Nothing when it is not in the build.</summary>
-    Private Function Create(ByVal className As String) As Object
-        Dim t As Type = Type.GetType("JalneVik." & className & ", App", False, True)
-        If t Is Nothing Then Console.Error.WriteLine(className & " is not in the build") : Return Nothing
-        Return Activator.CreateInstance(t)
     End Function
 
     ''' <summary>The map's layers in a list, a bar with the command bars' captions, a button a command and the embedded tool control.</summary>
@@ -47,13 +45,10 @@ Public Module Program
             map.AddLayer(layer)
             toc.Items.Add(layer.Name)
         Next
-        For Each name In Bars
-            Dim cmdBar = CType(Create(name), BaseCommandBar)
-            If cmdBar IsNot Nothing Then bar.Controls.Add(New Label With {.Text = cmdBar.Caption, .AutoSize = True})
+        For Each cmdBar In Bars()
+            bar.Controls.Add(New Label With {.Text = cmdBar.Caption, .AutoSize = True})
         Next
-        For Each name In Commands
-            Dim cmd = CType(Create(name), ICommand)
-            If cmd Is Nothing Then Continue For
+        For Each cmd In Commands()
             cmd.OnCreate(app)
             Dim btn As New Button With {.Text = cmd.Caption, .Image = cmd.Bitmap, .AutoSize = True, .Enabled = cmd.Enabled}
             AddHandler btn.Click, Sub() cmd.OnClick()
@@ -70,8 +65,7 @@ Public Module Program
 
     ''' <summary>Prints the name of each tool the factory lists.</summary>
     Private Function ListTools() As Integer
-        Dim factory = CType(Create("LORBEVANFactory"), IGPFunctionFactory)
-        If factory Is Nothing Then Return 1
+        Dim factory As IGPFunctionFactory = New JalneVik.LORBEVANFactory
         Dim names = CType(factory.GetFunctionNames(), IArray)
         For i = 0 To names.Count - 1
             Console.WriteLine(CType(names.Element(i), IGPName).Name)
@@ -84,8 +78,8 @@ Public Module Program
     ''' the messages between the toolbox's own opening and closing lines.
     ''' </summary>
     Private Function RunTool(ByVal name As String, ByVal values() As String) As Integer
-        Dim factory = CType(Create("LORBEVANFactory"), IGPFunctionFactory)
-        Dim tool As IGPFunction = If(factory Is Nothing, Nothing, factory.GetFunction(name))
+        Dim factory As IGPFunctionFactory = New JalneVik.LORBEVANFactory
+        Dim tool As IGPFunction = factory.GetFunction(name)
         If tool Is Nothing Then Console.WriteLine("No tool " & name) : Return 1
         Console.WriteLine("Executing: " & name & " " & String.Join(" ", values))
         Dim params As IArray = tool.ParameterInfo
