@@ -185,7 +185,7 @@ Public Class BufferPolylinesWizard
         End If
 
         ' A Nothing result means failure. errorString may have been filled by the call.
-        resultClass = BufferBuilder.BufferPolylines(pLayFeatClass, layerName, outSide, flatEnds, dissolve, useNameField, bufferDistance, nameValue, errorString)
+        resultClass = BufferBuilder.BufferPolylines(pLayFeatClass, layerName, outSide, Not flatEnds, dissolve, useNameField, bufferDistance, nameValue, errorString)
         If resultClass IsNot Nothing Then
             LayerLookup.AddResultLayer(resultClass, pMap)
             checkForShp.ResultLabel.Text = "Buffer success can be closed "

@@ -30,9 +30,9 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Class GeometryDefClass : Inherits GeometryDef
     End Class
 
-    ''' <summary>A field's definition.</summary>
+    ''' <summary>A field's definition; as a tool's parameter value its text is the field's name.</summary>
     Public Class Field
-        Implements IFieldEdit, IClone
+        Implements IFieldEdit, IClone, IGPValue
         Private _alias As String
         Public Property Name As String = "" Implements IField.Name, IFieldEdit.Name, IFieldEdit.Name_2
         Public Property AliasName As String Implements IField.AliasName, IFieldEdit.AliasName
@@ -51,6 +51,25 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Property IsNullable As Boolean = True Implements IField.IsNullable, IFieldEdit.IsNullable
         Public Property DefaultValue As Object Implements IField.DefaultValue, IFieldEdit.DefaultValue
         Public Property GeometryDef As IGeometryDef Implements IField.GeometryDef, IFieldEdit.GeometryDef
+
+        Public ReadOnly Property DataType As IGPDataType Implements IGPValue.DataType
+            Get
+                Return New FieldType
+            End Get
+        End Property
+        Public Function GetAsText() As String Implements IGPValue.GetAsText
+            Return Name
+        End Function
+        Public Function SetAsText(text As String) As IGPMessage Implements IGPValue.SetAsText
+            Name = If(text, "").Trim
+            Return New GPMessage
+        End Function
+        Public Function IsEmpty() As Boolean Implements IGPValue.IsEmpty
+            Return Name = ""
+        End Function
+        Public Sub Empty() Implements IGPValue.Empty
+            Name = ""
+        End Sub
 
         Public Function Clone() As IClone Implements IClone.Clone
             Dim c = CType(MemberwiseClone(), Field)

@@ -29,7 +29,7 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub Add(message As IGPMessage)
         Sub AddWarning(description As String)
         Sub AddError(errorCode As Integer, description As String)
-        Sub ReplaceMessage(index As Integer, message As IGPMessage)
+        Sub ReplaceMessage(index As Integer, description As String)
         Sub ReplaceWarning(index As Integer, description As String)
         Sub ReplaceError(index As Integer, errorCode As Integer, description As String)
         Sub Clear()

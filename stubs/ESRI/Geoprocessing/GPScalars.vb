@@ -320,13 +320,13 @@ Namespace ESRI.ArcGIS.Geoprocessing
     End Class
 
     Public Interface IGPValueTableType
-        Sub AddDataType(dataType As IGPDataType, name As String, width As Integer, domain As IGPDomain)
+        Sub AddDataType(dataType As IGPDataType, name As String, width As Integer, controlCLSID As UID)
     End Interface
     ''' <summary>The type of a value table: its columns' types.</summary>
     Public Class GPValueTableType : Inherits GPDataType
         Implements IGPValueTableType
         Private ReadOnly _types As New List(Of IGPDataType)
-        Public Sub AddDataType(dataType As IGPDataType, name As String, width As Integer, domain As IGPDomain) Implements IGPValueTableType.AddDataType
+        Public Sub AddDataType(dataType As IGPDataType, name As String, width As Integer, controlCLSID As UID) Implements IGPValueTableType.AddDataType
             _types.Add(dataType)
         End Sub
         Protected Overrides Function NewValue() As IGPValue

@@ -43,17 +43,20 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub AddError(errorCode As Integer, description As String) Implements IGPMessages.AddError
             Add(New GPMessage(esriGPMessageType.esriGPMessageTypeError, errorCode, description))
         End Sub
-        Public Sub ReplaceMessage(index As Integer, message As IGPMessage) Implements IGPMessages.ReplaceMessage
+        Public Sub Replace(index As Integer, message As IGPMessage)
             While _list.Count <= index
                 _list.Add(New GPMessage)
             End While
             _list(index) = message
         End Sub
+        Public Sub ReplaceMessage(index As Integer, description As String) Implements IGPMessages.ReplaceMessage
+            Replace(index, New GPMessage(esriGPMessageType.esriGPMessageTypeInformative, 0, description))
+        End Sub
         Public Sub ReplaceWarning(index As Integer, description As String) Implements IGPMessages.ReplaceWarning
-            ReplaceMessage(index, New GPMessage(esriGPMessageType.esriGPMessageTypeWarning, 0, description))
+            Replace(index, New GPMessage(esriGPMessageType.esriGPMessageTypeWarning, 0, description))
         End Sub
         Public Sub ReplaceError(index As Integer, errorCode As Integer, description As String) Implements IGPMessages.ReplaceError
-            ReplaceMessage(index, New GPMessage(esriGPMessageType.esriGPMessageTypeError, errorCode, description))
+            Replace(index, New GPMessage(esriGPMessageType.esriGPMessageTypeError, errorCode, description))
         End Sub
         Public Sub Clear() Implements IGPMessages.Clear
             _list.Clear()
@@ -254,7 +257,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     ''' <summary>The type of a field parameter: its values are fields, named by their text.</summary>
     Public Class FieldType : Inherits GPDataType
         Protected Overrides Function NewValue() As IGPValue
-            Return CType(CObj(New Field), IGPValue)
+            Return New Field
         End Function
     End Class
     Public Class FieldTypeClass : Inherits FieldType
