@@ -98,5 +98,7 @@ Public Class FieldHelperTests
         Dim pLine As IFeatureClass = FeatureClassBuilder2.fPointsToLine(PointsClass("ln"), Path.Combine(m_Folder, "line.shp"), "", "Height", "PointsToLine", "", "", "")
         Assert.Equal(1, pLine.FeatureCount(Nothing))
         Assert.Equal(3, CType(pLine.Search(Nothing, False).NextFeature.Shape, IPointCollection).PointCount)
+        ' The generalize tool reads its input's geometry type by path, as GEOMETRY_POLYLINE.
+        Assert.Equal(ResourceLoader.GetString(9338), FieldHelper.SearchForFieldGeometryType(Path.Combine(m_Folder, "line.shp")))
     End Sub
 End Class

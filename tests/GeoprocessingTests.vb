@@ -83,4 +83,32 @@ Public Class GeoprocessingTests
         Assert.True(IO.File.Exists(polygons))
     End Sub
 
+    ''' <summary>
+    ''' Every tool the factory lists, as the toolbox opens it: its parameters are there, and validating them
+    ''' empty neither throws nor passes a tool that has a required input.
+    ''' </summary>
+    <Fact>
+    Public Sub EveryListedToolGivesItsParametersAndRejectsEmptyRequiredInputs()
+        Dim factory As IGPFunctionFactory = New LORBEVANFactory
+        Dim names = CType(factory.GetFunctionNames(), IArray)
+        Dim faults As New List(Of String)
+        For i As Integer = 0 To names.Count - 1
+            Dim name = CType(names.Element(i), IGPName).Name
+            Dim tool = factory.GetFunction(name)
+            If tool Is Nothing Then Continue For
+            Dim params = tool.ParameterInfo
+            If params Is Nothing Then faults.Add(name & ": no parameters") : Continue For
+            Try
+                Dim messages = tool.Validate(params, False, New GPEnvironmentManager)
+                Dim required = Enumerable.Range(0, params.Count).Select(Function(k) CType(params.Element(k), IGPParameter)).Any(
+                    Function(p) p.ParameterType = esriGPParameterType.esriGPParameterTypeRequired AndAlso p.Direction = esriGPParameterDirection.esriGPParameterDirectionInput)
+                If required AndAlso Not Enumerable.Range(0, messages.Count).Any(Function(k) messages.GetMessage(k).IsError) Then faults.Add(name & ": empty required input passes")
+            Catch ex As Exception
+                faults.Add(name & ": " & ex.GetType.Name & " " & ex.Message)
+            End Try
+        Next
+        Assert.True(names.Count > 100)
+        Assert.Empty(faults)
+    End Sub
+
 End Class

@@ -193,7 +193,7 @@ Friend Module FeatureClassBuilder2
             Dim pArea As IArea = CType(pShape, IArea)
             Return Circle(pArea.Centroid.X, pArea.Centroid.Y, Math.Sqrt(Math.Abs(pArea.Area) / Math.PI), pSR)
         ElseIf sKind = ResourceLoader.GetString(55801) Then
-            Return MinimumAreaRectangle(Vertices(pShape), pSR)
+            Return MinimumAreaRectangle(Vertices(CType(pShape, ITopologicalOperator).ConvexHull()), pSR)
         End If
         Return Nothing
     End Function
@@ -312,16 +312,18 @@ Friend Module FeatureClassBuilder2
     ''' <summary>
     ''' Every vertex of every shape as a point with its feature's attributes; the closing vertex of
     ''' a ring is left out, and repeated vertices too unless bDuplicates. Z and M are kept when
-    ''' bKeepZM. A sOption with "centr", "center" or "label" gives one point a feature instead.
+    ''' bKeepZM. A sOption with "centr", "center" or "label", or the centroid (9158) or label (9147)
+    ''' option, gives one point a feature instead: its centroid, or its label point.
     ''' </summary>
     Friend Function VerticesToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal sOption As Object = "", Optional ByVal bDuplicates As Boolean = False, Optional ByVal bKeepZM As Boolean = False) As IFeatureClass
         If pInFC Is Nothing Then Return Nothing
         Dim s As String = If(TypeOf sOption Is String, CStr(sOption).ToLowerInvariant(), "")
-        Dim bCentre As Boolean = s.Contains("centr") OrElse s.Contains("center") OrElse s.Contains("label")
+        Dim bLabel As Boolean = s.Contains("label") OrElse CStr(If(sOption, "")) = ResourceLoader.GetString(9147)
+        Dim bCentre As Boolean = bLabel OrElse s.Contains("centr") OrElse s.Contains("center") OrElse CStr(If(sOption, "")) = ResourceLoader.GetString(9158)
         Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry)
                                                                                           If bCentre Then
                                                                                               Dim e As IEnvelope = g.Envelope
-                                                                                              Return New IGeometry() {If(TypeOf g Is IArea, CType(g, IArea).Centroid, NewPoint((e.XMin + e.XMax) / 2, (e.YMin + e.YMax) / 2))}
+                                                                                              Return New IGeometry() {If(TypeOf g Is IArea, If(bLabel, CType(g, IArea).LabelPoint, CType(g, IArea).Centroid), NewPoint((e.XMin + e.XMax) / 2, (e.YMin + e.YMax) / 2))}
                                                                                           End If
                                                                                           Dim pts As List(Of IPoint) = Vertices(g)
                                                                                           If TypeOf g Is IPolygon AndAlso pts.Count > 1 AndAlso pts(0).X = pts(pts.Count - 1).X AndAlso pts(0).Y = pts(pts.Count - 1).Y Then pts.RemoveAt(pts.Count - 1)

@@ -652,10 +652,10 @@ Friend Module FieldHelper
         Return ParseToPath(sPath)
     End Function
     Public Function ET_StripFileNameOfIllegals(ByVal s As String) As String
-        Return WithoutSpecialCharacters(s)
+        Return WorkspaceKind(s, "Defined", "AddDate")
     End Function
     Public Function PathFeatureclass(ByVal s As String) As String
-        Return PathNormalizer.Normalize(s)
+        Return WorkspaceKind(s, "DisperseDist", "MinimumDist")
     End Function
     Public Function GetGDBasFGDBPath(ByVal sPath As String) As String
         Return If(WorkspaceKind(sPath, "", "gdb") = "", "", PathNormalizer.Normalize(sPath))
@@ -747,7 +747,7 @@ Friend Module FieldHelper
         Return WorkspaceKind(sPath, "Personal Geodatabase", "Personal Files")
     End Function
     Public Function ExtractWorkspace(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return WorkspaceKind(sPath, JalneVik.ToolTexts.c_sWALKTHROUGH, JalneVik.ToolTexts.c_sDRIVING_SPEEDS)
     End Function
     Public Function FeatureClassName(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
@@ -873,7 +873,7 @@ Friend Module FieldHelper
         Return GetWorkspaceType(sPath)
     End Function
     Public Function GetValueForDirectory(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return WorkspaceKind(sPath, My.Resources.Tables.FieldTypeStr, My.Resources.ParameterString.NumberValue)
     End Function
     Public Function GetWSPathFromPath(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
@@ -891,7 +891,7 @@ Friend Module FieldHelper
         Return WorkspaceKind(sPath, ".shp", ".gdb")
     End Function
     Public Function GetWorkspaceFromObjectName(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return WorkspaceKind(sPath, JalneVik.Resources.LORBEVANRandomPointsOnPolylines__40, JalneVik.Resources.LORBEVANRandomPointsOnPolylines__41)
     End Function
     Public Function GetWorkspaceFromPath(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
@@ -930,10 +930,11 @@ Friend Module FieldHelper
         Return GetWorkspaceType(sPath)
     End Function
     Public Function RightOne(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return WorkspaceKind(sPath, JalneVik.ToolTexts.mc_FeatureClass, JalneVik.ToolTexts.mc_CoverageBase)
     End Function
+    ''' <summary>The geometry type of the class at sPath as the callers compare it (NativeMethods.GetClassType); "" when there is none.</summary>
     Public Function SearchForFieldGeometryType(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return NativeMethods.GetClassType(GetFCFromPath(sPath))
     End Function
     Public Function SplitPath(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
@@ -954,7 +955,7 @@ Friend Module FieldHelper
         Return GetWorkspaceType(sPath)
     End Function
     Public Function getNameFromDBPath(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return WorkspaceKind(sPath, JalneVik.NameConste.ESRI_Shapefile, JalneVik.NameConste.File_GDB_Feature_Class)
     End Function
     Public Function getSaveMDTable(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)

@@ -33,9 +33,9 @@ Friend Module OutputBuilder
 #Region "Points: clean, thin, disperse"
     ''' <summary>
     ''' Keeps the first of points closer than dTol (0: at the same place), in the order of field
-    ''' sPriorityField (highest first) when given, else as stored.
+    ''' sPriorityField (highest first) when given, else as stored; with bDropped the others instead.
     ''' </summary>
-    Friend Function KeepApart(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, Optional ByVal sPriorityField As Object = Nothing) As IFeatureClass
+    Friend Function KeepApart(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, Optional ByVal sPriorityField As Object = Nothing, Optional ByVal bDropped As Boolean = False) As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn)
         If pInFC Is Nothing Then Return Nothing
         Dim kept As New List(Of IPoint), keep As New HashSet(Of Integer)
@@ -43,10 +43,16 @@ Friend Module OutputBuilder
             Dim p As IPoint = CType(f.Shape, IPoint)
             If kept.All(Function(q) Dist(p, q) > dTol) Then kept.Add(p) : keep.Add(f.OID)
         Next
-        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry) New IGeometry() {If(keep.Contains(f.OID), g, Nothing)})
+        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry) New IGeometry() {If(keep.Contains(f.OID) Xor bDropped, g, Nothing)})
     End Function
 
-    Public Function CleanPoints(ByVal vIn As Object, ByVal sOutFName As Object, ByVal vFlag As Object, ByVal vPrec As Object, ByVal pOther As Object) As IFeatureClass
+    ''' <summary>
+    ''' Keeps one of points at the same place (or within the precision vPrec). With vFlag set and a
+    ''' class name in vPrec (the wizard's and the API's duplicates class), the points dropped are
+    ''' written to that class, handed back in pOther.
+    ''' </summary>
+    Public Function CleanPoints(ByVal vIn As Object, ByVal sOutFName As Object, ByVal vFlag As Object, ByVal vPrec As Object, ByRef pOther As Object) As IFeatureClass
+        If CBool(If(vFlag, False)) AndAlso TypeOf vPrec Is String AndAlso Not IsNumeric(vPrec) AndAlso Trim(CStr(vPrec)) <> "" Then pOther = KeepApart(vIn, CStr(vPrec), 0, bDropped:=True)
         Return KeepApart(vIn, CStr(sOutFName), Num(vPrec, 0))
     End Function
     Public Function ThinPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal bFlag As Object, ByVal sField As Object) As IFeatureClass
@@ -90,14 +96,14 @@ Friend Module OutputBuilder
 #Region "Points along lines"
     ''' <summary>
     ''' Points every dStep along each line from its start (and its end), set off dOffset to the
-    ''' left, or to the right when sSide says "right" (both sides when it says "both"), each with
+    ''' left, or to the right when sSide is 55829 (both sides when it is 55840), each with
     ''' its distance along the line in STATION.
     ''' </summary>
     Friend Function Stations(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, Optional ByVal dOffset As Double = 0, Optional ByVal sSide As Object = "") As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn)
         If pInFC Is Nothing OrElse dStep <= 0 Then Return Nothing
-        Dim s As String = CStr(If(TypeOf sSide Is String, sSide, "")).ToLowerInvariant()
-        Dim sides As Double() = If(dOffset = 0, {0.0}, If(s.Contains("both"), {1.0, -1.0}, {If(s.Contains("right"), -1.0, 1.0)}))
+        Dim s As String = CStr(If(TypeOf sSide Is String, sSide, ""))
+        Dim sides As Double() = If(dOffset = 0, {0.0}, If(s = ResourceLoader.GetString(55840), {1.0, -1.0}, {If(s = ResourceLoader.GetString(55829), -1.0, 1.0)}))
         Dim rows As New List(Of Object())
         For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
             Dim pCurve As ICurve = CType(f.Shape, ICurve)
@@ -185,12 +191,12 @@ Friend Module OutputBuilder
         Return AgainstReference(vIn, vRef, sOutFName, dTol, 1)
     End Function
 
-    ''' <summary>The points where the lines of vIn cross or touch those of vRef, each once.</summary>
+    ''' <summary>The points where the lines of vIn cross or touch those of vRef (the outlines of polygons), each once.</summary>
     Public Function PointIntersection(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As Object, ByVal dTol As Double) As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn), pRefFC As IFeatureClass = ClassOf(vRef)
         If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
         Dim seen As New HashSet(Of String), rows As New List(Of Object())
-        Dim refs As List(Of IGeometry) = FeatureClassBuilder2.Features(pRefFC).Select(Function(f) f.ShapeCopy).ToList()
+        Dim refs As List(Of IGeometry) = FeatureClassBuilder2.Features(pRefFC).Select(Function(f) If(TypeOf f.Shape Is IPolygon, CType(f.Shape, ITopologicalOperator).Boundary, f.ShapeCopy)).ToList()
         For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
             For Each g As IGeometry In refs
                 If CType(f.Shape, IRelationalOperator).Disjoint(g) Then Continue For
@@ -231,19 +237,32 @@ Friend Module OutputBuilder
     ''' <summary>
     ''' Around each point, a regular polygon of iSides (a rectangle of width by height when iSides
     ''' is 0) turned by the angle; each size or angle is the value of the field of that name or
-    ''' the number given. A rectangle is centred on the point unless sLocation says "lower"/"left".
+    ''' the number given. A rectangle is centred on the point unless sLocation names a corner (CornerOf).
     ''' </summary>
     Friend Function ShapesAroundPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal vSize As Object, ByVal vHeight As Object, ByVal vAngle As Object, Optional ByVal sLocation As Object = "") As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn)
         If pInFC Is Nothing Then Return Nothing
-        Dim bCorner As Boolean = CStr(If(TypeOf sLocation Is String, sLocation, "")).ToLowerInvariant().Contains("lower")
+        Dim iCorner As Integer = CornerOf(sLocation)
         Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f As IFeature, g As IGeometry)
                                                                                                                 Dim p As IPoint = CType(g, IPoint)
                                                                                                                 Dim w As Double = FeatureClassBuilder2.NumberOr(f, vSize, Num(vSize, 0)), h As Double = FeatureClassBuilder2.NumberOr(f, vHeight, Num(vHeight, w)), a As Double = FeatureClassBuilder2.NumberOr(f, vAngle, Num(vAngle, 0))
                                                                                                                 If w <= 0 OrElse h <= 0 Then Return New IGeometry() {}
-                                                                                                                If iSides = 0 Then Return New IGeometry() {FeatureClassFactory.Cell(If(bCorner, p.X, p.X - w / 2), If(bCorner, p.Y, p.Y - h / 2), w, h, a, p.X, p.Y)}
+                                                                                                                If iSides = 0 Then Return New IGeometry() {FeatureClassFactory.Cell(p.X - If(iCorner < 0, w / 2, If(iCorner >= 2, w, 0)), p.Y - If(iCorner < 0, h / 2, If(iCorner = 1 OrElse iCorner = 2, h, 0)), w, h, a, p.X, p.Y)}
                                                                                                                 Return New IGeometry() {FeatureClassBuilder2.PolygonFrom(Enumerable.Range(0, iSides).Select(Function(k) New Double() {p.X + w * Math.Cos(a * Math.PI / 180 + k * 2 * Math.PI / iSides), p.Y + w * Math.Sin(a * Math.PI / 180 + k * 2 * Math.PI / iSides)}), Nothing)}
                                                                                                             End Function)
+    End Function
+
+    ''' <summary>
+    ''' The rectangle corner a point stands at: 0 lower left, 1 upper left, 2 upper right, 3 lower
+    ''' right, in the order the wizard's captions, the tool's codes (63444...) and the API's options
+    ''' (57565...) list them; -1 (the centre) for any other value.
+    ''' </summary>
+    Private Function CornerOf(ByVal vLocation As Object) As Integer
+        Dim s As String = CStr(If(TypeOf vLocation Is String, vLocation, ""))
+        For k As Integer = 0 To 3
+            If s = {"LL", "UL", "UR", "LR"}(k) OrElse s = ResourceLoader.GetString({63444, 63449, 63454, 63459}(k)) OrElse s = ResourceLoader.GetString({57565, 57584, 57603, 57624}(k)) Then Return k
+        Next
+        Return -1
     End Function
 
     Public Function PointsToRectangles(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal b1 As Object, ByVal sWField As Object, ByVal dH As Object, ByVal b2 As Object, ByVal sHField As Object, ByVal dA As Object, ByVal b3 As Object, ByVal sAField As Object, ByVal sLocation As Object) As IFeatureClass
@@ -253,7 +272,7 @@ Friend Module OutputBuilder
         Return ShapesAroundPoints(vIn, sOutFName, 0, dW, dH, dA, sLocation)
     End Function
     Public Function CreateRectanglesFromPoints(ByVal vIn As Object, ByVal sWField As Object, ByVal dW As Object, ByVal b1 As Object, ByVal sHField As Object, ByVal dH As Object, ByVal b2 As Object, ByVal sAField As Object, ByVal dA As Object, ByVal b3 As Object, ByVal sOutFName As String, ByVal sUnit As Object) As IFeatureClass
-        Return ShapesAroundPoints(vIn, sOutFName, 0, If(CStr(If(sWField, "")) <> "", sWField, dW), If(CStr(If(sHField, "")) <> "", sHField, dH), If(CStr(If(sAField, "")) <> "", sAField, dA))
+        Return ShapesAroundPoints(vIn, sOutFName, 0, If(CStr(If(sWField, "")) <> "", sWField, dW), If(CStr(If(sHField, "")) <> "", sHField, dH), If(CStr(If(sAField, "")) <> "", sAField, dA), sUnit)
     End Function
     Public Function CreateRegularPolygonsFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal sSizeRepresents As Object, ByVal dSize As Double, ByVal bGeometric As Object, ByVal sSizeField As Object, ByVal dAngle As Double) As IFeatureClass
         Return ShapesAroundPoints(vIn, sOutFName, Math.Max(3, iSides), If(CStr(If(sSizeField, "")) <> "", sSizeField, dSize), Nothing, dAngle)

@@ -242,6 +242,23 @@ Partial Friend Class WizardForm
         Return New Button() {BndPoints, BndConvert, BndPolygons, BndPolylines, BndAllocation, BndGeoproc, BndSampling, BndFields, BndLinRef, BndSurface, BndBasic, BndMisc, BndInout}
     End Function
 
+    ''' <summary>
+    ''' The function keys of the wizards that serve several functions (their constructor takes the key);
+    ''' each key is a row of its own. {Nothing} for a wizard of one function.
+    ''' </summary>
+    Private Shared Function wizardModes(ByVal wizName As String) As String()
+        Select Case wizName
+            Case "ClosestPoints" : Return {"Points2Lines", "Lines2Lines", "Lines2Points"}
+            Case "PointsToPolylinesZM" : Return {"PointsToLine", "PointsToArc", "Points to Polyline"}
+            Case "PolygonToPolyline" : Return {ResourceLoader.getLANG(141416), ResourceLoader.getLANG(141814), ResourceLoader.getLANG(141803)}
+            Case "FeaturesToEHPolygons" : Return {ResourceLoader.GetString(55572), ResourceLoader.GetString(55559), ResourceLoader.GetString(55537), "PolysToEH", "PtsToPolys", "ClipPolysWithPolys"}
+            Case "ClipErase" : Return {JalneVik.msVelriVan14136, JalneVik.msETGeowizConvertGPXFiles, JalneVik.msVelriVan4_2}
+            Case "DissolveEvents" : Return {ResourceLoader.GetString(142328), ResourceLoader.GetString(142394)}
+            Case "OverlayEvents" : Return {JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRformGeneric60), JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRformGeneric80)}
+        End Select
+        Return {Nothing}
+    End Function
+
     ''' <summary>The wizard class of a listed name; Nothing when it is not in the build.</summary>
     Private Shared Function wizardType(ByVal wizName As String) As Type
         Return GetType(WizardForm).Assembly.GetType("JalneVik." & wizName & "Wizard")
@@ -265,7 +282,9 @@ Partial Friend Class WizardForm
     Private Sub fillDataGridView(ByVal index As Integer)
         DgvWizards.Rows.Clear()
         For Each entry In wizGroups(index - 1).Split(" "c)
-            DgvWizards.Rows.Add(entry, If(wizardType(entry) Is Nothing, imageGrey, imageGreen))
+            For Each mode In wizardModes(entry)
+                DgvWizards.Rows(DgvWizards.Rows.Add(If(mode Is Nothing, entry, entry & " " & mode), If(wizardType(entry) Is Nothing, imageGrey, imageGreen))).Tag = mode
+            Next
         Next
     End Sub
 
@@ -284,13 +303,20 @@ Partial Friend Class WizardForm
         Next
     End Sub
 
-    ''' <summary>Opens the wizard of a row, modal.</summary>
+    ''' <summary>A new wizard of a row (given its function key when the row has one); Nothing when its class is not in the build.</summary>
+    Friend Function wizardOf(ByVal rowIndex As Integer) As Form
+        Dim row = DgvWizards.Rows(rowIndex)
+        Dim t = wizardType(CStr(row.Cells(0).Value).Split(" "c)(0))
+        If t Is Nothing Then Return Nothing
+        Return CType(Activator.CreateInstance(t, If(row.Tag Is Nothing, New Object() {}, {row.Tag})), Form)
+    End Function
+
+    ''' <summary>Opens the wizard of a row, modal; a wizard that closed itself while created (no layer to offer) is not shown.</summary>
     Private Sub openWizard(ByVal rowIndex As Integer)
         If rowIndex < 0 Or rowIndex >= DgvWizards.Rows.Count Then Exit Sub
-        Dim t = wizardType(CStr(DgvWizards.Rows(rowIndex).Cells(0).Value))
-        If t Is Nothing Then Exit Sub
         Try
-            CType(Activator.CreateInstance(t), Form).ShowDialog(Me)
+            Dim wiz = wizardOf(rowIndex)
+            If wiz IsNot Nothing AndAlso Not wiz.IsDisposed Then wiz.ShowDialog(Me)
         Catch ex As System.Reflection.TargetInvocationException
             MsgBox(ex.InnerException.Message)
         End Try
