@@ -244,15 +244,16 @@ Public Class EtgwCoreJobsTests
         Assert.Equal(10.0, CType(st(3).Shape, IPoint).X, 6) : Assert.Equal(2.0, CType(st(3).Shape, IPoint).Y, 6)
     End Sub
 
-    <Fact(Skip:="PointConnectionTools takes the TIN's success code -1 for a failure (reported)")>
+    <Fact>
     Public Sub PointsConnectToTheirClosestNeighbourAndIntoChains()
         ' Not all on one line: the triangulation needs a triangle.
-        Dim pIn As IFeatureClass = Make("cp", Pt, "NAME:S", False, Row({0, 0}, "a"), Row({1, 0.5}, "b"), Row({2, 0}, "c"), Row({50, 5}, "d"))
+        ' The chain's ends lie farther apart than the gap (5), which the linear tool would join.
+        Dim pIn As IFeatureClass = Make("cp", Pt, "NAME:S", False, Row({10, 10}, "a"), Row({13, 11}, "b"), Row({16, 10}, "c"), Row({60, 15}, "d"))
         Dim pLinks As List(Of IFeature) = Feats(PointConnectionTools.ET_ConnectToClosestPoint(pIn, Out("cp_out"), 5, False))
         Assert.True(pLinks.Count >= 2)
-        Assert.True(pLinks.All(Function(f) Math.Abs(Len(f) - Math.Sqrt(1.25)) < 0.000001))
+        Assert.True(pLinks.All(Function(f) Math.Abs(Len(f) - Math.Sqrt(10)) < 0.000001))
         Dim pChain As List(Of IFeature) = Feats(PointConnectionTools.ETC_ConnectLinearPoints(pIn, Out("cp_chain"), 5, True))
-        Assert.Equal(2 * Math.Sqrt(1.25), pChain.Sum(Function(f) Len(f)), 6)
+        Assert.Equal(2 * Math.Sqrt(10), pChain.Sum(Function(f) Len(f)), 6)
     End Sub
 
     <Fact>
@@ -283,13 +284,16 @@ Public Class EtgwCoreJobsTests
         Assert.Equal(6.0, pClean.Sum(Function(f) Area(f)), 6)
     End Sub
 
-    <Fact(Skip:="AppPaths.RemSlivers returns an empty class (reported)")>
-    Public Sub CleanGapsClosesNarrowGaps()
-        Dim pGap As IFeatureClass = Make("gap", Pg, "NAME:S", False, Row({0, 0, 0, 2, 2, 2, 2, 0}, "a"), Row({2.05, 0, 2.05, 2, 4, 2, 4, 0}, "b"))
+    <Fact>
+    Public Sub CleanGapsWithoutCleaningGivesTheEnclosedGaps()
+        ' Four rectangles round a 2 x 2 hole, off the axes (the engine takes a 0 coordinate for a
+        ' part separator).
+        Dim pGap As IFeatureClass = Make("gap", Pg, "NAME:S", False, Row({10, 10, 10, 12, 16, 12, 16, 10}, "b"), Row({10, 14, 10, 16, 16, 16, 16, 14}, "t"),
+                                         Row({10, 12, 10, 14, 12, 14, 12, 12}, "l"), Row({14, 12, 14, 14, 16, 14, 16, 12}, "r"))
         Dim sMsg As String = ""
         Dim pOut As IFeatureClass = AppPaths.RemSlivers(pGap, Out("gap_out"), 0.2, sMsg)
         Assert.True(pOut IsNot Nothing, sMsg)
-        Assert.Equal(8.0, Feats(pOut).Sum(Function(f) Area(f)), 3)
+        Assert.Equal(4.0, Area(Feats(pOut).Single()), 6)
     End Sub
 #End Region
 

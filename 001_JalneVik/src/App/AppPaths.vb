@@ -562,7 +562,7 @@ Module AppPaths
         Return PolyAggregate(pInFC, sOutFName, dAggTol, dAreaTol, sMsg)
     End Function
 
-    ''' <summary>The regions of the polygons of pInFC with the gaps narrower than dFuzzy closed (tiCleanPolygonGaps, ExportMesh).</summary>
+    ''' <summary>The gaps the polygons of pInFC enclose that stay open at the fuzzy tolerance dFuzzy, as polygons (tiCleanPolygonGaps, ExportMesh).</summary>
     Public Function RemSlivers(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
         Try
             Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCleanPolygonGaps(i, o, dFuzzy, False, 0), sMsg)

@@ -118,10 +118,10 @@ Partial Module PointConnectionTools
 
             Dim hEdges As New List(Of clsHEdge)
             Dim pTin As New JalneVik.Tin
-            ' A negative return means the triangulation failed. The function returns Nothing
+            ' Any return but -1 means the triangulation failed. The function returns Nothing
             ' without showing a message.
             Dim iret As Integer = pTin.TriangulateFeatureClass(pInFC, dLinearUnit, "")
-            If iret < 0 Then
+            If iret <> -1 Then
                 ETC_ConnectLinearPoints = Nothing
                 Exit Function
             End If
@@ -269,7 +269,7 @@ Partial Module PointConnectionTools
             ' This tool passes "ELEVATION" to the triangulation, while the linear, densify and
             ' road tools pass an empty string.
             Dim iret As Integer = pTin.TriangulateFeatureClass(pInFC, dLinearUnit, "ELEVATION")
-            If iret < 0 Then
+            If iret <> -1 Then
                 ET_ConnectToClosestPoint = Nothing
 
                 Exit Function
@@ -322,7 +322,7 @@ Partial Module PointConnectionTools
             Dim hEdges As New List(Of clsHEdge)
             Dim pTin As New JalneVik.Tin
             Dim iret As Integer = pTin.TriangulateFeatureClass(pInFC, dLinearUnit, "")
-            If iret < 0 Then
+            If iret <> -1 Then
                 ETC_DensifyPoints = Nothing
                 Exit Function
             End If
@@ -380,7 +380,7 @@ Partial Module PointConnectionTools
             Dim hEdges As New List(Of clsHEdge)
             Dim pTin As New JalneVik.Tin
             Dim iret As Integer = pTin.TriangulateFeatureClass(pInFC, dLinearUnit, "")
-            If iret < 0 Then
+            If iret <> -1 Then
                 ETC_ConnectRoadPoints = Nothing
                 Exit Function
             End If
@@ -432,7 +432,7 @@ Partial Module PointConnectionTools
             Dim hEdges As New List(Of clsHEdge)
             Dim pTin As New JalneVik.Tin
             Dim iret As Integer = pTin.TriangulateFeatureClass(pInFC, dLinearUnit, sWeightField)
-            If iret < 0 Then
+            If iret <> -1 Then
                 ETC_WeedPointsbyWeight = Nothing
                 Exit Function
             End If

@@ -432,6 +432,7 @@ Partial Public Class Tin
             _hList.Add(2)
             _hList.Add(-1)
 
+            If _dtriangles = 0 Then Return 1000099                            ' no data triangle (all points on one line): no hull to trace
             sv = _vList(1)
             currE = sv.Edge
             ' rotate around the corner vertex until a halfedge without twin is reached
@@ -450,9 +451,8 @@ Partial Public Class Tin
             tempE = cv.Edge.twinHE
             While Not lVM                                                       ' steps along the convex hull
                 ' This rotates around the current hull vertex until the half-edge lies in a data
-                ' triangle and its twin lies in a rim triangle. It only ends if such an edge
-                ' exists, so inDA must be set before this walk and the TIN must hold at least one
-                ' data triangle.
+                ' triangle and its twin lies in a rim triangle. Such an edge exists, as the TIN
+                ' holds at least one data triangle (checked above).
                 While Not (tempE.triangle.inDA > 0 And tempE.twinHE.triangle.inDA = 0)
                     tempE = tempE.twinHE.nextHE
                 End While                                                       ' halfedge in data triangle and twin is rim triangle
