@@ -247,6 +247,9 @@ Public Class CyvovoCoreJobsTests
         Assert.Equal(6, pTiles.Count)
         Assert.All(pTiles, Sub(f) Assert.Equal(100.0, Area(f.Shape), 6))
         Assert.Equal({30.0, 20.0}, {pTiles.Max(Function(f) f.Shape.Envelope.XMax), pTiles.Max(Function(f) f.Shape.Envelope.YMax)})
+        ' An area of 4 gives 2 by 2 tiles; from the upper left they go down.
+        Dim pDown = Feats(FeatureClassFactory.CreateTilesAtOrigin(Out("tilesdown"), New UnknownCoordinateSystem, g_ksShapeTypeSquare, 0, 0, 1, 1, g_kstillGridOriginUpperLEFT, 4, g_ksillgridArea)).Single().Shape.Envelope
+        Assert.Equal({2.0, -2.0, 0.0}, {pDown.XMax, pDown.YMin, pDown.YMax})
         Dim pExtent As IEnvelope = New Envelope
         pExtent.PutCoords(0, 0, 25, 10)
         Dim pGrid = Feats(FeatureClassFactory.CreatePointGridExtent(Out("pgext"), pExtent, New UnknownCoordinateSystem, g_ksShapeTypePoint, 10, 10))
@@ -262,6 +265,11 @@ Public Class CyvovoCoreJobsTests
         Assert.All(pGridPts, Sub(f) Assert.Equal({0.0, 0.0}, XY(f).Select(Function(c) c Mod 2)))
         Dim pCells = Feats(FeatureClassFactory.CreateSquareGridsInPolygons(pPoly, Out("sqpoly"), "", 2.0, g_ksillGridAngleArithmetic, 0, "", True))
         Assert.Equal(64.0, pCells.Sum(Function(f) Area(f.Shape)), 6)
+        ' Cells of 2.5 line up with the sides: those only sharing an edge from outside are left out.
+        Assert.Equal(16, Feats(FeatureClassFactory.CreateSquareGridsInPolygons(pPoly, Out("sqtouch"), "", 2.5, g_ksillGridAngleArithmetic, 0, "", False)).Count)
+        ' 30 degrees clockwise (from north) turns the grid as -30 arithmetic does.
+        Dim turned = Function(sName As String, sFrom As String, d As Double) Feats(FeatureClassFactory.CreatePointGridFromPolys(pPoly, Out(sName), "", 2.0, sFrom, d, "")).Select(Function(f) String.Join(" ", XY(f).Select(Function(c) Math.Round(c, 6)))).OrderBy(Function(t) t).ToList()
+        Assert.Equal(turned("cw", g_ksillGridAngleUpDown, 30), turned("ccw", g_ksillGridAngleArithmetic, -30))
         Dim sMsg As Object = ""
         Dim pRandom = Feats(FeatureClassFactory.CreateRandomPointGrid(pPoly, Out("rndpoly"), "", 5, 1.0, 1.0, 5, sMsg))
         Assert.Equal(5, pRandom.Count)

@@ -287,6 +287,27 @@ Module AppPaths
         Return FeatureClassBuilder2.WriteShapes(sOutFName, If(bLines, esriGeometryType.esriGeometryPolyline, esriGeometryType.esriGeometryPolygon), pSR, "ID:I", rows)
     End Function
 
+    ''' <summary>
+    ''' Runs fJob(input, output, XY tolerance of pInFC) as RunJob does and writes the shape records of its
+    ''' output (ReadShapeRecords with bIdHeader, smoothed with bSmooth) as polygons or, with bLines,
+    ''' polylines (WriteRecords). An error sets sMsg and gives Nothing.
+    ''' </summary>
+    Private Function ShapesOfJob(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal fJob As Func(Of String, String, Double, Integer), ByRef sMsg As String,
+                                 Optional ByVal bPoints As Boolean = False, Optional ByVal bIdHeader As Boolean = False, Optional ByVal dMinHole As Double = 0,
+                                 Optional ByVal bLines As Boolean = False, Optional ByVal bSmooth As Boolean = False) As IFeatureClass
+        Try
+            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pInFC, Function(i, o) fJob(i, o, dFuzzy), sMsg, bPoints)
+            If sOut Is Nothing Then Return Nothing
+            Dim recs = ReadShapeRecords(sOut, bIdHeader)
+            If bSmooth Then SmoothRecords(recs)
+            Return WriteRecords(sOut, recs, sOutFName, SpatialRef(pInFC), bLines, dMinHole)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
+    End Function
+
     Private Function SpatialRef(ByVal pFC As IFeatureClass) As ISpatialReference
         Return CType(pFC, IGeoDataset).SpatialReference
     End Function
@@ -464,15 +485,7 @@ Module AppPaths
 #Region "Hulls and clusters"
     ''' <summary>The concave hull of the points of pInFC: the convex hull with outline edges longer than dDist cut in (tiCreateConcaveHull).</summary>
     Public Function CreateConcaveHull(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByRef sMsg As String) As IFeatureClass
-        Try
-            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreateConcaveHull(i, o, dFuzzy, dDist, False, 0), sMsg, bPoints:=True)
-            If sOut Is Nothing Then Return Nothing
-            Return WriteRecords(sOut, ReadShapeRecords(sOut), sOutFName, SpatialRef(pInFC), False)
-        Catch ex As Exception
-            sMsg = ex.Message
-            Return Nothing
-        End Try
+        Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiCreateConcaveHull(i, o, f, dDist, False, 0), sMsg, bPoints:=True)
     End Function
     Public Function ik(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByRef sMsg As String) As IFeatureClass
         Return CreateConcaveHull(pInFC, sOutFName, dDist, sMsg)
@@ -483,15 +496,7 @@ Module AppPaths
     ''' bRemoveHoles keeps the outer rings only.
     ''' </summary>
     Public Function CreateClusterPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByVal bRemoveHoles As Boolean, ByRef sMsg As String) As IFeatureClass
-        Try
-            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreateClusterPolygons(i, o, dFuzzy, dDist, bRemoveHoles, False, 0), sMsg, bPoints:=True)
-            If sOut Is Nothing Then Return Nothing
-            Return WriteRecords(sOut, ReadShapeRecords(sOut), sOutFName, SpatialRef(pInFC), False)
-        Catch ex As Exception
-            sMsg = ex.Message
-            Return Nothing
-        End Try
+        Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiCreateClusterPolygons(i, o, f, dDist, bRemoveHoles, False, 0), sMsg, bPoints:=True)
     End Function
     Public Function fClusterPol(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByVal bRemoveHoles As Boolean, ByRef sMsg As String) As IFeatureClass
         Return CreateClusterPolygons(pInFC, sOutFName, dDist, bRemoveHoles, sMsg)
@@ -505,26 +510,17 @@ Module AppPaths
     ''' </summary>
     Public Function CreateCenterlines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dMin As Double, ByVal dMax As Double,
                                       ByVal sType As String, ByVal bSmooth As Boolean, ByRef sMsg As String) As IFeatureClass
-        Try
-            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreateCenterlines(i, o, dFuzzy, dMin, dMax, sType, False, 0), sMsg)
-            If sOut Is Nothing Then Return Nothing
-            Dim recs = ReadShapeRecords(sOut)
-            If bSmooth Then
-                ' Each inner vertex moves to the mean of itself and its two neighbours.
-                For Each parts In recs
-                    For p As Integer = 0 To parts.Count - 1
-                        Dim q As List(Of Double()) = parts(p)
-                        parts(p) = q.Select(Function(c, k) If(k = 0 OrElse k = q.Count - 1, c, New Double() {(q(k - 1)(0) + c(0) + q(k + 1)(0)) / 3, (q(k - 1)(1) + c(1) + q(k + 1)(1)) / 3})).ToList()
-                    Next
-                Next
-            End If
-            Return WriteRecords(sOut, recs, sOutFName, SpatialRef(pInFC), True)
-        Catch ex As Exception
-            sMsg = ex.Message
-            Return Nothing
-        End Try
+        Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiCreateCenterlines(i, o, f, dMin, dMax, sType, False, 0), sMsg, bLines:=True, bSmooth:=bSmooth)
     End Function
+    ''' <summary>Moves each inner vertex of the records to the mean of itself and its two neighbours.</summary>
+    Private Sub SmoothRecords(ByVal recs As List(Of List(Of List(Of Double()))))
+        For Each parts In recs
+            For p As Integer = 0 To parts.Count - 1
+                Dim q As List(Of Double()) = parts(p)
+                parts(p) = q.Select(Function(c, k) If(k = 0 OrElse k = q.Count - 1, c, New Double() {(q(k - 1)(0) + c(0) + q(k + 1)(0)) / 3, (q(k - 1)(1) + c(1) + q(k + 1)(1)) / 3})).ToList()
+            Next
+        Next
+    End Sub
     Public Function DoCenterline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dMin As Double, ByVal dMax As Double, ByVal sType As String, ByVal bSmooth As Boolean, ByRef sMsg As String) As IFeatureClass
         Return CreateCenterlines(pInFC, sOutFName, dMin, dMax, sType, bSmooth, sMsg)
     End Function
@@ -545,15 +541,7 @@ Module AppPaths
     ''' than dAreaTol are filled.
     ''' </summary>
     Public Function PolyAggregate(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dAggTol As Double, ByVal dAreaTol As Double, ByRef sMsg As String) As IFeatureClass
-        Try
-            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiAggregatePolygons(i, o, dFuzzy, dAggTol, False, 0), sMsg)
-            If sOut Is Nothing Then Return Nothing
-            Return WriteRecords(sOut, ReadShapeRecords(sOut), sOutFName, SpatialRef(pInFC), False, dAreaTol)
-        Catch ex As Exception
-            sMsg = ex.Message
-            Return Nothing
-        End Try
+        Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiAggregatePolygons(i, o, f, dAggTol, False, 0), sMsg, dMinHole:=dAreaTol)
     End Function
     Public Function AggregatePolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dAggTol As Double, ByVal dAreaTol As Double, ByRef sMsg As String) As IFeatureClass
         Return PolyAggregate(pInFC, sOutFName, dAggTol, dAreaTol, sMsg)
@@ -564,14 +552,7 @@ Module AppPaths
 
     ''' <summary>The gaps the polygons of pInFC enclose that stay open at the fuzzy tolerance dFuzzy, as polygons (tiCleanPolygonGaps, ExportMesh).</summary>
     Public Function RemSlivers(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
-        Try
-            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCleanPolygonGaps(i, o, dFuzzy, False, 0), sMsg)
-            If sOut Is Nothing Then Return Nothing
-            Return WriteRecords(sOut, ReadShapeRecords(sOut, True), sOutFName, SpatialRef(pInFC), False)
-        Catch ex As Exception
-            sMsg = ex.Message
-            Return Nothing
-        End Try
+        Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiCleanPolygonGaps(i, o, dFuzzy, False, 0), sMsg, bIdHeader:=True)
     End Function
     Public Function getCleanGapsfClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
         Return RemSlivers(pInFC, sOutFName, dFuzzy, sMsg)

@@ -87,17 +87,15 @@ Friend Module FeatureClassFactory
 
     ''' <summary>
     ''' The tile engine: iCols by iRows tiles from the origin (x0, y0), upwards, or downwards when
-    ''' sOrientation names the upper left. sShape picks squares, hexagons or diamonds (a word
-    ''' with "hex" or "diamond", or the tool's codes 57664 diamond and 57685 hexagon, its
-    ''' default); dSize is the spacing of tile centres, or the tile area when sSizeRepresents
-    ''' says "area". vType as in GridKind (a word with "square" or "polygon" gives polygons).
+    ''' sOrientation is the upper left (see IsUpperLeft). sShape picks squares, hexagons or diamonds
+    ''' (the tool's strOptionHexagon, strOptionDiamond); dSize is the spacing of tile centres, or the
+    ''' tile area when sSizeRepresents is the area (see IsArea). vType as in GridKind.
     ''' </summary>
     Friend Function TilesFC(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String) As IFeatureClass
         If dSize <= 0 OrElse iCols < 1 OrElse iRows < 1 Then Return Nothing
-        Dim s As String = If(sShape, "").ToLowerInvariant()
-        Dim iSides As Integer = If(s.Contains("hex") OrElse sShape = ResourceLoader.GetString(57685), 6, If(s.Contains("diamond") OrElse sShape = ResourceLoader.GetString(57664), 5, 4))
-        Dim bArea As Boolean = If(sSizeRepresents, "").ToLowerInvariant().Contains("area")
-        Dim dDown As Double = If(If(sOrientation, "").ToLowerInvariant().Contains("upper"), -1, 1)
+        Dim iSides As Integer = If(String.Equals(sShape, JalneVik.ET_RES.strOptionHexagon, StringComparison.OrdinalIgnoreCase), 6, If(String.Equals(sShape, JalneVik.ET_RES.strOptionDiamond, StringComparison.OrdinalIgnoreCase), 5, 4))
+        Dim bArea As Boolean = IsArea(sSizeRepresents)
+        Dim dDown As Double = If(IsUpperLeft(sOrientation), -1, 1)
         ' d: spacing of centres in a row; dy: spacing of rows; r: centre to corner.
         Dim d As Double, dy As Double, r As Double
         Select Case iSides
@@ -127,17 +125,27 @@ Friend Module FeatureClassFactory
         Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", rows)
     End Function
 
+    ''' <summary>The size is an area: CYVOVOCore's g_ksillgridArea or ETGWCore's 57685 (after spacing 57645, cell size 57664).</summary>
+    Private Function IsArea(ByVal sSizeRepresents As String) As Boolean
+        Return sSizeRepresents = JalneVik.g_ksillgridArea OrElse sSizeRepresents = ResourceLoader.GetString(57685)
+    End Function
+
+    ''' <summary>The origin is the upper left: CYVOVOCore's g_kstillGridOriginUpperLEFT or ETGWCore's 61018 (59712 the lower left).</summary>
+    Private Function IsUpperLeft(ByVal sOrientation As String) As Boolean
+        Return sOrientation = JalneVik.g_kstillGridOriginUpperLEFT OrElse sOrientation = ResourceLoader.GetString(61018)
+    End Function
+
     ''' <summary>TilesFC covering an extent.</summary>
     Private Function TilesExtentFC(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String) As IFeatureClass
         If pExtent Is Nothing OrElse dSize <= 0 Then Return Nothing
         If pSR Is Nothing Then pSR = pExtent.SpatialReference
-        Dim dStep As Double = If(If(sSizeRepresents, "").ToLowerInvariant().Contains("area"), Math.Sqrt(dSize), dSize)
-        Dim bUp As Boolean = If(sOrientation, "").ToLowerInvariant().Contains("upper")
+        Dim dStep As Double = If(IsArea(sSizeRepresents), Math.Sqrt(dSize), dSize)
+        Dim bUp As Boolean = IsUpperLeft(sOrientation)
         Return TilesFC(sOutFName, pSR, vType, sShape, pExtent.XMin, If(bUp, pExtent.YMax, pExtent.YMin), CInt(Math.Ceiling(pExtent.Width / dStep)) + 1, CInt(Math.Ceiling(pExtent.Height / dStep * 2)) + 1, dSize, sOrientation, sSizeRepresents)
     End Function
 
-    Public Function CreateTilesAtOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShapeType As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sOrientation As String, ByVal dSize As Double) As IFeatureClass
-        Return TilesFC(sOutFName, pSR, sShapeType, sShapeType, x0, y0, iCols, iRows, dSize, sOrientation, "")
+    Public Function CreateTilesAtOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShapeType As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sOrientation As String, ByVal dSize As Double, Optional ByVal sSizeRepresents As String = "") As IFeatureClass
+        Return TilesFC(sOutFName, pSR, sShapeType, sShapeType, x0, y0, iCols, iRows, dSize, sOrientation, sSizeRepresents)
     End Function
     Public Function CreateTileGridOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sSizeFormat As String, ByVal dSize As Double) As IFeatureClass
         Return TilesFC(sOutFName, pSR, "", sShape, x0, y0, iCols, iRows, dSize, "", "")
@@ -145,8 +153,9 @@ Friend Module FeatureClassFactory
     Public Function CreateTilesFCFromExtent(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal sShapeType As String, ByVal sOrientation As String, ByVal dSize As Double, ByVal sSizeRepresents As String) As IFeatureClass
         Return TilesExtentFC(sOutFName, pExtent, pSR, sShapeType, sShapeType, dSize, sOrientation, sSizeRepresents)
     End Function
+    ''' <summary>The tool's form of CreateTilesFCFromExtent: its layout is the shape type, its units the orientation and its shape what the size represents (ETGWCore's codes).</summary>
     Public Function CreateTilesExtent(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal sLayout As String, ByVal sUnits As String, ByVal dSize As Double, ByVal sShape As String) As IFeatureClass
-        Return TilesExtentFC(sOutFName, pExtent, pSR, sLayout, sShape, dSize, "", "")
+        Return CreateTilesFCFromExtent(sOutFName, pExtent, pSR, sLayout, sUnits, dSize, sShape)
     End Function
 
     ''' <summary>
@@ -161,12 +170,13 @@ Friend Module FeatureClassFactory
     ''' <summary>
     ''' Square cells of dSize (or the value of sSizeField) turned by the angle (dAngle or sAngleField)
     ''' around the polygon's centroid, over the polygon: those inside it when bInside, else those
-    ''' touching it, as polygons or as centre points.
+    ''' sharing some of its interior, as polygons or as centre points. sAngleFrom says how the angle
+    ''' is read (see AngleTurn).
     ''' </summary>
-    Friend Function CellsInPolygon(ByVal pFeature As IFeature, ByVal sSizeField As Object, ByVal dSize As Double, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInside As Boolean, ByVal bPoints As Boolean) As IEnumerable(Of IGeometry)
+    Friend Function CellsInPolygon(ByVal pFeature As IFeature, ByVal sSizeField As Object, ByVal dSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInside As Boolean, ByVal bPoints As Boolean) As IEnumerable(Of IGeometry)
         Dim pPoly As IGeometry = pFeature.ShapeCopy
         Dim d As Double = FeatureClassBuilder2.NumberOr(pFeature, sSizeField, dSize)
-        Dim a As Double = FeatureClassBuilder2.NumberOr(pFeature, sAngleField, dAngle)
+        Dim a As Double = AngleTurn(sAngleFrom, FeatureClassBuilder2.NumberOr(pFeature, sAngleField, dAngle))
         Dim result As New List(Of IGeometry)
         If d <= 0 Then Return result
         Dim c As IPoint = CType(pPoly, IArea).Centroid
@@ -178,14 +188,29 @@ Friend Module FeatureClassFactory
                 Dim pCell As IPolygon = Cell(c.X + i * d, c.Y + j * d, d, d, a, c.X, c.Y)
                 Dim pShape As IGeometry = If(bPoints, CType(CType(pCell, IArea).Centroid, IGeometry), pCell)
                 Dim pRel As IRelationalOperator = CType(pPoly, IRelationalOperator)
-                If If(bInside OrElse bPoints, pRel.Contains(pShape), Not pRel.Disjoint(pShape)) Then result.Add(pShape)
+                If If(bInside OrElse bPoints, pRel.Contains(pShape), Not pRel.Disjoint(pShape) AndAlso Not pRel.Touches(pShape)) Then result.Add(pShape)
             Next
         Next
         Return result
     End Function
 
+    Private ReadOnly m_Rnd As New Random()
+
+    ''' <summary>
+    ''' The counterclockwise turn of a square grid for an angle read as sAngleFrom says: arithmetic
+    ''' (g_ksillGridAngleArithmetic, or as given) counterclockwise from east; clockwise from north or
+    ''' east (g_ksillGridAngleUpDown, g_ksillGridAngleLeftRight, ETGWCore's "Clockwise" options) turn
+    ''' the other way (a square grid turned 90 degrees is the same grid); "Random" any angle.
+    ''' </summary>
+    Private Function AngleTurn(ByVal sAngleFrom As Object, ByVal dAngle As Double) As Double
+        Dim s As String = CStr(If(sAngleFrom, ""))
+        If s = "Random" Then Return m_Rnd.NextDouble() * 90
+        If s = JalneVik.g_ksillGridAngleUpDown OrElse s = JalneVik.g_ksillGridAngleLeftRight OrElse s = "Fixed in degrees, Clockwise from North" OrElse s = "Fixed in degrees, Clockwise from East" Then Return -dAngle
+        Return dAngle
+    End Function
+
     Public Function CreatePointGridFromPolys(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistanceField As Object, ByVal dDistance As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object) As IFeatureClass
-        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f) CellsInPolygon(f, sDistanceField, dDistance, dAngle, sAngleField, True, True))
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f) CellsInPolygon(f, sDistanceField, dDistance, sAngleFrom, dAngle, sAngleField, True, True))
     End Function
     Public Function CreatePointGrids(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistanceField As Object, ByVal dDistance As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object) As IFeatureClass
         Return CreatePointGridFromPolys(pInFC, sOutFName, sDistanceField, dDistance, sAngleFrom, dAngle, sAngleField)
@@ -194,7 +219,7 @@ Friend Module FeatureClassFactory
         Return CreatePointGridFromPolys(pInFC, sOutFName, sDistanceField, dDistance, sAngleFrom, dAngle, sAngleField)
     End Function
     Public Function CreateSquareGridsInPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sCellSizeField As Object, ByVal dCellSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInsideOnly As Boolean) As IFeatureClass
-        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f) CellsInPolygon(f, sCellSizeField, dCellSize, dAngle, sAngleField, bInsideOnly, False))
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f) CellsInPolygon(f, sCellSizeField, dCellSize, sAngleFrom, dAngle, sAngleField, bInsideOnly, False))
     End Function
     Public Function CreateSquareGridFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sCellSizeField As Object, ByVal dCellSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInsideOnly As Boolean) As IFeatureClass
         Return CreateSquareGridsInPolygons(pInFC, sOutFName, sCellSizeField, dCellSize, sAngleFrom, dAngle, sAngleField, bInsideOnly)
@@ -210,7 +235,7 @@ Friend Module FeatureClassFactory
                                                                                     Dim n As Double = FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber)
                                                                                     If n < 1 Then Return New IGeometry() {}
                                                                                     Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator)
-                                                                                    Return CellsInPolygon(f, Nothing, Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).Take(CInt(n))
+                                                                                    Return CellsInPolygon(f, Nothing, Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), sAngleFrom, dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).Take(CInt(n))
                                                                                 End Function)
     End Function
     Public Function CYVOVOUniformPointsinPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IFeatureClass

@@ -80,7 +80,7 @@ Partial Public Class CYVOVOCore
                 DialogHelper.WriteLog("Creating ...", cnCatProc, True)
 
                 'call function that will create shapefile or gdb feature class
-                pOutFClass = FeatureClassFactory.CreateTilesAtOrigin(sOutFName, pOutSref, sShapeType, dLowerLeftX, dLowerLefty, iNumColumns, iNumRows, sOrientation, dSize)
+                pOutFClass = FeatureClassFactory.CreateTilesAtOrigin(sOutFName, pOutSref, sShapeType, dLowerLeftX, dLowerLefty, iNumColumns, iNumRows, sOrientation, dSize, sSizeRepresents)
             End If
 
             ' Nothing here covers three cases: a failed gate, a failed key, or an existing output,

@@ -1,5 +1,4 @@
 Imports App.DialogHelper
-Imports App.NativeMethods
 Imports App.ResourceLoader
 Imports App.SharedDefinitions
 
@@ -32,7 +31,7 @@ Public Module runTIN
 
         ' The return value is not checked. rc was cleared above, so it starts out all zero before
         ' the call fills it.
-        nRet = GetWindowRect(hW, rc)
+        nRet = App.NativeMethods.GetWindowRect(hW, rc)
         ' Integer division truncates, so an odd width or height puts the centre half a pixel
         ' toward the smaller coordinate.
         xc = (rc.Left + rc.Right) \ 2
@@ -96,7 +95,7 @@ Public Module runTIN
             Dim sCap As String = getString(200381)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             ' 1000098 is the value every job returns when an exception is caught. Callers can tell
             ' it apart from the codes the loads and exports return.
             tiCreateESRITin = 1000098
@@ -145,7 +144,7 @@ Public Module runTIN
             Dim sCap As String = getString(200412)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiCreatePolygonZTin = 1000098
 
         End Try
@@ -197,7 +196,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiESRITin2PolygonZTin = 1000098
 
         End Try
@@ -242,7 +241,7 @@ Public Module runTIN
             Dim sCap As String = getString(200573)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiPolygonZTin2ESRITin = 1000098
 
         End Try
@@ -291,7 +290,7 @@ Public Module runTIN
             Dim sCap As String = getString(200616)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiCreateConcaveHull = 1000098
 
         End Try
@@ -341,7 +340,7 @@ Public Module runTIN
             Dim sCap As String = getString(200655)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiCreateClusterPolygons = 1000098
 
         End Try
@@ -392,7 +391,7 @@ Public Module runTIN
             Dim sCap As String = getString(200616)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiCreateThiessen = 1000098
 
         End Try
@@ -444,7 +443,7 @@ Public Module runTIN
                 Dim sCap As String = getString(200702)
                 Dim bDisplay As Boolean = False
 
-                Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+                Call showMessage(sMsg, sCap, bDisplay)
                 tiAggregatePolygons = 1000098
 
             End Try
@@ -506,7 +505,7 @@ Public Module runTIN
             Dim sCap As String = getString(200739)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiCreateCenterlines = 1000098
 
         Finally
@@ -561,7 +560,7 @@ Public Module runTIN
             Dim sMsg = ex.Message
             Dim sCap As String = getString(200778)
             Dim bDisplay As Boolean = False
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiBuildPolygonsP = 1000098
 
         End Try
@@ -610,7 +609,7 @@ Public Module runTIN
             Dim sCap As String = getString(200778)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiBuildPolygonsN = 1000098
 
         Finally
@@ -662,7 +661,7 @@ Public Module runTIN
             Dim sCap As String = getString(200702)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiCleanPolygonGaps = 1000098
 
         Finally
@@ -709,7 +708,7 @@ Public Module runTIN
                 Dim sCap As String = getString(200909)
                 Dim bDisplay As Boolean = False
 
-                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+                showMessage(sMsg, sCap, bDisplay)
             End If
 
             ' If the TIN failed to load, or breakType matched none of the three choices, nRet is
@@ -722,7 +721,7 @@ Public Module runTIN
                 Dim sCap As String = getString(200909)
                 Dim bDisplay As Boolean = False
 
-                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+                showMessage(sMsg, sCap, bDisplay)
             End If
 
             ' Only a negative hull result lets the TIN be written. Otherwise the hull code is
@@ -734,7 +733,7 @@ Public Module runTIN
                 Dim sCap As String = getString(200909)
                 Dim bDisplay As Boolean = False
 
-                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+                showMessage(sMsg, sCap, bDisplay)
             End If
 
             If bP = True Then
@@ -752,7 +751,7 @@ Public Module runTIN
             Dim sCap As String = getString(200909)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiModifyESRITin = 1000098
 
         End Try
@@ -793,7 +792,7 @@ Public Module runTIN
                 Dim sCap As String = getString(201123)
                 Dim bDisplay As Boolean = False
 
-                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+                showMessage(sMsg, sCap, bDisplay)
             End If
 
             If nRet < 0 Then
@@ -803,7 +802,7 @@ Public Module runTIN
                 Dim sCap As String = getString(201123)
                 Dim bDisplay As Boolean = False
 
-                App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+                showMessage(sMsg, sCap, bDisplay)
             End If
 
             If bP = True Then
@@ -821,7 +820,7 @@ Public Module runTIN
             Dim sCap As String = getString(201123)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiModifyPolygonZTin = 1000098
 
         End Try
@@ -876,7 +875,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiNodesFromESRITin = 1000098
 
         End Try
@@ -931,7 +930,7 @@ Public Module runTIN
             Dim sCap As String = getString(201300)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiNodesFromPolygonZTin = 1000098
 
         End Try
@@ -984,7 +983,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiPeaksAndSinksFromESRITin = 1000098
 
         End Try
@@ -1037,7 +1036,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiPeaksAndSinksFromPolygonZTin = 1000098
 
         End Try
@@ -1088,7 +1087,7 @@ Public Module runTIN
             Dim sCap As String = getString(200451)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiEdgesFromESRITin = 1000098
 
         End Try
@@ -1141,7 +1140,7 @@ Public Module runTIN
             Dim sCap As String = getString(201562)
             Dim bDisplay As Boolean = False
 
-            Call App.DialogHelper.ShowMessage(sMsg, sCap, bDisplay)
+            Call showMessage(sMsg, sCap, bDisplay)
             tiEdgesFromPolygonZTin = 1000098
 
         End Try

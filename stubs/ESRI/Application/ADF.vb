@@ -110,26 +110,26 @@ Namespace ESRI.ArcGIS.ADF.CATIDs
         End Function
     End Class
 
-    ''' <summary>The category of the map application's commands.</summary>
-    Public NotInheritable Class MxCommands
+    ''' <summary>The category named after its class T: registers and unregisters keys in it.</summary>
+    Public MustInherit Class ComponentCategory(Of T)
         Inherits ComponentCategory
         Public Shared Sub Register(regKey As String)
-            Add(NameOf(MxCommands), regKey)
+            Add(GetType(T).Name, regKey)
         End Sub
         Public Shared Sub Unregister(regKey As String)
-            Remove(NameOf(MxCommands), regKey)
+            Remove(GetType(T).Name, regKey)
         End Sub
+    End Class
+
+    ''' <summary>The category of the map application's commands.</summary>
+    Public NotInheritable Class MxCommands
+        Inherits ComponentCategory(Of MxCommands)
     End Class
 
     ''' <summary>The category of the map application's toolbars and menus.</summary>
     Public NotInheritable Class MxCommandBars
-        Inherits ComponentCategory
-        Public Shared Sub Register(regKey As String)
-            Add(NameOf(MxCommandBars), regKey)
-        End Sub
-        Public Shared Sub Unregister(regKey As String)
-            Remove(NameOf(MxCommandBars), regKey)
-        End Sub
+        Inherits ComponentCategory(Of MxCommandBars)
     End Class
+
 
 End Namespace

@@ -122,14 +122,8 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
         ''' <summary>Adds a copy of the point, at the end or before/after the given index.</summary>
         Public Sub AddPoint(inPoint As IPoint, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing) Implements IPointCollection.AddPoint
-            Dim p = GeometryConvert.Vertex(inPoint)
-            If before IsNot Nothing AndAlso Not TypeOf before Is Reflection.Missing Then
-                Pts.Insert(CInt(before), p)
-            ElseIf after IsNot Nothing AndAlso Not TypeOf after Is Reflection.Missing Then
-                Pts.Insert(CInt(after) + 1, p)
-            Else
-                Pts.Add(p)
-            End If
+            GeometryConvert.InsertAt(Pts, GeometryConvert.Vertex(inPoint), before, after)
+
         End Sub
         Public Sub QueryPoint(i As Integer, outPoint As IPoint) Implements IPointCollection.QueryPoint
             GeometryConvert.CopyCoords(Pts(i), outPoint)
@@ -313,6 +307,20 @@ Namespace ESRI.ArcGIS.Geometry
         End Function
         Friend Sub CopyCoords(p As Point, target As IPoint)
             target.PutCoords(p.X, p.Y) : target.Z = p.Z : target.M = p.M : target.ID = p.ID
+        End Sub
+        ''' <summary>True for an index argument that was passed (not Nothing nor Missing).</summary>
+        Friend Function IsGiven(index As Object) As Boolean
+            Return index IsNot Nothing AndAlso Not TypeOf index Is Reflection.Missing
+        End Function
+        ''' <summary>Inserts item before or after the given index, else appends it (the collections' AddPoint, AddGeometry).</summary>
+        Friend Sub InsertAt(Of T)(list As List(Of T), item As T, before As Object, after As Object)
+            If IsGiven(before) Then
+                list.Insert(CInt(before), item)
+            ElseIf IsGiven(after) Then
+                list.Insert(CInt(after) + 1, item)
+            Else
+                list.Add(item)
+            End If
         End Sub
     End Module
 

@@ -164,9 +164,9 @@ Namespace ESRI.ArcGIS.Geometry
         ''' <summary>Adds a vertex to the last part (or before/after an overall index).</summary>
         Public Sub AddPoint(inPoint As IPoint, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing) Implements IPointCollection.AddPoint
             Dim k As Integer
-            If before IsNot Nothing AndAlso Not TypeOf before Is Reflection.Missing Then
+            If GeometryConvert.IsGiven(before) Then
                 Locate(CInt(before), k).AddPoint(inPoint, k)
-            ElseIf after IsNot Nothing AndAlso Not TypeOf after Is Reflection.Missing Then
+            ElseIf GeometryConvert.IsGiven(after) Then
                 Locate(CInt(after), k).AddPoint(inPoint, Nothing, k)
             Else
                 LastPart().AddPoint(inPoint)
@@ -228,13 +228,7 @@ Namespace ESRI.ArcGIS.Geometry
         Public Sub AddGeometry(inGeometry As IGeometry, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing) Implements IGeometryCollection.AddGeometry
             Dim q = NewPart()
             q.Pts = DirectCast(inGeometry, GeometryBase).AllPoints().Select(Function(p) p.Copy()).ToList()
-            If before IsNot Nothing AndAlso Not TypeOf before Is Reflection.Missing Then
-                Parts.Insert(CInt(before), q)
-            ElseIf after IsNot Nothing AndAlso Not TypeOf after Is Reflection.Missing Then
-                Parts.Insert(CInt(after) + 1, q)
-            Else
-                Parts.Add(q)
-            End If
+            GeometryConvert.InsertAt(Parts, q, before, after)
         End Sub
         Public Sub AddGeometries(count As Integer, ByRef newGeometries As IGeometry) Implements IGeometryCollection.AddGeometries
             AddGeometry(newGeometries)
@@ -366,13 +360,8 @@ Namespace ESRI.ArcGIS.Geometry
         End Property
         ''' <summary>Adds the geometry itself (a bag holds references).</summary>
         Public Sub AddGeometry(inGeometry As IGeometry, Optional ByRef before As Object = Nothing, Optional ByRef after As Object = Nothing) Implements IGeometryCollection.AddGeometry
-            If before IsNot Nothing AndAlso Not TypeOf before Is Reflection.Missing Then
-                Items.Insert(CInt(before), inGeometry)
-            ElseIf after IsNot Nothing AndAlso Not TypeOf after Is Reflection.Missing Then
-                Items.Insert(CInt(after) + 1, inGeometry)
-            Else
-                Items.Add(inGeometry)
-            End If
+            GeometryConvert.InsertAt(Items, inGeometry, before, after)
+
         End Sub
         Public Sub AddGeometries(count As Integer, ByRef newGeometries As IGeometry) Implements IGeometryCollection.AddGeometries
             AddGeometry(newGeometries)

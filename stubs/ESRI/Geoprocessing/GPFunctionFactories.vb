@@ -3,13 +3,8 @@ Namespace ESRI.ArcGIS.ADF.CATIDs
 
     ''' <summary>The category of the geoprocessing function factories.</summary>
     Public NotInheritable Class GPFunctionFactories
-        Inherits ComponentCategory
-        Public Shared Sub Register(regKey As String)
-            Add(NameOf(GPFunctionFactories), regKey)
-        End Sub
-        Public Shared Sub Unregister(regKey As String)
-            Remove(NameOf(GPFunctionFactories), regKey)
-        End Sub
+        Inherits ComponentCategory(Of GPFunctionFactories)
+
     End Class
 
 End Namespace
