@@ -74,14 +74,15 @@ Public Module Program
     End Function
 
     ''' <summary>
-    ''' Fills the tool's parameters from the values in order, validates, executes when valid, and prints
-    ''' the messages between the toolbox's own opening and closing lines.
+    ''' Refuses a tool that is not licensed, as the toolbox does; otherwise fills the tool's parameters from the
+    ''' values in order, validates, executes when valid, and prints the messages between the toolbox's own opening and closing lines.
     ''' </summary>
     Private Function RunTool(ByVal name As String, ByVal values() As String) As Integer
         Dim factory As IGPFunctionFactory = New JalneVik.LORBEVANFactory
         Dim tool As IGPFunction = factory.GetFunction(name)
         If tool Is Nothing Then Console.WriteLine("No tool " & name) : Return 1
         Console.WriteLine("Executing: " & name & " " & String.Join(" ", values))
+        If Not tool.IsLicensed Then Console.WriteLine("ERROR: The tool is not licensed.") : Console.WriteLine("Failed to execute (" & name & ").") : Return 1
         Dim params As IArray = tool.ParameterInfo
         For i = 0 To Math.Min(values.Length, params.Count) - 1
             Dim p = CType(params.Element(i), IGPParameter)

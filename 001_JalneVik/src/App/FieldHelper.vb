@@ -1461,8 +1461,8 @@ Friend Module FieldHelper
     Public Function SetupGdbFields(ByVal pFields As Object) As IFields
         Return ToGeodatabaseFields(pFields)
     End Function
-    Public Function ShapeTypeByFullClassName(ByVal pFields As Object) As IFields
-        Return ToGeodatabaseFields(pFields)
+    Public Function ShapeTypeByFullClassName(ByVal sPath As String) As String
+        Return GetWorkspaceType(sPath)
     End Function
     Public Function ToGdbFields(ByVal pFields As Object) As IFields
         Return ToGeodatabaseFields(pFields)
@@ -1503,8 +1503,8 @@ Friend Module FieldHelper
     Public Function pCreatePolylineWithAddIfConnect(ByVal pFields As Object) As IFields
         Return ToGeodatabaseFields(pFields)
     End Function
-    Public Function pReturnPathNoFieldPt(ByVal pFields As Object) As IFields
-        Return ToGeodatabaseFields(pFields)
+    Public Function pReturnPathNoFieldPt(ByVal sPath As String) As String
+        Return GetWorkspaceType(sPath)
     End Function
     Public Function prepare_Field_arc(ByVal pFields As Object) As IFields
         Return ToGeodatabaseFields(pFields)

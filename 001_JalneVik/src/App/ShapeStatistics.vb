@@ -19,9 +19,11 @@ Friend Module ShapeStatistics
         Dim pFC As IFeatureClass = GeometryHelper.AsClass(pLayer)
         Dim ids As List(Of Integer) = GeometryHelper.FeatureList(pFC).Where(Function(x) f(x.Shape) < dMax).Select(Function(x) x.OID).ToList()
         If TypeOf pLayer Is IFeatureSelection Then
-            Dim pFilter As IQueryFilter = New QueryFilter
-            pFilter.WhereClause = pFC.OIDFieldName & " IN (" & If(ids.Count = 0, "-1", String.Join(",", ids)) & ")"
-            CType(pLayer, IFeatureSelection).SelectFeatures(pFilter, esriSelectionResultEnum.esriSelectionResultNew, False)
+            Dim pSelection As IFeatureSelection = CType(pLayer, IFeatureSelection)
+            pSelection.Clear()
+            For Each id As Integer In ids
+                pSelection.SelectionSet.Add(id)
+            Next
         End If
         Return CStr(ids.Count)
     End Function

@@ -253,7 +253,7 @@ Namespace JalneVik
 
                             ' An empty result means the shape type could not be worked out. The
                             ' output schema is then left unchanged.
-                            Dim ShapeName As String = FieldHelper.WorkspaceKind(DEFeatureClassName, "Polygon", "Line")
+                            Dim ShapeName As String = FieldHelper.ShapeTypeByFullClassName(DEFeatureClassName)
 
                             If (ShapeName <> String.Empty) Then
 

@@ -268,7 +268,7 @@ Public Class LORBEVANPolygonToPolylineAdvanced
                             If sPathFullClassField.Contains(ResourceLoader.GetString(53818)) Then sPathFullClassField = PathNormalizer.GetInputNoneName(sPathFullClassField)
 
                             Dim sGetBasePath As String
-                            sGetBasePath = FieldHelper.GetWorkspaceType(sPathFullClassField)
+                            sGetBasePath = FieldHelper.pReturnPathNoFieldPt(sPathFullClassField)
                             If Not (sGetBasePath = "") Then
 
                                 Dim pOPValue As IGPValue
@@ -387,7 +387,7 @@ Public Class LORBEVANPolygonToPolylineAdvanced
                             sPathNoFieldPt = m_pValue.GetAsText
                             If sPathNoFieldPt.Contains(ResourceLoader.GetString(53818)) Then sPathNoFieldPt = PathNormalizer.GetInputNoneName(sPathNoFieldPt)
                             Dim sRetPath As String
-                            sRetPath = FieldHelper.GetWorkspaceType(sPathNoFieldPt)
+                            sRetPath = FieldHelper.pReturnPathNoFieldPt(sPathNoFieldPt)
                             If Not (sRetPath = "") Then
                                 'Determine if Input is Valid...
                                 Dim pOPValue As IGPValue

@@ -223,6 +223,7 @@ Namespace ESRI.ArcGIS.Geodatabase
     Public Interface ISelectionSet
         ReadOnly Property Count As Integer
         Sub Search(queryFilter As IQueryFilter, recycling As Boolean, ByRef cursor As ICursor)
+        Sub Add(OID As Integer)
     End Interface
 
     Public Interface ITableSort

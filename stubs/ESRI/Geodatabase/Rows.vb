@@ -156,6 +156,9 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Sub Search(queryFilter As IQueryFilter, recycling As Boolean, ByRef cursor As ICursor) Implements ISelectionSet.Search
             cursor = _fc.NewCursor(Ids(queryFilter))
         End Sub
+        Public Sub Add(OID As Integer) Implements ISelectionSet.Add
+            _ids.Add(OID)
+        End Sub
     End Class
 
     ''' <summary>Sorts the rows of a table (or of a selection set of it) by one or more fields.</summary>
