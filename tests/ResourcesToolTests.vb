@@ -9,8 +9,8 @@ Public Class ResourcesToolTests
     <Fact>
     Public Sub AToolsDisplayNameAndNameAreTheirPlaceholders()
         Dim tool As IGPFunction = New JalneVik.LORBEVANClip()
-        Assert.Equal("R50250", tool.DisplayName)
-        Assert.Equal("R7127", tool.Name)
+        Assert.Equal("_50250", tool.DisplayName)
+        Assert.Equal("_7127", tool.Name)
     End Sub
 
     <Fact>

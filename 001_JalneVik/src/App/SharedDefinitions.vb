@@ -160,7 +160,7 @@ Friend Class ResourceLoader
     ''' held under a name rather than a number pass the name as the id.
     ''' </summary>
     Friend Shared Function GetString(ByVal n As Object) As String
-        Return "R" & n
+        Return "_" & n
     End Function
 
     ''' <summary>The files read their texts under these names too; each is GetString.</summary>
