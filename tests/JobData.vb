@@ -1,0 +1,56 @@
+Imports System.IO
+Imports App
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
+Imports Xunit
+
+''' <summary>
+''' Small data for the job tests: shapefiles made in a temp folder of their own, and their rows read back.
+''' </summary>
+Friend Module JobData
+
+    Friend Const Pt As esriGeometryType = esriGeometryType.esriGeometryPoint
+    Friend Const Ln As esriGeometryType = esriGeometryType.esriGeometryPolyline
+    Friend Const Pg As esriGeometryType = esriGeometryType.esriGeometryPolygon
+    Friend Const MPt As esriGeometryType = esriGeometryType.esriGeometryMultipoint
+
+    ''' <summary>A new empty folder under the temp folder.</summary>
+    Friend Function NewFolder(ByVal sPrefix As String) As String
+        Dim sFolder As String = Path.Combine(Path.GetTempPath(), sPrefix & "_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(sFolder)
+        Return sFolder
+    End Function
+
+    ''' <summary>
+    ''' A class at sPath of eType with the fields sFields ("NAME:S,H:D"); one row a feature: its vertex
+    ''' list (x1, y1, x2, y2... or x, y, z triples when bZ) then its field values.
+    ''' </summary>
+    Friend Function MakeClass(ByVal sPath As String, ByVal eType As esriGeometryType, ByVal sFields As String, ByVal bZ As Boolean, ParamArray ByVal rows As Object()()) As IFeatureClass
+        Dim n As Integer = If(bZ, 3, 2)
+        Dim shapes = rows.Select(Function(r)
+                                     Dim c As Double() = CType(r(0), Double())
+                                     Dim pts = Enumerable.Range(0, c.Length \ n).Select(Function(k) FeatureClassBuilder2.NewPoint(c(n * k), c(n * k + 1), If(bZ, c(n * k + 2), Double.NaN)))
+                                     Return New Object() {FeatureClassBuilder2.Rebuild(pts, eType, If(bZ, Function(p As IPoint) p.Z, Nothing))}.Concat(r.Skip(1)).ToArray()
+                                 End Function)
+        Return FeatureClassBuilder2.WriteShapes(sPath, eType, New UnknownCoordinateSystem, sFields, shapes.ToList(), bZ)
+    End Function
+
+    ''' <summary>One row for MakeClass: the vertex list, then the field values.</summary>
+    Friend Function Row(ByVal coords As Double(), ParamArray ByVal values As Object()) As Object()
+        Return New Object() {coords}.Concat(values).ToArray()
+    End Function
+
+    ''' <summary>The features of a class that must exist.</summary>
+    Friend Function Feats(ByVal pFC As IFeatureClass) As List(Of IFeature)
+        Assert.NotNull(pFC)
+        Return FeatureClassBuilder2.Features(pFC).ToList()
+    End Function
+
+    ''' <summary>The value of a field that must exist.</summary>
+    Friend Function Val(ByVal f As IFeature, ByVal sField As String) As Object
+        Dim i As Integer = f.Fields.FindField(sField)
+        Assert.True(i >= 0, "no field " & sField)
+        Return f.Value(i)
+    End Function
+
+End Module
