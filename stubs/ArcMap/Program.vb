@@ -21,8 +21,9 @@ Public Module Program
     End Function
 
     ''' <summary>
-    ''' No arguments or shapefiles: the main window. "tools": the factory's tool names. "tool NAME
-    ''' value...": runs one tool and prints its messages; the result is 1 when a message is an error.
+    ''' No arguments, or shapefiles and TIN folders: the main window with a layer each. "tools": the
+    ''' factory's tool names. "tool NAME value...": runs one tool and prints its messages; the result
+    ''' is 1 when a message is an error.
     ''' </summary>
     <STAThread()> Public Function Main(ByVal args() As String) As Integer
         If args.Length = 1 AndAlso args(0) = "tools" Then Return ListTools()
@@ -39,9 +40,7 @@ Public Module Program
         Dim bar As New FlowLayoutPanel With {.Dock = DockStyle.Top, .AutoSize = True}
         Dim toc As New ListBox With {.Dock = DockStyle.Left, .Width = 250}
         For Each f In shapefiles
-            Dim ws = CType(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(Path.GetDirectoryName(Path.GetFullPath(f)), 0), IFeatureWorkspace)
-            Dim layer As New FeatureLayer With {.FeatureClass = ws.OpenFeatureClass(Path.GetFileNameWithoutExtension(f))}
-            layer.Name = layer.FeatureClass.AliasName
+            Dim layer As ILayer = OpenLayer(f)
             map.AddLayer(layer)
             toc.Items.Add(layer.Name)
         Next
@@ -61,6 +60,18 @@ Public Module Program
         win.Controls.Add(toc)
         win.Controls.Add(bar)
         Return win
+    End Function
+
+    ''' <summary>The layer for an argument: a TIN layer for a folder (in the host a TIN is a folder), a feature layer for a shapefile.</summary>
+    Public Function OpenLayer(ByVal f As String) As ILayer
+        If Directory.Exists(f) Then
+            Dim tin As New TinClass(f)
+            Return New TinLayer With {.Dataset = tin, .Name = tin.Name}
+        End If
+        Dim ws = CType(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(Path.GetDirectoryName(Path.GetFullPath(f)), 0), IFeatureWorkspace)
+        Dim layer As New FeatureLayer With {.FeatureClass = ws.OpenFeatureClass(Path.GetFileNameWithoutExtension(f))}
+        layer.Name = layer.FeatureClass.AliasName
+        Return layer
     End Function
 
     ''' <summary>Prints the name of each tool the factory lists.</summary>

@@ -113,9 +113,9 @@ Public Class ESRITINToPolygonZWizard
             End If
             pTin = pTinLayer.Dataset
             pDataset = pTin
-            ' The conversion gets the TIN's browse name and spatial reference, not the layer
-            ' object.
-            Dim patName As String = pDataset.BrowseName
+            ' The conversion gets the TIN's folder (its workspace and browse name, with the closing
+            ' separator the engine joins its file names to) and spatial reference, not the layer object.
+            Dim patName As String = IO.Path.Combine(pDataset.Workspace.PathName, pDataset.BrowseName) & IO.Path.DirectorySeparatorChar
             pGeoDataset = pTin
             '//Obtaining the spatial reference information from the TIN being converted.
             pInputCS = pGeoDataset.SpatialReference

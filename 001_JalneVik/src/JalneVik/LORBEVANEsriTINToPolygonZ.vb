@@ -388,7 +388,7 @@ Public Class LORBEVANEsriTINToPolygonZ
                 If (pGPUtilities.Exists(oData)) Then
                     Dim dataSet As IDataset = pGPUtilities.OpenDataset(oData)
                     pTargetTIN = CType(dataSet, ITin)
-                    sTinDataName = dataSet.BrowseName
+                    sTinDataName = IO.Path.Combine(dataSet.Workspace.PathName, dataSet.BrowseName) & IO.Path.DirectorySeparatorChar
                     pInGeoDataset = CType(pTargetTIN, IGeoDataset)
                     pSpatialReference = pInGeoDataset.SpatialReference
                 End If
@@ -396,7 +396,7 @@ Public Class LORBEVANEsriTINToPolygonZ
                 Dim pTINLayerTemp As ITinLayer = CType(pGPUtilities.DecodeLayer(oData), ITinLayer)
                 Dim dataSet As IDataset = CType(pTINLayerTemp.Dataset, IDataset)
                 pTargetTIN = pTINLayerTemp.Dataset
-                sTinDataName = dataSet.BrowseName
+                sTinDataName = IO.Path.Combine(dataSet.Workspace.PathName, dataSet.BrowseName) & IO.Path.DirectorySeparatorChar
                 pInGeoDataset = CType(pTargetTIN, IGeoDataset)
                 pSpatialReference = pInGeoDataset.SpatialReference
             Else

@@ -309,6 +309,12 @@ Namespace ESRI.ArcGIS.Geoprocessing
     Public Class GPFeatureLayerTypeClass : Inherits GPFeatureLayerType
     End Class
     Public Class GPTinLayerType : Inherits GPDataTypeOf(Of GPTinLayer)
+        ''' <summary>The name the tools compare a TIN layer value's type with.</summary>
+        Public Overrides ReadOnly Property Name As String
+            Get
+                Return "TinLayerType"
+            End Get
+        End Property
     End Class
     Public Class GPRasterLayerType : Inherits GPDataTypeOf(Of GPRasterLayer)
     End Class

@@ -269,6 +269,9 @@ Namespace ESRI.ArcGIS.Geoprocessing
 
         ''' <summary>A feature layer over the feature class the value names; Nothing when it cannot be opened.</summary>
         Public Function DecodeLayer(value As IGPValue) As ESRI.ArcGIS.Carto.ILayer Implements IGPUtilities.DecodeLayer
+            ' A TIN layer value names a TIN folder: a TIN layer over it.
+            Dim tin = If(TypeOf UnpackGPValue(value) Is GPTinLayer, New TinClass(UnpackGPValue(value).GetAsText), Nothing)
+            If tin IsNot Nothing Then Return New ESRI.ArcGIS.Carto.TinLayer With {.Dataset = tin, .Name = tin.Name}
             Dim fc = GPData.OpenFeatureClass(UnpackGPValue(value))
             If fc Is Nothing Then Return Nothing
             Return New ESRI.ArcGIS.Carto.FeatureLayer With {.FeatureClass = fc}
