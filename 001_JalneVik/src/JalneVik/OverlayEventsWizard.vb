@@ -146,7 +146,7 @@ Public Class OverlayEventsWizard
             ' StatusFailure, then StatusReset with an empty title.
             foundFile = App.DialogHelper.CheckFile("StatusStart", sTitlePrc, True)
 
-            Dim retVal As Boolean = App.RouteBuilder.spatialDeformationEvents(layDef, sPathCapa, nImageName, False, sOP, pMap1)
+            Dim retVal As Boolean = App.RouteBuilder.spatialDeformationEvents(layDef, sPathCapa, nImageName, bIntersect, sOP, pMap1)
 
 
             If retVal = True Then
