@@ -95,8 +95,8 @@ Friend Module RouteBuilder
         Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vIn)
         If pInFC Is Nothing OrElse pInFC.FindField(sIdField) < 0 Then Return Nothing
         Dim feats As List(Of IFeature) = GeometryHelper.FeatureList(pInFC)
-        Dim pLayer As ESRI.ArcGIS.Carto.IFeatureLayer = LayerLookup.MapLayers().OfType(Of ESRI.ArcGIS.Carto.IFeatureLayer)().FirstOrDefault(Function(l) l.FeatureClass Is pInFC)
-        If bSelected AndAlso pLayer IsNot Nothing Then
+        Dim pLayer As ESRI.ArcGIS.Carto.IFeatureLayer = If(bSelected, LayerLookup.MapLayers().OfType(Of ESRI.ArcGIS.Carto.IFeatureLayer)().FirstOrDefault(Function(l) l.FeatureClass Is pInFC), Nothing)
+        If pLayer IsNot Nothing Then
             Dim pCursor As ICursor = Nothing, ids As New HashSet(Of Integer)
             CType(pLayer, ESRI.ArcGIS.Carto.IFeatureSelection).SelectionSet.Search(Nothing, False, pCursor)
             Dim pRow As IFeature = CType(pCursor, IFeatureCursor).NextFeature
@@ -107,28 +107,29 @@ Friend Module RouteBuilder
         End If
         Dim k As Integer = Array.FindIndex({89029, 89034, 89019, 89024}, Function(n) CStr(If(vLoc, "")) = ResourceLoader.ane(n))
         Dim rows = feats.GroupBy(Function(f) GeometryHelper.Key(f, {sIdField})).Select(Function(grp)
-                                                                                           Dim pLine As IGeometry = Measured(Merged(grp.Select(Function(f) f.ShapeCopy), k), Function(d, t) d)
-                                                                                           If fSpan Is Nothing Then Return New Object() {pLine, grp.Key}
-                                                                                           Dim reached As Double = 0, off As Double
-                                                                                           Dim spans As List(Of Double()) = grp.Select(Function(f) New With {.F = f, .A = New Double() {MeasureAt(pLine, FeatureClassBuilder2.Vertices(f.Shape).First(), off), MeasureAt(pLine, FeatureClassBuilder2.Vertices(f.Shape).Last(), off)}}).OrderBy(Function(x) x.A.Min()).Select(Function(x)
-                                                                                                                                                                                                                                                                                                                                                                                            Dim m As Double() = fSpan(x.F, reached, x.A(0) <= x.A(1))
-                                                                                                                                                                                                                                                                                                                                                                                            reached = If(x.A(0) <= x.A(1), m(1), m(0))
-                                                                                                                                                                                                                                                                                                                                                                                            Return x.A.Concat(m).ToArray()
-                                                                                                                                                                                                                                                                                                                                                                                        End Function).ToList()
-                                                                                           Return New Object() {Measured(pLine, Function(d, t)
-                                                                                                                                    Dim x As Double() = spans.OrderBy(Function(y) Math.Max(0, Math.Max(Math.Min(y(0), y(1)) - d, d - Math.Max(y(0), y(1))))).First()
-                                                                                                                                    Return x(2) + (x(3) - x(2)) * If(x(1) = x(0), 0, (d - x(0)) / (x(1) - x(0)))
-                                                                                                                                End Function), grp.Key}
-                                                                                       End Function).ToList()
+            Dim pLine As IGeometry = Measured(Merged(grp.Select(Function(f) f.ShapeCopy), k), Function(d, t) d)
+            If fSpan Is Nothing Then Return New Object() {pLine, grp.Key}
+            ' Each line in route order: where the route reaches its first and last vertex, and its measures there.
+            Dim reached As Double = 0, off As Double, spans As New List(Of Double())
+            For Each x In grp.Select(Function(f) New With {.F = f, .A = {MeasureAt(pLine, FeatureClassBuilder2.Vertices(f.Shape).First(), off), MeasureAt(pLine, FeatureClassBuilder2.Vertices(f.Shape).Last(), off)}}).OrderBy(Function(y) y.A.Min())
+                Dim m As Double() = fSpan(x.F, reached, x.A(0) <= x.A(1))
+                reached = If(x.A(0) <= x.A(1), m(1), m(0))
+                spans.Add(x.A.Concat(m).ToArray())
+            Next
+            Return New Object() {Measured(pLine, Function(d, t)
+                                                     Dim sp As Double() = spans.OrderBy(Function(y) Math.Max(0, Math.Max(Math.Min(y(0), y(1)) - d, d - Math.Max(y(0), y(1))))).First()
+                                                     Return sp(2) + (sp(3) - sp(2)) * If(sp(1) = sp(0), 0, (d - sp(0)) / (sp(1) - sp(0)))
+                                                 End Function), grp.Key}
+        End Function).ToList()
         Return WriteRoutes(sOutFName, CType(pInFC, IGeoDataset).SpatialReference, rows)
     End Function
     ''' <summary>Routes of the lines (the selected ones when bSelected) started at the corner vLoc; measured along, or each line as long as its value of the field vM when one is named.</summary>
     Public Function kp(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal vLoc As Object, ByVal bSelected As Object, ByVal vM As Object) As IFeatureClass
         Dim sM As String = CStr(If(vM, ""))
         Return Routes(vIn, sOutFName, sIdField, If(sM = "", Nothing, New Func(Of IFeature, Double, Boolean, Double())(Function(f, m0, bFirst)
-                                                                                                                             Dim v As Double = FeatureClassBuilder2.NumberOr(f, sM, 0)
-                                                                                                                             Return If(bFirst, New Double() {m0, m0 + v}, New Double() {m0 + v, m0})
-                                                                                                                         End Function)), vLoc, CBool(If(bSelected, False)))
+            Dim v As Double = FeatureClassBuilder2.NumberOr(f, sM, 0)
+            Return If(bFirst, New Double() {m0, m0 + v}, New Double() {m0 + v, m0})
+        End Function)), vLoc, CBool(If(bSelected, False)))
     End Function
     ''' <summary>Routes of the lines, each line measured from its sFromField value at its first vertex to its sToField value at its last.</summary>
     Public Function ko(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sFromField As String, ByVal sToField As String) As IFeatureClass
@@ -207,10 +208,10 @@ Friend Module RouteBuilder
         Dim pRouteFC As IFeatureClass = GeometryHelper.AsClass(vRoutes, pMap), polys As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vPolygons, pMap))
         If pRouteFC Is Nothing OrElse polys.Count = 0 Then Return False
         Return GeometryHelper.EmitWith(pRouteFC, sOutFName, esriGeometryType.esriGeometryPolyline, "POLY_FID:I", GeometryHelper.FeatureList(pRouteFC).GroupBy(Function(r) GeometryHelper.Key(r, {CStr(sIdField)})).SelectMany(Function(grp)
-                                                                                                                                                                                                                                   Dim shapes As List(Of IGeometry) = grp.Select(Function(r) r.ShapeCopy).ToList()
-                                                                                                                                                                                                                                   Dim pRoute As IGeometry = If(shapes.Count = 1, shapes(0), GeometryHelper.UnionAll(shapes))
-                                                                                                                                                                                                                                   Return polys.Select(Function(p) New Object() {WithM(CType(pRoute, ITopologicalOperator).Intersect(p.Shape, esriGeometryDimension.esriGeometry1Dimension), shapes, vMethod), grp.First(), p.OID})
-                                                                                                                                                                                                                               End Function)) IsNot Nothing
+            Dim shapes As List(Of IGeometry) = grp.Select(Function(r) r.ShapeCopy).ToList()
+            Dim pRoute As IGeometry = If(shapes.Count = 1, shapes(0), GeometryHelper.UnionAll(shapes))
+            Return polys.Select(Function(p) New Object() {WithM(CType(pRoute, ITopologicalOperator).Intersect(p.Shape, esriGeometryDimension.esriGeometry1Dimension), shapes, vMethod), grp.First(), p.OID})
+        End Function)) IsNot Nothing
     End Function
 
     ''' <summary>
@@ -223,12 +224,12 @@ Friend Module RouteBuilder
         If pInFC Is Nothing OrElse pInFC.FindField(sIdField) < 0 Then Return False
         Dim t As esriFieldType = pInFC.Fields.Field(pInFC.FindField(sIdField)).Type
         Dim rows = GeometryHelper.FeatureList(pInFC).GroupBy(Function(f) GeometryHelper.Key(f, {sIdField})).SelectMany(Function(grp)
-                                                                                                                       Dim shapes As List(Of IGeometry) = grp.Select(Function(f) f.ShapeCopy).ToList()
-                                                                                                                       Dim pAll As IGeometry = Merged({GeometryHelper.UnionAll(shapes)})
-                                                                                                                       Dim pParts As IGeometryCollection = CType(pAll, IGeometryCollection)
-                                                                                                                       Dim parts As IEnumerable(Of IGeometry) = If(CBool(bMulti), {pAll}, Enumerable.Range(0, pParts.GeometryCount).Select(Function(j) CType(FeatureClassBuilder2.PolylineFrom(FeatureClassBuilder2.Vertices(pParts.Geometry(j))), IGeometry)).ToList())
-                                                                                                                       Return parts.Select(Function(g) New Object() {WithM(g, shapes, sStyle), grp.First().Value(pInFC.FindField(sIdField)), shapes.Where(Function(s) Not CType(g, IRelationalOperator).Disjoint(s)).Count()})
-                                                                                                                   End Function).ToList()
+            Dim shapes As List(Of IGeometry) = grp.Select(Function(f) f.ShapeCopy).ToList()
+            Dim pAll As IGeometry = Merged({GeometryHelper.UnionAll(shapes)})
+            Dim pParts As IGeometryCollection = CType(pAll, IGeometryCollection)
+            Dim parts As IEnumerable(Of IGeometry) = If(CBool(bMulti), {pAll}, Enumerable.Range(0, pParts.GeometryCount).Select(Function(j) CType(FeatureClassBuilder2.PolylineFrom(FeatureClassBuilder2.Vertices(pParts.Geometry(j))), IGeometry)).ToList())
+            Return parts.Select(Function(g) New Object() {WithM(g, shapes, sStyle), grp.First().Value(pInFC.FindField(sIdField)), shapes.Where(Function(sh) Not CType(g, IRelationalOperator).Disjoint(sh)).Count()})
+        End Function).ToList()
         Return WriteRoutes(sOutFName, CType(pInFC, IGeoDataset).SpatialReference, rows, sIdField & ":" & If(t = esriFieldType.esriFieldTypeString, "S", If(t = esriFieldType.esriFieldTypeInteger OrElse t = esriFieldType.esriFieldTypeSmallInteger, "I", "D")) & ",COUNT:I") IsNot Nothing
     End Function
 
