@@ -244,8 +244,9 @@ Module AppPaths
     ''' <summary>
     ''' Runs one engine job: exports pInFC to a temporary file (points with PointExporter, Z from
     ''' sZField; otherwise line records, as topology segments when bTopology), runs fJob(input,
-    ''' output) and returns its code. A failed export or a job code of 1000000 and above leaves
-    ''' sMsg set and returns Nothing; otherwise the output file's name.
+    ''' output) and returns its code. A failed export, a job code of 1000000 and above, or a run
+    ''' that gives nothing (code 0: no region written; or an empty output file) leaves sMsg set to the
+    ''' code and returns Nothing; otherwise the output file's name.
     ''' </summary>
     Private Function RunJob(ByVal pInFC As IFeatureClass, ByVal fJob As Func(Of String, String, Integer), ByRef sMsg As String,
                             Optional ByVal bPoints As Boolean = False, Optional ByVal sZField As String = Nothing, Optional ByVal bTopology As Boolean = False) As String
@@ -260,7 +261,7 @@ Module AppPaths
             End If
             If n <= 0 Then Return Nothing
             Dim nRet As Integer = fJob(sIn, sOut)
-            If nRet >= 1000000 Then
+            If nRet >= 1000000 OrElse nRet = 0 OrElse New FileInfo(sOut).Length = 0 Then
                 sMsg = nRet.ToString()
                 Return Nothing
             End If
@@ -537,11 +538,42 @@ Module AppPaths
 
 #Region "Aggregate and clean gaps"
     ''' <summary>
-    ''' Joins the polygons of pInFC that lie closer than dAggTol (tiAggregatePolygons); holes smaller
-    ''' than dAreaTol are filled.
+    ''' Joins the polygons of pInFC that lie closer than dAggTol (tiAggregatePolygons, whose triangles
+    ''' with sides shorter than dAggTol join their polygons): the outlines are given a vertex at least
+    ''' every dAggTol / 2 first, so the triangles between near polygons span the gap. Holes smaller
+    ''' than dAreaTol are filled, the added vertices dropped again (generalized by the XY tolerance), and
+    ''' each polygon takes the attributes of the first input polygon it holds.
     ''' </summary>
     Public Function PolyAggregate(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dAggTol As Double, ByVal dAreaTol As Double, ByRef sMsg As String) As IFeatureClass
-        Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiAggregatePolygons(i, o, f, dAggTol, False, 0), sMsg, dMinHole:=dAreaTol)
+        Dim sDense As String = Path.Combine(Path.GetTempPath(), "agg" & Guid.NewGuid().ToString("N") & ".shp")
+        Try
+            Dim pSR As ISpatialReference = SpatialRef(pInFC)
+            Dim pDenseFC As IFeatureClass = FeatureClassBuilder2.WriteShapes(sDense, esriGeometryType.esriGeometryPolygon, pSR, "ID:I", FeatureClassBuilder2.Features(pInFC).Select(Function(f, k)
+                                                                                                                                                                         Dim g As IGeometry = f.ShapeCopy
+                                                                                                                                                                         If dAggTol > 0 Then CType(g, IPolycurve).Densify(dAggTol / 2, 0)
+                                                                                                                                                                         Return New Object() {g, k + 1}
+                                                                                                                                                                     End Function).ToList())
+            Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pDenseFC, Function(i, o) runTIN.tiAggregatePolygons(i, o, dFuzzy, dAggTol, False, 0), sMsg)
+            If sOut Is Nothing Then Return Nothing
+            Dim recs = ReadShapeRecords(sOut)
+            File.Delete(sOut)
+            Dim rows As New List(Of Object())
+            For Each parts As List(Of List(Of Double())) In recs
+                Dim pPolygon As IPolygon = PolygonOfParts(parts.Where(Function(p, k) k = 0 OrElse Math.Abs(CType(FeatureClassBuilder2.PolygonFrom(p, pSR), IArea).Area) >= dAreaTol).ToList(), pSR)
+                If pPolygon Is Nothing Then Continue For
+                CType(pPolygon, IPolycurve).Generalize(dFuzzy)
+                rows.Add(RowOf(pPolygon, rows.Count + 1, pInFC, FeatureWithin(pInFC, pPolygon)))
+            Next
+            Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPolygon, pSR, FieldList(pInFC), rows)
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        Finally
+            For Each sFile As String In Directory.GetFiles(Path.GetDirectoryName(sDense), Path.GetFileNameWithoutExtension(sDense) & ".*")
+                File.Delete(sFile)
+            Next
+        End Try
     End Function
     Public Function AggregatePolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dAggTol As Double, ByVal dAreaTol As Double, ByRef sMsg As String) As IFeatureClass
         Return PolyAggregate(pInFC, sOutFName, dAggTol, dAreaTol, sMsg)
@@ -550,9 +582,24 @@ Module AppPaths
         Return PolyAggregate(pInFC, sOutFName, dAggTol, dAreaTol, sMsg)
     End Function
 
-    ''' <summary>The gaps the polygons of pInFC enclose that stay open at the fuzzy tolerance dFuzzy, as polygons (tiCleanPolygonGaps, ExportMesh).</summary>
+    ''' <summary>
+    ''' Clean gaps: the gaps the polygons of pInFC enclose (tiCleanPolygonGaps at the XY tolerance,
+    ''' ExportMesh's regions) that close at the fuzzy tolerance dFuzzy (none of a gap is dFuzzy wide)
+    ''' are each merged into the polygon they share the longest border with (PolygonGeneralizer.Absorb).
+    ''' </summary>
     Public Function RemSlivers(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
-        Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiCleanPolygonGaps(i, o, dFuzzy, False, 0), sMsg, bIdHeader:=True)
+        Try
+            Dim dXYTol As Double = NativeMethods.XYTolerance(pInFC)
+            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCleanPolygonGaps(i, o, dXYTol, False, 0), sMsg)
+            If sOut Is Nothing Then Return Nothing
+            Dim recs = ReadShapeRecords(sOut, True)
+            File.Delete(sOut)
+            Dim gaps As List(Of IGeometry) = recs.Select(Function(parts) CType(PolygonOfParts(parts, SpatialRef(pInFC)), IGeometry)).Where(Function(g) g IsNot Nothing AndAlso CType(g, ITopologicalOperator).Buffer(-dFuzzy / 2).IsEmpty).ToList()
+            Return PolygonGeneralizer.Absorb(pInFC, sOutFName, Function(f) False, gaps, "LONGEST")
+        Catch ex As Exception
+            sMsg = ex.Message
+            Return Nothing
+        End Try
     End Function
     Public Function getCleanGapsfClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
         Return RemSlivers(pInFC, sOutFName, dFuzzy, sMsg)

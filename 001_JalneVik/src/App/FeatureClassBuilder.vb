@@ -397,7 +397,7 @@ Friend Module FeatureClassBuilder
     ''' member's, 186611 the mean weighted by the partner field, 115611 the value of the member with
     ''' the largest partner value; any other rule keeps the first member's value.
     ''' </summary>
-    Private Function MergedValue(ByVal pFC As IFeatureClass, ByVal sRule As String, ByVal sField As String, ByVal members As List(Of IFeature)) As Object
+    Friend Function MergedValue(ByVal pFC As IFeatureClass, ByVal sRule As String, ByVal sField As String, ByVal members As List(Of IFeature)) As Object
         Dim i As Integer = pFC.FindField(sField)
         Dim num = Function(f As IFeature, j As Integer) If(j >= 0 AndAlso IsNumeric(f.Value(j)), CDbl(f.Value(j)), 0.0)
         Dim nums As List(Of Double) = members.Select(Function(f) num(f, i)).ToList()

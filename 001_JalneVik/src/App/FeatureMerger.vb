@@ -124,8 +124,9 @@ Friend Module FeatureMerger
 #Region "Transfer attributes, clean gaps"
     ''' <summary>
     ''' The target's features with fields of the source polygon that holds each one's centre (or
-    ''' touches it): every source field of the dictionary's keys, named by its value (the key when
-    ''' empty).
+    ''' touches it): every source field of the dictionary's keys, under its own name, of the type its
+    ''' value names (the wizard's type column: String, Double, or an integer option 104075, 104064),
+    ''' else of the source field's type.
     ''' </summary>
     Public Function TransferAttributes(ByVal pTargetFC As IFeatureClass, ByVal pSourceFC As IFeatureClass, ByVal sOutFName As String, ByVal transfer As Dictionary(Of String, String)) As IFeatureClass
         If pTargetFC Is Nothing OrElse pSourceFC Is Nothing OrElse transfer Is Nothing Then Return Nothing
@@ -133,7 +134,11 @@ Friend Module FeatureMerger
         Dim keys As List(Of String) = transfer.Keys.Where(Function(k) pSourceFC.FindField(k) >= 0).ToList()
         Dim sDefs As String = String.Join(",", keys.Select(Function(k)
                                                                 Dim t As esriFieldType = pSourceFC.Fields.Field(pSourceFC.FindField(k)).Type
-                                                                Return Left(If(String.IsNullOrEmpty(transfer(k)), k, transfer(k)), 10) & ":" & If(t = esriFieldType.esriFieldTypeString, "S", If(t = esriFieldType.esriFieldTypeInteger OrElse t = esriFieldType.esriFieldTypeSmallInteger, "I", "D"))
+                                                                Dim v As String = If(transfer(k), "")
+                                                                If v = "String" Then t = esriFieldType.esriFieldTypeString
+                                                                If v = "Double" Then t = esriFieldType.esriFieldTypeDouble
+                                                                If v = ResourceLoader.GetString(104075) OrElse v = ResourceLoader.GetString(104064) Then t = esriFieldType.esriFieldTypeInteger
+                                                                Return Left(k, 10) & ":" & If(t = esriFieldType.esriFieldTypeString, "S", If(t = esriFieldType.esriFieldTypeInteger OrElse t = esriFieldType.esriFieldTypeSmallInteger, "I", "D"))
                                                             End Function))
         If sDefs = "" Then Return Nothing
         Return GeometryHelper.EmitWith(pTargetFC, sOutFName, pTargetFC.ShapeType, sDefs, GeometryHelper.FeatureList(pTargetFC).Select(Function(f)

@@ -43,15 +43,21 @@ Friend Module PolygonGeneralizer
         Return CleanPolygons(GeometryHelper.AsClass(vIn), sOutFName, sLabel, GeometryHelper.Num(vFuzzy), sLabel2, bFlag, Not String.IsNullOrEmpty(CStr(If(sOverlapsFName, ""))), CStr(If(sOverlapsFName, "")), pOverlapsFC)
     End Function
 
-    ''' <summary>One polygon for every combination of values of the dissolve fields (all features when none), with those fields and COUNT.</summary>
+    ''' <summary>
+    ''' One polygon for every combination of values of the dissolve fields (all features when none), with
+    ''' those fields, each other attribute field of the rules (field to rule) merged by its rule (see
+    ''' FeatureClassBuilder.MergedValue), and COUNT.
+    ''' </summary>
     Public Function DissolvePolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal vFields As Object, Optional ByVal vRules As Object = Nothing) As IFeatureClass
         If pInFC Is Nothing Then Return Nothing
         Dim fields As List(Of String) = GeometryHelper.NameList(vFields).Where(Function(s) pInFC.FindField(s) >= 0).ToList()
-        Dim sDefs As String = String.Join(",", fields.Select(Function(s)
+        Dim rules As IDictionary(Of String, String) = If(TryCast(vRules, IDictionary(Of String, String)), New Dictionary(Of String, String))
+        Dim ruled As List(Of String) = rules.Keys.Where(Function(s) Not fields.Contains(s) AndAlso pInFC.FindField(s) >= 0 AndAlso pInFC.Fields.Field(pInFC.FindField(s)).Type < esriFieldType.esriFieldTypeOID).ToList()
+        Dim sDefs As String = String.Join(",", fields.Concat(ruled).Select(Function(s)
                                                                   Dim t As esriFieldType = pInFC.Fields.Field(pInFC.FindField(s)).Type
                                                                   Return s & ":" & If(t = esriFieldType.esriFieldTypeString, "S", If(t = esriFieldType.esriFieldTypeInteger OrElse t = esriFieldType.esriFieldTypeSmallInteger, "I", "D"))
                                                               End Function).Concat({"COUNT:I"}))
-        Dim rows = GeometryHelper.FeatureList(pInFC).GroupBy(Function(f) GeometryHelper.Key(f, fields)).Select(Function(grp) New Object() {GeometryHelper.UnionAll(grp.Select(Function(f) f.ShapeCopy))}.Concat(fields.Select(Function(s) grp.First().Value(pInFC.FindField(s)))).Concat({grp.Count()}).ToArray()).ToList()
+        Dim rows = GeometryHelper.FeatureList(pInFC).GroupBy(Function(f) GeometryHelper.Key(f, fields)).Select(Function(grp) New Object() {GeometryHelper.UnionAll(grp.Select(Function(f) f.ShapeCopy))}.Concat(fields.Select(Function(s) grp.First().Value(pInFC.FindField(s)))).Concat(ruled.Select(Function(s) FeatureClassBuilder.MergedValue(pInFC, rules(s), s, grp.ToList()))).Concat({grp.Count()}).ToArray()).ToList()
         Return FeatureClassBuilder2.WriteShapes(sOutFName, pInFC.ShapeType, CType(pInFC, IGeoDataset).SpatialReference, sDefs, rows)
     End Function
     Public Function Shapes_Dissolve(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal vFields As Object, ByVal vRules As Object) As IFeatureClass
@@ -183,8 +189,8 @@ Friend Module PolygonGeneralizer
         Return Absorb(pInFC, sOutFName, sel, {}, sMode, If(UCase(If(sMode, "")) = "BY_FIELD", sField, ""))
     End Function
     Public Function Eliminate(ByVal vIn As Object, ByVal sOutFName As String, ByVal sSelection As Object, ByVal dRatio As Object, ByVal sMethod As Object, ByVal sExpression As Object, ByVal sJoinField As Object) As IFeatureClass
-        Dim sExpr As String = CStr(If(sExpression, "")), sJoin As String = CStr(If(sJoinField, ""))
-        Return EliminateSliverPolygons(GeometryHelper.AsClass(vIn), sOutFName, If(sExpr <> "", "IDENTIFY", "SELECT_BY_AREA"), GeometryHelper.Num(dRatio), If(sJoin <> "", "BY_FIELD", CStr(If(sMethod, ""))), sExpr, sJoin)
+        Dim sExpr As String = CStr(If(sExpression, "")), sJoin As String = CStr(If(sJoinField, "")), sSel As String = CStr(If(sSelection, ""))
+        Return EliminateSliverPolygons(GeometryHelper.AsClass(vIn), sOutFName, If(sSel = ResourceLoader.GetString(58274), "SELECT_BY_CIRCULARITY", If(sSel = ResourceLoader.GetString(58255), "SELECT_BY_AREA", "IDENTIFY")), GeometryHelper.Num(dRatio), If(sJoin <> "", "BY_FIELD", CStr(If(sMethod, ""))), sExpr, sJoin)
     End Function
 #End Region
 
@@ -304,12 +310,12 @@ Friend Module PolygonGeneralizer
     Public Function GeneratePolyCharacteristics(ByVal pFC As IFeatureClass, ByVal bDepth As Boolean, ByVal bCentroid As Boolean, ByVal iPrec As Integer) As Boolean
         Return PolyStats(pFC, bDepth, False, bCentroid, iPrec)
     End Function
-    Public Function CalcFCGeometryPartitioned(ByVal pFC As IFeatureClass, ByVal bAsLines As Boolean, ByVal bFractal As Boolean, ByVal iPrec As Integer) As Boolean
-        Return PolyStats(pFC, False, bFractal, False, iPrec)
+    Public Function CalcFCGeometryPartitioned(ByVal pFC As IFeatureClass, ByVal bDepth As Boolean, ByVal bFractal As Boolean, ByVal iPrec As Integer) As Boolean
+        Return PolyStats(pFC, bDepth, bFractal, False, iPrec)
     End Function
-    Public Function CalcFCGeometryPartitionedReturnOutput(ByVal pFC As IFeatureClass, ByVal sOutFName As String, ByVal bAsLines As Boolean, ByVal bFractal As Boolean, ByVal iPrec As Integer) As IFeatureClass
+    Public Function CalcFCGeometryPartitionedReturnOutput(ByVal pFC As IFeatureClass, ByVal sOutFName As String, ByVal bDepth As Boolean, ByVal bFractal As Boolean, ByVal iPrec As Integer) As IFeatureClass
         Dim pOutFC As IFeatureClass = FieldHelper.ConvertToFeatureClass(pFC, sOutFName)
-        Return If(PolyStats(pOutFC, False, bFractal, False, iPrec), pOutFC, Nothing)
+        Return If(PolyStats(pOutFC, bDepth, bFractal, False, iPrec), pOutFC, Nothing)
     End Function
 #End Region
 End Module

@@ -151,8 +151,7 @@ Public Class PolygonCharacteristicsWizard
                 Exit Sub
             End If
 
-            ' The DepthCheckBox state is passed on as the bAsLines argument of both calculation
-            ' calls.
+            ' The DepthCheckBox state is passed on as the depth argument of both calculation calls.
             bAsLines = DepthCheckBox.Checked
 
             bcalfractal = FractionCheckBox.Checked
