@@ -169,8 +169,8 @@ Public Class CyvovoCoreJobsTests
         Assert.Equal({"a", "b"}, pDiff.Select(Function(f) CStr(V(f, "NAME"))))
         Dim pTgt As IFeatureClass = Shapes("tgt", Pt, "ID:I", Row({0.5, 0.5}, 1), Row({5.5, 5.5}, 2), Row({20, 20}, 3))
         Dim pSrc As IFeatureClass = Shapes("src", Poly, "NAME:S,POP:I", Row(Sq(0, 0, 2), "west", 10), Row(Sq(5, 5, 1), "east", 20))
-        Dim pOut = Feats(FeatureMerger.TransferAttributes(pTgt, pSrc, Out("transfer"), New Dictionary(Of String, String) From {{"NAME", "ZONE"}, {"POP", ""}}))
-        Assert.Equal({"west", "east", ""}, pOut.Select(Function(f) Convert.ToString(V(f, "ZONE"))))
+        Dim pOut = Feats(FeatureMerger.TransferAttributes(pTgt, pSrc, Out("transfer"), New Dictionary(Of String, String) From {{"NAME", "String"}, {"POP", ""}}))
+        Assert.Equal({"west", "east", ""}, pOut.Select(Function(f) Convert.ToString(V(f, "NAME"))))
         Assert.Equal({10, 20}, pOut.Take(2).Select(Function(f) CInt(V(f, "POP"))))
         Assert.Equal({1, 2, 3}, pOut.Select(Function(f) CInt(V(f, "ID"))))
     End Sub

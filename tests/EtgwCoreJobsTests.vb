@@ -285,15 +285,15 @@ Public Class EtgwCoreJobsTests
     End Sub
 
     <Fact>
-    Public Sub CleanGapsWithoutCleaningGivesTheEnclosedGaps()
+    Public Sub CleanGapsWithoutCleaningGivesTheEnclosedGapToANeighbour()
         ' Four rectangles round a 2 x 2 hole, off the axes (the engine takes a 0 coordinate for a
-        ' part separator).
+        ' part separator); at 3 the hole is narrower than the tolerance and goes to a neighbour.
         Dim pGap As IFeatureClass = Make("gap", Pg, "NAME:S", False, Row({10, 10, 10, 12, 16, 12, 16, 10}, "b"), Row({10, 14, 10, 16, 16, 16, 16, 14}, "t"),
                                          Row({10, 12, 10, 14, 12, 14, 12, 12}, "l"), Row({14, 12, 14, 14, 16, 14, 16, 12}, "r"))
         Dim sMsg As String = ""
-        Dim pOut As IFeatureClass = AppPaths.RemSlivers(pGap, Out("gap_out"), 0.2, sMsg)
+        Dim pOut As IFeatureClass = AppPaths.RemSlivers(pGap, Out("gap_out"), 3, sMsg)
         Assert.True(pOut IsNot Nothing, sMsg)
-        Assert.Equal(4.0, Area(Feats(pOut).Single()), 6)
+        Assert.Equal({16.0, 12.0, 4.0, 4.0}, Feats(pOut).Select(Function(f) Math.Round(Area(f), 6)).ToArray())
     End Sub
 #End Region
 

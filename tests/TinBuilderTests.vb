@@ -113,15 +113,15 @@ Public Class TinBuilderTests
     End Function
 
     ''' <summary>
-    ''' Two squares 1 apart: the gap's triangles have sides up to the diagonal, sqrt(101), so a tolerance
-    ''' of 12 joins them into one polygon over both squares and the gap, and 10 leaves the two squares.
+    ''' Two squares 1 apart: a distance of 2 joins them into one polygon over both squares and the gap,
+    ''' and 0.5 leaves the two squares.
     ''' </summary>
     <Fact>
     Public Sub NearbySquaresAggregateIntoOnePolygon()
         Dim sMsg As String = ""
         Dim pIn As IFeatureClass = NewClass("sq2", "POLYGON", {Rect(100, 100, 110, 110), Rect(111, 100, 121, 110)})
-        Assert.Equal(2, Shapes(AppPaths.PolyAggregate(pIn, Path.Combine(m_Folder, "agg10.shp"), 10.0, 0, sMsg)).Count)
-        Dim pOut As IFeatureClass = AppPaths.PolyAggregate(pIn, Path.Combine(m_Folder, "agg.shp"), 12.0, 0, sMsg)
+        Assert.Equal(2, Shapes(AppPaths.PolyAggregate(pIn, Path.Combine(m_Folder, "agg10.shp"), 0.5, 0, sMsg)).Count)
+        Dim pOut As IFeatureClass = AppPaths.PolyAggregate(pIn, Path.Combine(m_Folder, "agg.shp"), 2.0, 0, sMsg)
         Assert.NotNull(pOut)
         Dim fs As List(Of IFeature) = Shapes(pOut)
         Assert.Single(fs)

@@ -1,0 +1,96 @@
+Imports System.IO
+Imports App
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
+Imports Xunit
+
+''' <summary>
+''' The polygon jobs of issue 21 (aggregate, clean gaps, transfer, dissolve rules, characteristics,
+''' eliminate) through the builders their wizards and tools call, with the arguments those pass, on
+''' small classes placed away from the origin (the engine reads a 0 coordinate as a part separator).
+''' </summary>
+Public Class PolygonJobsTests
+
+    Private ReadOnly m_Folder As String = NewFolder("pgj")
+
+    Private Function Out(ByVal sName As String) As String
+        Return Path.Combine(m_Folder, sName & ".shp")
+    End Function
+
+    ''' <summary>The corners of the rectangle x1..x2, y1..y2.</summary>
+    Private Shared Function Rect(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double()
+        Return {x1, y1, x1, y2, x2, y2, x2, y1}
+    End Function
+
+    Private Shared Function Area(ByVal f As IFeature) As Double
+        Return Math.Round(Math.Abs(CType(f.Shape, IArea).Area), 6)
+    End Function
+
+    ''' <summary>Four polygons round an enclosed 0.2 x 8 gap (x 110..110.2, y 101..109).</summary>
+    Private Function FourAroundAGap() As IFeatureClass
+        Return MakeClass(Out("gap"), Pg, "NAME:S", False, Row(Rect(100, 101, 110, 109), "L"), Row(Rect(110.2, 101, 120.2, 109), "R"),
+                         Row(Rect(100, 100, 120.2, 101), "B"), Row(Rect(100, 109, 120.2, 110), "T"))
+    End Function
+
+    ''' <summary>Two 10 x 10 squares 1 apart and one far off, aggregated at 2 (the tool's call): the near two join, with the attributes of the first.</summary>
+    <Fact>
+    Public Sub AggregateJoinsPolygonsCloserThanTheDistanceAndKeepsAttributes()
+        Dim pIn As IFeatureClass = MakeClass(Out("agg"), Pg, "NAME:S", False, Row(Rect(100, 100, 110, 110), "A"), Row(Rect(111, 100, 121, 110), "B"), Row(Rect(200, 200, 210, 210), "C"))
+        Dim sMsg As String = ""
+        Dim f As List(Of IFeature) = Feats(AppPaths.AggregatePolygon(pIn, Out("agg_out"), 2, 0, sMsg))
+        Assert.Equal({"A 210", "C 100"}, f.Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
+    End Sub
+
+    ''' <summary>The default clean gaps (the wizard's box unticked) at 0.5: the four polygons, the gap given to the one with the longest border.</summary>
+    <Fact>
+    Public Sub CleanGapsGivesAGapNarrowerThanTheToleranceToANeighbour()
+        Dim sMsg As String = ""
+        Dim f As List(Of IFeature) = Feats(AppPaths.getCleanGapsfClass(FourAroundAGap(), Out("gap_out"), 0.5, sMsg))
+        Assert.Equal({"L 81.6", "R 80", "B 20.2", "T 20.2"}, f.Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
+    End Sub
+
+    ''' <summary>An engine run that gives nothing (no gap between two touching squares) is a failure with its code, not an empty class.</summary>
+    <Fact>
+    Public Sub AnEngineRunThatGivesNothingFails()
+        Dim pIn As IFeatureClass = MakeClass(Out("nogap"), Pg, "NAME:S", False, Row(Rect(100, 100, 110, 110), "A"), Row(Rect(110, 100, 120, 110), "B"))
+        Dim sMsg As String = ""
+        Assert.Null(AppPaths.RemSlivers(pIn, Out("nogap_out"), 0.5, sMsg))
+        Assert.Equal("0", sMsg)
+        Assert.False(File.Exists(Out("nogap_out")))
+    End Sub
+
+    ''' <summary>The transfer wizard's dictionary: the source field, then the type the wizard's grid shows.</summary>
+    <Fact>
+    Public Sub TransferKeepsTheSourceFieldNames()
+        Dim pTgt As IFeatureClass = MakeClass(Out("tgt"), Pg, "K:I", False, Row(Rect(101, 101, 102, 102), 1))
+        Dim pSrc As IFeatureClass = MakeClass(Out("src"), Pg, "ZONE:S,POP:D", False, Row(Rect(100, 100, 110, 110), "west", 2.5))
+        Dim f As IFeature = Feats(FeatureMerger.TransferPolygons(pTgt, pSrc, Out("tr_out"), New Dictionary(Of String, String) From {{"ZONE", "String"}, {"POP", "Double"}})).Single()
+        Assert.Equal("west 2.5", CStr(Val(f, "ZONE")) & " " & CDbl(Val(f, "POP")))
+    End Sub
+
+    ''' <summary>The dissolve tool's statistics: every editable field with rule 58231, VAL with rule 114720 (sum).</summary>
+    <Fact>
+    Public Sub DissolveWritesEachFieldByItsRule()
+        Dim pIn As IFeatureClass = MakeClass(Out("dis"), Pg, "CLS:S,VAL:D", False, Row(Rect(100, 100, 101, 101), "a", 2.0), Row(Rect(101, 100, 102, 101), "a", 3.0), Row(Rect(105, 100, 106, 101), "b", 7.0))
+        Dim rules As New Dictionary(Of String, String) From {{"CLS", ResourceLoader.GetString(58231)}, {"VAL", ResourceLoader.GetString(114720)}}
+        Dim f As List(Of IFeature) = Feats(PolygonGeneralizer.DissolveFeatureClass(pIn, Out("dis_out"), New List(Of String) From {"CLS"}, rules))
+        Assert.Equal({"a 5 2", "b 7 1"}, f.Select(Function(x) CStr(Val(x, "CLS")) & " " & CDbl(Val(x, "VAL")) & " " & CInt(Val(x, "COUNT"))).ToArray())
+    End Sub
+
+    ''' <summary>The characteristics wizard's call with its Depth box ticked writes DEPTH.</summary>
+    <Fact>
+    Public Sub CharacteristicsWizardWritesDepthWhenTicked()
+        Dim pIn As IFeatureClass = MakeClass(Out("pch"), Pg, "NAME:S", False, Row(Rect(100, 100, 102, 102), "a"))
+        Dim f As IFeature = Feats(PolygonGeneralizer.CalcFCGeometryPartitionedReturnOutput(pIn, Out("pch_out"), True, False, 5)).Single()
+        Assert.Equal(1.0, CDbl(Val(f, "DEPTH")), 3)
+    End Sub
+
+    ''' <summary>The eliminate tool's selection by circularity (58274) at 0.5: the 11 x 1 sliver (0.24) goes, the squares (0.79) stay.</summary>
+    <Fact>
+    Public Sub EliminateToolSelectsByTheMethodItIsGiven()
+        Dim pIn As IFeatureClass = MakeClass(Out("elm"), Pg, "NAME:S", False, Row(Rect(100, 100, 110, 110), "A"), Row(Rect(110, 100, 120, 110), "B"), Row(Rect(100, 110, 111, 111), "S"))
+        Dim f As List(Of IFeature) = Feats(PolygonGeneralizer.Eliminate(pIn, Out("elm_out"), ResourceLoader.GetString(58274), 0.5, ResourceLoader.GetString(58364), "", ""))
+        Assert.Equal({"A 111", "B 100"}, f.Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
+    End Sub
+
+End Class
