@@ -174,7 +174,8 @@ Friend Module FeatureClassBuilder2
 
     ''' <summary>
     ''' The shape of one kind around a feature: circles (ResourceLoader 55537) enclose all vertices
-    ''' around the centre of the extent, convex polygons (55559), envelopes (55572, expanded by dDist),
+    ''' around the centre of the extent, convex polygons (55559; none when the hull is no polygon, as
+    ''' for a point or a straight line), envelopes (55572, expanded by dDist),
     ''' rectangles (55801: the smallest-area rectangle of any orientation) and equal-area circles
     ''' (55993: a circle of the polygon's area around its centroid).
     ''' </summary>
@@ -184,7 +185,8 @@ Friend Module FeatureClassBuilder2
         If sKind = ResourceLoader.GetString(55572) Then
             Return PolygonFrom({New Double() {pEnv.XMin - dDist, pEnv.YMin - dDist}, New Double() {pEnv.XMin - dDist, pEnv.YMax + dDist}, New Double() {pEnv.XMax + dDist, pEnv.YMax + dDist}, New Double() {pEnv.XMax + dDist, pEnv.YMin - dDist}}, pSR)
         ElseIf sKind = ResourceLoader.GetString(55559) Then
-            Return CType(pShape, ITopologicalOperator).ConvexHull()
+            Dim pHull As IGeometry = CType(pShape, ITopologicalOperator).ConvexHull()
+            Return If(TypeOf pHull Is IPolygon, pHull, Nothing)
         ElseIf sKind = ResourceLoader.GetString(55537) Then
             Dim cx As Double = (pEnv.XMin + pEnv.XMax) / 2, cy As Double = (pEnv.YMin + pEnv.YMax) / 2
             Dim r As Double = Vertices(pShape).Max(Function(p) Math.Sqrt((p.X - cx) ^ 2 + (p.Y - cy) ^ 2))
@@ -257,11 +259,13 @@ Friend Module FeatureClassBuilder2
     Public Function PolygonToPolyline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String) As IFeatureClass
         Return ConvertPolygonToPolyline(pInFC, sOutFName, sOIDName)
     End Function
+    ''' <summary>The polygon to polyline wizard's multipoint mode: every multipoint as a polyline through its points.</summary>
     Public Function PolygonToPolylineAlt(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String) As IFeatureClass
-        Return ConvertPolygonToPolyline(pInFC, sOutFName, sOIDName)
+        Return MultipointToPolylineExec(pInFC, sOutFName, sOIDName)
     End Function
+    ''' <summary>The polygon to polyline wizard's polyline mode: every polyline as a multipoint of its vertices.</summary>
     Public Function PolygonToPolylineEx(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sOption As Object) As IFeatureClass
-        Return ConvertPolygonToPolyline(pInFC, sOutFName, sOIDName)
+        Return ConvertPolylineToMultipoint(pInFC, sOutFName, sOIDName, sOption)
     End Function
 #Region "Conversions"
     ''' <summary>A copy of a shape rebuilt from its vertices as eType (point, multipoint, polyline or polygon), with z values from fZ and m values from fM when given.</summary>
@@ -311,44 +315,95 @@ Friend Module FeatureClassBuilder2
 
     ''' <summary>
     ''' Every vertex of every shape as a point with its feature's attributes; the closing vertex of
-    ''' a ring is left out, and repeated vertices too unless bDuplicates. Z and M are kept when
-    ''' bKeepZM. A sOption with "centr", "center" or "label", or the centroid (9158) or label (9147)
-    ''' option, gives one point a feature instead: its centroid, or its label point.
+    ''' a ring is left out, and repeated vertices too unless bDuplicates. Z is kept when bKeepZM.
+    ''' sOption picks other points: the two end nodes (54558) or the midpoint (54545) of every line
+    ''' part; or one point a feature: its centroid (9158, or "centr", "center"), its label point
+    ''' (9147, or "label"), or a point in the shape (54369: the centroid when it lies inside, else the
+    ''' label point). With sAng 54567 (54576) field ANGLE holds the direction of the line at each
+    ''' point taken from its start (end), in degrees counterclockwise from east; with bPos field POS
+    ''' holds each point's number within its feature, from 1.
     ''' </summary>
-    Friend Function VerticesToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal sOption As Object = "", Optional ByVal bDuplicates As Boolean = False, Optional ByVal bKeepZM As Boolean = False) As IFeatureClass
+    Friend Function VerticesToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal sOption As Object = "", Optional ByVal bDuplicates As Boolean = False, Optional ByVal bKeepZM As Boolean = False, Optional ByVal sAng As Object = Nothing, Optional ByVal bPos As Boolean = False) As IFeatureClass
         If pInFC Is Nothing Then Return Nothing
-        Dim s As String = If(TypeOf sOption Is String, CStr(sOption).ToLowerInvariant(), "")
-        Dim bLabel As Boolean = s.Contains("label") OrElse CStr(If(sOption, "")) = ResourceLoader.GetString(9147)
-        Dim bCentre As Boolean = bLabel OrElse s.Contains("centr") OrElse s.Contains("center") OrElse CStr(If(sOption, "")) = ResourceLoader.GetString(9158)
-        Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry)
-                                                                                          If bCentre Then
-                                                                                              Dim e As IEnvelope = g.Envelope
-                                                                                              Return New IGeometry() {If(TypeOf g Is IArea, If(bLabel, CType(g, IArea).LabelPoint, CType(g, IArea).Centroid), NewPoint((e.XMin + e.XMax) / 2, (e.YMin + e.YMax) / 2))}
-                                                                                          End If
-                                                                                          Dim pts As List(Of IPoint) = Vertices(g)
-                                                                                          If TypeOf g Is IPolygon AndAlso pts.Count > 1 AndAlso pts(0).X = pts(pts.Count - 1).X AndAlso pts(0).Y = pts(pts.Count - 1).Y Then pts.RemoveAt(pts.Count - 1)
-                                                                                          Dim seen As New HashSet(Of String)
-                                                                                          Return pts.Where(Function(p) bDuplicates OrElse seen.Add(p.X & " " & p.Y)).Select(Function(p) If(bKeepZM, CType(NewPoint(p.X, p.Y, p.Z), IGeometry), NewPoint(p.X, p.Y))).ToList()
-                                                                                      End Function, If(bKeepZM, -1, 0))
+        Dim o As String = CStr(If(sOption, "")), s As String = o.ToLowerInvariant(), a As String = CStr(If(sAng, ""))
+        Dim bLabel As Boolean = s.Contains("label") OrElse o = ResourceLoader.GetString(9147)
+        Dim bInside As Boolean = o = ResourceLoader.GetString(54369)
+        Dim bCentre As Boolean = bLabel OrElse bInside OrElse s.Contains("centr") OrElse s.Contains("center") OrElse o = ResourceLoader.GetString(9158)
+        Dim bNodes As Boolean = o = ResourceLoader.GetString(54558), bMid As Boolean = o = ResourceLoader.GetString(54545)
+        Dim bFromEnd As Boolean = a = ResourceLoader.GetString(54576), bAngle As Boolean = bFromEnd OrElse a = ResourceLoader.GetString(54567)
+        Dim extras As New List(Of Object())
+        Dim pOutFC As IFeatureClass = TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry)
+                                                                                                                   Dim found As New List(Of Tuple(Of IPoint, Double))
+                                                                                                                   If bCentre Then
+                                                                                                                       Dim e As IEnvelope = g.Envelope
+                                                                                                                       Dim c As IPoint = If(TypeOf g Is IArea, If(bLabel, CType(g, IArea).LabelPoint, CType(g, IArea).Centroid), NewPoint((e.XMin + e.XMax) / 2, (e.YMin + e.YMax) / 2))
+                                                                                                                       If bInside AndAlso TypeOf g Is IArea AndAlso Not CType(g, IRelationalOperator).Contains(c) Then c = CType(g, IArea).LabelPoint
+                                                                                                                       found.Add(Tuple.Create(c, Double.NaN))
+                                                                                                                   Else
+                                                                                                                       For Each pts As List(Of IPoint) In If(TypeOf g Is IPolyline OrElse TypeOf g Is IPolygon, FeatureClassBuilder.PartsOf(g), New List(Of List(Of IPoint)) From {Vertices(g)})
+                                                                                                                           If TypeOf g Is IPolygon AndAlso pts.Count > 1 AndAlso pts(0).X = pts(pts.Count - 1).X AndAlso pts(0).Y = pts(pts.Count - 1).Y Then pts.RemoveAt(pts.Count - 1)
+                                                                                                                           Dim q As List(Of IPoint) = pts
+                                                                                                                           Dim dir = Function(i As Integer) If(q.Count < 2 OrElse TypeOf g Is IMultipoint, Double.NaN, Math.Atan2(q(Math.Min(i, q.Count - 2) + 1).Y - q(Math.Min(i, q.Count - 2)).Y, q(Math.Min(i, q.Count - 2) + 1).X - q(Math.Min(i, q.Count - 2)).X) * 180 / Math.PI)
+                                                                                                                           If bNodes AndAlso q.Count > 1 Then
+                                                                                                                               found.Add(Tuple.Create(q(0), dir(0)))
+                                                                                                                               found.Add(Tuple.Create(q(q.Count - 1), dir(q.Count - 1)))
+                                                                                                                           ElseIf bMid AndAlso q.Count > 1 Then
+                                                                                                                               Dim dLeft As Double = Enumerable.Range(0, q.Count - 1).Sum(Function(i) Math.Sqrt((q(i + 1).X - q(i).X) ^ 2 + (q(i + 1).Y - q(i).Y) ^ 2)) / 2
+                                                                                                                               For i As Integer = 0 To q.Count - 2
+                                                                                                                                   Dim d As Double = Math.Sqrt((q(i + 1).X - q(i).X) ^ 2 + (q(i + 1).Y - q(i).Y) ^ 2)
+                                                                                                                                   If d >= dLeft OrElse i = q.Count - 2 Then
+                                                                                                                                       Dim t As Double = If(d = 0, 0, Math.Min(dLeft / d, 1))
+                                                                                                                                       found.Add(Tuple.Create(NewPoint(q(i).X + t * (q(i + 1).X - q(i).X), q(i).Y + t * (q(i + 1).Y - q(i).Y), q(i).Z + t * (q(i + 1).Z - q(i).Z)), dir(i)))
+                                                                                                                                       Exit For
+                                                                                                                                   End If
+                                                                                                                                   dLeft -= d
+                                                                                                                               Next
+                                                                                                                           Else
+                                                                                                                               For i As Integer = 0 To q.Count - 1
+                                                                                                                                   found.Add(Tuple.Create(q(i), dir(i)))
+                                                                                                                               Next
+                                                                                                                           End If
+                                                                                                                       Next
+                                                                                                                   End If
+                                                                                                                   Dim seen As New HashSet(Of String), result As New List(Of IGeometry)
+                                                                                                                   For Each x As Tuple(Of IPoint, Double) In found
+                                                                                                                       If x.Item1 Is Nothing OrElse x.Item1.IsEmpty OrElse Not (bDuplicates OrElse seen.Add(x.Item1.X & " " & x.Item1.Y)) Then Continue For
+                                                                                                                       result.Add(If(bKeepZM, NewPoint(x.Item1.X, x.Item1.Y, x.Item1.Z), NewPoint(x.Item1.X, x.Item1.Y)))
+                                                                                                                       Dim dAngle As Object = If(Double.IsNaN(x.Item2), Nothing, CObj((x.Item2 + If(bFromEnd, 540, 360)) Mod 360))
+                                                                                                                       extras.Add(If(bAngle, {dAngle}, {}).Concat(If(bPos, {CObj(result.Count)}, {})).ToArray())
+                                                                                                                   Next
+                                                                                                                   Return result
+                                                                                                               End Function, If(bKeepZM, -1, 0))
+        Dim sDefs As String = If(bAngle, "ANGLE:D", "") & If(bAngle AndAlso bPos, ",", "") & If(bPos, "POS:I", "")
+        If pOutFC Is Nothing OrElse sDefs = "" Then Return pOutFC
+        Return If(GeometryHelper.AddValues(pOutFC, sDefs, Function(x, k) extras(k)), pOutFC, Nothing)
     End Function
 
     Public Function FeatureVerticesToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bAngle As Object, ByVal sAng As Object, ByVal bDuplicates As Boolean, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
-        Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM)
+        Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM, If(CBool(If(bAngle, False)), sAng, Nothing), CBool(If(bPos, False)))
     End Function
     Public Function PolyFC2Points(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bAngle As Object, ByVal sAng As Object, ByVal bDuplicates As Boolean, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
-        Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM)
+        Return FeatureVerticesToPoints(pInFC, sOutFName, sOption, bAngle, sAng, bDuplicates, bPos, bKeepZM)
     End Function
     Public Function PolyToPointExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bDuplicates As Boolean, ByVal s1 As Object, ByVal s2 As Object, ByVal s3 As Object, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
-        Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM)
+        Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM, Nothing, CBool(If(bPos, False)))
     End Function
     Public Function PolygonToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bZ As Object, ByVal sLabel As Object, ByVal sInOption As Object, ByVal sOptionName As Object, ByVal bM As Object, ByVal bSingleParts As Object) As IFeatureClass
         Return VerticesToPoints(pInFC, sOutFName, sOption, False, CBool(If(bZ, False)) OrElse CBool(If(bM, False)))
     End Function
+    ''' <summary>
+    ''' The polygons to points wizard: its codes name its radios the other way round ("Centers" is
+    ''' its In Shape radio, "Vertices" its Centers radio, "All" all vertices); rest holds its title,
+    ''' its progress text, its Z and its POS check.
+    ''' </summary>
     Public Function fromPolysToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bMultipart As Object, ByVal sWhat As Object, ParamArray ByVal rest As Object()) As IFeatureClass
-        Return VerticesToPoints(pInFC, sOutFName, sOption)
+        Dim o As String = CStr(If(sOption, ""))
+        Dim sMode As String = ResourceLoader.GetString(If(o = "Centers", 54369, If(o = "Vertices", 9158, If(o = "Labels", 9147, 54356))))
+        Return VerticesToPoints(pInFC, sOutFName, sMode, False, rest.Length > 2 AndAlso CBool(If(rest(2), False)), Nothing, rest.Length > 3 AndAlso CBool(If(rest(3), False)))
     End Function
-    Public Function CreatePointFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sPointType As Object, ParamArray ByVal rest As Object()) As IFeatureClass
-        Return VerticesToPoints(pInFC, sOutFName, sPointType)
+    ''' <summary>The polyline to points tool: its flags stand where FeatureVerticesToPoints takes angle, direction, duplicates, POS and Z.</summary>
+    Public Function CreatePointFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sPointType As Object, Optional ByVal bAngle As Object = False, Optional ByVal sAng As Object = Nothing, Optional ByVal bDuplicates As Boolean = False, Optional ByVal bPos As Object = False, Optional ByVal bKeepZM As Boolean = False) As IFeatureClass
+        Return FeatureVerticesToPoints(pInFC, sOutFName, sPointType, bAngle, sAng, bDuplicates, bPos, bKeepZM)
     End Function
     Public Function MultipointToPointsExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal bKeepZM As Boolean) As IFeatureClass
         Return VerticesToPoints(pInFC, sOutFName, "", True, bKeepZM)
@@ -364,9 +419,29 @@ Friend Module FeatureClassBuilder2
         Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolyline)
     End Function
 
-    ''' <summary>Every polyline closed into a polygon through its vertices (lines of fewer than three vertices give none).</summary>
+    ''' <summary>
+    ''' The polygons the polylines enclose together, noded where they cross (open ends and lines
+    ''' that bound nothing give none); with bForce each open line part whose ends lie at most dTol
+    ''' apart (any distance when dTol is 0) is closed first. Each polygon takes the attributes of
+    ''' the first line along its boundary.
+    ''' </summary>
     Public Function ConvertPolylineToPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, Optional ByVal bForce As Object = Nothing, Optional ByVal dTol As Object = Nothing) As IFeatureClass
-        Return RebuildFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon)
+        If pInFC Is Nothing Then Return Nothing
+        Dim feats As List(Of IFeature) = GeometryHelper.FeatureList(pInFC)
+        Dim dGap As Double = If(IsNumeric(dTol), CDbl(dTol), 0)
+        Dim lines As New List(Of NetTopologySuite.Geometries.Geometry)
+        For Each f As IFeature In feats.Where(Function(x) x.Shape IsNot Nothing AndAlso Not x.Shape.IsEmpty)
+            lines.Add(GeometryHelper.ToNts(f.Shape))
+            If Not CBool(If(bForce, False)) Then Continue For
+            For Each pts As List(Of IPoint) In FeatureClassBuilder.PartsOf(f.Shape)
+                Dim d As Double = Math.Sqrt((pts(0).X - pts(pts.Count - 1).X) ^ 2 + (pts(0).Y - pts(pts.Count - 1).Y) ^ 2)
+                If d > 0 AndAlso (dGap <= 0 OrElse d <= dGap) Then lines.Add(GeometryHelper.ToNts(PolylineFrom({pts(pts.Count - 1), pts(0)})))
+            Next
+        Next
+        Dim pz As New NetTopologySuite.Operation.Polygonize.Polygonizer()
+        If lines.Count > 0 Then pz.Add(NetTopologySuite.Operation.Union.UnaryUnionOp.Union(lines))
+        Dim pSR As ISpatialReference = CType(pInFC, IGeoDataset).SpatialReference
+        Return GeometryHelper.Emit(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, pz.GetPolygons().Select(Function(p) New Object() {GeometryHelper.FromNts(p, esriGeometryType.esriGeometryPolygon, pSR), feats.FirstOrDefault(Function(f) f.Shape IsNot Nothing AndAlso Not f.Shape.IsEmpty AndAlso GeometryHelper.ToNts(f.Shape).Intersection(p.Boundary).Length > 0)}).ToList())
     End Function
     Public Function PolylineToPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, ByVal bForce As Object, ByVal dTol As Object) As IFeatureClass
         Return ConvertPolylineToPolygon(pInFC, sOutFName, bOption, bForce, dTol)
@@ -435,12 +510,36 @@ Friend Module FeatureClassBuilder2
         Return FixInvalidPolygons(pInFC, sOutFName)
     End Function
 
-    ''' <summary>The FeaturesToEH wizard: polygons of shape kind sKind (see ShapeOfKind) expanded by dExpand, or a copy when clipping.</summary>
+    ''' <summary>
+    ''' The FeaturesToEH wizard: for every feature a polygon of shape kind sKind (see ShapeOfKind;
+    ''' "PolysToEH" the convex hull) grown by dExpand percent of its size around the centre of its
+    ''' extent; for "PtsToPolys" a square of side dExpand around every point.
+    ''' </summary>
     Public Function CreateOutput(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As Object, ByVal sKind As Object, ByVal sOrient As Object, ByVal dExpand As Double) As IFeatureClass
-        Return CreateFeatureClass(pInFC, sOutFName, "", sKind, "", dExpand)
+        Dim sK As String = If(TypeOf sKind Is String, CStr(sKind), "")
+        If sK = "PtsToPolys" Then
+            Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(g) Vertices(g).Select(Function(p) CType(PolygonFrom({New Double() {p.X - dExpand / 2, p.Y - dExpand / 2}, New Double() {p.X - dExpand / 2, p.Y + dExpand / 2}, New Double() {p.X + dExpand / 2, p.Y + dExpand / 2}, New Double() {p.X + dExpand / 2, p.Y - dExpand / 2}}, g.SpatialReference), IGeometry)).ToList())
+        End If
+        If sK = "PolysToEH" Then sK = ResourceLoader.GetString(55559)
+        If Not ShapeKinds.Contains(sK) Then Return Nothing
+        Dim f As Double = 1 + dExpand / 100
+        Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(g)
+                                                                                             Dim pPoly As IGeometry = ShapeOfKind(g, sK, 0)
+                                                                                             If pPoly Is Nothing Then Return New IGeometry() {}
+                                                                                             Dim e As IEnvelope = pPoly.Envelope, cx As Double = (e.XMin + e.XMax) / 2, cy As Double = (e.YMin + e.YMax) / 2
+                                                                                             Return New IGeometry() {PolygonFrom(Vertices(pPoly).Select(Function(p) New Double() {cx + (p.X - cx) * f, cy + (p.Y - cy) * f}), g.SpatialReference)}
+                                                                                         End Function)
     End Function
+    ''' <summary>The FeaturesToEH wizard's clip mode: every polygon clipped to where it overlaps the other polygons of its class; one that overlaps none gives nothing.</summary>
     Public Function CreateClipOutput(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As Object) As IFeatureClass
-        Return CreateFeatureClass(pInFC, sOutFName, "")
+        If pInFC Is Nothing Then Return Nothing
+        Dim all As List(Of IFeature) = GeometryHelper.FeatureList(pInFC)
+        Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f As IFeature, g As IGeometry)
+                                                                                             Dim others As List(Of IGeometry) = all.Where(Function(o) o.OID <> f.OID).Select(Function(o) o.ShapeCopy).ToList()
+                                                                                             If others.Count = 0 Then Return New IGeometry() {}
+                                                                                             Dim pClip As IGeometry = CType(g, ITopologicalOperator).Intersect(GeometryHelper.UnionAll(others), esriGeometryDimension.esriGeometry2Dimension)
+                                                                                             Return New IGeometry() {If(pClip Is Nothing OrElse pClip.IsEmpty, Nothing, pClip)}
+                                                                                         End Function)
     End Function
 #End Region
 

@@ -902,8 +902,9 @@ Friend Module FieldHelper
     Public Function GetWorkspaceName(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
     End Function
+    ''' <summary>The explode tool's schema rule for an output location: "keep" (shapefile fields) for a folder, "alpha" (geodatabase fields) for a geodatabase.</summary>
     Public Function LORBEVANGetName(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return WorkspaceKind(sPath, JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha"))
     End Function
     Public Function MethodIndexOf(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
@@ -920,8 +921,9 @@ Friend Module FieldHelper
     Public Function QueryFileNameWithExtension(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
     End Function
-    Public Function RemovedFromFieldsEdit(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+    ''' <summary>The explode tool's output fields for a geodatabase.</summary>
+    Public Function RemovedFromFieldsEdit(ByVal pFields As Object) As IFields
+        Return ToGeodatabaseFields(pFields)
     End Function
     Public Function ReplaceDoubleSlash(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)

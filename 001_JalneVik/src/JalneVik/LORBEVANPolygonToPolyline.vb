@@ -327,9 +327,9 @@ Public Class LORBEVANPolygonToPolyline
             ' Status lines are shown to the user before and after output creation.
             DialogHelper.AppendStatus(ResourceLoader.GetString(155480), str23, True)
 
-            ' CreateFeatureClass returning Nothing means the output could not be made. An error is
+            ' ConvertPolygonToPolyline returning Nothing means the output could not be made. An error is
             ' added and the status is closed before leaving.
-            pTempFc = FeatureClassBuilder2.CreateFeatureClass(pFext, pStr, ResourceLoader.GetString(54199))
+            pTempFc = FeatureClassBuilder2.ConvertPolygonToPolyline(pFext, pStr, ResourceLoader.GetString(54199))
             If pTempFc Is Nothing Then
                 message.AddError(2, String.Concat(ResourceLoader.GetString(153836), str23, pTitle)) '  Could not open """ & str23 & """ dataset. Can not create output dataset.
                 DialogHelper.AppendStatus(ResourceLoader.GetString(54021), str23, True) '05 - Could not open ...

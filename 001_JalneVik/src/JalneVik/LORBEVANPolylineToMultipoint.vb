@@ -313,7 +313,7 @@ Public Class LORBEVANPolylineToMultipoint
 
             ' A Nothing result means the output could not be created; the error is reported and
             ' the status display is reset before leaving.
-            Dim pOutputFeatureClass As IFeatureClass = FeatureClassBuilder2.CreateFeatureClass(pInputFeatureClass, outMultipointFeatures, ResourceLoader.GetString(54199), "")
+            Dim pOutputFeatureClass As IFeatureClass = FeatureClassBuilder2.ConvertPolylineToMultipoint(pInputFeatureClass, outMultipointFeatures, ResourceLoader.GetString(54199), "")
             If pOutputFeatureClass Is Nothing Then
                 message.AddError(2, ResourceLoader.GetString(153836) & sToolName & sMessageEnd)
                 DialogHelper.UpdateStatus(ResourceLoader.GetString(54021), sToolName, True)
