@@ -114,6 +114,23 @@ Friend Module FeatureClassBuilder2
         Return pt
     End Function
 
+    ''' <summary>
+    ''' The point at the fraction f of the length of the path through pts (the length counting Z when
+    ''' b3D), with Z between its neighbours'; iSeg gets the index of the segment it lies on.
+    ''' </summary>
+    Friend Function PointAlong(ByVal pts As List(Of IPoint), ByVal f As Double, Optional ByVal b3D As Boolean = False, Optional ByRef iSeg As Integer = 0) As IPoint
+        If pts.Count < 2 Then Return pts.FirstOrDefault()
+        Dim len = Function(i As Integer) Math.Sqrt((pts(i + 1).X - pts(i).X) ^ 2 + (pts(i + 1).Y - pts(i).Y) ^ 2 + If(b3D AndAlso Not Double.IsNaN(pts(i).Z + pts(i + 1).Z), (pts(i + 1).Z - pts(i).Z) ^ 2, 0))
+        Dim dLeft As Double = f * Enumerable.Range(0, pts.Count - 1).Sum(len)
+        iSeg = 0
+        Do While iSeg < pts.Count - 2 AndAlso len(iSeg) < dLeft
+            dLeft -= len(iSeg)
+            iSeg += 1
+        Loop
+        Dim a As IPoint = pts(iSeg), b As IPoint = pts(iSeg + 1), t As Double = If(len(iSeg) = 0, 0, Math.Min(dLeft / len(iSeg), 1))
+        Return NewPoint(a.X + t * (b.X - a.X), a.Y + t * (b.Y - a.Y), a.Z + t * (b.Z - a.Z))
+    End Function
+
     ''' <summary>A polyline through the points, in order (keeping their Z).</summary>
     Friend Function PolylineFrom(ByVal pts As IEnumerable(Of IPoint)) As IPolyline
         Dim pLine As IPolyline = New Polyline
@@ -348,16 +365,9 @@ Friend Module FeatureClassBuilder2
                                                                                                                                found.Add(Tuple.Create(q(0), dir(0)))
                                                                                                                                found.Add(Tuple.Create(q(q.Count - 1), dir(q.Count - 1)))
                                                                                                                            ElseIf bMid AndAlso q.Count > 1 Then
-                                                                                                                               Dim dLeft As Double = Enumerable.Range(0, q.Count - 1).Sum(Function(i) Math.Sqrt((q(i + 1).X - q(i).X) ^ 2 + (q(i + 1).Y - q(i).Y) ^ 2)) / 2
-                                                                                                                               For i As Integer = 0 To q.Count - 2
-                                                                                                                                   Dim d As Double = Math.Sqrt((q(i + 1).X - q(i).X) ^ 2 + (q(i + 1).Y - q(i).Y) ^ 2)
-                                                                                                                                   If d >= dLeft OrElse i = q.Count - 2 Then
-                                                                                                                                       Dim t As Double = If(d = 0, 0, Math.Min(dLeft / d, 1))
-                                                                                                                                       found.Add(Tuple.Create(NewPoint(q(i).X + t * (q(i + 1).X - q(i).X), q(i).Y + t * (q(i + 1).Y - q(i).Y), q(i).Z + t * (q(i + 1).Z - q(i).Z)), dir(i)))
-                                                                                                                                       Exit For
-                                                                                                                                   End If
-                                                                                                                                   dLeft -= d
-                                                                                                                               Next
+                                                                                                                               Dim iSeg As Integer
+                                                                                                                               Dim pMid As IPoint = PointAlong(q, 0.5, False, iSeg)
+                                                                                                                               found.Add(Tuple.Create(pMid, dir(iSeg)))
                                                                                                                            Else
                                                                                                                                For i As Integer = 0 To q.Count - 1
                                                                                                                                    found.Add(Tuple.Create(q(i), dir(i)))

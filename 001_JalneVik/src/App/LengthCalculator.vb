@@ -40,10 +40,16 @@ Friend Module LengthCalculator
         Return AddMeasure(pFC, sUnits, sField, True, sError)
     End Function
 
-    ''' <summary>Adds the fields sDefs filled with coordinates f gives for each shape.</summary>
+    ''' <summary>Adds the fields sDefs, named as the workspace stores them (a shapefile keeps 10 characters), filled with coordinates f gives for each shape.</summary>
     Friend Function AddCoordinates(ByVal pFC As IFeatureClass, ByVal sDefs As String, ByVal f As Func(Of IGeometry, Object()), ByRef sError As String) As Boolean
         Try
-            Return GeometryHelper.AddValues(pFC, sDefs, Function(x, k) If(x.Shape Is Nothing OrElse x.Shape.IsEmpty, Nothing, f(x.Shape)))
+            Dim stored As New List(Of String)
+            For Each sDef As String In sDefs.Split(","c)
+                Dim sName As String = sDef.Split(":"c)(0), t As String = sDef.Split(":"c)(1), n As Integer = pFC.Fields.FieldCount
+                If pFC.FindField(sName) < 0 AndAlso Not FieldHelper.AddField(pFC, sName, If(t = "S", esriFieldType.esriFieldTypeString, If(t = "I", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)), If(t = "S", 254, 0), If(t = "D", 6, 0)) AndAlso pFC.Fields.FieldCount > n Then sName = pFC.Fields.Field(n).Name
+                stored.Add(sName & ":" & t)
+            Next
+            Return GeometryHelper.AddValues(pFC, String.Join(",", stored), Function(x, k) If(x.Shape Is Nothing OrElse x.Shape.IsEmpty, Nothing, f(x.Shape)))
         Catch ex As Exception
             sError = ex.Message
             Return False
@@ -54,16 +60,41 @@ Friend Module LengthCalculator
         Dim bZ As Boolean = GeometryHelper.FeatureList(pFC).Any(Function(f) GeometryHelper.HasZ(f.Shape, True))
         Return AddCoordinates(pFC, "X_COORD:D,Y_COORD:D" & If(bZ, ",Z_COORD:D", ""), Function(g) New Object() {CType(g, IPoint).X, CType(g, IPoint).Y, CType(g, IPoint).Z}, sError)
     End Function
-    ''' <summary>Polygons: X_COORD and Y_COORD of the centroid (bCentroid) or of a point inside.</summary>
-    Public Function WriteCoordinates(ByVal pFC As IFeatureClass, ByVal bCentroid As Boolean, ByVal sFormat As Object, ByVal b4 As Object, ByVal b5 As Object, ByRef sError As String) As Boolean
-        Return AddCoordinates(pFC, "X_COORD:D,Y_COORD:D", Function(g)
-                                                              Dim p As IPoint = If(bCentroid, CType(g, IArea).Centroid, CType(g, IArea).LabelPoint)
-                                                              Return New Object() {p.X, p.Y}
-                                                          End Function, sError)
+    ''' <summary>
+    ''' Polygons: the coordinates of the centroid (bCentroid) or of a point inside, rounded to iDecimals
+    ''' decimals when given, in the fields the polygon coordinates tool declares: the point's kind (9158
+    ''' or 9147) followed by 8683 and 8688 for the format 8011 (or blank), by 8693 and 8702 for the
+    ''' other formats. Without a format, in X_COORD and Y_COORD.
+    ''' </summary>
+    Public Function WriteCoordinates(ByVal pFC As IFeatureClass, ByVal bCentroid As Boolean, ByVal sFormat As Object, ByVal b4 As Object, ByVal iDecimals As Object, ByRef sError As String) As Boolean
+        Dim sKind As String = ResourceLoader.GetString(If(bCentroid, 9158, 9147)), sF As String = CStr(If(sFormat, ""))
+        Dim ids As Integer() = If(sF = "" OrElse sF = ResourceLoader.GetString(8011), {8683, 8688}, {8693, 8702})
+        Dim sDefs As String = If(sFormat Is Nothing, "X_COORD:D,Y_COORD:D", sKind & ResourceLoader.GetString(ids(0)) & ":D," & sKind & ResourceLoader.GetString(ids(1)) & ":D")
+        Return AddCoordinates(pFC, sDefs, Function(g)
+                                              Dim p As IPoint = If(bCentroid, CType(g, IArea).Centroid, CType(g, IArea).LabelPoint)
+                                              Return If(IsNumeric(iDecimals), New Object() {Math.Round(p.X, CInt(iDecimals)), Math.Round(p.Y, CInt(iDecimals))}, New Object() {p.X, p.Y})
+                                          End Function, sError)
     End Function
-    ''' <summary>Polylines: the start (X_START, Y_START) and end (X_END, Y_END) coordinates.</summary>
-    Public Function ConvertPolylineToPointCoordinates(ByVal pFC As IFeatureClass, ByVal v2 As Object, ByVal v3 As Object, ByVal bZ As Object, ByVal v5 As Object, ByRef sError As String) As Boolean
-        Return AddCoordinates(pFC, "X_START:D,Y_START:D,X_END:D,Y_END:D", Function(g) New Object() {CType(g, ICurve).FromPoint.X, CType(g, ICurve).FromPoint.Y, CType(g, ICurve).ToPoint.X, CType(g, ICurve).ToPoint.Y}, sError)
+    ''' <summary>
+    ''' Polylines: the coordinates of the point at dPos (0 to 1) of each line's length from its start
+    ''' (the length counting Z when bZ), rounded to iDecimals decimals (2 when not given), in the fields
+    ''' the polyline coordinates tool declares: strPolyline and the position in percent, followed by
+    ''' strX1 and strY1 (content From1 or blank) or strX2 and strY2 (From2) as numbers, or by strXbis and
+    ''' strYbis (FromELevation) as text. Without a position, the start (X_START, Y_START) and end
+    ''' (X_END, Y_END) coordinates.
+    ''' </summary>
+    Public Function ConvertPolylineToPointCoordinates(ByVal pFC As IFeatureClass, ByVal dPos As Object, ByVal sContent As Object, ByVal bZ As Object, ByVal iDecimals As Object, ByRef sError As String) As Boolean
+        If dPos Is Nothing Then Return AddCoordinates(pFC, "X_START:D,Y_START:D,X_END:D,Y_END:D", Function(g) New Object() {CType(g, ICurve).FromPoint.X, CType(g, ICurve).FromPoint.Y, CType(g, ICurve).ToPoint.X, CType(g, ICurve).ToPoint.Y}, sError)
+        Dim sC As String = CStr(If(sContent, "")), iDec As Integer = If(IsNumeric(iDecimals), CInt(iDecimals), 2)
+        Dim sName As String = ET_SpecialTools1019.PolylineCoordinatesTexts.strPolyline & CStr(Math.Round(CDbl(dPos) * 100))
+        Dim bText As Boolean = sC = JalneVik.Resources.StringsRes.FromELevation, b2 As Boolean = sC = JalneVik.Resources.StringsRes.From2
+        Dim sDefs As String = If(bText, sName & ET_SpecialTools1019.PolylineCoordinatesTexts.strXbis & ":S," & sName & ET_SpecialTools1019.PolylineCoordinatesTexts.strYbis & ":S",
+                                 sName & If(b2, ET_SpecialTools1019.PolylineCoordinatesTexts.strX2, ET_SpecialTools1019.PolylineCoordinatesTexts.strX1) & ":D," & sName & If(b2, ET_SpecialTools1019.PolylineCoordinatesTexts.strY2, ET_SpecialTools1019.PolylineCoordinatesTexts.strY1) & ":D")
+        Return AddCoordinates(pFC, sDefs, Function(g)
+                                              Dim p As IPoint = FeatureClassBuilder2.PointAlong(FeatureClassBuilder2.Vertices(g), CDbl(dPos), CBool(If(bZ, False)))
+                                              If bText Then Return New Object() {p.X.ToString("F" & iDec, Globalization.CultureInfo.InvariantCulture), p.Y.ToString("F" & iDec, Globalization.CultureInfo.InvariantCulture)}
+                                              Return New Object() {Math.Round(p.X, iDec), Math.Round(p.Y, iDec)}
+                                          End Function, sError)
     End Function
 End Module
 End Namespace
