@@ -144,7 +144,7 @@ Public Class EtgwCoreJobsTests
         Dim pRing As IFeature = Feats(FeatureClassBuilder2.ConvertPolygonToPolyline(pSquare, Out("sq_ln"), ResourceLoader.GetString(54199))).Single()
         Assert.Equal(8.0, Len(pRing), 6) : Assert.Equal("a", CStr(Val(pRing, "NAME")))
         Dim pLine As IFeatureClass = Make("open", Ln, "NAME:S", False, Row({0, 0, 0, 3, 4, 3}, "b"))
-        Assert.Equal(6.0, Area(Feats(FeatureClassBuilder2.ConvertPolylineToPolygon(pLine, Out("open_pg"), True, False, 0.0)).Single()), 6)
+        Assert.Equal(6.0, Area(Feats(FeatureClassBuilder2.ConvertPolylineToPolygon(pLine, Out("open_pg"), True, True, 0.0)).Single()), 6)
         Dim pMulti As IFeature = Feats(FeatureClassBuilder2.ConvertPolylineToMultipoint(pLine, Out("open_mp"), ResourceLoader.GetString(54199), "")).Single()
         Assert.Equal(3, CType(pMulti.Shape, IPointCollection).PointCount)
     End Sub
