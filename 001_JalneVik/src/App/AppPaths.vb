@@ -76,7 +76,8 @@ Module AppPaths
     ''' Writes the parts of the lines (or polygon rings) of pFC as the line records the engine reads
     ''' (ReadPointBlocks, ReadTopology): the 40-byte extent header, then per part an Int32 part
     ''' number (from 1), an Int32 point count and X, Y (Double), Z (Single) per point, the last point a
-    ''' (0, 0) separator: the readers keep a part's edges only when a separator follows it. With bTopology
+    ''' (0, 0) separator with Z 2147483647 (a vertex may lie on an axis): the readers keep a part's
+    ''' edges only when a separator follows it. With bTopology
     ''' the records are segments for clsTopology.createTopology instead: no header, Int32 id, Int32
     ''' count, X, Y (Double) and an Int16 type 0 per point. Returns the number of parts written.
     ''' </summary>
@@ -101,7 +102,7 @@ Module AppPaths
                         bw.Write(pt.X) : bw.Write(pt.Y)
                         If bTopology Then bw.Write(CShort(0)) Else bw.Write(If(Double.IsNaN(pt.Z), 0.0F, CSng(pt.Z)))
                     Next
-                    If Not bTopology Then bw.Write(0.0) : bw.Write(0.0) : bw.Write(0.0F)
+                    If Not bTopology Then bw.Write(0.0) : bw.Write(0.0) : bw.Write(CSng(2147483647))
                 Next
             Next
         End Using

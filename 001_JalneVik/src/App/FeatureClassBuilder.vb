@@ -46,8 +46,8 @@ Friend Module FeatureClassBuilder
     Public Function FlipFuncZ(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bDown As Boolean) As IFeatureClass
         Return FlipLines(pInFC, sOutFName, bDown, False)
     End Function
-    Public Function OpenFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bUp As Boolean) As IFeatureClass
-        Return FlipLines(pInFC, sOutFName, Not bUp, False)
+    Public Function OpenFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bDown As Boolean) As IFeatureClass
+        Return FlipLines(pInFC, sOutFName, bDown, False)
     End Function
     Public Function FLIP_POLYLINEFEATURES(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sTag As Object, ByRef sError As Object) As IFeatureClass
         Return FlipLines(pInFC, sOutFName, False, True)

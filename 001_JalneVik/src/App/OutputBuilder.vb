@@ -145,7 +145,8 @@ Friend Module OutputBuilder
 
 #Region "Points against a reference class"
     ''' <summary>
-    ''' For each point of vIn, the closest shape of vRef within dTol (any distance when dTol is 0):
+    ''' For each point of vIn (of a line or polygon: its point nearest the reference), the closest
+    ''' shape of vRef within dTol (any distance when dTol is 0):
     ''' iMode 0 writes the perpendicular line from the point to it; iMode 1 the point with the
     ''' DISTANCE, the ANGLE (degrees, arithmetic) of the reference line there and its SIDE (1 left,
     ''' -1 right).
@@ -156,9 +157,10 @@ Friend Module OutputBuilder
         Dim refs As List(Of IGeometry) = FeatureClassBuilder2.Features(pRefFC).Select(Function(f) f.ShapeCopy).ToList()
         Dim rows As New List(Of Object())
         For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
-            Dim p As IPoint = CType(f.Shape, IPoint)
-            Dim best As IGeometry = refs.OrderBy(Function(g) CType(g, IProximityOperator).ReturnDistance(p)).FirstOrDefault()
+            Dim best As IGeometry = refs.OrderBy(Function(g) CType(g, IProximityOperator).ReturnDistance(f.Shape)).FirstOrDefault()
             If best Is Nothing Then Continue For
+            Dim c As NetTopologySuite.Geometries.Coordinate = NetTopologySuite.Operation.Distance.DistanceOp.NearestPoints(GeometryHelper.ToNts(f.Shape), GeometryHelper.ToNts(best))(0)
+            Dim p As IPoint = If(TypeOf f.Shape Is IPoint, CType(f.Shape, IPoint), FeatureClassBuilder2.NewPoint(c.X, c.Y))
             Dim n As IPoint = CType(best, IProximityOperator).ReturnNearestPoint(p, esriSegmentExtension.esriNoExtension)
             Dim d As Double = Dist(p, n)
             If dTol > 0 AndAlso d > dTol Then Continue For

@@ -123,9 +123,9 @@ Partial Public Class Tin
                     dVertexy = fileReader.ReadDouble
                     aVertexz = fileReader.ReadSingle
                     bytesLeidos = bytesLeidos + 20
-                    ' A point with x or y equal to 0, or z equal to 2147483647, is a separator
-                    ' between rings. It does not affect the Z range.
-                    If aVertexx <> 0.0 And dVertexy <> 0.0 And aVertexz <> 2147483647 Then
+                    ' A point with z equal to 2147483647 is a separator between rings (a vertex
+                    ' may lie on an axis). It does not affect the Z range.
+                    If aVertexz <> 2147483647 Then
                         If ijk = 1 Then
                             ' When the vertex list holds exactly four entries, the first point of
                             ' a record seeds the Z range instead of widening it.
@@ -155,7 +155,7 @@ Partial Public Class Tin
                 ' least one point.
                 Do Until existsOneVertex = True
                     myPoint = myPointList(y)
-                    If myPoint.x <> 0.0 And myPoint.y <> 0.0 And myPoint.z <> 2147483647 Then
+                    If myPoint.z <> 2147483647 Then
                         pointNow = _findpoint(myPoint.x, myPoint.y, myPoint.z)
                         ' Every non-separator point must match an existing vertex. Otherwise the
                         ' whole read stops with 1000098.
