@@ -96,7 +96,7 @@ Friend Module BufferBuilder
         Return ScaleShapes(pInFC, sOutFName, sRefKind, ox, oy, a, b, sKind, pRef)
     End Function
 
-    ''' <summary>Moves every shape by (dx, dy); with a point class pTo, by the offset from the input's extent centre to its first point.</summary>
+    ''' <summary>Moves every shape by (dx, dy), its Z values by dz and its M values by dm; with a point class pTo, by the offset from the input's extent centre to its first point.</summary>
     Public Function ShapeMove(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMethod As Object, ByVal dx As Double, ByVal dy As Double, ByVal dz As Double, ByVal dm As Double, ByVal pTo As Object) As IFeatureClass
         Dim pToFC As IFeatureClass = GeometryHelper.AsClass(pTo)
         If pToFC IsNot Nothing Then
@@ -104,7 +104,16 @@ Friend Module BufferBuilder
             Dim pExt As IEnvelope = CType(pInFC, IGeoDataset).Extent
             If pFirst IsNot Nothing Then dx = pFirst.Shape.Envelope.XMin - (pExt.XMin + pExt.XMax) / 2 : dy = pFirst.Shape.Envelope.YMin - (pExt.YMin + pExt.YMax) / 2
         End If
-        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, pInFC.ShapeType, Function(g) New IGeometry() {GeometryHelper.MovePoints(g, Function(x, y) New Double() {x + dx, y + dy})})
+        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, pInFC.ShapeType, Function(g)
+                                                                                             Dim pOut As IGeometry = GeometryHelper.MovePoints(g, Function(x, y) New Double() {x + dx, y + dy})
+                                                                                             Dim pColl As IPointCollection = TryCast(pOut, IPointCollection)
+                                                                                             For i As Integer = 0 To If(pColl Is Nothing, 0, pColl.PointCount - 1)
+                                                                                                 Dim p As IPoint = If(pColl Is Nothing, CType(pOut, IPoint), pColl.Point(i))
+                                                                                                 p.Z += dz : p.M += dm
+                                                                                                 If pColl IsNot Nothing Then pColl.UpdatePoint(i, p)
+                                                                                             Next
+                                                                                             Return New IGeometry() {pOut}
+                                                                                         End Function)
     End Function
     Public Function MoveFeatures(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMethod As Object, ByVal dx As Double, ByVal dy As Double, ByVal dz As Double, ByVal dm As Double, ByVal pTo As Object) As IFeatureClass
         Return ShapeMove(pInFC, sOutFName, sMethod, dx, dy, dz, dm, pTo)

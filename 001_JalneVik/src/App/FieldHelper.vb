@@ -648,8 +648,9 @@ Friend Module FieldHelper
     Public Function ShapeFileName(ByVal sPath As String) As String
         Return GetFCNameOnly(sPath)
     End Function
+    ''' <summary>The workspace the outputs go to: the chosen workspace (folder or geodatabase) itself.</summary>
     Public Function GetNewWSPath(ByVal sPath As String) As String
-        Return ParseToPath(sPath)
+        Return PathNormalizer.Normalize(sPath)
     End Function
     Public Function ET_StripFileNameOfIllegals(ByVal s As String) As String
         Return WorkspaceKind(s, "Defined", "AddDate")
@@ -899,8 +900,9 @@ Friend Module FieldHelper
     Public Function GetWorkspaceFromShapeFile(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
     End Function
+    ''' <summary>The host's description of the geodatabase an output lies in; "" outside a geodatabase.</summary>
     Public Function GetWorkspaceName(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return WorkspaceKind(sPath, "", "File Geodatabase")
     End Function
     Public Function LORBEVANGetName(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)

@@ -190,7 +190,7 @@ Public Class LORBEVANCleanPoints
                         End If
                         ' When no workspace name can be derived from the path, the output value is
                         ' left exactly as the user entered it.
-                        pDSpath = FieldHelper.GetWorkspaceName(pFullPath)
+                        pDSpath = FieldHelper.GetWorkspaceType(pFullPath)
                         If Not pDSpath = String.Empty Then
                             Dim pClonedValue As IGPValue
                             ' The schema is rebuilt from parameter 0 here, not from the j = 0
@@ -256,7 +256,7 @@ Public Class LORBEVANCleanPoints
                         If pAsText2.Contains(ResourceLoader.GetString(53818)) Then
                             pAsText2 = PathNormalizer.FirstSubStr(pAsText2)
                         End If
-                        pSpatRef = FieldHelper.GetWorkspaceName(pAsText2)
+                        pSpatRef = FieldHelper.GetWorkspaceType(pAsText2)
 
 
                         Dim pClone As IClone = pInValue
