@@ -162,7 +162,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     sr = New UnknownCoordinateSystem With {.Name = _prj.Split(""""c).ElementAtOrDefault(1)}
                 End If
                 If Not String.IsNullOrEmpty(_prj) Then PrjText.Add(sr, _prj)
-                SetShape(type, st.EndsWith("ZM"), st.EndsWith("M"), sr)
+                SetShape(type, st.EndsWith("ZM"), st.EndsWith("M") AndAlso (Not st.EndsWith("ZM") OrElse RecordsHaveM(_path)), sr)
                 For i = 0 To reader.Fields.Count - 1
                     _fields.AddField(FromDbf(reader.Fields(i)))
                 Next
@@ -184,6 +184,25 @@ Namespace ESRI.ArcGIS.Geodatabase
             _stamp = File.GetLastWriteTimeUtc(_path)
             Dirty = False
         End Sub
+
+        ''' <summary>
+        ''' Whether a Z shapefile holds M values: the M part of a Z record is optional, so they are there
+        ''' when the header's M range holds data and the first record is longer than its X, Y and Z parts.
+        ''' </summary>
+        Private Shared Function RecordsHaveM(shpPath As String) As Boolean
+            Using br As New BinaryReader(New FileStream(shpPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
+                If br.BaseStream.Length < 112 Then Return False
+                br.BaseStream.Position = 84
+                If br.ReadDouble() < -1.0E+38 Then Return False
+                br.BaseStream.Position = 104
+                Dim b = br.ReadBytes(4) : System.Array.Reverse(b)
+                Dim size = 2 * BitConverter.ToInt32(b, 0), type = br.ReadInt32()
+                If type = 11 OrElse type = 0 Then Return size > 28
+                br.BaseStream.Position = 144
+                Dim parts = If(type = 18, 0, br.ReadInt32()), n = br.ReadInt32()
+                Return size > If(type = 18, 40, 44) + 4 * parts + 24 * n + 16
+            End Using
+        End Function
 
         Private Shared Function FromDbf(d As DbfField) As Field
             Dim f As New Field With {.Name = d.Name, .Length = d.Length, .Precision = d.Length, .Scale = d.NumericScale}
