@@ -537,32 +537,53 @@ Friend Module FeatureClassBuilder2
     End Function
 
     ''' <summary>
-    ''' COGO inverse: every segment of every polyline as a line with its DISTANCE and its DIRECTION
-    ''' (an azimuth in degrees, or arithmetic when sDirType says so), rounded to iLinPrec and iAngPrec
-    ''' decimals, with the from and to coordinates when bCoords.
+    ''' COGO inverse: a line for each pair of successive vertices of every polyline or polygon (of
+    ''' successive points of a point class) with its DISTANCE and DIRECTION, rounded to iLinPrec and
+    ''' iAngPrec decimals (seconds for the DMS units); with bCoords the from and to coordinates, with
+    ''' bZ their Z and M. sDirType is one of the four direction types the wizard or the tool passes
+    ''' (north azimuth, south azimuth, polar, quadrant bearing such as "N 36.87 E"), sDirUnits one of
+    ''' the five units (decimal degrees, packed DMS DDD.MMSS, D-MM-SS text, grads, radians); any other
+    ''' value counts as the first. DIRECTION is text for a quadrant bearing or D-MM-SS.
     ''' </summary>
     Public Function CogoInverseExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal bCoords As Object = False, Optional ByVal bZ As Object = False, Optional ByVal sDirType As Object = "", Optional ByVal sDirUnits As Object = "", Optional ByVal iLinPrec As Object = 3, Optional ByVal iAngPrec As Object = 4) As IFeatureClass
         If pInFC Is Nothing Then Return Nothing
         Dim iL As Integer = If(IsNumeric(iLinPrec), CInt(iLinPrec), 3), iA As Integer = If(IsNumeric(iAngPrec), CInt(iAngPrec), 4)
-        Dim bArith As Boolean = CStr(If(sDirType, "")).ToLowerInvariant().Contains("arith")
+        Dim iType As Integer = ChoiceIndex(sDirType, {JalneVik.DeclarationsIn.DirTypePara_219822, JalneVik.DeclarationsIn.DirTypeSemiPara_219826, JalneVik.DeclarationsIn.DirTypeSemiAntiPara_219820, JalneVik.DeclarationsIn.DirTypeAntiPara_219812}, {63217, 63242, 63267, 63278})
+        Dim iUnit As Integer = ChoiceIndex(sDirUnits, {JalneVik.DeclarationsIn.UnitsDeg_219769, JalneVik.DeclarationsIn.UnitsDec_219753, JalneVik.DeclarationsIn.UnitsMin_219774, JalneVik.DeclarationsIn.UnitsGra_219798, ResourceLoader.GetString(63353)}, {63324, 63329, 63309, 63336, 63353})
+        Dim bXY As Boolean = CBool(If(bCoords, False)), bZM As Boolean = CBool(If(bZ, False))
+        Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+        Dim angle = Function(d As Double) As Object
+                        If iUnit = 3 Then Return Math.Round(d * 400 / 360, iA)
+                        If iUnit = 4 Then Return Math.Round(d * Math.PI / 180, iA)
+                        If iUnit <> 1 AndAlso iUnit <> 2 Then Return Math.Round(d, iA)
+                        Dim s As Double = Math.Round(d * 3600, iA), dd As Double = Math.Floor(s / 3600), mm As Double = Math.Floor((s - dd * 3600) / 60)
+                        s -= dd * 3600 + mm * 60
+                        Return If(iUnit = 1, CObj(dd + mm / 100 + s / 10000), dd.ToString(inv) & "-" & mm.ToString("00") & "-" & s.ToString("00.########", inv))
+                    End Function
+        Dim num = Function(v As Double) If(Double.IsNaN(v), Nothing, CObj(v))
+        Dim runs As List(Of List(Of Tuple(Of Integer, IPoint))) = If(pInFC.ShapeType = esriGeometryType.esriGeometryPoint, New List(Of List(Of Tuple(Of Integer, IPoint))) From {Features(pInFC).Select(Function(f) Tuple.Create(f.OID, CType(f.ShapeCopy, IPoint))).ToList()}, Features(pInFC).Select(Function(f) Vertices(f.Shape).Select(Function(p) Tuple.Create(f.OID, p)).ToList()).ToList())
         Dim rows As New List(Of Object())
-        For Each f As IFeature In Features(pInFC)
-            Dim pts As List(Of IPoint) = Vertices(f.Shape)
-            For i As Integer = 0 To pts.Count - 2
-                Dim a As IPoint = pts(i), b As IPoint = pts(i + 1)
-                Dim dAz As Double = Math.Atan2(b.X - a.X, b.Y - a.Y) * 180 / Math.PI
-                If bArith Then dAz = 90 - dAz
-                dAz = (dAz + 360) Mod 360
-                rows.Add(New Object() {PolylineFrom({a, b}), f.OID, Math.Round(Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2), iL), Math.Round(dAz, iA), a.X, a.Y, b.X, b.Y})
+        For Each pRun In runs
+            For i As Integer = 0 To pRun.Count - 2
+                Dim a As IPoint = pRun(i).Item2, b As IPoint = pRun(i + 1).Item2
+                Dim dAz As Double = (Math.Atan2(b.X - a.X, b.Y - a.Y) * 180 / Math.PI + 360) Mod 360
+                Dim vDir As Object = angle({dAz, (dAz + 180) Mod 360, (450 - dAz) Mod 360, If(dAz <= 90, dAz, If(dAz <= 180, 180 - dAz, If(dAz <= 270, dAz - 180, 360 - dAz)))}(iType))
+                If iType = 3 Then vDir = If(dAz <= 90 OrElse dAz > 270, "N ", "S ") & Convert.ToString(vDir, inv) & If(dAz <= 180, " E", " W")
+                rows.Add(New Object() {PolylineFrom({a, b}), pRun(i).Item1, Math.Round(Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2), iL), vDir}.Concat(If(bXY, {a.X, a.Y, b.X, b.Y}, {})).Concat(If(bZM, {num(a.Z), num(a.M), num(b.Z), num(b.M)}, {})).ToArray())
             Next
         Next
-        Return WriteShapes(sOutFName, esriGeometryType.esriGeometryPolyline, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,DISTANCE:D,DIRECTION:D" & If(CBool(If(bCoords, False)), ",FROM_X:D,FROM_Y:D,TO_X:D,TO_Y:D", ""), rows)
+        Return WriteShapes(sOutFName, esriGeometryType.esriGeometryPolyline, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,DISTANCE:D,DIRECTION:" & If(iType = 3 OrElse iUnit = 2, "S", "D") & If(bXY, ",FROM_X:D,FROM_Y:D,TO_X:D,TO_Y:D", "") & If(bZM, ",FROM_Z:D,FROM_M:D,TO_Z:D,TO_M:D", ""), rows)
     End Function
-    Public Function Compute_Inverse(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ParamArray ByVal rest As Object()) As IFeatureClass
-        Return CogoInverseExec(pInFC, sOutFName)
+    ''' <summary>The place of the caller's choice v in the first list (the wizard's texts) or among the ids of the second (the tool's codes); 0 when in neither.</summary>
+    Private Function ChoiceIndex(ByVal v As Object, ByVal texts As String(), ByVal ids As Integer()) As Integer
+        Dim s As String = CStr(If(v, ""))
+        Return Math.Max(0, Math.Max(System.Array.IndexOf(texts, s), System.Array.IndexOf(ids.Select(Function(n) ResourceLoader.GetString(n)).ToArray(), s)))
     End Function
-    Public Function GetInverseMeasures_Method(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ParamArray ByVal rest As Object()) As IFeatureClass
-        Return CogoInverseExec(pInFC, sOutFName)
+    Public Function Compute_Inverse(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bCoords As Object, ByVal bZ As Object, ByVal sDirType As Object, ByVal sDirUnits As Object, ByVal iLinPrec As Object, ByVal iAngPrec As Object) As IFeatureClass
+        Return CogoInverseExec(pInFC, sOutFName, bCoords, bZ, sDirType, sDirUnits, iLinPrec, iAngPrec)
+    End Function
+    Public Function GetInverseMeasures_Method(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bCoords As Object, ByVal bZ As Object, ByVal sDirType As Object, ByVal sDirUnits As Object, ByVal iLinPrec As Object, ByVal iAngPrec As Object) As IFeatureClass
+        Return CogoInverseExec(pInFC, sOutFName, bCoords, bZ, sDirType, sDirUnits, iLinPrec, iAngPrec)
     End Function
 #End Region
 End Module

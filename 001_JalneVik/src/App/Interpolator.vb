@@ -61,16 +61,17 @@ Friend Module Interpolator
         Dim tris As List(Of IPoint()) = Triangles(pTinFC)
         If tris.Count = 0 OrElse dInterval <= 0 Then Return Nothing
         Dim fac As New NetTopologySuite.Geometries.GeometryFactory()
-        Dim levels As New SortedDictionary(Of Double, List(Of NetTopologySuite.Geometries.Geometry))
+        Dim levels As New SortedDictionary(Of Double, List(Of NetTopologySuite.Geometries.Geometry)), seen As New HashSet(Of String)
         For Each t As IPoint() In tris
             Dim zMin As Double = t.Min(Function(p) p.Z), zMax As Double = t.Max(Function(p) p.Z)
             For L As Double = dBase + Math.Ceiling((zMin - dBase) / dInterval) * dInterval To zMax Step dInterval
                 Dim lv As Double = L
-                Dim cuts = Enumerable.Range(0, 3).Select(Function(i) New With {.A = t(i), .B = t((i + 1) Mod 3)}).Where(Function(e) (e.A.Z - lv) * (e.B.Z - lv) < 0 OrElse (e.A.Z = lv AndAlso e.B.Z <> lv)).Select(Function(e)
-                                                                                                                                                                                                                Dim r As Double = (lv - e.A.Z) / (e.B.Z - e.A.Z)
-                                                                                                                                                                                                                Return New NetTopologySuite.Geometries.Coordinate(e.A.X + r * (e.B.X - e.A.X), e.A.Y + r * (e.B.Y - e.A.Y))
-                                                                                                                                                                                                            End Function).ToList()
-                If cuts.Count < 2 OrElse cuts(0).Equals2D(cuts(1)) Then Continue For
+                ' The vertices on the level and the crossings of the other edges: an edge on the level is a contour too, kept once where two triangles share it.
+                Dim cuts = t.Where(Function(p) p.Z = lv).Select(Function(p) New NetTopologySuite.Geometries.Coordinate(p.X, p.Y)).Concat(Enumerable.Range(0, 3).Select(Function(i) New With {.A = t(i), .B = t((i + 1) Mod 3)}).Where(Function(e) (e.A.Z - lv) * (e.B.Z - lv) < 0).Select(Function(e)
+                                                                                                                                                                                                                                                                     Dim r As Double = (lv - e.A.Z) / (e.B.Z - e.A.Z)
+                                                                                                                                                                                                                                                                     Return New NetTopologySuite.Geometries.Coordinate(e.A.X + r * (e.B.X - e.A.X), e.A.Y + r * (e.B.Y - e.A.Y))
+                                                                                                                                                                                                                                                                 End Function)).OrderBy(Function(c) c.X).ThenBy(Function(c) c.Y).ToList()
+                If cuts.Count <> 2 OrElse cuts(0).Equals2D(cuts(1)) OrElse Not seen.Add(lv & " " & cuts(0).ToString() & cuts(1).ToString()) Then Continue For
                 If Not levels.ContainsKey(lv) Then levels(lv) = New List(Of NetTopologySuite.Geometries.Geometry)
                 levels(lv).Add(fac.CreateLineString({cuts(0), cuts(1)}))
             Next
@@ -98,31 +99,40 @@ Friend Module Interpolator
         Return InterpolateContours(pTinFC, sOutFName, dBase, dInterval, bZ)
     End Function
 
-    ''' <summary>Points every dSpacing along each contour line, with its CONTOUR value (the first vertex's Z without that field) as Z.</summary>
+    ''' <summary>
+    ''' Points every dSpacing along each contour line, the first dDist from the line's start, with its
+    ''' CONTOUR value (the first vertex's Z without that field) as Z; with bAngle also ANGLE, the line's
+    ''' direction there (degrees counterclockwise from east), and LENGTH, the distance along the line.
+    ''' </summary>
     Public Function CreatePointsOnContourLines(ByVal vIn As Object, ByVal sOutFName As String, ByVal dSpacing As Double, ByVal dDist As Object, ByVal bAngle As Object) As IFeatureClass
         Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vIn)
         If pInFC Is Nothing OrElse dSpacing <= 0 Then Return Nothing
+        Dim bAL As Boolean = CBool(If(bAngle, False))
         Dim rows As New List(Of Object())
         For Each f As IFeature In GeometryHelper.FeatureList(pInFC)
             Dim pCurve As ICurve = CType(f.Shape, ICurve)
             Dim z As Double = FeatureClassBuilder2.NumberOr(f, "CONTOUR", FeatureClassBuilder2.Vertices(f.Shape)(0).Z)
-            For d As Double = 0 To pCurve.Length Step dSpacing
-                Dim p As IPoint = New Point
+            For d As Double = If(IsNumeric(dDist), CDbl(dDist), 0) To pCurve.Length Step dSpacing
+                Dim p As IPoint = New Point, pA As IPoint = New Point, pB As IPoint = New Point, e As Double = pCurve.Length * 0.000001
                 pCurve.QueryPoint(esriSegmentExtension.esriNoExtension, d, False, p)
-                rows.Add(New Object() {FeatureClassBuilder2.NewPoint(p.X, p.Y, If(Double.IsNaN(z), 0, z)), If(Double.IsNaN(z), 0, z)})
+                pCurve.QueryPoint(esriSegmentExtension.esriNoExtension, Math.Max(0, d - e), False, pA)
+                pCurve.QueryPoint(esriSegmentExtension.esriNoExtension, Math.Min(pCurve.Length, d + e), False, pB)
+                rows.Add(New Object() {FeatureClassBuilder2.NewPoint(p.X, p.Y, If(Double.IsNaN(z), 0, z)), If(Double.IsNaN(z), 0, z), (Math.Atan2(pB.Y - pA.Y, pB.X - pA.X) * 180 / Math.PI + 360) Mod 360, d})
             Next
         Next
-        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "CONTOUR:D", rows, True)
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "CONTOUR:D" & If(bAL, ",ANGLE:D,LENGTH:D", ""), rows, True)
     End Function
 
     ''' <summary>
     ''' The TIN's triangles with ELEV (mean Z), SLOPE (degrees), ASPECT (degrees clockwise from
-    ''' north, downhill; -1 when flat), HILLSHADE (0-255 lit from dAzimuth and dAltitude) and AREA.
+    ''' north, downhill; -1 when flat), HILLSHADE (0-255 lit from dAzimuth and dAltitude) and AREA,
+    ''' each only when its flag (b1, b2, b3, b4, b5 in that order) is on.
     ''' </summary>
     Public Function AnalyzeTIN(ByVal pTinFC As IFeatureClass, ByVal sOutFName As String, ByVal b1 As Object, ByVal b2 As Object, ByVal b3 As Object, ByVal b4 As Object, ByVal dAzimuth As Double, ByVal dAltitude As Double, ByVal b5 As Object, ByVal o6 As Object, ByVal b7 As Object) As IFeatureClass
         If pTinFC Is Nothing Then Return Nothing
         Dim az As Double = (90 - dAzimuth) * Math.PI / 180, alt As Double = dAltitude * Math.PI / 180
-        Return GeometryHelper.EmitWith(pTinFC, sOutFName, esriGeometryType.esriGeometryPolygon, "ELEV:D,SLOPE:D,ASPECT:D,HILLSHADE:D,AREA:D", GeometryHelper.FeatureList(pTinFC).Select(Function(f)
+        Dim bOn As Boolean() = {b1, b2, b3, b4, b5}.Select(Function(b) CBool(If(b, False))).ToArray()
+        Return GeometryHelper.EmitWith(pTinFC, sOutFName, esriGeometryType.esriGeometryPolygon, String.Join(",", {"ELEV:D", "SLOPE:D", "ASPECT:D", "HILLSHADE:D", "AREA:D"}.Where(Function(n, i) bOn(i))), GeometryHelper.FeatureList(pTinFC).Select(Function(f)
                                                                                                                                                                                           Dim t As IPoint() = FeatureClassBuilder2.Vertices(f.Shape).Take(3).ToArray()
                                                                                                                                                                                           If t.Length < 3 Then Return New Object() {Nothing}
                                                                                                                                                                                           Dim ux As Double = t(1).X - t(0).X, uy As Double = t(1).Y - t(0).Y, uz As Double = t(1).Z - t(0).Z
@@ -133,7 +143,7 @@ Friend Module Interpolator
                                                                                                                                                                                           Dim slope As Double = Math.Atan2(Math.Sqrt(nx * nx + ny * ny), nz)
                                                                                                                                                                                           Dim aspect As Double = If(nx = 0 AndAlso ny = 0, -1, (Math.Atan2(nx, ny) * 180 / Math.PI + 360) Mod 360)
                                                                                                                                                                                           Dim shade As Double = Math.Max(0, 255 * (nx * Math.Cos(alt) * Math.Cos(az) + ny * Math.Cos(alt) * Math.Sin(az) + nz * Math.Sin(alt)) / nl)
-                                                                                                                                                                                          Return New Object() {f.ShapeCopy, f, t.Average(Function(p) p.Z), slope * 180 / Math.PI, aspect, shade, Math.Abs(nz) / 2}
+                                                                                                                                                                                          Return New Object() {f.ShapeCopy, f}.Concat(New Object() {t.Average(Function(p) p.Z), slope * 180 / Math.PI, aspect, shade, Math.Abs(nz) / 2}.Where(Function(v, i) bOn(i))).ToArray()
                                                                                                                                                                                       End Function))
     End Function
     Public Function xf(ByVal pTinFC As IFeatureClass, ByVal sOutFName As String, ByVal b1 As Object, ByVal b2 As Object, ByVal b3 As Object, ByVal b4 As Object, ByVal dAzimuth As Double, ByVal dAltitude As Double, ByVal b5 As Object, ByVal o6 As Object, ByVal b7 As Object) As IFeatureClass

@@ -217,18 +217,20 @@ Friend Module OutputBuilder
     End Function
 
     ''' <summary>
-    ''' For each point of vIn, the value of field sField of the closest feature of vLocator within
-    ''' dTol, written with the point in ADDRESS (the stand-in for a locator on the project's data).
+    ''' For each point of vIn, the values of the chosen fields of the closest feature of vLocator
+    ''' within dTol, each written with the point in a text field of its name (the stand-in for a
+    ''' locator on the project's data). sField is one field name or the wizard's Dictionary whose
+    ''' keys are the chosen field names.
     ''' </summary>
     Public Function ReverseGeocodeWin(ByVal vIn As Object, ByVal vLocator As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal vFields As Object, ByVal sField As Object, ByVal sMatch As Object) As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn), pLoc As IFeatureClass = ClassOf(vLocator)
         If pInFC Is Nothing OrElse pLoc Is Nothing Then Return Nothing
-        Dim iField As Integer = pLoc.FindField(CStr(If(sField, "")))
+        Dim names As String() = If(TypeOf sField Is IDictionary(Of String, String), CType(sField, IDictionary(Of String, String)).Keys.ToArray(), {CStr(If(sField, ""))}).Where(Function(n) pLoc.FindField(n) >= 0).ToArray()
         Dim locs As List(Of IFeature) = FeatureClassBuilder2.Features(pLoc).ToList()
-        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,ADDRESS:S", FeatureClassBuilder2.Features(pInFC).Select(Function(f)
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I" & String.Concat(names.Select(Function(n) "," & n & ":S")), FeatureClassBuilder2.Features(pInFC).Select(Function(f)
                                                                                                                                                                                                                           Dim best As IFeature = locs.OrderBy(Function(l) CType(l.Shape, IProximityOperator).ReturnDistance(f.Shape)).FirstOrDefault()
-                                                                                                                                                                                                                          Dim bHit As Boolean = best IsNot Nothing AndAlso iField >= 0 AndAlso (dTol <= 0 OrElse CType(best.Shape, IProximityOperator).ReturnDistance(f.Shape) <= dTol)
-                                                                                                                                                                                                                          Return New Object() {f.ShapeCopy, f.OID, If(bHit, CStr(best.Value(iField)), "")}
+                                                                                                                                                                                                                          Dim bHit As Boolean = best IsNot Nothing AndAlso (dTol <= 0 OrElse CType(best.Shape, IProximityOperator).ReturnDistance(f.Shape) <= dTol)
+                                                                                                                                                                                                                          Return New Object() {f.ShapeCopy, f.OID}.Concat(names.Select(Function(n) If(bHit, Convert.ToString(best.Value(pLoc.FindField(n))), ""))).ToArray()
                                                                                                                                                                                                                       End Function))
     End Function
 #End Region

@@ -226,7 +226,7 @@ Public Class LORBEVANInterpolateContours
                         End If
 
                         ' An empty workspace path leaves the output schema unset.
-                        Dim path1 As String = FieldHelper.GetWorkspacePath(strValue)
+                        Dim path1 As String = FieldHelper.GetWorkspaceExtension(strValue)
 
                         If Not (path1 = String.Empty) Then
                             Dim param As IGPParameter = CType(paramvalues.Element(0), IGPParameter)
