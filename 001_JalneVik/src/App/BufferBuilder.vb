@@ -321,15 +321,19 @@ Friend Module BufferBuilder
     ''' <summary>
     ''' Writes the class as generate text: per feature its id (and, with bEnvelope, its extent),
     ''' then per part "x,y" lines and END; a last END closes the file. With sSep the attributes go
-    ''' first as one line a feature, separated by sSep.
+    ''' first as one line a feature, separated by sSep. bHeader starts the file with a line naming
+    ''' the columns of those head lines; bMeasured adds each vertex's M after its x and y.
     ''' </summary>
-    Public Function CoverageToExcel(ByVal vIn As Object, ByVal sFile As String, ByVal bEnvelope As Boolean, ByVal bAttributes As Boolean, ByVal bFromLayer As Boolean, ByVal sSep As String, ByVal pMap As Object) As Boolean
+    Public Function CoverageToExcel(ByVal vIn As Object, ByVal sFile As String, ByVal bEnvelope As Boolean, ByVal bAttributes As Boolean, ByVal bFromLayer As Boolean, ByVal sSep As String, ByVal pMap As Object, Optional ByVal bHeader As Boolean = False, Optional ByVal bMeasured As Boolean = False) As Boolean
         Try
             Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vIn, pMap)
             If pInFC Is Nothing Then Return False
             Dim sb As New Text.StringBuilder
             Dim sp As String = If(String.IsNullOrEmpty(sSep), ",", sSep)
             Dim fmt = Function(d As Double) d.ToString("R", Globalization.CultureInfo.InvariantCulture)
+            Dim xy = Function(p As IPoint) fmt(p.X) & sp & fmt(p.Y) & If(bMeasured, sp & fmt(p.M), "")
+            Dim attrs As List(Of IField) = Enumerable.Range(0, pInFC.Fields.FieldCount).Select(Function(i) pInFC.Fields.Field(i)).Where(Function(fl) fl.Type <> esriFieldType.esriFieldTypeGeometry AndAlso fl.Type <> esriFieldType.esriFieldTypeOID).ToList()
+            If bHeader Then sb.AppendLine(String.Join(sp, {"ID"}.Concat(If(bEnvelope, {"XMIN", "YMIN", "XMAX", "YMAX"}, {})).Concat(If(bAttributes, attrs.Select(Function(fl) fl.Name), {})).Concat(If(pInFC.ShapeType = esriGeometryType.esriGeometryPoint, If(bMeasured, {"X", "Y", "M"}, {"X", "Y"}), {}))))
             For Each f As IFeature In GeometryHelper.FeatureList(pInFC)
                 Dim sHead As String = CStr(f.OID)
                 If bEnvelope Then sHead &= sp & String.Join(sp, {f.Shape.Envelope.XMin, f.Shape.Envelope.YMin, f.Shape.Envelope.XMax, f.Shape.Envelope.YMax}.Select(fmt))
@@ -340,7 +344,7 @@ Friend Module BufferBuilder
                 End If
                 If TypeOf f.Shape Is IPoint Then
                     Dim p As IPoint = CType(f.Shape, IPoint)
-                    sb.AppendLine(sHead & sp & fmt(p.X) & sp & fmt(p.Y))
+                    sb.AppendLine(sHead & sp & xy(p))
                     Continue For
                 End If
                 sb.AppendLine(sHead)
@@ -348,7 +352,7 @@ Friend Module BufferBuilder
                 For k As Integer = 0 To pColl.GeometryCount - 1
                     If k > 0 Then sb.AppendLine("END") : sb.AppendLine(sHead)
                     For Each p As IPoint In FeatureClassBuilder2.Vertices(pColl.Geometry(k))
-                        sb.AppendLine(fmt(p.X) & sp & fmt(p.Y))
+                        sb.AppendLine(xy(p))
                     Next
                 Next
                 sb.AppendLine("END")
@@ -361,30 +365,46 @@ Friend Module BufferBuilder
         End Try
     End Function
     Public Function Ungeneralize(ByVal vIn As Object, ByVal sFile As String, ByVal bEnvelope As Boolean, ByVal bMeasured As Object, ByVal bHeader As Object, ByVal sType As Object, ByVal pMap As Object) As Boolean
-        Return CoverageToExcel(vIn, sFile, bEnvelope, False, True, ",", pMap)
+        Return CoverageToExcel(vIn, sFile, bEnvelope, False, True, CStr(sType), pMap, CBool(If(bHeader, False)), CBool(If(bMeasured, False)))
     End Function
 
-    ''' <summary>Reads a generate text file (as CoverageToExcel writes it) into a new class of type vType: one feature an id, its id in field ID.</summary>
+    ''' <summary>
+    ''' Reads a generate text file (as CoverageToExcel writes it) into a new class of type vType: one
+    ''' feature an id, its id in field ID. With bRename (the attribute option) the first line names the
+    ''' columns and pFields gives each column's field and type (the wizard's "type, length, scale"
+    ''' joined by 66455): each head line's values fill those fields instead. With bMulti the parts that
+    ''' share an id make one multipart feature.
+    ''' </summary>
     Public Function GenerateTable(ByVal sSource As String, ByVal sOutFName As String, ByVal vType As Object, ByVal bMulti As Object, ByVal bRename As Object, ByVal pFields As Object, ByVal vTable As Object, ByVal pSR As ISpatialReference) As IFeatureClass
         Try
             Dim eType As esriGeometryType = FieldHelper.ParseGeometryType(vType)
-            Dim rows As New List(Of Object())
-            Dim pts As New List(Of IPoint), sId As String = Nothing
+            Dim rows As New List(Of Object()), byId As New Dictionary(Of String, Object())
+            Dim pts As New List(Of IPoint), head As String() = Nothing
             Dim num = Function(s As String) Double.Parse(s.Trim(), Globalization.CultureInfo.InvariantCulture)
-            For Each sLine As String In IO.File.ReadAllLines(sSource).Select(Function(l) l.Trim()).Where(Function(l) l <> "")
+            Dim bAttr As Boolean = CBool(If(bRename, False)) AndAlso TypeOf pFields Is IDictionary(Of String, String)
+            Dim codes As String() = If(bAttr, CType(pFields, IDictionary(Of String, String)).Values.Select(Function(v) Split(v, ResourceLoader.GetString(66455))(0)).Select(Function(t) If(t = ResourceLoader.GetString(68433), "D", If(t = ResourceLoader.GetString(68446) OrElse t = ResourceLoader.GetString(68455), "I", "S"))).ToArray(), {"I"})
+            Dim values = Function(parts As String()) codes.Select(Function(c, i) If(i >= parts.Length, Nothing, If(c = "S", CObj(parts(i)), If(c = "I", CObj(CInt(num(parts(i)))), num(parts(i)))))).ToArray()
+            Dim add = Sub(g As IGeometry, parts As String())
+                          If CBool(If(bMulti, False)) AndAlso byId.ContainsKey(parts(0)) Then
+                              CType(byId(parts(0))(0), IGeometryCollection).AddGeometry(CType(g, IGeometryCollection).Geometry(0))
+                          Else
+                              rows.Add(New Object() {g}.Concat(values(parts)).ToArray()) : byId(parts(0)) = rows.Last()
+                          End If
+                      End Sub
+            For Each sLine As String In IO.File.ReadAllLines(sSource).Select(Function(l) l.Trim()).Where(Function(l) l <> "").Skip(If(bAttr, 1, 0))
                 Dim parts As String() = sLine.Split({","c, " "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
                 If sLine.ToUpperInvariant() = "END" Then
-                    If sId IsNot Nothing AndAlso pts.Count > 0 Then rows.Add(New Object() {FeatureClassBuilder2.Rebuild(pts, eType), CInt(num(sId))})
-                    pts = New List(Of IPoint) : sId = Nothing
+                    If head IsNot Nothing AndAlso pts.Count > 0 Then add(FeatureClassBuilder2.Rebuild(pts, eType), head)
+                    pts = New List(Of IPoint) : head = Nothing
                 ElseIf eType = esriGeometryType.esriGeometryPoint AndAlso parts.Length >= 3 Then
-                    rows.Add(New Object() {FeatureClassBuilder2.NewPoint(num(parts(parts.Length - 2)), num(parts(parts.Length - 1))), CInt(num(parts(0)))})
-                ElseIf sId Is Nothing Then
-                    sId = parts(0)
+                    rows.Add(New Object() {FeatureClassBuilder2.NewPoint(num(parts(parts.Length - 2)), num(parts(parts.Length - 1)))}.Concat(values(parts)).ToArray())
+                ElseIf head Is Nothing Then
+                    head = parts
                 Else
                     pts.Add(FeatureClassBuilder2.NewPoint(num(parts(0)), num(parts(1))))
                 End If
             Next
-            Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ID:I", rows)
+            Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, If(bAttr, String.Join(",", CType(pFields, IDictionary(Of String, String)).Keys.Select(Function(k, i) k & ":" & codes(i))), "ID:I"), rows)
         Catch
             Return Nothing
         End Try

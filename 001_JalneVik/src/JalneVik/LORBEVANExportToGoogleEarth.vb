@@ -1083,7 +1083,8 @@ Public Class LORBEVANExportToGoogleEarth
             pStep.MinRange = 0
             pStep.MaxRange = kmlFeatNum
             pStep.StepValue = 1
-            Dim fName As String = pFC.AliasName
+            ' Each placemark is named by its feature's value of the chosen name field; without one, by the layer.
+            Dim fName As String = pFC.AliasName, iNameField As Integer = pFC.FindField(If(tkml.layerNameField, ""))
             Dim pInGeofeat As IFeature = ipFeatCursor.NextFeature
             Do Until pInGeofeat Is Nothing
                 'Update dialog
@@ -1094,7 +1095,7 @@ Public Class LORBEVANExportToGoogleEarth
                 If Not bSuccess Then Exit Do
 
                 NativeMethods.Placemark(pInGeofeat, tkml, writer, smooth, _
-                      sheight, altSetting, heightoff, tmpsnm, fName, pSpRf2)
+                      sheight, altSetting, heightoff, tmpsnm, If(iNameField >= 0, Convert.ToString(pInGeofeat.Value(iNameField)), fName), pSpRf2)
                 pInGeofeat = ipFeatCursor.NextFeature
                 icount += 1
             Loop
