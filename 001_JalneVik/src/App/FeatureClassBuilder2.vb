@@ -569,7 +569,7 @@ Friend Module FeatureClassBuilder2
                 Dim dAz As Double = (Math.Atan2(b.X - a.X, b.Y - a.Y) * 180 / Math.PI + 360) Mod 360
                 Dim vDir As Object = angle({dAz, (dAz + 180) Mod 360, (450 - dAz) Mod 360, If(dAz <= 90, dAz, If(dAz <= 180, 180 - dAz, If(dAz <= 270, dAz - 180, 360 - dAz)))}(iType))
                 If iType = 3 Then vDir = If(dAz <= 90 OrElse dAz > 270, "N ", "S ") & Convert.ToString(vDir, inv) & If(dAz <= 180, " E", " W")
-                rows.Add(New Object() {PolylineFrom({a, b}), pRun(i).Item1, Math.Round(Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2), iL), vDir}.Concat(If(bXY, {a.X, a.Y, b.X, b.Y}, {})).Concat(If(bZM, {num(a.Z), num(a.M), num(b.Z), num(b.M)}, {})).ToArray())
+                rows.Add(New Object() {PolylineFrom({a, b}), pRun(i).Item1, Math.Round(Math.Sqrt((b.X - a.X) ^ 2 + (b.Y - a.Y) ^ 2), iL), vDir}.Concat(If(bXY, New Object() {a.X, a.Y, b.X, b.Y}, {})).Concat(If(bZM, New Object() {num(a.Z), num(a.M), num(b.Z), num(b.M)}, {})).ToArray())
             Next
         Next
         Return WriteShapes(sOutFName, esriGeometryType.esriGeometryPolyline, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,DISTANCE:D,DIRECTION:" & If(iType = 3 OrElse iUnit = 2, "S", "D") & If(bXY, ",FROM_X:D,FROM_Y:D,TO_X:D,TO_Y:D", "") & If(bZM, ",FROM_Z:D,FROM_M:D,TO_Z:D,TO_M:D", ""), rows)
