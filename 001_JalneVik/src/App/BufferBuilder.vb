@@ -373,7 +373,8 @@ Friend Module BufferBuilder
     ''' feature an id, its id in field ID. With bRename (the attribute option) the first line names the
     ''' columns and pFields gives each column's field and type (the wizard's "type, length, scale"
     ''' joined by 66455): each head line's values fill those fields instead. With bMulti the parts that
-    ''' share an id make one multipart feature.
+    ''' share an id make one multipart feature. Values are split at commas, spaces, tabs and the
+    ''' delimiter of the table type vTable.
     ''' </summary>
     Public Function GenerateTable(ByVal sSource As String, ByVal sOutFName As String, ByVal vType As Object, ByVal bMulti As Object, ByVal bRename As Object, ByVal pFields As Object, ByVal vTable As Object, ByVal pSR As ISpatialReference) As IFeatureClass
         Try
@@ -382,6 +383,7 @@ Friend Module BufferBuilder
             Dim pts As New List(Of IPoint), head As String() = Nothing
             Dim num = Function(s As String) Double.Parse(s.Trim(), Globalization.CultureInfo.InvariantCulture)
             Dim bAttr As Boolean = CBool(If(bRename, False)) AndAlso TypeOf pFields Is IDictionary(Of String, String)
+            Dim sDelim As String = ResourceLoader.GetString(If(CStr(If(vTable, "")) = ResourceLoader.GetString(99569), 66455, If(CStr(If(vTable, "")) = ResourceLoader.GetString(99580), 67119, 75205)))
             Dim codes As String() = If(bAttr, CType(pFields, IDictionary(Of String, String)).Values.Select(Function(v) Split(v, ResourceLoader.GetString(66455))(0)).Select(Function(t) If(t = ResourceLoader.GetString(68433), "D", If(t = ResourceLoader.GetString(68446) OrElse t = ResourceLoader.GetString(68455), "I", "S"))).ToArray(), {"I"})
             Dim values = Function(parts As String()) codes.Select(Function(c, i) If(i >= parts.Length, Nothing, If(c = "S", CObj(parts(i)), If(c = "I", CObj(CInt(num(parts(i)))), num(parts(i)))))).ToArray()
             Dim add = Sub(g As IGeometry, parts As String())
@@ -392,7 +394,7 @@ Friend Module BufferBuilder
                           End If
                       End Sub
             For Each sLine As String In IO.File.ReadAllLines(sSource).Select(Function(l) l.Trim()).Where(Function(l) l <> "").Skip(If(bAttr, 1, 0))
-                Dim parts As String() = sLine.Split({","c, " "c, ControlChars.Tab}, StringSplitOptions.RemoveEmptyEntries)
+                Dim parts As String() = sLine.Split({",", " ", ControlChars.Tab, sDelim}, StringSplitOptions.RemoveEmptyEntries)
                 If sLine.ToUpperInvariant() = "END" Then
                     If head IsNot Nothing AndAlso pts.Count > 0 Then add(FeatureClassBuilder2.Rebuild(pts, eType), head)
                     pts = New List(Of IPoint) : head = Nothing
