@@ -7,9 +7,16 @@ Namespace App
 ''' <summary>Adds lengths, areas and coordinates of the features as fields of their class.</summary>
 Friend Module LengthCalculator
 
-    ''' <summary>Map units (metres) in one unit named sUnits (kilometres, miles, feet, yards, hectares, acres); 1 for any other name. Squared for areas of length units.</summary>
+    ''' <summary>
+    ''' Map units (metres) in one unit named sUnits (kilometres, miles, feet, yards, hectares, acres, or
+    ''' the area unit texts of ETGlobals); 1 for any other name. Squared for areas of length units.
+    ''' </summary>
     Friend Function UnitSize(ByVal sUnits As Object, ByVal bArea As Boolean) As Double
         Dim s As String = UCase(CStr(If(sUnits, "")))
+        For Each u In {(VelriVan.ETGlobals.csHectares, "HECT"), (VelriVan.ETGlobals.csAcres, "ACRE"), (VelriVan.ETGlobals.csSquareKilometers, "KILOM"),
+                       (VelriVan.ETGlobals.csSquareMiles, "MILE"), (VelriVan.ETGlobals.csSquareFeet, "FEET"), (VelriVan.ETGlobals.csSquareYards, "YARD")}
+            If s = u.Item1 Then s = u.Item2
+        Next
         If bArea AndAlso s.Contains("HECT") Then Return 10000
         If bArea AndAlso s.Contains("ACRE") Then Return 4046.8564224
         Dim d As Double = If(s.Contains("KILOM"), 1000, If(s.Contains("MILE"), 1609.344, If(s.Contains("FEET") OrElse s.Contains("FOOT"), 0.3048, If(s.Contains("YARD"), 0.9144, 1))))

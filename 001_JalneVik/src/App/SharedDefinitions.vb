@@ -156,10 +156,19 @@ Friend Class ResourceLoader
 
     ''' <summary>
     ''' The text with id n. The resource that holds the texts is not in the project, so the text is a
-    ''' placeholder made from the id alone: equal ids give equal texts, different ids differ. Texts
-    ''' held under a name rather than a number pass the name as the id.
+    ''' placeholder made from the id alone: equal ids give equal texts, different ids differ. It holds
+    ''' no letters, so case folding leaves it as it is, and it is never a number. Texts held under a
+    ''' name rather than a number pass the name as the id; its placeholder is "__" and eight digits
+    ''' made from the name (FNV-1a), short enough to name a shapefile field.
     ''' </summary>
     Friend Shared Function GetString(ByVal n As Object) As String
+        If TypeOf n Is String AndAlso Not IsNumeric(n) Then
+            Dim h As ULong = 2166136261UL
+            For Each c As Char In CStr(n)
+                h = ((h Xor CULng(AscW(c))) * 16777619UL) And &HFFFFFFFFUL
+            Next
+            Return "__" & (h Mod 100000000UL).ToString("D8")
+        End If
         Return "_" & n
     End Function
 
