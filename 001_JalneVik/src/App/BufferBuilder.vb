@@ -40,13 +40,14 @@ Friend Module BufferBuilder
 
     ''' <summary>
     ''' Station lines: a line square to each polyline every dInterval along it, dLength long on
-    ''' the left ("Left" / 55820), the right (55829) or centred on the line (any other side).
+    ''' the left ("Left" in any case / 55820), the right ("Right" in any case / 55829) or centred
+    ''' on the line (any other side).
     ''' </summary>
     Friend Function Stations(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dInterval As Double, ByVal sSide As Object, ByVal dLength As Double) As IFeatureClass
         If pInFC Is Nothing OrElse dInterval <= 0 Then Return Nothing
         If dLength <= 0 Then dLength = dInterval
         Dim s As String = CStr(If(sSide, ""))
-        Dim a As Double = If(s = "Left" OrElse s = ResourceLoader.GetString(55820), 0, If(s = "Right" OrElse s = ResourceLoader.GetString(55829), -dLength, -dLength / 2))
+        Dim a As Double = If(UCase(s) = "LEFT" OrElse s = ResourceLoader.GetString(55820), 0, If(UCase(s) = "RIGHT" OrElse s = ResourceLoader.GetString(55829), -dLength, -dLength / 2))
         Dim rows As New List(Of Object())
         For Each f As IFeature In GeometryHelper.FeatureList(pInFC)
             Dim pCurve As ICurve = CType(f.Shape, ICurve)
@@ -71,7 +72,8 @@ Friend Module BufferBuilder
     Public Function StationLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dInterval As Double, ByVal sSide As Object, ByVal vFrom As Object, ByVal vLength As Object) As IFeatureClass
         Return Stations(pInFC, sOutFName, dInterval, sSide, GeometryHelper.Num(vLength, dInterval))
     End Function
-    Public Function ETStationLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dLength As Double, ByVal sSide As Object, ByVal sSort As Object, ByVal dInterval As Double) As IFeatureClass
+    ''' <summary>The tool's form: the station distance, the side, the length mode, then the line length (0 when left empty).</summary>
+    Public Function ETStationLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dInterval As Double, ByVal sSide As Object, ByVal sSort As Object, ByVal dLength As Double) As IFeatureClass
         Return Stations(pInFC, sOutFName, dInterval, sSide, dLength)
     End Function
 #End Region

@@ -13,14 +13,25 @@ Namespace App
 Friend Module FeatureClassFactory
 
     ''' <summary>
-    ''' The geometry a grid type word gives: points (ResourceLoader 60890, the point type 16459 or a word with "point"),
-    ''' lines (60903, 9338 or a word with "line"), else polygons.
+    ''' The geometry a grid type word gives: points (the point type 16459 or a word with "point"),
+    ''' lines (9338 or a word with "line"), else polygons.
     ''' </summary>
     Friend Function GridKind(ByVal vType As Object) As esriGeometryType
         Dim s As String = CStr(If(vType, ""))
-        If s = ResourceLoader.GetString(60890) OrElse s = ResourceLoader.GetString(16459) OrElse s.IndexOf("point", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPoint
-        If s = ResourceLoader.GetString(60903) OrElse s = ResourceLoader.GetString(9338) OrElse s.IndexOf("line", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPolyline
+        If s = ResourceLoader.GetString(16459) OrElse s.IndexOf("point", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPoint
+        If s = ResourceLoader.GetString(9338) OrElse s.IndexOf("line", StringComparison.OrdinalIgnoreCase) >= 0 Then Return esriGeometryType.esriGeometryPolyline
         Return esriGeometryType.esriGeometryPolygon
+    End Function
+
+    ''' <summary>A point grid layout, as the point grid wizard and tools pass it: rectangle (55801), square (60890) or triangle (60903).</summary>
+    Private Function IsLayout(ByVal s As String) As Boolean
+        Return s = ResourceLoader.GetString(55801) OrElse s = ResourceLoader.GetString(60890) OrElse s = ResourceLoader.GetString(60903)
+    End Function
+
+    ''' <summary>The row spacing of a grid: dH, but dW for a square layout, or when dH is 0 in a point layout (the wizard passes 0 for square and triangle).</summary>
+    Private Function RowStep(ByVal vType As Object, ByVal dW As Double, ByVal dH As Double) As Double
+        Dim s As String = CStr(If(vType, ""))
+        Return If(s = ResourceLoader.GetString(60890) OrElse (dH <= 0 AndAlso IsLayout(s)), dW, dH)
     End Function
 
     ''' <summary>A w by h rectangle with lower left x, y, turned by dAngle degrees around (cx, cy).</summary>
@@ -42,17 +53,22 @@ Friend Module FeatureClassFactory
     End Function
 
     ''' <summary>
-    ''' The grid engine: iCols by iRows cells of dW by dH from the lower left (x0, y0), as polygons,
-    ''' outlines or centre points (see GridKind), each with its ROW and COL.
+    ''' The grid engine: iCols by iRows cells of dW by dH (see RowStep) from the lower left (x0, y0),
+    ''' as polygons, outlines or centre points (see GridKind; a point layout, see IsLayout, gives
+    ''' points), each with its ROW and COL. In the triangle layout (60903) every second row is set
+    ''' off by half a step.
     ''' </summary>
     Friend Function GridFC(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        dH = RowStep(vType, dW, dH)
         If dW <= 0 OrElse dH <= 0 OrElse iCols < 1 OrElse iRows < 1 Then Return Nothing
-        Dim eType As esriGeometryType = GridKind(vType)
-        Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", From r In Enumerable.Range(0, iRows) From c In Enumerable.Range(0, iCols) Select New Object() {AsKind(Cell(x0 + c * dW, y0 + r * dH, dW, dH), eType), r + 1, c + 1})
+        Dim eType As esriGeometryType = If(IsLayout(CStr(If(vType, ""))), esriGeometryType.esriGeometryPoint, GridKind(vType))
+        Dim dShift As Double = If(CStr(If(vType, "")) = ResourceLoader.GetString(60903), dW / 2, 0)
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", From r In Enumerable.Range(0, iRows) From c In Enumerable.Range(0, iCols) Select New Object() {AsKind(Cell(x0 + c * dW + (r Mod 2) * dShift, y0 + r * dH, dW, dH), eType), r + 1, c + 1})
     End Function
 
     ''' <summary>GridFC over an extent: as many cells as cover it.</summary>
     Friend Function GridExtentFC(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
+        dH = RowStep(vType, dW, dH)
         If pExtent Is Nothing OrElse dW <= 0 OrElse dH <= 0 Then Return Nothing
         If pSR Is Nothing Then pSR = pExtent.SpatialReference
         Return GridFC(sOutFName, pSR, vType, pExtent.XMin, pExtent.YMin, Math.Max(1, CInt(Math.Ceiling(pExtent.Width / dW - 0.000000001))), Math.Max(1, CInt(Math.Ceiling(pExtent.Height / dH - 0.000000001))), dW, dH)
@@ -89,9 +105,11 @@ Friend Module FeatureClassFactory
     ''' The tile engine: iCols by iRows tiles from the origin (x0, y0), upwards, or downwards when
     ''' sOrientation is the upper left (see IsUpperLeft). sShape picks squares, hexagons or diamonds
     ''' (the tool's strOptionHexagon, strOptionDiamond); dSize is the spacing of tile centres, or the
-    ''' tile area when sSizeRepresents is the area (see IsArea). vType as in GridKind.
+    ''' tile area when sSizeRepresents is the area (see IsArea). vType as in GridKind. Given pClip,
+    ''' the tiles cover that extent instead: those sharing some of its inside, from a tile before
+    ''' its corner on.
     ''' </summary>
-    Friend Function TilesFC(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String) As IFeatureClass
+    Friend Function TilesFC(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String, Optional ByVal pClip As IEnvelope = Nothing) As IFeatureClass
         If dSize <= 0 OrElse iCols < 1 OrElse iRows < 1 Then Return Nothing
         Dim iSides As Integer = If(String.Equals(sShape, JalneVik.ET_RES.strOptionHexagon, StringComparison.OrdinalIgnoreCase), 6, If(String.Equals(sShape, JalneVik.ET_RES.strOptionDiamond, StringComparison.OrdinalIgnoreCase), 5, 4))
         Dim bArea As Boolean = IsArea(sSizeRepresents)
@@ -106,6 +124,12 @@ Friend Module FeatureClassFactory
             Case Else
                 d = If(bArea, Math.Sqrt(dSize), dSize) : r = d / 2 : dy = d
         End Select
+        Dim pArea As IRelationalOperator = Nothing
+        If pClip IsNot Nothing Then
+            x0 = pClip.XMin - d : y0 = If(dDown < 0, pClip.YMax, pClip.YMin) - dDown * dy
+            iCols = CInt(Math.Ceiling(pClip.Width / d)) + 2 : iRows = CInt(Math.Ceiling(pClip.Height / dy)) + 2
+            pArea = CType(Cell(pClip.XMin, pClip.YMin, pClip.Width, pClip.Height), IRelationalOperator)
+        End If
         Dim eType As esriGeometryType = GridKind(vType)
         Dim rows As New List(Of Object())
         For iRow As Integer = 0 To iRows - 1
@@ -119,7 +143,7 @@ Friend Module FeatureClassFactory
                     Dim n As Integer = If(iSides = 6, 6, 4), a0 As Double = Math.PI / 2
                     pTile = FeatureClassBuilder2.PolygonFrom(Enumerable.Range(0, n).Select(Function(k) New Double() {cx + r * Math.Cos(a0 + k * 2 * Math.PI / n), cy + r * Math.Sin(a0 + k * 2 * Math.PI / n)}), Nothing)
                 End If
-                rows.Add(New Object() {AsKind(pTile, eType), iRow + 1, iCol + 1})
+                If pArea Is Nothing OrElse Not (pArea.Disjoint(pTile) OrElse pArea.Touches(pTile)) Then rows.Add(New Object() {AsKind(pTile, eType), iRow + 1, iCol + 1})
             Next
         Next
         Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", rows)
@@ -139,16 +163,24 @@ Friend Module FeatureClassFactory
     Private Function TilesExtentFC(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String) As IFeatureClass
         If pExtent Is Nothing OrElse dSize <= 0 Then Return Nothing
         If pSR Is Nothing Then pSR = pExtent.SpatialReference
-        Dim dStep As Double = If(IsArea(sSizeRepresents), Math.Sqrt(dSize), dSize)
-        Dim bUp As Boolean = IsUpperLeft(sOrientation)
-        Return TilesFC(sOutFName, pSR, vType, sShape, pExtent.XMin, If(bUp, pExtent.YMax, pExtent.YMin), CInt(Math.Ceiling(pExtent.Width / dStep)) + 1, CInt(Math.Ceiling(pExtent.Height / dStep * 2)) + 1, dSize, sOrientation, sSizeRepresents)
+        Return TilesFC(sOutFName, pSR, vType, sShape, 0, 0, 1, 1, dSize, sOrientation, sSizeRepresents, pExtent)
     End Function
 
     Public Function CreateTilesAtOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShapeType As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sOrientation As String, ByVal dSize As Double, Optional ByVal sSizeRepresents As String = "") As IFeatureClass
         Return TilesFC(sOutFName, pSR, sShapeType, sShapeType, x0, y0, iCols, iRows, dSize, sOrientation, sSizeRepresents)
     End Function
-    Public Function CreateTileGridOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sSizeFormat As String, ByVal dSize As Double) As IFeatureClass
-        Return TilesFC(sOutFName, pSR, "", sShape, x0, y0, iCols, iRows, dSize, "", "")
+    ''' <summary>
+    ''' The tool's form: dSize is the tile's centre-to-side distance when sOrientation is
+    ''' strInputOrientationTip1, else its side (as the tool's Execute works the tile out), in decimal
+    ''' degrees when sSizeFormat is strOptionDecimalDegrees (taken at 111319.49 metres a degree on a
+    ''' projected reference), else in map units.
+    ''' </summary>
+    Public Function CreateTileGridOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sSizeFormat As String, ByVal dSize As Double, Optional ByVal sOrientation As String = "") As IFeatureClass
+        If sSizeFormat = JalneVik.ET_RES.strOptionDecimalDegrees AndAlso TypeOf pSR Is IProjectedCoordinateSystem Then dSize = dSize * 111319.49079327357 / LengthCalculator.UnitSize(CType(pSR, IProjectedCoordinateSystem).CoordinateUnit.Name, False)
+        Dim bHexagon As Boolean = String.Equals(sShape, JalneVik.ET_RES.strOptionHexagon, StringComparison.OrdinalIgnoreCase), bDiamond As Boolean = String.Equals(sShape, JalneVik.ET_RES.strOptionDiamond, StringComparison.OrdinalIgnoreCase)
+        ' The spacing of centres TilesFC takes: twice the centre-to-side distance (twice that by the square root of 2 for a diamond), or the side times 1, the square root of 3 (hexagon) or of 2 (diamond).
+        Dim d As Double = If(sOrientation = JalneVik.ET_RES.strInputOrientationTip1, 2 * dSize * If(bDiamond, Math.Sqrt(2), 1), dSize * If(bHexagon, Math.Sqrt(3), If(bDiamond, Math.Sqrt(2), 1)))
+        Return TilesFC(sOutFName, pSR, "", sShape, x0, y0, iCols, iRows, d, "", "")
     End Function
     Public Function CreateTilesFCFromExtent(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal sShapeType As String, ByVal sOrientation As String, ByVal dSize As Double, ByVal sSizeRepresents As String) As IFeatureClass
         Return TilesExtentFC(sOutFName, pExtent, pSR, sShapeType, sShapeType, dSize, sOrientation, sSizeRepresents)
@@ -160,35 +192,37 @@ Friend Module FeatureClassFactory
 
     ''' <summary>
     ''' The per-feature engine: for every input feature, the shapes fShapes makes of it (given the
-    ''' feature and its shape), each written with the input's object id in SOURCE_ID.
+    ''' feature and its shape), each written with the input's object id in SOURCE_ID, or the value
+    ''' of its field sIdField when the caller names an ID field.
     ''' </summary>
-    Friend Function PerFeatureFC(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal fShapes As Func(Of IFeature, IEnumerable(Of IGeometry))) As IFeatureClass
+    Friend Function PerFeatureFC(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal fShapes As Func(Of IFeature, IEnumerable(Of IGeometry)), Optional ByVal sIdField As Object = Nothing) As IFeatureClass
         If pInFC Is Nothing Then Return Nothing
-        Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I", From f In FeatureClassBuilder2.Features(pInFC) From g In fShapes(f) Select New Object() {g, f.OID})
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I", From f In FeatureClassBuilder2.Features(pInFC) From g In fShapes(f) Select New Object() {g, CInt(FeatureClassBuilder2.NumberOr(f, sIdField, f.OID))})
     End Function
 
     ''' <summary>
-    ''' Square cells of dSize (or the value of sSizeField) turned by the angle (dAngle or sAngleField)
-    ''' around the polygon's centroid, over the polygon: those inside it when bInside, else those
-    ''' sharing some of its interior, as polygons or as centre points. sAngleFrom says how the angle
-    ''' is read (see AngleTurn).
+    ''' Square cells of dSize (or the value of sSizeField; dWidth wide when given) turned by the angle
+    ''' (dAngle or sAngleField) around the polygon's centroid, over the polygon: those inside it when
+    ''' bInside, else those sharing some of its interior (cut to the polygon when bClip), as polygons
+    ''' or as centre points. sAngleFrom says how the angle is read (see AngleTurn).
     ''' </summary>
-    Friend Function CellsInPolygon(ByVal pFeature As IFeature, ByVal sSizeField As Object, ByVal dSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInside As Boolean, ByVal bPoints As Boolean) As IEnumerable(Of IGeometry)
+    Friend Function CellsInPolygon(ByVal pFeature As IFeature, ByVal sSizeField As Object, ByVal dSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInside As Boolean, ByVal bPoints As Boolean, Optional ByVal dWidth As Double = 0, Optional ByVal bClip As Boolean = False) As IEnumerable(Of IGeometry)
         Dim pPoly As IGeometry = pFeature.ShapeCopy
         Dim d As Double = FeatureClassBuilder2.NumberOr(pFeature, sSizeField, dSize)
+        Dim w As Double = If(dWidth > 0, dWidth, d)
         Dim a As Double = AngleTurn(sAngleFrom, FeatureClassBuilder2.NumberOr(pFeature, sAngleField, dAngle))
         Dim result As New List(Of IGeometry)
         If d <= 0 Then Return result
         Dim c As IPoint = CType(pPoly, IArea).Centroid
         Dim pEnv As IEnvelope = pPoly.Envelope
-        Dim rMax As Double = Math.Sqrt(pEnv.Width ^ 2 + pEnv.Height ^ 2) / 2 + d
-        Dim n As Integer = CInt(Math.Ceiling(rMax / d))
+        Dim rMax As Double = Math.Sqrt(pEnv.Width ^ 2 + pEnv.Height ^ 2) / 2 + Math.Max(d, w)
+        Dim n As Integer = CInt(Math.Ceiling(rMax / Math.Min(d, w)))
         For i As Integer = -n To n - 1
             For j As Integer = -n To n - 1
-                Dim pCell As IPolygon = Cell(c.X + i * d, c.Y + j * d, d, d, a, c.X, c.Y)
+                Dim pCell As IPolygon = Cell(c.X + i * w, c.Y + j * d, w, d, a, c.X, c.Y)
                 Dim pShape As IGeometry = If(bPoints, CType(CType(pCell, IArea).Centroid, IGeometry), pCell)
                 Dim pRel As IRelationalOperator = CType(pPoly, IRelationalOperator)
-                If If(bInside OrElse bPoints, pRel.Contains(pShape), Not pRel.Disjoint(pShape) AndAlso Not pRel.Touches(pShape)) Then result.Add(pShape)
+                If If(bInside OrElse bPoints, pRel.Contains(pShape), Not pRel.Disjoint(pShape) AndAlso Not pRel.Touches(pShape)) Then result.Add(If(bClip, CType(pPoly, ITopologicalOperator).Intersect(pShape, esriGeometryDimension.esriGeometry2Dimension), pShape))
             Next
         Next
         Return result
@@ -221,8 +255,24 @@ Friend Module FeatureClassFactory
     Public Function CreateSquareGridsInPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sCellSizeField As Object, ByVal dCellSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInsideOnly As Boolean) As IFeatureClass
         Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f) CellsInPolygon(f, sCellSizeField, dCellSize, sAngleFrom, dAngle, sAngleField, bInsideOnly, False))
     End Function
-    Public Function CreateSquareGridFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sCellSizeField As Object, ByVal dCellSize As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal bInsideOnly As Boolean) As IFeatureClass
-        Return CreateSquareGridsInPolygons(pInFC, sOutFName, sCellSizeField, dCellSize, sAngleFrom, dAngle, sAngleField, bInsideOnly)
+    ''' <summary>
+    ''' The tool's form: cells dSize high and dWidth (or the value of sWidthField) wide, a side
+    ''' standing for the other when one is 0, both in sUnits (see LengthCalculator.UnitSize), cut to
+    ''' each polygon, turned along its smallest-area rectangle when bRotated; SOURCE_ID holds the
+    ''' value of the ID field sIdField.
+    ''' </summary>
+    Public Function CreateSquareGridFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal dSize As Double, ByVal sUnits As Object, ByVal dWidth As Double, ByVal sWidthField As Object, ByVal bRotated As Boolean) As IFeatureClass
+        Dim k As Double = LengthCalculator.UnitSize(sUnits, False)
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f)
+                                                                                      Dim w As Double = FeatureClassBuilder2.NumberOr(f, sWidthField, dWidth) * k
+                                                                                      Dim h As Double = If(dSize > 0, dSize * k, w)
+                                                                                      Dim a As Double = 0
+                                                                                      If bRotated Then
+                                                                                          Dim pRect As IPointCollection = CType(FeatureClassBuilder2.MinimumAreaRectangle(FeatureClassBuilder2.Vertices(CType(f.Shape, ITopologicalOperator).ConvexHull()), Nothing), IPointCollection)
+                                                                                          a = Math.Atan2(pRect.Point(3).Y - pRect.Point(0).Y, pRect.Point(3).X - pRect.Point(0).X) * 180 / Math.PI
+                                                                                      End If
+                                                                                      Return CellsInPolygon(f, Nothing, h, Nothing, a, Nothing, False, False, w, True)
+                                                                                  End Function, sIdField)
     End Function
 
     ''' <summary>
@@ -231,23 +281,52 @@ Friend Module FeatureClassFactory
     ''' from the boundary.
     ''' </summary>
     Public Function UniformPointsInPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IFeatureClass
-        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
-                                                                                    Dim n As Double = FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber)
-                                                                                    If n < 1 Then Return New IGeometry() {}
-                                                                                    Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator)
-                                                                                    Return CellsInPolygon(f, Nothing, Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), sAngleFrom, dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).Take(CInt(n))
-                                                                                End Function)
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f) UniformPoints(f, FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber), sAngleFrom, dAngle, sAngleField, dMinToBoundary))
     End Function
-    Public Function CYVOVOUniformPointsinPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IFeatureClass
-        Return UniformPointsInPolygons(pInFC, sOutFName, sNumberField, iNumber, sAngleFrom, dAngle, sAngleField, dMinToBoundary)
+
+    ''' <summary>The points of UniformPointsInPolygons in one polygon, n of them at most.</summary>
+    Private Function UniformPoints(ByVal f As IFeature, ByVal n As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IEnumerable(Of IGeometry)
+        If n < 1 Then Return New IGeometry() {}
+        Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator)
+        Return CellsInPolygon(f, Nothing, Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), sAngleFrom, dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).Take(CInt(n))
+    End Function
+    ''' <summary>
+    ''' The tool's form: iNumber points in each polygon, or, with a weight field sWeightField, as many
+    ''' as sMethod makes of the weight w: MINMAX spreads the weights from dMinPOI to the maximum
+    ''' (the value of the count field sCountField, else dMaxPOI), POI_SQRT, POI2_SQRT and POI3_SQRT
+    ''' take the square root of w, w squared or w cubed; never fewer than dMinPOI nor, with a maximum
+    ''' above 0, more than it.
+    ''' </summary>
+    Public Function CYVOVOUniformPointsinPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sWeightField As Object, ByVal iNumber As Double, ByVal sMethod As Object, ByVal dMaxPOI As Double, ByVal sCountField As Object, ByVal dMinPOI As Double) As IFeatureClass
+        If pInFC Is Nothing Then Return Nothing
+        Dim bWeight As Boolean = TypeOf sWeightField Is String AndAlso CStr(sWeightField) <> ""
+        Dim weights As List(Of Double) = FeatureClassBuilder2.Features(pInFC).Select(Function(f) FeatureClassBuilder2.NumberOr(f, sWeightField, 0)).ToList()
+        Dim wMin As Double = If(weights.Count > 0, weights.Min, 0), wMax As Double = If(weights.Count > 0, weights.Max, 0)
+        Dim s As String = UCase(CStr(If(sMethod, "")))
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
+                                                                                    Dim dMax As Double = FeatureClassBuilder2.NumberOr(f, sCountField, dMaxPOI), w As Double = FeatureClassBuilder2.NumberOr(f, sWeightField, 0)
+                                                                                    Dim n As Double = iNumber
+                                                                                    If bWeight Then
+                                                                                        If s = "MINMAX" Then
+                                                                                            n = If(wMax > wMin AndAlso dMax > dMinPOI, dMinPOI + (w - wMin) / (wMax - wMin) * (dMax - dMinPOI), w)
+                                                                                        Else
+                                                                                            n = Math.Sqrt(Math.Max(w, 0) ^ If(s = "POI3_SQRT", 3, If(s = "POI2_SQRT", 2, 1)))
+                                                                                        End If
+                                                                                        n = Math.Max(n, dMinPOI)
+                                                                                        If dMax > 0 Then n = Math.Min(n, dMax)
+                                                                                    End If
+                                                                                    Return UniformPoints(f, Math.Round(n), Nothing, 0, Nothing, 0)
+                                                                                End Function)
     End Function
 
     ''' <summary>
     ''' n random points (n or the value of sNumberField) in each polygon, at least dMinBetween apart
-    ''' and dMinToBoundary from the boundary. Gives up on a polygon after 1000 tries a point.
+    ''' and dMinToBoundary from the boundary. Gives up on a polygon after 1000 tries a point. The
+    ''' tool names its ID field (SOURCE_ID, see PerFeatureFC) and its seed: the same seed gives
+    ''' the same points.
     ''' </summary>
-    Public Function CreateRandomPointGrid(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinBetween As Double, ByVal dMinToBoundary As Double, Optional ByVal iMax As Object = Nothing, Optional ByRef sMsg As Object = Nothing) As IFeatureClass
-        Dim rnd As New Random()
+    Public Function CreateRandomPointGrid(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinBetween As Double, ByVal dMinToBoundary As Double, Optional ByVal iMax As Object = Nothing, Optional ByRef sMsg As Object = Nothing, Optional ByVal sIdField As Object = Nothing, Optional ByVal vSeed As Object = Nothing) As IFeatureClass
+        Dim rnd As Random = If(vSeed Is Nothing, New Random(), New Random(CInt(vSeed)))
         Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
                                                                                     Dim n As Integer = CInt(FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber))
                                                                                     Dim pEnv As IEnvelope = f.Shape.Envelope
@@ -261,24 +340,24 @@ Friend Module FeatureClassFactory
                                                                                         If pRel.Contains(pt) AndAlso pBoundary.ReturnDistance(pt) >= dMinToBoundary AndAlso pts.All(Function(q) Math.Sqrt((q.X - pt.X) ^ 2 + (q.Y - pt.Y) ^ 2) >= dMinBetween) Then pts.Add(pt)
                                                                                     Loop
                                                                                     Return pts
-                                                                                End Function)
+                                                                                End Function, sIdField)
     End Function
-    Public Function CreateRandomPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinBetween As Double, ByVal dMinToBoundary As Double, Optional ByVal iMax As Object = Nothing, Optional ByVal sMsg As Object = Nothing) As IFeatureClass
-        Return CreateRandomPointGrid(pInFC, sOutFName, sNumberField, iNumber, dMinBetween, dMinToBoundary)
+    Public Function CreateRandomPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinBetween As Double, ByVal dMinToBoundary As Double, Optional ByVal iMax As Object = Nothing, Optional ByVal sMsg As Object = Nothing, Optional ByVal sIdField As Object = Nothing, Optional ByVal vSeed As Object = Nothing) As IFeatureClass
+        Return CreateRandomPointGrid(pInFC, sOutFName, sNumberField, iNumber, dMinBetween, dMinToBoundary, sIdField:=sIdField, vSeed:=vSeed)
     End Function
 
-    ''' <summary>n random points (n or the value of sNumberField) along each line, at least dMinToEnds from its ends.</summary>
-    Public Function CreateRandomPointsAlongLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinToEnds As Double, Optional ByVal iMax As Object = Nothing, Optional ByRef sMsg As Object = Nothing) As IFeatureClass
-        Dim rnd As New Random()
+    ''' <summary>n random points (n or the value of sNumberField) along each line, at least dMinToEnds from its ends; the ID field and seed as in CreateRandomPointGrid.</summary>
+    Public Function CreateRandomPointsAlongLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinToEnds As Double, Optional ByVal iMax As Object = Nothing, Optional ByRef sMsg As Object = Nothing, Optional ByVal sIdField As Object = Nothing, Optional ByVal vSeed As Object = Nothing) As IFeatureClass
+        Dim rnd As Random = If(vSeed Is Nothing, New Random(), New Random(CInt(vSeed)))
         Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
                                                                                     Dim pCurve As ICurve = CType(f.Shape, ICurve)
                                                                                     Dim dFree As Double = pCurve.Length - 2 * dMinToEnds
                                                                                     If dFree < 0 Then Return New IGeometry() {}
                                                                                     Return Enumerable.Range(0, CInt(FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber))).Select(Function(k) CType(PointAlong(pCurve, dMinToEnds + rnd.NextDouble * dFree), IGeometry)).ToList()
-                                                                                End Function)
+                                                                                End Function, sIdField)
     End Function
-    Public Function CreateRandomPointsOnPolyline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinToEnds As Double, Optional ByVal iMax As Object = Nothing, Optional ByVal sMsg As Object = Nothing) As IFeatureClass
-        Return CreateRandomPointsAlongLines(pInFC, sOutFName, sNumberField, iNumber, dMinToEnds)
+    Public Function CreateRandomPointsOnPolyline(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinToEnds As Double, Optional ByVal iMax As Object = Nothing, Optional ByVal sMsg As Object = Nothing, Optional ByVal sIdField As Object = Nothing, Optional ByVal vSeed As Object = Nothing) As IFeatureClass
+        Return CreateRandomPointsAlongLines(pInFC, sOutFName, sNumberField, iNumber, dMinToEnds, sIdField:=sIdField, vSeed:=vSeed)
     End Function
 
     ''' <summary>The point at distance d along a curve.</summary>

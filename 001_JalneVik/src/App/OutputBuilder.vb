@@ -135,8 +135,8 @@ Friend Module OutputBuilder
     Public Function PointsAlongPolylinesAtDefinedDistanceAndOffset(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal sSide As Object, ByVal dOffset As Double) As IFeatureClass
         Return Stations(vIn, sOutFName, dStep, dOffset, sSide)
     End Function
-    Public Function GetPointsAlongLinesFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal sUnits As Object, ByVal dOffset As Double) As IFeatureClass
-        Return Stations(vIn, sOutFName, dStep, dOffset)
+    Public Function GetPointsAlongLinesFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal sSide As Object, ByVal dOffset As Double) As IFeatureClass
+        Return Stations(vIn, sOutFName, dStep, dOffset, sSide)
     End Function
     Public Function nz(ByVal vIn As Object, ByVal sOutFName As String, ByVal dOffset As Double, ByVal sSide As Object, ByVal dStep As Double) As IFeatureClass
         Return Stations(vIn, sOutFName, dStep, dOffset, sSide)

@@ -578,7 +578,7 @@ Public Class LORBEVANCreateTilesOrigin
 
             ' The factory signals failure by returning Nothing. Exceptions it throws are reported
             ' through the outer Catch.
-            outPolyFC = App.FeatureClassFactory.CreateTileGridOrigin(strOutputLayer, cSpatialReference, strFormNgon, strOriginX, strOriginY, strColumns, strRows, strSizeFormat, fSize)
+            outPolyFC = App.FeatureClassFactory.CreateTileGridOrigin(strOutputLayer, cSpatialReference, strFormNgon, strOriginX, strOriginY, strColumns, strRows, strSizeFormat, fSize, strOrientation)
 
             ' Both branches finish with SetStatus(strJobSuccess, "", False), so the status display
             ' is closed the same way after failure and after success.

@@ -454,7 +454,7 @@ Public Class LORBEVANRandomPointsInPolygons
             inclusion = True
             Call DialogHelper.SetStatusText(status_label, toolName, inclusion)
             Dim outPointsData As IFeatureClass
-            outPointsData = FeatureClassFactory.CreateRandomPoints(pInFCDataset, outPointClass, pPointIDFeildName, pNum, pMinDistance, dblSeed, pNum, output_label)
+            outPointsData = FeatureClassFactory.CreateRandomPoints(pInFCDataset, outPointClass, "", pNum, pMinDistance, 0, pNum, output_label, sIdField:=pPointIDFeildName, vSeed:=dblSeed)
 
             ' CreateRandomPoints returning Nothing is the only failure signal from point creation
             ' here.

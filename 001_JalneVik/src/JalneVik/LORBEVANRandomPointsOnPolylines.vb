@@ -421,7 +421,7 @@ Public Class LORBEVANRandomPointsOnPolylines
 
             ' The factory returns Nothing on failure. That result is the only failure signal
             ' checked here.
-            outputFC = FeatureClassFactory.CreateRandomPointsOnPolyline(pFC, outputdata, uniqueField, pointsNumber, seed, pointsNumber, descName)
+            outputFC = FeatureClassFactory.CreateRandomPointsOnPolyline(pFC, outputdata, "", pointsNumber, 0, pointsNumber, descName, sIdField:=uniqueField, vSeed:=seed)
 
             ' Both branches end with the same final dialog; only the preceding message and the
             ' error added to message differ.
