@@ -222,7 +222,10 @@ Friend Module FeatureClassFactory
                 Dim pCell As IPolygon = Cell(c.X + i * w, c.Y + j * d, w, d, a, c.X, c.Y)
                 Dim pShape As IGeometry = If(bPoints, CType(CType(pCell, IArea).Centroid, IGeometry), pCell)
                 Dim pRel As IRelationalOperator = CType(pPoly, IRelationalOperator)
-                If If(bInside OrElse bPoints, pRel.Contains(pShape), Not pRel.Disjoint(pShape) AndAlso Not pRel.Touches(pShape)) Then result.Add(If(bClip, CType(pPoly, ITopologicalOperator).Intersect(pShape, esriGeometryDimension.esriGeometry2Dimension), pShape))
+                If Not If(bInside OrElse bPoints, pRel.Contains(pShape), Not pRel.Disjoint(pShape) AndAlso Not pRel.Touches(pShape)) Then Continue For
+                ' A cut cell keeps more than a sliver that rounding leaves along a side it shares.
+                If bClip Then pShape = CType(pPoly, ITopologicalOperator).Intersect(pShape, esriGeometryDimension.esriGeometry2Dimension)
+                If Not bClip OrElse Math.Abs(CType(pShape, IArea).Area) > 0.000000001 * w * d Then result.Add(pShape)
             Next
         Next
         Return result
@@ -258,7 +261,7 @@ Friend Module FeatureClassFactory
     ''' <summary>
     ''' The tool's form: cells dSize high and dWidth (or the value of sWidthField) wide, a side
     ''' standing for the other when one is 0, both in sUnits (see LengthCalculator.UnitSize), cut to
-    ''' each polygon, turned along its smallest-area rectangle when bRotated; SOURCE_ID holds the
+    ''' each polygon, turned along the long side of its smallest-area rectangle when bRotated; SOURCE_ID holds the
     ''' value of the ID field sIdField.
     ''' </summary>
     Public Function CreateSquareGridFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal dSize As Double, ByVal sUnits As Object, ByVal dWidth As Double, ByVal sWidthField As Object, ByVal bRotated As Boolean) As IFeatureClass
@@ -269,7 +272,9 @@ Friend Module FeatureClassFactory
                                                                                       Dim a As Double = 0
                                                                                       If bRotated Then
                                                                                           Dim pRect As IPointCollection = CType(FeatureClassBuilder2.MinimumAreaRectangle(FeatureClassBuilder2.Vertices(CType(f.Shape, ITopologicalOperator).ConvexHull()), Nothing), IPointCollection)
-                                                                                          a = Math.Atan2(pRect.Point(3).Y - pRect.Point(0).Y, pRect.Point(3).X - pRect.Point(0).X) * 180 / Math.PI
+                                                                                          Dim p0 As IPoint = pRect.Point(0), p1 As IPoint = pRect.Point(1), p3 As IPoint = pRect.Point(3)
+                                                                                          Dim pLong As IPoint = If((p3.X - p0.X) ^ 2 + (p3.Y - p0.Y) ^ 2 >= (p1.X - p0.X) ^ 2 + (p1.Y - p0.Y) ^ 2, p3, p1)
+                                                                                          a = Math.Atan2(pLong.Y - p0.Y, pLong.X - p0.X) * 180 / Math.PI
                                                                                       End If
                                                                                       Return CellsInPolygon(f, Nothing, h, Nothing, a, Nothing, False, False, w, True)
                                                                                   End Function, sIdField)
