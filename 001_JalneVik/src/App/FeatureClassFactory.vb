@@ -146,6 +146,11 @@ Friend Module FeatureClassFactory
                 If pArea Is Nothing OrElse Not (pArea.Disjoint(pTile) OrElse pArea.Touches(pTile)) Then rows.Add(New Object() {AsKind(pTile, eType), iRow + 1, iCol + 1})
             Next
         Next
+        ' Over an extent, the first row and column kept are numbered 1.
+        If pArea IsNot Nothing AndAlso rows.Count > 0 Then
+            Dim iRow0 As Integer = rows.Min(Function(x) CInt(x(1))) - 1, iCol0 As Integer = rows.Min(Function(x) CInt(x(2))) - 1
+            rows = rows.Select(Function(x) New Object() {x(0), CInt(x(1)) - iRow0, CInt(x(2)) - iCol0}).ToList()
+        End If
         Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", rows)
     End Function
 
@@ -261,8 +266,8 @@ Friend Module FeatureClassFactory
     ''' <summary>
     ''' The tool's form: cells dSize high and dWidth (or the value of sWidthField) wide, a side
     ''' standing for the other when one is 0, both in sUnits (see LengthCalculator.UnitSize), cut to
-    ''' each polygon, turned along the long side of its smallest-area rectangle when bRotated; SOURCE_ID holds the
-    ''' value of the ID field sIdField.
+    ''' each polygon, turned along the long side of its smallest-area rectangle when bRotated;
+    ''' SOURCE_ID holds the value of the ID field sIdField.
     ''' </summary>
     Public Function CreateSquareGridFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal dSize As Double, ByVal sUnits As Object, ByVal dWidth As Double, ByVal sWidthField As Object, ByVal bRotated As Boolean) As IFeatureClass
         Dim k As Double = LengthCalculator.UnitSize(sUnits, False)
@@ -295,6 +300,7 @@ Friend Module FeatureClassFactory
         Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator)
         Return CellsInPolygon(f, Nothing, Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), sAngleFrom, dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).Take(CInt(n))
     End Function
+
     ''' <summary>
     ''' The tool's form: iNumber points in each polygon, or, with a weight field sWeightField, as many
     ''' as sMethod makes of the weight w: MINMAX spreads the weights from dMinPOI to the maximum

@@ -540,8 +540,8 @@ Public Class LORBEVANSquareGridsInPolygons
             DialogHelper.SetResult(ResourceLoader.GetString(155480), procname, True)
             Dim outFeatureClass As IFeatureClass
 
-            ' Both size value and size field are passed. Only the width pair is reduced to one
-            ' source above.
+            ' The grid ID field, size value, units, width value and width field go as read above; only
+            ' the width pair is reduced to one source.
             outFeatureClass = FeatureClassFactory.CreateSquareGridFromPolygon(InputFeatures, outFc, gfieldname, gWidth1, acsou, gWidth2, gfieldname2, isCreateRotatedRec)
 
 

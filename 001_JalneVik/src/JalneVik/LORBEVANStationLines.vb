@@ -427,8 +427,8 @@ Public Class LORBEVANStationLines
             param = parameterInfo.Element(5)
             input = param.Value
             If TypeOf input Is IGPVariable Then input = m_gUtils.UnpackGPValue(input)
-            ' An empty or non-numeric interval becomes 0. Negative values are not rejected here;
-            ' only Validate reports them.
+            ' An empty or non-numeric line length becomes 0, which the builder reads as the station
+            ' distance. Negative values are not rejected here; only Validate reports them.
             If input.IsEmpty = False Then
                 If IsNumeric(input.GetAsText) = True Then
                     dMeasureInterval = CDbl(input.GetAsText)
