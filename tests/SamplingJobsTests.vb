@@ -48,7 +48,7 @@ Public Class SamplingJobsTests
 
     <Fact>
     Public Sub StationLinesStandEveryStationOnTheChosenSide()
-        ' The wizard passes LEFT / RIGHT in capitals, the Y-up left of an eastward line.
+        ' The wizard passes LEFT / RIGHT in capitals; left of an eastward line is north of it.
         Dim pLeft = Feats(BufferBuilder.StationLines(m_Lines, Out("left"), 10, "LEFT", ResourceLoader.GetString(94100), 2.0))
         Assert.Equal(3 + 6, pLeft.Count)
         Assert.All(pLeft, Sub(f) Assert.Equal(2.0, f.Shape.Envelope.Height, 6))
