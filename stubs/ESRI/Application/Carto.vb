@@ -291,9 +291,9 @@ Namespace ESRI.ArcGIS.Carto
         Property DefinitionExpression As String
     End Interface
 
-    ''' <summary>A layer over a feature class: name, visibility, renderer, definition expression and the selected features.</summary>
+    ''' <summary>A layer over a feature class: name, visibility, renderer, definition expression, the selected features, and its class's extent and spatial reference.</summary>
     Public Class FeatureLayer
-        Implements IGeoFeatureLayer, IFeatureSelection, IFeatureLayerDefinition
+        Implements IGeoFeatureLayer, IFeatureSelection, IFeatureLayerDefinition, IGeoDataset
 
         Private _fc As IFeatureClass
         Private _selection As ISelectionSet
@@ -367,6 +367,17 @@ Namespace ESRI.ArcGIS.Carto
         Public Sub Clear() Implements IFeatureSelection.Clear
             _selection = Nothing
         End Sub
+
+        Public ReadOnly Property Extent As IEnvelope Implements IGeoDataset.Extent
+            Get
+                Return CType(_fc, IGeoDataset).Extent
+            End Get
+        End Property
+        Public ReadOnly Property SpatialReference As ISpatialReference Implements IGeoDataset.SpatialReference
+            Get
+                Return CType(_fc, IGeoDataset).SpatialReference
+            End Get
+        End Property
     End Class
     Public Class FeatureLayerClass : Inherits FeatureLayer
     End Class

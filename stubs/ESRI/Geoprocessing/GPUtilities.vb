@@ -249,12 +249,12 @@ Namespace ESRI.ArcGIS.Geoprocessing
             queryFilter = Nothing
         End Sub
 
-        ''' <summary>A feature class data element describing the dataset the value names.</summary>
+        ''' <summary>A feature class data element describing the dataset the value names, with a copy of its fields.</summary>
         Public Function DecodeDETable(value As IGPValue) As IDETable Implements IGPUtilities.DecodeDETable
             value = UnpackGPValue(value)
             Dim fc = GPData.OpenFeatureClass(value)
             If fc Is Nothing Then Return Nothing
-            Dim de As New DEFeatureClass With {.CatalogPath = value.GetAsText, .Fields = fc.Fields, .ShapeType = fc.ShapeType}
+            Dim de As New DEFeatureClass With {.CatalogPath = value.GetAsText, .Fields = CType(CType(fc.Fields, IClone).Clone(), IFields), .ShapeType = fc.ShapeType}
             Dim shapeIndex = fc.Fields.FindField(fc.ShapeFieldName)
             If shapeIndex >= 0 AndAlso fc.Fields.Field(shapeIndex).GeometryDef IsNot Nothing Then
                 de.HasZ = fc.Fields.Field(shapeIndex).GeometryDef.HasZ
