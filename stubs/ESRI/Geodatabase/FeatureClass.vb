@@ -7,6 +7,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports NetTopologySuite.IO.Esri
 Imports NetTopologySuite.IO.Esri.Dbf
 Imports NetTopologySuite.IO.Esri.Dbf.Fields
+Imports NetTopologySuite.IO.Esri.Shapefiles.Readers
 Imports NetTopologySuite.IO.Esri.Shapefiles.Writers
 Imports Nts = NetTopologySuite.Geometries
 
@@ -146,9 +147,28 @@ Namespace ESRI.ArcGIS.Geodatabase
                              .GeometryDef = New GeometryDef With {.GeometryType = type, .HasZ = hasZ, .HasM = hasM, .SpatialReference = _sr}})
         End Sub
 
+        ''' <summary>
+        ''' Whether a shapefile of a Z type holds no measures: its first record has no room for them
+        ''' (other writers leave them out), or the header's M range is "no data".
+        ''' </summary>
+        Private Function ZWithoutM() As Boolean
+            Dim b(151) As Byte
+            Using s = File.OpenRead(_path)
+                s.Read(b, 0, b.Length)
+            End Using
+            Dim type = BitConverter.ToInt32(b, 108), words = (CInt(b(104)) << 24) Or (CInt(b(105)) << 16) Or (CInt(b(106)) << 8) Or b(107)
+            If Not {11, 13, 15, 18}.Contains(BitConverter.ToInt32(b, 32)) Then Return False
+            Dim xyz = If(type = 11, 28, If(type = 18, 40, 44 + 4 * BitConverter.ToInt32(b, 144)) + 24 * BitConverter.ToInt32(b, If(type = 18, 144, 148)) + 16)
+            Return 2 * words <= xyz OrElse BitConverter.ToDouble(b, 84) < -1.0E+38
+        End Function
+
         Private Sub Load()
             Records.Clear()
-            Using reader = Shapefile.OpenRead(_path)
+            ' Shapes are read as they are, invalid ones too; Z shapes without measures get none.
+            Dim zOnly = ZWithoutM()
+            Dim options As New ShapefileReaderOptions With {.GeometryBuilderMode = GeometryBuilderMode.IgnoreInvalidShapes}
+            If zOnly Then options.Factory = New Nts.GeometryFactory(New Nts.PrecisionModel(), 0, New Nts.Implementation.DotSpatialAffineCoordinateSequenceFactory(Nts.Ordinates.XYZ))
+            Using reader = Shapefile.OpenRead(_path, options)
                 Dim st = reader.ShapeType.ToString()
                 Dim type = If(st.StartsWith("Point"), esriGeometryType.esriGeometryPoint, If(st.StartsWith("MultiPoint"), esriGeometryType.esriGeometryMultipoint,
                            If(st.StartsWith("PolyLine"), esriGeometryType.esriGeometryPolyline, esriGeometryType.esriGeometryPolygon)))
@@ -162,7 +182,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     sr = New UnknownCoordinateSystem With {.Name = _prj.Split(""""c).ElementAtOrDefault(1)}
                 End If
                 If Not String.IsNullOrEmpty(_prj) Then PrjText.Add(sr, _prj)
-                SetShape(type, st.EndsWith("ZM"), st.EndsWith("M"), sr)
+                SetShape(type, st.EndsWith("ZM"), st.EndsWith("M") AndAlso Not zOnly, sr)
                 For i = 0 To reader.Fields.Count - 1
                     _fields.AddField(FromDbf(reader.Fields(i)))
                 Next
@@ -268,6 +288,14 @@ Namespace ESRI.ArcGIS.Geodatabase
                         writer.Write()
                     Next
                 End Using
+                ' The writer gives a class with no features a file length of 0; an empty shapefile's is its header, 50 words.
+                If Records.Count = 0 Then
+                    For Each f In {_path, Path.ChangeExtension(_path, ".shx")}
+                        Using file = IO.File.OpenWrite(f)
+                            file.Position = 24 : file.Write(New Byte() {0, 0, 0, 50}, 0, 4)
+                        End Using
+                    Next
+                End If
                 _stamp = File.GetLastWriteTimeUtc(_path)
                 Dirty = False
             End SyncLock
