@@ -4,10 +4,11 @@ Imports ESRI.ArcGIS.Geodatabase
 
 Namespace ESRI.ArcGIS.DataSourcesFile
 
-    ''' <summary>Opens a folder as a workspace of shapefiles.</summary>
+    ''' <summary>Opens a folder, found whatever the case of its path, as a workspace of shapefiles.</summary>
     Public Class ShapefileWorkspaceFactory
         Implements IWorkspaceFactory
         Public Function OpenFromFile(fileName As String, hWnd As Integer) As IWorkspace Implements IWorkspaceFactory.OpenFromFile
+            fileName = ShapefileFeatureClass.FindPath(fileName)
             If Not Directory.Exists(fileName) Then Throw New DirectoryNotFoundException("Cannot open workspace " & fileName)
             Return New FolderWorkspace(fileName)
         End Function

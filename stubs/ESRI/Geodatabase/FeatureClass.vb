@@ -65,8 +65,23 @@ Namespace ESRI.ArcGIS.Geodatabase
 #Region "Opening, creating, saving"
         ''' <summary>The full path of the shapefile for a dataset name in a folder (".shp" added when missing).</summary>
         Friend Shared Function ShapePath(folder As String, name As String) As String
-            If Not name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then name &= ".shp"
-            Return Path.GetFullPath(Path.Combine(folder, name))
+            If name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then name = name.Remove(name.Length - 4)
+            Return FindPath(Path.Combine(folder, name & ".shp"))
+        End Function
+
+        ''' <summary>
+        ''' The full path as the host's file system, which ignores case, finds it: each existing folder
+        ''' and file whatever the case it is given in, the rest as given. Of folders that differ in case
+        ''' only, one holding files comes first (an empty one made under another case stands for it).
+        ''' </summary>
+        Friend Shared Function FindPath(given As String) As String
+            Dim full = Path.GetFullPath(given), found = Path.GetPathRoot(full)
+            For Each part In full.Substring(found.Length).Split({Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
+                Dim matches = If(Directory.Exists(found), Directory.GetFileSystemEntries(found).Where(Function(e) String.Equals(Path.GetFileName(e), part, StringComparison.OrdinalIgnoreCase)).ToList(), New List(Of String))
+                If matches.Count > 1 Then matches = matches.OrderBy(Function(e) If(File.Exists(e) OrElse Directory.EnumerateFiles(e, "*", SearchOption.AllDirectories).Any(), 0, 1)).ToList()
+                found = If(matches.FirstOrDefault(), Path.Combine(found, part))
+            Next
+            Return found
         End Function
 
         ''' <summary>The feature class of a shapefile; the one in memory unless the file changed on disk.</summary>
