@@ -535,33 +535,41 @@ Friend Module FieldHelper
     End Function
 
     ''' <summary>
-    ''' Attribute index check: the field must exist and, for a unique index, hold no value twice.
-    ''' A shapefile keeps no index of its own, so the check is the whole of the job here.
+    ''' Adds to the class an index on sField, named after the field: the field must exist and, for
+    ''' a unique index, hold no value twice.
     ''' </summary>
     Public Function AddAttributeIndex(ByVal pFC As IFeatureClass, ByVal sField As String, Optional ByVal bUnique As Boolean = False, Optional ByVal bAscending As Boolean = True) As Boolean
         Try
             Dim i As Integer = pFC.FindField(sField)
             If i < 0 Then Return False
-            If Not bUnique Then Return True
-            Dim seen As New HashSet(Of String)
-            Dim pCursor As IFeatureCursor = pFC.Search(Nothing, False)
-            Dim pFeature As IFeature = pCursor.NextFeature
-            Do While pFeature IsNot Nothing
-                If Not seen.Add(Convert.ToString(pFeature.Value(i))) Then Return False
-                pFeature = pCursor.NextFeature
-            Loop
+            If bUnique Then
+                Dim seen As New HashSet(Of String)
+                Dim pCursor As IFeatureCursor = pFC.Search(Nothing, False)
+                Dim pFeature As IFeature = pCursor.NextFeature
+                Do While pFeature IsNot Nothing
+                    If Not seen.Add(Convert.ToString(pFeature.Value(i))) Then Return False
+                    pFeature = pCursor.NextFeature
+                Loop
+            End If
+            Dim pFields As IFieldsEdit = New Fields
+            pFields.AddField(pFC.Fields.Field(i))
+            Dim pIndex As IIndexEdit = New Index
+            pIndex.Name_2 = pFC.Fields.Field(i).Name
+            pIndex.Fields_2 = pFields
+            pIndex.IsUnique_2 = bUnique
+            pIndex.IsAscending_2 = bAscending
+            pFC.AddIndex(pIndex)
             Return True
         Catch
             Return False
         End Try
     End Function
 
-    ''' <summary>Spatial index check: the class must have a shape field whose shapes can be read.</summary>
+    ''' <summary>Adds to the class its spatial index: the index on its shape field, which must exist.</summary>
     Public Function AddSpatialIndex(ByVal pFC As IFeatureClass, Optional ByVal sLog As Object = Nothing) As Boolean
         Try
             If pFC Is Nothing OrElse pFC.FindField(pFC.ShapeFieldName) < 0 Then Return False
-            Dim pExtent As IEnvelope = CType(pFC, IGeoDataset).Extent
-            Return True
+            Return AddAttributeIndex(pFC, pFC.ShapeFieldName)
         Catch
             Return False
         End Try

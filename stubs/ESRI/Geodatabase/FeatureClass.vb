@@ -31,10 +31,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private Const Wgs84Prj As String = "GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137.0,298.257223563]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]]"
         Private Shared ReadOnly Cache As New Dictionary(Of String, ShapefileFeatureClass)(StringComparer.OrdinalIgnoreCase)
         Private Shared ReadOnly PrjText As New ConditionalWeakTable(Of ISpatialReference, String)
-        Private Shared ReadOnly Extensions As String() = {".shp", ".shx", ".dbf", ".prj", ".cpg", ".sbn", ".sbx", ".qix", ".shp.xml"}
+        Private Shared ReadOnly Extensions As String() = {".shp", ".shx", ".dbf", ".prj", ".cpg", ".sbn", ".sbx", ".qix", ".shp.xml", ".idx"}
 
         Friend ReadOnly Records As New SortedDictionary(Of Integer, Record)
         Private ReadOnly _fields As New Fields
+        Private ReadOnly _indexes As New Indexes
         Private _path As String
         Private _shapeType As esriGeometryType
         Private _hasZ, _hasM As Boolean
@@ -216,9 +217,24 @@ Namespace ESRI.ArcGIS.Geodatabase
                     _nextOid += 1
                 Loop
             End Using
+            ' The indexes, a line each in the .idx file beside it: name, fields, unique, ascending.
+            _indexes.Items.Clear()
+            If File.Exists(IndexPath) Then
+                For Each line In File.ReadAllLines(IndexPath).Select(Function(l) l.Split(ControlChars.Tab))
+                    Dim indexFields As New Fields
+                    indexFields.Items.AddRange(line(1).Split(","c).Where(Function(n) _fields.FindField(n) >= 0).Select(Function(n) _fields.Field(_fields.FindField(n))))
+                    _indexes.Items.Add(New Index With {.Name = line(0), .Fields = indexFields, .IsUnique = CBool(line(2)), .IsAscending = CBool(line(3))})
+                Next
+            End If
             _stamp = File.GetLastWriteTimeUtc(_path)
             Dirty = False
         End Sub
+
+        Private ReadOnly Property IndexPath As String
+            Get
+                Return Path.ChangeExtension(_path, ".idx")
+            End Get
+        End Property
 
         Private Shared Function FromDbf(d As DbfField) As Field
             Dim f As New Field With {.Name = d.Name, .Length = d.Length, .Precision = d.Length, .Scale = d.NumericScale}
@@ -456,6 +472,19 @@ Namespace ESRI.ArcGIS.Geodatabase
                 rec.Values = l.ToArray()
             Next
             Save()
+        End Sub
+
+        Public ReadOnly Property Indexes As IIndexes Implements IClass.Indexes
+            Get
+                Return _indexes
+            End Get
+        End Property
+
+        ''' <summary>Adds the index (in place of one of the same name) and keeps the list in the .idx file.</summary>
+        Public Sub AddIndex(index As IIndex) Implements IClass.AddIndex
+            _indexes.Items.RemoveAll(Function(x) String.Equals(x.Name, index.Name, StringComparison.OrdinalIgnoreCase))
+            _indexes.Items.Add(index)
+            File.WriteAllLines(IndexPath, _indexes.Items.Select(Function(x) String.Join(ControlChars.Tab, x.Name, String.Join(",", Enumerable.Range(0, x.Fields.FieldCount).Select(Function(k) x.Fields.Field(k).Name)), x.IsUnique, x.IsAscending)))
         End Sub
 
         Public ReadOnly Property AliasName As String Implements IObjectClass.AliasName

@@ -1,4 +1,4 @@
-' Stand-in for the host's field co-classes (ESRI.ArcGIS.Geodatabase Field, Fields, GeometryDef): plain holders of a field's definition.
+' Stand-in for the host's field and index co-classes (ESRI.ArcGIS.Geodatabase Field, Fields, GeometryDef, Index): plain holders of a field's or an index's definition.
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geometry
 
@@ -143,6 +143,31 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Function
     End Class
     Public Class FieldsClass : Inherits Fields
+    End Class
+
+    ''' <summary>An index: its name, the fields it orders, whether unique and ascending.</summary>
+    Public Class Index
+        Implements IIndexEdit
+        Public Property Name As String = "" Implements IIndex.Name, IIndexEdit.Name_2
+        Public Property Fields As IFields = New Fields Implements IIndex.Fields, IIndexEdit.Fields_2
+        Public Property IsUnique As Boolean Implements IIndex.IsUnique, IIndexEdit.IsUnique_2
+        Public Property IsAscending As Boolean = True Implements IIndex.IsAscending, IIndexEdit.IsAscending_2
+    End Class
+
+    ''' <summary>The indexes of a class.</summary>
+    Public Class Indexes
+        Implements IIndexes
+        Friend ReadOnly Items As New List(Of IIndex)
+        Public ReadOnly Property IndexCount As Integer Implements IIndexes.IndexCount
+            Get
+                Return Items.Count
+            End Get
+        End Property
+        Public ReadOnly Property Index(i As Integer) As IIndex Implements IIndexes.Index
+            Get
+                Return Items(i)
+            End Get
+        End Property
     End Class
 
 End Namespace

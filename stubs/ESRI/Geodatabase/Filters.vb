@@ -1,4 +1,4 @@
-' Stand-in for the host's query and spatial filters (ESRI.ArcGIS.Geodatabase QueryFilter, SpatialFilter).
+' Stand-in for the host's query and spatial filters (ESRI.ArcGIS.Geodatabase QueryFilter, SpatialFilter) and its query definition (made by ProgId).
 Imports ESRI.ArcGIS.Geometry
 
 Namespace ESRI.ArcGIS.Geodatabase
@@ -19,6 +19,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Public Property SpatialRel As esriSpatialRelEnum = esriSpatialRelEnum.esriSpatialRelIntersects Implements ISpatialFilter.SpatialRel
     End Class
     Public Class SpatialFilterClass : Inherits SpatialFilter
+    End Class
+
+    ''' <summary>A query definition, made by its ProgId; the one tool that makes it calls none of its members.</summary>
+    <Runtime.InteropServices.ProgId("esriGeoDatabase.QueryDefinition")>
+    Public Class QueryDefinition
     End Class
 
 End Namespace

@@ -1,4 +1,4 @@
-' Stand-in for the host's ESRI.ArcGIS.Geodatabase interfaces and enums: workspaces, datasets, tables, feature classes, fields, rows, cursors, filters, selection sets.
+' Stand-in for the host's ESRI.ArcGIS.Geodatabase interfaces and enums: workspaces, datasets, tables, feature classes, fields, indexes, rows, cursors, filters, selection sets.
 Imports ESRI.ArcGIS.esriSystem
 Imports ESRI.ArcGIS.Geometry
 
@@ -141,6 +141,25 @@ Namespace ESRI.ArcGIS.Geodatabase
         Sub AddField(field As IField)
         Sub DeleteField(field As IField)
     End Interface
+
+    Public Interface IIndex
+        ReadOnly Property Name As String
+        ReadOnly Property Fields As IFields
+        ReadOnly Property IsUnique As Boolean
+        ReadOnly Property IsAscending As Boolean
+    End Interface
+
+    Public Interface IIndexEdit : Inherits IIndex
+        Property Name_2 As String
+        Property Fields_2 As IFields
+        Property IsUnique_2 As Boolean
+        Property IsAscending_2 As Boolean
+    End Interface
+
+    Public Interface IIndexes
+        ReadOnly Property IndexCount As Integer
+        ReadOnly Property Index(i As Integer) As IIndex
+    End Interface
 #End Region
 
 #Region "Tables and feature classes"
@@ -150,6 +169,8 @@ Namespace ESRI.ArcGIS.Geodatabase
         Function FindField(name As String) As Integer
         Sub AddField(field As IField)
         Sub DeleteField(field As IField)
+        ReadOnly Property Indexes As IIndexes
+        Sub AddIndex(index As IIndex)
     End Interface
 
     Public Interface IObjectClass : Inherits IClass
