@@ -73,14 +73,14 @@ Namespace ESRI.ArcGIS.Geodatabase
         ''' <summary>
         ''' The full path as the host's file system, which ignores case, finds it: each existing folder
         ''' and file whatever the case it is given in, the rest as given. Of folders that differ in case
-        ''' only, one holding files comes first (an empty one made under another case stands for it).
+        ''' only, the fullest comes first (one a caller made empty under another case stands for it).
         ''' </summary>
         Friend Shared Function FindPath(given As String) As String
             Dim full = Path.GetFullPath(given), found = Path.GetPathRoot(full)
+            If File.Exists(full) OrElse (Directory.Exists(full) AndAlso Directory.EnumerateFileSystemEntries(full).Any()) Then Return full
             For Each part In full.Substring(found.Length).Split({Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
-                Dim matches = If(Directory.Exists(found), Directory.GetFileSystemEntries(found).Where(Function(e) String.Equals(Path.GetFileName(e), part, StringComparison.OrdinalIgnoreCase)).ToList(), New List(Of String))
-                If matches.Count > 1 Then matches = matches.OrderBy(Function(e) If(File.Exists(e) OrElse Directory.EnumerateFiles(e, "*", SearchOption.AllDirectories).Any(), 0, 1)).ToList()
-                found = If(matches.FirstOrDefault(), Path.Combine(found, part))
+                Dim matches = If(Directory.Exists(found), Directory.GetFileSystemEntries(found).Where(Function(e) String.Equals(Path.GetFileName(e), part, StringComparison.OrdinalIgnoreCase)), New String() {})
+                found = If(matches.OrderByDescending(Function(e) If(File.Exists(e), 1, Directory.EnumerateFileSystemEntries(e).Count())).FirstOrDefault(), Path.Combine(found, part))
             Next
             Return found
         End Function
