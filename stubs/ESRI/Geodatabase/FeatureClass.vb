@@ -322,8 +322,8 @@ Namespace ESRI.ArcGIS.Geodatabase
                 ' The writer gives a class with no features a file length of 0; an empty shapefile's is its header, 50 words.
                 If Records.Count = 0 Then
                     For Each f In {_path, Path.ChangeExtension(_path, ".shx")}
-                        Using file = IO.File.OpenWrite(f)
-                            file.Position = 24 : file.Write(New Byte() {0, 0, 0, 50}, 0, 4)
+                        Using stream = File.OpenWrite(f)
+                            stream.Position = 24 : stream.Write(New Byte() {0, 0, 0, 50}, 0, 4)
                         End Using
                     Next
                 End If
