@@ -7,6 +7,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports NetTopologySuite.IO.Esri
 Imports NetTopologySuite.IO.Esri.Dbf
 Imports NetTopologySuite.IO.Esri.Dbf.Fields
+Imports NetTopologySuite.IO.Esri.Shapefiles.Readers
 Imports NetTopologySuite.IO.Esri.Shapefiles.Writers
 Imports Nts = NetTopologySuite.Geometries
 
@@ -30,10 +31,11 @@ Namespace ESRI.ArcGIS.Geodatabase
         Private Const Wgs84Prj As String = "GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137.0,298.257223563]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]]"
         Private Shared ReadOnly Cache As New Dictionary(Of String, ShapefileFeatureClass)(StringComparer.OrdinalIgnoreCase)
         Private Shared ReadOnly PrjText As New ConditionalWeakTable(Of ISpatialReference, String)
-        Private Shared ReadOnly Extensions As String() = {".shp", ".shx", ".dbf", ".prj", ".cpg", ".sbn", ".sbx", ".qix", ".shp.xml"}
+        Private Shared ReadOnly Extensions As String() = {".shp", ".shx", ".dbf", ".prj", ".cpg", ".sbn", ".sbx", ".qix", ".shp.xml", ".idx"}
 
         Friend ReadOnly Records As New SortedDictionary(Of Integer, Record)
         Private ReadOnly _fields As New Fields
+        Private ReadOnly _indexes As New Indexes
         Private _path As String
         Private _shapeType As esriGeometryType
         Private _hasZ, _hasM As Boolean
@@ -64,8 +66,23 @@ Namespace ESRI.ArcGIS.Geodatabase
 #Region "Opening, creating, saving"
         ''' <summary>The full path of the shapefile for a dataset name in a folder (".shp" added when missing).</summary>
         Friend Shared Function ShapePath(folder As String, name As String) As String
-            If Not name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then name &= ".shp"
-            Return Path.GetFullPath(Path.Combine(folder, name))
+            If name.EndsWith(".shp", StringComparison.OrdinalIgnoreCase) Then name = name.Remove(name.Length - 4)
+            Return FindPath(Path.Combine(folder, name & ".shp"))
+        End Function
+
+        ''' <summary>
+        ''' The full path as the host's file system, which ignores case, finds it: each existing folder
+        ''' and file whatever the case it is given in, the rest as given. Of folders that differ in case
+        ''' only, the fullest comes first (one a caller made empty under another case stands for it).
+        ''' </summary>
+        Friend Shared Function FindPath(given As String) As String
+            Dim full = Path.GetFullPath(given), found = Path.GetPathRoot(full)
+            If File.Exists(full) OrElse (Directory.Exists(full) AndAlso Directory.EnumerateFileSystemEntries(full).Any()) Then Return full
+            For Each part In full.Substring(found.Length).Split({Path.DirectorySeparatorChar, Path.AltDirectorySeparatorChar}, StringSplitOptions.RemoveEmptyEntries)
+                Dim matches = If(Directory.Exists(found), Directory.GetFileSystemEntries(found).Where(Function(e) String.Equals(Path.GetFileName(e), part, StringComparison.OrdinalIgnoreCase)), New String() {})
+                found = If(matches.OrderByDescending(Function(e) If(File.Exists(e), 1, Directory.EnumerateFileSystemEntries(e).Count())).FirstOrDefault(), Path.Combine(found, part))
+            Next
+            Return found
         End Function
 
         ''' <summary>The feature class of a shapefile; the one in memory unless the file changed on disk.</summary>
@@ -146,9 +163,28 @@ Namespace ESRI.ArcGIS.Geodatabase
                              .GeometryDef = New GeometryDef With {.GeometryType = type, .HasZ = hasZ, .HasM = hasM, .SpatialReference = _sr}})
         End Sub
 
+        ''' <summary>
+        ''' Whether a shapefile of a Z type holds no measures: its first record has no room for them
+        ''' (other writers leave them out), or the header's M range is "no data".
+        ''' </summary>
+        Private Function ZWithoutM() As Boolean
+            Dim b(151) As Byte
+            Using s = File.OpenRead(_path)
+                s.Read(b, 0, b.Length)
+            End Using
+            Dim type = BitConverter.ToInt32(b, 108), words = (CInt(b(104)) << 24) Or (CInt(b(105)) << 16) Or (CInt(b(106)) << 8) Or b(107)
+            If Not {11, 13, 15, 18}.Contains(BitConverter.ToInt32(b, 32)) Then Return False
+            Dim xyz = If(type = 11, 28, If(type = 18, 40, 44 + 4 * BitConverter.ToInt32(b, 144)) + 24 * BitConverter.ToInt32(b, If(type = 18, 144, 148)) + 16)
+            Return 2 * words <= xyz OrElse BitConverter.ToDouble(b, 84) < -1.0E+38
+        End Function
+
         Private Sub Load()
             Records.Clear()
-            Using reader = Shapefile.OpenRead(_path)
+            ' Shapes are read as they are, invalid ones too; Z shapes without measures get none.
+            Dim zOnly = ZWithoutM()
+            Dim options As New ShapefileReaderOptions With {.GeometryBuilderMode = GeometryBuilderMode.IgnoreInvalidShapes}
+            If zOnly Then options.Factory = New Nts.GeometryFactory(New Nts.PrecisionModel(), 0, New Nts.Implementation.DotSpatialAffineCoordinateSequenceFactory(Nts.Ordinates.XYZ))
+            Using reader = Shapefile.OpenRead(_path, options)
                 Dim st = reader.ShapeType.ToString()
                 Dim type = If(st.StartsWith("Point"), esriGeometryType.esriGeometryPoint, If(st.StartsWith("MultiPoint"), esriGeometryType.esriGeometryMultipoint,
                            If(st.StartsWith("PolyLine"), esriGeometryType.esriGeometryPolyline, esriGeometryType.esriGeometryPolygon)))
@@ -162,7 +198,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                     sr = New UnknownCoordinateSystem With {.Name = _prj.Split(""""c).ElementAtOrDefault(1)}
                 End If
                 If Not String.IsNullOrEmpty(_prj) Then PrjText.Add(sr, _prj)
-                SetShape(type, st.EndsWith("ZM"), st.EndsWith("M") AndAlso (Not st.EndsWith("ZM") OrElse RecordsHaveM(_path)), sr)
+                SetShape(type, st.EndsWith("ZM"), st.EndsWith("M") AndAlso Not zOnly, sr)
                 For i = 0 To reader.Fields.Count - 1
                     _fields.AddField(FromDbf(reader.Fields(i)))
                 Next
@@ -181,28 +217,24 @@ Namespace ESRI.ArcGIS.Geodatabase
                     _nextOid += 1
                 Loop
             End Using
+            ' The indexes, a line each in the .idx file beside it: name, fields, unique, ascending.
+            _indexes.Items.Clear()
+            If File.Exists(IndexPath) Then
+                For Each line In File.ReadAllLines(IndexPath).Select(Function(l) l.Split(ControlChars.Tab))
+                    Dim indexFields As New Fields
+                    indexFields.Items.AddRange(line(1).Split(","c).Where(Function(n) _fields.FindField(n) >= 0).Select(Function(n) _fields.Field(_fields.FindField(n))))
+                    _indexes.Items.Add(New Index With {.Name = line(0), .Fields = indexFields, .IsUnique = CBool(line(2)), .IsAscending = CBool(line(3))})
+                Next
+            End If
             _stamp = File.GetLastWriteTimeUtc(_path)
             Dirty = False
         End Sub
 
-        ''' <summary>
-        ''' Whether a Z shapefile holds M values: the M part of a Z record is optional, so they are there
-        ''' when the header's M range holds data and the first record is longer than its X, Y and Z parts.
-        ''' </summary>
-        Private Shared Function RecordsHaveM(shpPath As String) As Boolean
-            Using br As New BinaryReader(New FileStream(shpPath, FileMode.Open, FileAccess.Read, FileShare.ReadWrite))
-                If br.BaseStream.Length < 112 Then Return False
-                br.BaseStream.Position = 84
-                If br.ReadDouble() < -1.0E+38 Then Return False
-                br.BaseStream.Position = 104
-                Dim b = br.ReadBytes(4) : System.Array.Reverse(b)
-                Dim size = 2 * BitConverter.ToInt32(b, 0), type = br.ReadInt32()
-                If type = 11 OrElse type = 0 Then Return size > 28
-                br.BaseStream.Position = 144
-                Dim parts = If(type = 18, 0, br.ReadInt32()), n = br.ReadInt32()
-                Return size > If(type = 18, 40, 44) + 4 * parts + 24 * n + 16
-            End Using
-        End Function
+        Private ReadOnly Property IndexPath As String
+            Get
+                Return Path.ChangeExtension(_path, ".idx")
+            End Get
+        End Property
 
         Private Shared Function FromDbf(d As DbfField) As Field
             Dim f As New Field With {.Name = d.Name, .Length = d.Length, .Precision = d.Length, .Scale = d.NumericScale}
@@ -287,6 +319,14 @@ Namespace ESRI.ArcGIS.Geodatabase
                         writer.Write()
                     Next
                 End Using
+                ' The writer gives a class with no features a file length of 0; an empty shapefile's is its header, 50 words.
+                If Records.Count = 0 Then
+                    For Each f In {_path, Path.ChangeExtension(_path, ".shx")}
+                        Using stream = File.OpenWrite(f)
+                            stream.Position = 24 : stream.Write(New Byte() {0, 0, 0, 50}, 0, 4)
+                        End Using
+                    Next
+                End If
                 _stamp = File.GetLastWriteTimeUtc(_path)
                 Dirty = False
             End SyncLock
@@ -432,6 +472,19 @@ Namespace ESRI.ArcGIS.Geodatabase
                 rec.Values = l.ToArray()
             Next
             Save()
+        End Sub
+
+        Public ReadOnly Property Indexes As IIndexes Implements IClass.Indexes
+            Get
+                Return _indexes
+            End Get
+        End Property
+
+        ''' <summary>Adds the index (in place of one of the same name) and keeps the list in the .idx file.</summary>
+        Public Sub AddIndex(index As IIndex) Implements IClass.AddIndex
+            _indexes.Items.RemoveAll(Function(x) String.Equals(x.Name, index.Name, StringComparison.OrdinalIgnoreCase))
+            _indexes.Items.Add(index)
+            File.WriteAllLines(IndexPath, _indexes.Items.Select(Function(x) String.Join(ControlChars.Tab, x.Name, String.Join(",", Enumerable.Range(0, x.Fields.FieldCount).Select(Function(k) x.Fields.Field(k).Name)), x.IsUnique, x.IsAscending)))
         End Sub
 
         Public ReadOnly Property AliasName As String Implements IObjectClass.AliasName
