@@ -91,8 +91,9 @@ Public Class StandInJobsTests
     Public Sub CoordinatesToolsLeaveThePreviewFieldsOutOfTheirInput()
         MakeClass(Out("lots"), Pg, "NAME:S", False, Row({0, 0, 0, 10, 10, 10, 10, 0, 0, 0}, "a"), Row({20, 0, 20, 5, 25, 5, 20, 0}, "b"))
         Assert.Equal("Succeeded.", RunTool("PolygonCoordinates", Out("lots"), ResourceLoader.GetString(9158)))
-        Dim pFields As IFields = OpenClass("lots").Fields
-        Assert.DoesNotContain(Enumerable.Range(0, pFields.FieldCount), Function(i) pFields.Field(i).Name.StartsWith(ResourceLoader.GetString(9158)))
+        ' Execute's own pair of coordinate fields, holding the centre, and no preview pair beside them.
+        Dim f As IFeature = Feats(OpenClass("lots")).First()
+        Assert.Equal({5.0, 5.0}, Enumerable.Range(0, f.Fields.FieldCount).Where(Function(i) f.Fields.Field(i).Name.StartsWith(ResourceLoader.GetString(9158))).Select(Function(i) CDbl(f.Value(i))).ToArray())
         MakeClass(Out("ways"), Ln, "NAME:S", False, Row({0, 0, 10, 10}, "a"), Row({20, 0, 20, 5, 25, 5}, "b"))
         Assert.Equal("Succeeded.", RunTool("PolylineCoordinates", Out("ways"), "1"))
     End Sub
