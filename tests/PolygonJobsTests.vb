@@ -49,14 +49,19 @@ Public Class PolygonJobsTests
         Assert.Equal({"L 81.6", "R 80", "B 20.2", "T 20.2"}, f.Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
     End Sub
 
-    ''' <summary>An engine run that gives nothing (no gap between two touching squares) is a failure with its code, not an empty class.</summary>
+    ''' <summary>
+    ''' An engine run that gives nothing (a centerline type the engine does not know, as the wizard
+    ''' passes it) is a failure with its code, not an empty class; clean gaps where no gap is enclosed
+    ''' keeps the polygons as they are.
+    ''' </summary>
     <Fact>
-    Public Sub AnEngineRunThatGivesNothingFails()
+    Public Sub AnEngineRunThatGivesNothingFailsButNoGapKeepsThePolygons()
         Dim pIn As IFeatureClass = MakeClass(Out("nogap"), Pg, "NAME:S", False, Row(Rect(100, 100, 110, 110), "A"), Row(Rect(110, 100, 120, 110), "B"))
         Dim sMsg As String = ""
-        Assert.Null(AppPaths.RemSlivers(pIn, Out("nogap_out"), 0.5, sMsg))
+        Assert.Null(AppPaths.CreateCenterlines(pIn, Out("cl_out"), 0, 20, "INSIDE", False, sMsg))
         Assert.Equal("0", sMsg)
-        Assert.False(File.Exists(Out("nogap_out")))
+        Assert.False(File.Exists(Out("cl_out")))
+        Assert.Equal({"A 100", "B 100"}, Feats(AppPaths.RemSlivers(pIn, Out("nogap_out"), 0.5, sMsg)).Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
     End Sub
 
     ''' <summary>The transfer wizard's dictionary: the source field, then the type the wizard's grid shows.</summary>

@@ -264,6 +264,7 @@ Module AppPaths
             Dim nRet As Integer = fJob(sIn, sOut)
             If nRet >= 1000000 OrElse nRet = 0 OrElse New FileInfo(sOut).Length = 0 Then
                 sMsg = nRet.ToString()
+                File.Delete(sOut)
                 Return Nothing
             End If
             Return sOut
@@ -592,9 +593,10 @@ Module AppPaths
         Try
             Dim dXYTol As Double = NativeMethods.XYTolerance(pInFC)
             Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCleanPolygonGaps(i, o, dXYTol, False, 0), sMsg)
-            If sOut Is Nothing Then Return Nothing
-            Dim recs = ReadShapeRecords(sOut, True)
-            File.Delete(sOut)
+            ' No region (sMsg "0"): the polygons enclose no gap, and stay as they are.
+            If sOut Is Nothing AndAlso sMsg <> "0" Then Return Nothing
+            Dim recs = If(sOut Is Nothing, New List(Of List(Of List(Of Double()))), ReadShapeRecords(sOut, True))
+            If sOut IsNot Nothing Then File.Delete(sOut)
             Dim gaps As List(Of IGeometry) = recs.Select(Function(parts) CType(PolygonOfParts(parts, SpatialRef(pInFC)), IGeometry)).Where(Function(g) g IsNot Nothing AndAlso CType(g, ITopologicalOperator).Buffer(-dFuzzy / 2).IsEmpty).ToList()
             Return PolygonGeneralizer.Absorb(pInFC, sOutFName, Function(f) False, gaps, "LONGEST")
         Catch ex As Exception
