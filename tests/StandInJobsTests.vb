@@ -142,18 +142,21 @@ Public Class StandInJobsTests
 
     <Fact>
     Public Sub DeleteMultipleFieldsRunsToItsKeyCheckAndDropsTheFields()
-        Dim pIn As IFeatureClass = MakeClass(Out("plots"), Pt, "NAME:S,H:D", False, Row({1, 1}, "a", 2.5))
+        Dim pIn As IFeatureClass = MakeClass(Out("plots"), Pt, "NAME:S,H:D,K:I", False, Row({1, 1}, "a", 2.5, 3))
         Dim tool As IGPFunction = New JalneVik.LORBEVANDeleteMultipleFields
         Dim params As IArray = tool.ParameterInfo
         CType(params.Element(0), IGPParameter).Value.SetAsText(Out("plots"))
         CType(params.Element(1), IGPParameter).Value.SetAsText(Out("plots_less"))
-        CType(CType(params.Element(2), IGPParameter).Value, IGPValueTable).SetValue(0, 0, New GPString With {.Value = "NAME"})
+        ' Two rows of the value table: its field domain holds for each row.
+        CType(params.Element(2), IGPParameter).Value.SetAsText("NAME;H")
+        Dim validated As IGPMessages = tool.Validate(params, True, New GPEnvironmentManager)
+        Assert.DoesNotContain(Enumerable.Range(0, validated.Count), Function(i) validated.GetMessage(i).IsError)
         Dim messages As New GPMessages
         tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, New GPEnvironmentManager, messages)
         Assert.DoesNotContain(Enumerable.Range(0, messages.Count), Function(i) messages.GetMessage(i).IsError)
         ' Behind the key check: the builder Execute calls, with the field list it gathered.
-        Dim pOut As IFeatureClass = FieldHelper.getCreatedSingleNewFeatureClass(pIn, Out("plots_less"), New List(Of String) From {"NAME"}, True)
-        Assert.True(pOut.FindField("NAME") < 0 AndAlso pOut.FindField("H") >= 0)
+        Dim pOut As IFeatureClass = FieldHelper.getCreatedSingleNewFeatureClass(pIn, Out("plots_less"), New List(Of String) From {"NAME", "H"}, True)
+        Assert.True(pOut.FindField("NAME") < 0 AndAlso pOut.FindField("H") < 0 AndAlso pOut.FindField("K") >= 0)
     End Sub
 
     <Fact>

@@ -41,12 +41,15 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Public Sub AddType(fieldType As esriFieldType) Implements IGPFieldDomain.AddType
             Types.Add(fieldType)
         End Sub
-        ''' <summary>Checks a field name against the fields of fc (InternalValidate passes the dependency's).</summary>
+        ''' <summary>Checks a field name, or each row's of a value table, against the fields of fc (InternalValidate passes the dependency's).</summary>
         Friend Function MemberOfFields(value As IGPValue, fields As IFields) As IGPMessage
-            Dim i = fields.FindField(value.GetAsText)
-            If i < 0 OrElse (Types.Count > 0 AndAlso Not Types.Contains(fields.Field(i).Type)) Then
-                Return New GPMessage(esriGPMessageType.esriGPMessageTypeError, 1, "Field not found or of the wrong type: " & value.GetAsText)
-            End If
+            Dim table = TryCast(value, IGPValueTable)
+            For Each name In If(table Is Nothing, {value.GetAsText}, Enumerable.Range(0, table.RecordCount).Select(Function(r) table.GetValue(r, 0).GetAsText))
+                Dim i = fields.FindField(name)
+                If i < 0 OrElse (Types.Count > 0 AndAlso Not Types.Contains(fields.Field(i).Type)) Then
+                    Return New GPMessage(esriGPMessageType.esriGPMessageTypeError, 1, "Field not found or of the wrong type: " & name)
+                End If
+            Next
             Return New GPMessage
         End Function
         Public Function MemberOf(value As IGPValue) As IGPMessage Implements IGPDomain.MemberOf
