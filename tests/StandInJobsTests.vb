@@ -133,8 +133,9 @@ Public Class StandInJobsTests
         Dim sErr As String = ""
         ' The wizard upper-cases the chosen path; flat ends on both sides, a fixed distance.
         Dim pOut As IFeatureClass = BufferBuilder.BufferPolylines(pIn, UCase(Out("w_buf")), "Both", False, False, False, 2, "EachFeature", sErr)
-        If Directory.Exists(UCase(m_Folder)) AndAlso UCase(m_Folder) <> m_Folder Then Directory.Delete(UCase(m_Folder), True)
         Assert.NotNull(pOut)
+        ' The chosen folder is found whatever the case; no folder is made under the upper-cased path.
+        Assert.False(Directory.Exists(UCase(m_Folder)) AndAlso UCase(m_Folder) <> m_Folder)
         Dim f As List(Of IFeature) = Feats(OpenClass("w_buf"))
         Assert.Equal(2, f.Count)
         Assert.Equal(40.0, Math.Abs(CType(f(0).Shape, IArea).Area), 6)

@@ -353,7 +353,6 @@ Friend Module FieldHelper
                     If pIn.Type <> esriFieldType.esriFieldTypeOID AndAlso pIn.Type <> esriFieldType.esriFieldTypeGeometry AndAlso pOut.FindField(pIn.Name) < 0 Then pOut.AddField(CopyField(pIn, pIn.Name))
                 Next
             End If
-            Directory.CreateDirectory(sWs)
             Return OpenWorkspace(sWs).CreateFeatureClass(sName, CType(pOut, IFields), Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
         Catch
             Return Nothing
