@@ -392,8 +392,9 @@ Friend Module FeatureClassBuilder2
     Public Function FeatureVerticesToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bAngle As Object, ByVal sAng As Object, ByVal bDuplicates As Boolean, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
         Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM, If(CBool(If(bAngle, False)), sAng, Nothing), CBool(If(bPos, False)))
     End Function
-    Public Function PolyFC2Points(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bAngle As Object, ByVal sAng As Object, ByVal bDuplicates As Boolean, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
-        Return FeatureVerticesToPoints(pInFC, sOutFName, sOption, bAngle, sAng, bDuplicates, bPos, bKeepZM)
+    ''' <summary>The polylines to points wizard: its duplicates box reads "Remove duplicate points".</summary>
+    Public Function PolyFC2Points(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bAngle As Object, ByVal sAng As Object, ByVal bRemoveDuplicates As Boolean, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
+        Return FeatureVerticesToPoints(pInFC, sOutFName, sOption, bAngle, sAng, Not bRemoveDuplicates, bPos, bKeepZM)
     End Function
     Public Function PolyToPointExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bDuplicates As Boolean, ByVal s1 As Object, ByVal s2 As Object, ByVal s3 As Object, ByVal bPos As Object, ByVal bKeepZM As Boolean) As IFeatureClass
         Return VerticesToPoints(pInFC, sOutFName, sOption, bDuplicates, bKeepZM, Nothing, CBool(If(bPos, False)))
