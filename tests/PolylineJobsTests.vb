@@ -48,7 +48,12 @@ Public Class PolylineJobsTests
         ' As ETGWCore.CreateCenterlines passes them: widths, the first centerline type, no smoothing.
         Dim f As List(Of IFeature) = Feats(AppPaths.CreateCenterlines(pIn, Out("cl_out"), 0, 20, ResourceLoader.GetString(58136), False, sMsg))
         Assert.Equal(2, f.Count)
-        Assert.Equal({5.0, 25.0}, f.Select(Function(x) Math.Round((Curve(x).FromPoint.Y + Curve(x).ToPoint.Y) / 2, 6)).OrderBy(Function(y) y).ToArray())
+        ' Along the middle of each rectangle, not from corner to corner.
+        Dim inner = Function(x As IFeature)
+                        Dim v = FeatureClassBuilder2.Vertices(x.Shape)
+                        Return String.Join(" ", v.Skip(1).Take(v.Count - 2).Select(Function(q) Math.Round(q.Y, 6)).Distinct())
+                    End Function
+        Assert.Equal({"5", "25"}, f.Select(inner).OrderBy(Function(y) y.Length).ToArray())
     End Sub
 
     <Fact>

@@ -513,8 +513,31 @@ Module AppPaths
     ''' </summary>
     Public Function CreateCenterlines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dMin As Double, ByVal dMax As Double,
                                       ByVal sType As String, ByVal bSmooth As Boolean, ByRef sMsg As String) As IFeatureClass
-        Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiCreateCenterlines(i, o, f, dMin, dMax, sType, False, 0), sMsg, bLines:=True, bSmooth:=bSmooth)
+        ' Each outline gets a vertex at least every area / perimeter (half the width of a strip), so
+        ' the triangles span the polygon across rather than from corner to corner.
+        Dim sDense As String = Path.Combine(Path.GetTempPath(), "cl" & Guid.NewGuid().ToString("N") & ".shp")
+        Try
+            Dim pDenseFC As IFeatureClass = DenseCopy(pInFC, sDense, Function(g) Math.Abs(CType(g, IArea).Area) / CType(g, ICurve).Length)
+            Return ShapesOfJob(pDenseFC, sOutFName, Function(i, o, f) runTIN.tiCreateCenterlines(i, o, f, dMin, dMax, sType, False, 0), sMsg, bLines:=True, bSmooth:=bSmooth)
+        Finally
+            DeleteShapefile(sDense)
+        End Try
     End Function
+    ''' <summary>A copy of the polygons of pInFC at sDense (ID from 1), each outline given a vertex at least every fStep(shape), when that is above 0.</summary>
+    Private Function DenseCopy(ByVal pInFC As IFeatureClass, ByVal sDense As String, ByVal fStep As Func(Of IGeometry, Double)) As IFeatureClass
+        Return FeatureClassBuilder2.WriteShapes(sDense, esriGeometryType.esriGeometryPolygon, SpatialRef(pInFC), "ID:I", FeatureClassBuilder2.Features(pInFC).Select(Function(f, k)
+                                                                                                                                                                    Dim g As IGeometry = f.ShapeCopy
+                                                                                                                                                                    Dim dStep As Double = fStep(g)
+                                                                                                                                                                    If dStep > 0 Then CType(g, IPolycurve).Densify(dStep, 0)
+                                                                                                                                                                    Return New Object() {g, k + 1}
+                                                                                                                                                                End Function).ToList())
+    End Function
+    ''' <summary>Deletes the files of the shapefile sShp.</summary>
+    Private Sub DeleteShapefile(ByVal sShp As String)
+        For Each sFile As String In Directory.GetFiles(Path.GetDirectoryName(sShp), Path.GetFileNameWithoutExtension(sShp) & ".*")
+            File.Delete(sFile)
+        Next
+    End Sub
     ''' <summary>Moves each inner vertex of the records to the mean of itself and its two neighbours.</summary>
     Private Sub SmoothRecords(ByVal recs As List(Of List(Of List(Of Double()))))
         For Each parts In recs
@@ -550,11 +573,7 @@ Module AppPaths
         Dim sDense As String = Path.Combine(Path.GetTempPath(), "agg" & Guid.NewGuid().ToString("N") & ".shp")
         Try
             Dim pSR As ISpatialReference = SpatialRef(pInFC)
-            Dim pDenseFC As IFeatureClass = FeatureClassBuilder2.WriteShapes(sDense, esriGeometryType.esriGeometryPolygon, pSR, "ID:I", FeatureClassBuilder2.Features(pInFC).Select(Function(f, k)
-                                                                                                                                                                         Dim g As IGeometry = f.ShapeCopy
-                                                                                                                                                                         If dAggTol > 0 Then CType(g, IPolycurve).Densify(dAggTol / 2, 0)
-                                                                                                                                                                         Return New Object() {g, k + 1}
-                                                                                                                                                                     End Function).ToList())
+            Dim pDenseFC As IFeatureClass = DenseCopy(pInFC, sDense, Function(g) dAggTol / 2)
             Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
             Dim sOut As String = RunJob(pDenseFC, Function(i, o) runTIN.tiAggregatePolygons(i, o, dFuzzy, dAggTol, False, 0), sMsg)
             If sOut Is Nothing Then Return Nothing
@@ -572,9 +591,7 @@ Module AppPaths
             sMsg = ex.Message
             Return Nothing
         Finally
-            For Each sFile As String In Directory.GetFiles(Path.GetDirectoryName(sDense), Path.GetFileNameWithoutExtension(sDense) & ".*")
-                File.Delete(sFile)
-            Next
+            DeleteShapefile(sDense)
         End Try
     End Function
     Public Function AggregatePolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dAggTol As Double, ByVal dAreaTol As Double, ByRef sMsg As String) As IFeatureClass
