@@ -66,9 +66,9 @@ Public Class ConversionJobsTests
     <Fact>
     Public Sub PolylinesToPointsGiveNodesMidpointsAndTheToolsAngleAndPosFields()
         Dim pIn As IFeatureClass = Lines("pl")
-        Dim run = Function(sName As String, iCode As Integer, bAngle As Boolean, bPos As Boolean) FeatureClassBuilder2.PolyFC2Points(pIn, Out(sName), ResourceLoader.GetString(iCode), bAngle, ResourceLoader.GetString(If(bAngle, 54567, 54642)), False, bPos, False)
-        Assert.Equal({"0 0", "10 10", "20 0", "30 0"}, XY(run("nodes", 54558, False, False)))
-        Assert.Equal({"0 10", "25 0"}, XY(run("mid", 54545, False, False)))
+        Dim run = Function(sName As String, sOption As String, bAngle As Boolean, bPos As Boolean) FeatureClassBuilder2.PolyFC2Points(pIn, Out(sName), sOption, bAngle, ResourceLoader.GetString(If(bAngle, 54567, 54642)), False, bPos, False)
+        Assert.Equal({"0 0", "10 10", "20 0", "30 0"}, XY(run("nodes", "Nodes", False, False)))
+        Assert.Equal({"0 10", "25 0"}, XY(run("mid", ResourceLoader.GetString(54545), False, False)))
         ' The wizard's "Remove duplicate points" box, ticked: a closed line's start is not repeated.
         Dim pRing As IFeatureClass = MakeClass(Out("ring"), Ln, "NAME:S", False, Row({0, 0, 0, 10, 10, 10, 0, 0}, "r"))
         Assert.Equal(3, Feats(FeatureClassBuilder2.PolyFC2Points(pRing, Out("ring_pts"), ResourceLoader.GetString(54356), False, "", True, False, False)).Count)

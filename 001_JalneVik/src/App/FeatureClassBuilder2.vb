@@ -333,7 +333,7 @@ Friend Module FeatureClassBuilder2
     ''' <summary>
     ''' Every vertex of every shape as a point with its feature's attributes; the closing vertex of
     ''' a ring is left out, and repeated vertices too unless bDuplicates. Z is kept when bKeepZM.
-    ''' sOption picks other points: the two end nodes (54558) or the midpoint (54545) of every line
+    ''' sOption picks other points: the two end nodes (54558, or "Nodes" from the wizard) or the midpoint (54545) of every line
     ''' part; or one point a feature: its centroid (9158, or "centr", "center"), its label point
     ''' (9147, or "label"), or a point in the shape (54369: the centroid when it lies inside, else the
     ''' label point). With sAng 54567 (54576) field ANGLE holds the direction of the line at each
@@ -346,7 +346,7 @@ Friend Module FeatureClassBuilder2
         Dim bLabel As Boolean = s.Contains("label") OrElse o = ResourceLoader.GetString(9147)
         Dim bInside As Boolean = o = ResourceLoader.GetString(54369)
         Dim bCentre As Boolean = bLabel OrElse bInside OrElse s.Contains("centr") OrElse s.Contains("center") OrElse o = ResourceLoader.GetString(9158)
-        Dim bNodes As Boolean = o = ResourceLoader.GetString(54558), bMid As Boolean = o = ResourceLoader.GetString(54545)
+        Dim bNodes As Boolean = o = ResourceLoader.GetString(54558) OrElse o = "Nodes", bMid As Boolean = o = ResourceLoader.GetString(54545)
         Dim bFromEnd As Boolean = a = ResourceLoader.GetString(54576), bAngle As Boolean = bFromEnd OrElse a = ResourceLoader.GetString(54567)
         Dim extras As New List(Of Object())
         Dim pOutFC As IFeatureClass = TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry)

@@ -113,7 +113,7 @@ Public Class PolylinesToPointsWizard
             If VerticesOption.Checked Then
                 verts = ResourceLoader.GetString(54356)
             ElseIf NodesOption.Checked Then
-                verts = ResourceLoader.GetString(54558)
+                verts = "Nodes"
             ElseIf MiddleOption.Checked Then
                 verts = ResourceLoader.GetString(54545)
             Else
