@@ -96,6 +96,8 @@ Public Class SamplingJobsTests
         Assert.Equal(8, Feats(FeatureClassFactory.CYVOVOUniformPointsinPolygon(pIn, Out("sq"), "W", 0, "POI2_SQRT", 0, "", 4)).Count)
         ' No weight field: the count in each polygon.
         Assert.Equal(8, Feats(FeatureClassFactory.CYVOVOUniformPointsinPolygon(pIn, Out("n"), "", 4, "MINMAX", 0, "", 0)).Count)
+        ' MINMAX over MinPOI 1 to MaxPOI 20: the lighter polygon still gets its one point, the heavier 20.
+        Assert.Equal({1, 20}, Feats(FeatureClassFactory.CYVOVOUniformPointsinPolygon(pIn, Out("mm1"), "W", 0, "MINMAX", 20, "", 1)).GroupBy(Function(f) CInt(Val(f, "SOURCE_ID"))).OrderBy(Function(g) g.Key).Select(Function(g) g.Count()))
     End Sub
 
     <Fact>
@@ -115,8 +117,8 @@ Public Class SamplingJobsTests
 
     <Fact>
     Public Sub CreateTilesExtentToolCoversTheExtentWithTiles()
-        ' layout (the default 60890), units (59712 lower left), size, shape (57645 spacing).
-        Dim pTiles As IFeatureClass = FeatureClassFactory.CreateTilesExtent(Out("tx"), Extent(30, 10), New UnknownCoordinateSystem, ResourceLoader.GetString(60890), ResourceLoader.GetString(59712), 10, ResourceLoader.GetString(57645))
+        ' What Execute passes (its codes fall back to the layout 60890, units 59712 lower left, size as an area 57685), size.
+        Dim pTiles As IFeatureClass = FeatureClassFactory.CreateTilesExtent(Out("tx"), Extent(30, 10), New UnknownCoordinateSystem, ResourceLoader.GetString(60890), ResourceLoader.GetString(59712), 100, ResourceLoader.GetString(57685))
         Assert.Equal(esriGeometryType.esriGeometryPolygon, pTiles.ShapeType)
         Assert.Equal({"0 0 10 10", "10 0 20 10", "20 0 30 10"}, Where(pTiles))
     End Sub

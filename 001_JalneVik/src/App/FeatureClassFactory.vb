@@ -294,11 +294,22 @@ Friend Module FeatureClassFactory
         Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f) UniformPoints(f, FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber), sAngleFrom, dAngle, sAngleField, dMinToBoundary))
     End Function
 
-    ''' <summary>The points of UniformPointsInPolygons in one polygon, n of them at most.</summary>
+    ''' <summary>
+    ''' The points of UniformPointsInPolygons in one polygon: n of them, picked evenly from the grid
+    ''' points, the spacing shrinking from sqrt(area / n) until n fit (fewer only when none of 60
+    ''' spacings holds n).
+    ''' </summary>
     Private Function UniformPoints(ByVal f As IFeature, ByVal n As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IEnumerable(Of IGeometry)
         If n < 1 Then Return New IGeometry() {}
         Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator)
-        Return CellsInPolygon(f, Nothing, Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), sAngleFrom, dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).Take(CInt(n))
+        Dim d As Double = Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), pts As List(Of IGeometry) = Nothing
+        For i As Integer = 1 To 60
+            pts = CellsInPolygon(f, Nothing, d, sAngleFrom, dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).ToList()
+            If pts.Count >= n Then Exit For
+            d *= 0.95
+        Next
+        Dim k As Integer = CInt(Math.Min(Math.Floor(n), pts.Count))
+        Return Enumerable.Range(0, k).Select(Function(j) pts(j * pts.Count \ k)).ToList()
     End Function
 
     ''' <summary>
