@@ -309,7 +309,7 @@ Friend Module FeatureClassFactory
             d *= 0.95
         Next
         Dim k As Integer = CInt(Math.Min(Math.Floor(n), pts.Count))
-        Return Enumerable.Range(0, k).Select(Function(j) pts(j * pts.Count \ k)).ToList()
+        Return Enumerable.Range(0, k).Select(Function(j) pts((2 * j + 1) * pts.Count \ (2 * k))).ToList()
     End Function
 
     ''' <summary>
