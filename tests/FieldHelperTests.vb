@@ -2,6 +2,8 @@ Imports System.IO
 Imports App
 Imports ESRI.ArcGIS.Geometry
 Imports ESRI.ArcGIS.Geodatabase
+Imports ESRI.ArcGIS.esriSystem
+Imports ESRI.ArcGIS.Geoprocessing
 Imports Xunit
 
 ''' <summary>
@@ -100,5 +102,84 @@ Public Class FieldHelperTests
         Assert.Equal(3, CType(pLine.Search(Nothing, False).NextFeature.Shape, IPointCollection).PointCount)
         ' The generalize tool reads its input's geometry type by path, as GEOMETRY_POLYLINE.
         Assert.Equal(ResourceLoader.GetString(9338), FieldHelper.SearchForFieldGeometryType(Path.Combine(m_Folder, "line.shp")))
+    End Sub
+
+    ''' <summary>A tool's Validate with its parameters filled from texts, as the host's dialog does.</summary>
+    Private Function Validated(ByVal tool As IGPFunction, ParamArray ByVal texts As String()) As IGPMessages
+        Dim params As IArray = tool.ParameterInfo
+        For i As Integer = 0 To texts.Length - 1
+            CType(params.Element(i), IGPParameter).Value.SetAsText(texts(i))
+        Next
+        Return tool.Validate(params, True, New GPEnvironmentManager)
+    End Function
+
+    Private Function Out(ByVal sName As String) As String
+        Return Path.Combine(m_Folder, sName & ".shp")
+    End Function
+
+    Private Shared Function NoError(ByVal messages As IGPMessages) As Boolean
+        Return Not Enumerable.Range(0, messages.Count).Any(Function(i) messages.GetMessage(i).IsError)
+    End Function
+
+    <Fact>
+    Public Sub SnapPointsValidateTakesAShapefileOutput()
+        MakeClass(Out("sp_in"), Pt, "NAME:S", False, Row({1, 1}, "a"))
+        MakeClass(Out("sp_to"), Pt, "NAME:S", False, Row({2, 2}, "b"))
+        Dim messages As IGPMessages = Validated(New JalneVik.LORBEVANSnapPoints, Out("sp_in"), Out("sp_to"), Out("sp_out"), "5")
+        Assert.False(messages.GetMessage(2).IsError, messages.GetMessage(2).Description)
+    End Sub
+
+    <Fact>
+    Public Sub PointsToRegularPolygonsValidateTakesAPolygonOutputAndRefusesAPointOne()
+        MakeClass(Out("rp_in"), Pt, "AREA:D", False, Row({1, 1}, 4.0))
+        MakeClass(Out("rp_old"), Pg, "ID:I", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, 1))
+        For Each sOut As String In {Out("rp_new"), Out("rp_old")}
+            Dim messages As IGPMessages = Validated(New JalneVik.LORBEVANPointsToRegularPolygons, Out("rp_in"), sOut, "4", "Apex")
+            Assert.False(messages.GetMessage(1).IsError, messages.GetMessage(1).Description)
+        Next
+        Assert.True(Validated(New JalneVik.LORBEVANPointsToRegularPolygons, Out("rp_in"), Out("rp_in"), "4", "Apex").GetMessage(1).IsError)
+    End Sub
+
+    <Fact>
+    Public Sub TransferAttributesValidateTakesAFieldRow()
+        MakeClass(Out("ta_in"), Pg, "ID:I", False, Row({0, 0, 0, 2, 2, 2, 0, 0}, 1))
+        MakeClass(Out("ta_area"), Pg, "NAME:S,VAL:D", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, "a", 2.5))
+        Assert.True(NoError(Validated(New JalneVik.LORBEVANTransferAttributes, Out("ta_in"), Out("ta_area"), Out("ta_out"), "VAL")))
+    End Sub
+
+    <Fact>
+    Public Sub CopyFieldsCopiesFromTheFieldSourceIntoTheTarget()
+        Dim pTarget As IFeatureClass = MakeClass(Out("pts"), Pt, "NAME:S", False, Row({1, 1}, "a"), Row({2, 2}, "b"))
+        Dim pSource As IFeatureClass = MakeClass(Out("cf_s2"), Pt, "SRCNAME:S,DBL:D", False, Row({5, 5}, "x", 1.5), Row({6, 6}, "y", 2.5))
+        Assert.True(NoError(Validated(New JalneVik.LORBEVANCopyFields, Out("pts"), Out("cf_s2"), "SRCNAME;DBL")))
+        ' Execute passes parameter 0 (the target) first, then parameter 1 (the field source).
+        Assert.True(FieldHelper.bfi(pTarget, pSource, New List(Of String) From {"SRCNAME", "DBL"}))
+        Dim f As IFeature = Feats(FieldHelper.GetFCFromPath(Out("pts")))(1)
+        Assert.Equal({"y", "2.5"}, {CStr(Val(f, "SRCNAME")), CStr(Val(f, "DBL"))})
+    End Sub
+
+    <Fact>
+    Public Sub RedefineFieldsRenamesAndResizesAFieldThatKeepsItsType()
+        Dim pIn As IFeatureClass = MakeClass(Out("rd_in"), Pt, "NAME:S,VAL:D,K:I", False, Row({1, 1}, "abc", 2.5, 7))
+        ' Execute's map: each field to "new name, length, scale" joined by ane(63065); the row NAME LABEL 20 0.
+        Dim sep As String = ResourceLoader.ane(63065)
+        Dim pMap As New Dictionary(Of String, String)
+        For Each pField As IField In Enumerable.Range(2, 3).Select(Function(i) pIn.Fields.Field(i))
+            pMap.Add(pField.Name, pField.Name & sep & If(pField.Type = esriFieldType.esriFieldTypeString, pField.Length, pField.Precision) & sep & pField.Scale)
+        Next
+        pMap("NAME") = "LABEL" & sep & "20" & sep & "0"
+        Dim pOut As IFeatureClass = FieldHelper.bfn(pIn, Out("rd_out"), pMap)
+        Dim pFields As IFields = FieldHelper.GetFCFromPath(Out("rd_out")).Fields
+        Assert.True(pFields.FindField("NAME") < 0)
+        Assert.Equal({esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeDouble, esriFieldType.esriFieldTypeInteger}, {"LABEL", "VAL", "K"}.Select(Function(n) pFields.Field(pFields.FindField(n)).Type).ToArray())
+        Assert.Equal(20, pFields.Field(pFields.FindField("LABEL")).Length)
+        Dim f As IFeature = Feats(pOut).Single()
+        Assert.Equal({"abc", "2.5", "7"}, {CStr(Val(f, "LABEL")), CStr(Val(f, "VAL")), CStr(Val(f, "K"))})
+    End Sub
+
+    <Fact>
+    Public Sub SortShapesValidateTakesANewOutput()
+        MakeClass(Out("ss_in"), Pt, "NAME:S", False, Row({1, 1}, "a"))
+        Assert.True(NoError(Validated(New JalneVik.LORBEVANSortShapes, Out("ss_in"), Out("ss_out"), "NAME")))
     End Sub
 End Class

@@ -242,8 +242,8 @@ Friend Module FieldHelper
 
     ''' <summary>
     ''' The fields of pInFields as the output format takes them: names mended (see MendFieldName),
-    ''' and for a shapefile the types a dBASE table cannot hold left out. Each renamed field is
-    ''' recorded in pNameMap (new name to old name) when the caller passes a dictionary.
+    ''' and for a shapefile the types a dBASE table cannot hold left out. Each field is recorded in
+    ''' pNameMap (new name to old name, an unrenamed one to itself) when the caller passes a dictionary.
     ''' </summary>
     Friend Function ConvertFieldsTo(ByVal pInFields As IFields, ByVal bShapefile As Boolean, ByVal pNameMap As Object) As IFields
         If pInFields Is Nothing Then Return Nothing
@@ -259,8 +259,8 @@ Friend Module FieldHelper
             Dim sName As String = pField.Name
             If pField.Type <> esriFieldType.esriFieldTypeOID AndAlso pField.Type <> esriFieldType.esriFieldTypeGeometry Then
                 sName = MendFieldName(pField.Name, If(bShapefile, 10, 64), sUsed)
-                If sName <> pField.Name AndAlso pMap IsNot Nothing Then pMap(sName) = pField.Name
             End If
+            If pMap IsNot Nothing Then pMap(sName) = pField.Name
             sUsed.Add(sName)
             pOut.AddField(CopyField(pField, sName))
         Next
@@ -367,7 +367,7 @@ Friend Module FieldHelper
     ''' <summary>
     ''' Creates sPath with pInFC's geometry type and spatial reference (or pSR), its attribute
     ''' fields mended for the output format and restricted to sKeep when given, and copies every row.
-    ''' Renamed fields are recorded in pNameMap (new name to old name).
+    ''' Each field is recorded in pNameMap (new name to old name).
     ''' </summary>
     Public Function ConvertToFeatureClass(ByVal pInFC As IFeatureClass, ByVal sPath As String, Optional ByVal sLabel As String = "", Optional ByVal pSR As ISpatialReference = Nothing, Optional ByVal pNameMap As Object = Nothing, Optional ByVal bZ As Boolean = False, Optional ByVal bM As Boolean = False, Optional ByVal sKeep As IList(Of String) = Nothing) As IFeatureClass
         Try
@@ -677,16 +677,17 @@ Friend Module FieldHelper
     Public Function setIndexAttribute(ByVal pFC As IFeatureClass, ByVal sField As String, ByVal bOverwrite As Boolean, ByVal bUnique As Boolean) As Boolean
         Return AddAttributeIndex(pFC, sField, bUnique)
     End Function
-    Public Function bfi(ByVal pInFC As IFeatureClass, ByVal pTargetFC As IFeatureClass, ByVal fieldList As IList(Of String)) As Boolean
-        Return CopyFields(pTargetFC, pInFC, fieldList)
+    ''' <summary>CopyFields as the CopyFields tool passes it: the target class first, then the class the fields come from.</summary>
+    Public Function bfi(ByVal pTargetFC As IFeatureClass, ByVal pSourceFC As IFeatureClass, ByVal fieldList As IList(Of String)) As Boolean
+        Return CopyFields(pTargetFC, pSourceFC, fieldList)
     End Function
     Public Function getCreatedSingleNewFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal fieldList As IList(Of String), Optional ByVal bView As Boolean = False) As IFeatureClass
         Return DeleteFields(pInFC, sOutFName, fieldList, True)
     End Function
 
-    ''' <summary>The storage kind (see GetWorkspaceType) of an existing class; "" when it does not exist.</summary>
+    ''' <summary>The storage kind (see GetWorkspaceType) of the workspace a class is in or is to be made in.</summary>
     Public Function GetSourceDatasetAndType(ByVal sPath As String) As String
-        Return If(FeatureClassExists(sPath), GetWorkspaceType(sPath), "")
+        Return GetWorkspaceType(sPath)
     End Function
 
     ''' <summary>Type word of a field (Double, Integer, String...), as RedefineFields keeps it in its field map.</summary>
@@ -712,25 +713,25 @@ Friend Module FieldHelper
     End Function
 
     ''' <summary>
-    ''' Creates sOutFName with the fields of pMap (name to "type, length, scale" joined by the map's
-    ''' separator), each filled from the input field of the same name, and copies every row.
+    ''' Creates sOutFName with the input fields named in pMap (input name to "new name, length, scale"
+    ''' joined by ane(63065), as RedefineFields' Execute builds it), each keeping its type and filled
+    ''' from that input field, and copies every row.
     ''' </summary>
     Public Function bfn(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal pMap As IDictionary(Of String, String)) As IFeatureClass
         Try
             Dim pOut As IFieldsEdit = CType(New Fields, IFieldsEdit)
+            Dim pNames As New Dictionary(Of String, String)
             For Each kv As KeyValuePair(Of String, String) In pMap
-                Dim parts As String() = kv.Value.Split(New String() {ResourceLoader.ane(66455)}, StringSplitOptions.None)
-                Dim pField As IFieldEdit = CType(New Field, IFieldEdit)
-                Dim iScale As Integer = If(parts.Length > 2, CInt(Val(parts(2))), 0)
-                pField.Name = kv.Key
-                pField.Type = ParseFieldType(parts(0), iScale)
+                Dim parts As String() = kv.Value.Split(New String() {ResourceLoader.ane(63065)}, StringSplitOptions.None)
+                Dim pField As IFieldEdit = CType(CopyField(pInFC.Fields.Field(pInFC.FindField(kv.Key)), parts(0)), IFieldEdit)
                 If parts.Length > 1 Then pField.Length = CInt(Val(parts(1))) : pField.Precision = CInt(Val(parts(1)))
-                pField.Scale = iScale
+                If parts.Length > 2 Then pField.Scale = CInt(Val(parts(2)))
                 pOut.AddField(CType(pField, IField))
+                pNames(parts(0)) = kv.Key
             Next
             Dim pInDef As IGeometryDef = pInFC.Fields.Field(pInFC.FindField(pInFC.ShapeFieldName)).GeometryDef
             Dim pOutFC As IFeatureClass = CreateFCUsingSchema(sOutFName, "FID", pInFC.ShapeType, CType(pInFC, IGeoDataset).SpatialReference, "Shape", pInDef.HasZ, pInDef.HasM, CType(pOut, IFields))
-            If pOutFC IsNot Nothing Then CopyRows(pInFC, pOutFC)
+            If pOutFC IsNot Nothing Then CopyRows(pInFC, pOutFC, pNames)
             Return pOutFC
         Catch
             Return Nothing
@@ -962,8 +963,9 @@ Friend Module FieldHelper
     Public Function gdbGetParentObjectString_PathOrGDB(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
     End Function
+    ''' <summary>Storage kind of an output name in the words SnapPoints compares with; "" when the location is missing.</summary>
     Public Function getDatasetType(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Return WorkspaceKind(sPath, "Shapefiles", "File Geodatabase")
     End Function
     Public Function getNameFromDBPath(ByVal sPath As String) As String
         Return WorkspaceKind(sPath, JalneVik.NameConste.ESRI_Shapefile, JalneVik.NameConste.File_GDB_Feature_Class)
@@ -1472,8 +1474,11 @@ Friend Module FieldHelper
     Public Function SetupGdbFields(ByVal pFields As Object) As IFields
         Return ToGeodatabaseFields(pFields)
     End Function
+    ''' <summary>Shape type of the class at sPath in the words PointsToRegularPolygons compares with ("Polygon", "Line", "Point", "Multipoint"); "" when there is no class.</summary>
     Public Function ShapeTypeByFullClassName(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
+        Dim pFC As IFeatureClass = GetFCFromPath(sPath)
+        If pFC Is Nothing Then Return ""
+        Return pFC.ShapeType.ToString().Replace("esriGeometry", "").Replace("Polyline", "Line")
     End Function
     Public Function ToGdbFields(ByVal pFields As Object) As IFields
         Return ToGeodatabaseFields(pFields)
