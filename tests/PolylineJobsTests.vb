@@ -91,4 +91,37 @@ Public Class PolylineJobsTests
         Assert.Equal({10.0, 5.0, 4.0, 20.0, 5.0, 5.0}, {Curve(f).FromPoint.X, Curve(f).FromPoint.Y, Curve(f).FromPoint.Z, Curve(f).ToPoint.X, Curve(f).ToPoint.Y, Curve(f).ToPoint.Z})
     End Sub
 
+    <Fact>
+    Public Sub BufferPolylinesToolTakesItsUnitSideFlagAndFlatEnds()
+        Dim pIn As IFeatureClass = MakeClass(Out("bt"), Ln, "NAME:S", False, Row({0, 0, 10, 0}, "a"), Row({0, 50, 10, 50}, "b"))
+        ' As the tool's Execute passes them: unit, side flag (59701 gives False), flat ends, field flag, distance, field, code.
+        Dim code As String = ResourceLoader.GetString(155425)
+        Dim f As List(Of IFeature) = Feats(BufferBuilder.BufferPolylines(pIn, Out("bt_m"), "METROS", False, True, False, 2, "", code))
+        Assert.Equal({40.0, 40.0}, f.Select(Function(x) Math.Round(CType(x.Shape, IArea).Area, 6)).ToArray())
+        Assert.Equal({-2.0, 48.0}, f.Select(Function(x) Math.Round(x.Shape.Envelope.YMin, 6)).ToArray())
+        ' 59712 (True) buffers the left side only; the unit scales the distance.
+        Dim g As List(Of IFeature) = Feats(BufferBuilder.BufferPolylines(pIn, Out("bt_k"), "KILOMETROS", True, True, False, 0.001, "", code))
+        Assert.Equal({10.0, 10.0}, g.Select(Function(x) Math.Round(CType(x.Shape, IArea).Area, 6)).ToArray())
+        Assert.Equal({0.0, 50.0}, g.Select(Function(x) Math.Round(x.Shape.Envelope.YMin, 6)).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub StationLinesStartAndEndModesRunToTheLinesStartAndEnd()
+        Dim pIn As IFeatureClass = MakeClass(Out("st"), Ln, "NAME:S", False, Row({0, 0, 100, 0}, "a"))
+        Dim lengths = Function(pFC As IFeatureClass) Feats(pFC).Select(Function(x) Math.Round(Curve(x).Length, 6)).ToArray()
+        ' The wizard's left side with its START and END modes (length sent as 0), then the API's two modes.
+        Assert.Equal({25.0, 50.0, 75.0, 100.0}, lengths(BufferBuilder.StationLines(pIn, Out("st_s"), 25, "LEFT", "START", 0.0)))
+        Assert.Equal({100.0, 75.0, 50.0, 25.0}, lengths(BufferBuilder.StationLines(pIn, Out("st_e"), 25, "LEFT", "END", 0.0)))
+        Assert.Equal({25.0, 50.0, 75.0, 100.0}, lengths(BufferBuilder.StationLines(pIn, Out("st_as"), 25, ResourceLoader.GetString(55820), ResourceLoader.GetString(56027), 0.0)))
+        Assert.Equal({100.0, 75.0, 50.0, 25.0}, lengths(BufferBuilder.StationLines(pIn, Out("st_ae"), 25, ResourceLoader.GetString(55820), ResourceLoader.GetString(56044), 0.0)))
+    End Sub
+
+    <Fact>
+    Public Sub SortShapesToolSortsDescendingForItsSecondOrder()
+        Dim pIn As IFeatureClass = MakeClass(Out("so"), Pt, "H:D", False, Row({0, 0}, 2.0), Row({1, 0}, 9.0), Row({2, 0}, 5.0))
+        ' The tool passes the order column's code as chosen: 159975, the second of its domain.
+        Dim pOut As IFeatureClass = BufferBuilder.SortShapes(pIn, Out("so_out"), New Dictionary(Of String, String) From {{"H", ResourceLoader.GetString(159975)}})
+        Assert.Equal({9.0, 5.0, 2.0}, Feats(pOut).Select(Function(x) CDbl(Val(x, "H"))).ToArray())
+    End Sub
+
 End Class

@@ -16,14 +16,19 @@ Friend Module BufferBuilder
     ''' <summary>
     ''' Buffers every polyline by dDist (or, with bUseField, by the value of field sField) on both
     ''' sides ("Both" / 55840), the left ("Left" / 55820) or the right; round ends when bRound,
-    ''' flat otherwise. With bDissolve the buffers are merged into one polygon.
+    ''' flat otherwise. With bDissolve the buffers are merged into one polygon. The tool passes its
+    ''' unit (METROS, KILOMETROS or PIES, applied to the distance) as sSide, its side flag (True for
+    ''' the left side only, False for both) as bRound and its flat ends as bDissolve, and never
+    ''' dissolves.
     ''' </summary>
     Public Function BufferPolylines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sSide As String, ByVal bRound As Boolean, ByVal bDissolve As Boolean, ByVal bUseField As Boolean, ByVal dDist As Double, ByVal sField As String, ByRef sError As String) As IFeatureClass
         Try
+            Dim dUnit As Double = If(sSide = "KILOMETROS", 1000, If(sSide = "PIES", 0.3048, 1))
+            If sSide = "METROS" OrElse dUnit <> 1 Then sSide = If(bRound, "Left", "Both") : bRound = Not bDissolve : bDissolve = False
             Dim iSide As Integer = If(sSide = "Both" OrElse sSide = ResourceLoader.GetString(55840), 0, If(sSide = "Left" OrElse sSide = ResourceLoader.GetString(55820), 1, -1))
             Dim pars As New BufferParameters() With {.EndCapStyle = If(bRound, NetTopologySuite.Operation.Buffer.EndCapStyle.Round, NetTopologySuite.Operation.Buffer.EndCapStyle.Flat), .IsSingleSided = iSide <> 0}
             Dim buf = Function(f As IFeature, g As IGeometry) As IGeometry
-                          Dim d As Double = If(bUseField, FeatureClassBuilder2.NumberOr(f, sField, 0), dDist)
+                          Dim d As Double = If(bUseField, FeatureClassBuilder2.NumberOr(f, sField, 0), dDist) * dUnit
                           If d <= 0 Then Return Nothing
                           Return GeometryHelper.FromNts(BufferOp.Buffer(GeometryHelper.ToNts(g), If(iSide < 0, -d, d), pars), esriGeometryType.esriGeometryPolygon, g.SpatialReference)
                       End Function
@@ -41,13 +46,16 @@ Friend Module BufferBuilder
     ''' <summary>
     ''' Station lines: a line square to each polyline every dInterval along it, dLength long on
     ''' the left ("Left" in any case / 55820), the right ("Right" in any case / 55829) or centred
-    ''' on the line (any other side).
+    ''' on the line (any other side). The length mode vFrom "START" (56027, the tool's 55207) makes
+    ''' each line as long as its station's distance from the line's start, "END" (56044, the tool's
+    ''' 55210) as its distance to the line's end; any other mode (94100 / 56010) takes dLength.
     ''' </summary>
-    Friend Function Stations(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dInterval As Double, ByVal sSide As Object, ByVal dLength As Double) As IFeatureClass
+    Friend Function Stations(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dInterval As Double, ByVal sSide As Object, ByVal dLength As Double, Optional ByVal vFrom As Object = Nothing) As IFeatureClass
         If pInFC Is Nothing OrElse dInterval <= 0 Then Return Nothing
         If dLength <= 0 Then dLength = dInterval
-        Dim s As String = CStr(If(sSide, ""))
-        Dim a As Double = If(UCase(s) = "LEFT" OrElse s = ResourceLoader.GetString(55820), 0, If(UCase(s) = "RIGHT" OrElse s = ResourceLoader.GetString(55829), -dLength, -dLength / 2))
+        Dim s As String = CStr(If(sSide, "")), m As String = CStr(If(vFrom, ""))
+        Dim a As Double = If(UCase(s) = "LEFT" OrElse s = ResourceLoader.GetString(55820), 0, If(UCase(s) = "RIGHT" OrElse s = ResourceLoader.GetString(55829), -1, -0.5))
+        Dim iFrom As Integer = If(m = "START" OrElse m = ResourceLoader.GetString(56027) OrElse m = ResourceLoader.GetString(55207), 1, If(m = "END" OrElse m = ResourceLoader.GetString(56044) OrElse m = ResourceLoader.GetString(55210), 2, 0))
         Dim rows As New List(Of Object())
         For Each f As IFeature In GeometryHelper.FeatureList(pInFC)
             Dim pCurve As ICurve = CType(f.Shape, ICurve)
@@ -59,9 +67,10 @@ Friend Module BufferBuilder
                 Dim len As Double = Math.Sqrt((q.X - p.X) ^ 2 + (q.Y - p.Y) ^ 2)
                 Dim c As IPoint = New Point
                 pCurve.QueryPoint(esriSegmentExtension.esriNoExtension, Math.Min(d, pCurve.Length), False, c)
-                If len > 0 Then
+                Dim l As Double = If(iFrom = 1, Math.Min(d, pCurve.Length), If(iFrom = 2, pCurve.Length - Math.Min(d, pCurve.Length), dLength))
+                If len > 0 AndAlso l > 0 Then
                     Dim nx As Double = -(q.Y - p.Y) / len, ny As Double = (q.X - p.X) / len
-                    rows.Add(New Object() {FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.NewPoint(c.X + nx * a, c.Y + ny * a), FeatureClassBuilder2.NewPoint(c.X + nx * (a + dLength), c.Y + ny * (a + dLength))}), f, d})
+                    rows.Add(New Object() {FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.NewPoint(c.X + nx * a * l, c.Y + ny * a * l), FeatureClassBuilder2.NewPoint(c.X + nx * (a + 1) * l, c.Y + ny * (a + 1) * l)}), f, d})
                 End If
                 d += dInterval
             Loop
@@ -70,11 +79,11 @@ Friend Module BufferBuilder
     End Function
 
     Public Function StationLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dInterval As Double, ByVal sSide As Object, ByVal vFrom As Object, ByVal vLength As Object) As IFeatureClass
-        Return Stations(pInFC, sOutFName, dInterval, sSide, GeometryHelper.Num(vLength, dInterval))
+        Return Stations(pInFC, sOutFName, dInterval, sSide, GeometryHelper.Num(vLength, dInterval), vFrom)
     End Function
     ''' <summary>The tool's form: the station distance, the side, the length mode, then the line length (0 when left empty).</summary>
     Public Function ETStationLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dInterval As Double, ByVal sSide As Object, ByVal sSort As Object, ByVal dLength As Double) As IFeatureClass
-        Return Stations(pInFC, sOutFName, dInterval, sSide, dLength)
+        Return Stations(pInFC, sOutFName, dInterval, sSide, dLength, sSort)
     End Function
 #End Region
 
@@ -121,7 +130,7 @@ Friend Module BufferBuilder
         Return ShapeMove(pInFC, sOutFName, sMethod, dx, dy, dz, dm, pTo)
     End Function
 
-    ''' <summary>A copy of the class in the order of the fields given (field name to order; an order starting with "D" is descending).</summary>
+    ''' <summary>A copy of the class in the order of the fields given (field name to order; the tool's 159975 or an order starting with "D" is descending).</summary>
     Public Function SortShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sortFields As Dictionary(Of String, String)) As IFeatureClass
         Dim feats As List(Of IFeature) = GeometryHelper.FeatureList(pInFC)
         feats.Sort(Function(f1, f2)
@@ -130,7 +139,7 @@ Friend Module BufferBuilder
                            If i < 0 Then Continue For
                            Dim v1 As Object = f1.Value(i), v2 As Object = f2.Value(i)
                            Dim c As Integer = If(IsNumeric(v1) AndAlso IsNumeric(v2), CDbl(v1).CompareTo(CDbl(v2)), String.Compare(CStr(If(IsDBNull(v1), "", v1)), CStr(If(IsDBNull(v2), "", v2)), StringComparison.Ordinal))
-                           If c <> 0 Then Return If(CStr(kv.Value).Trim().ToUpperInvariant().StartsWith("D"), -c, c)
+                           If c <> 0 Then Return If(CStr(kv.Value).Trim().ToUpperInvariant().StartsWith("D") OrElse CStr(kv.Value) = ResourceLoader.GetString(159975), -c, c)
                        Next
                        Return f1.OID.CompareTo(f2.OID)
                    End Function)
