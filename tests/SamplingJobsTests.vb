@@ -87,6 +87,16 @@ Public Class SamplingJobsTests
     End Sub
 
     <Fact>
+    Public Sub RandomPointsToolsWithAnEmptySeedGiveOtherPointsEachRun()
+        ' The tools pass an empty seed as 0.
+        Dim sLabel As String = ResourceLoader.GetString(155425)
+        Dim inPoly = Function(sName As String) Where(FeatureClassFactory.CreateRandomPoints(m_Rect, Out(sName), "", 5, 0, 0, 5, sLabel, sIdField:="ID", vSeed:=0.0))
+        Assert.NotEqual(inPoly("rp0a"), inPoly("rp0b"))
+        Dim onLine = Function(sName As String) Where(FeatureClassFactory.CreateRandomPointsOnPolyline(m_Lines, Out(sName), "", 3, 0, 3, sLabel, sIdField:="ID", vSeed:=0.0))
+        Assert.NotEqual(onLine("rl0a"), onLine("rl0b"))
+    End Sub
+
+    <Fact>
     Public Sub UniformPointsToolAppliesTheDistributionMethod()
         Dim pIn As IFeatureClass = MakeClass(Out("upp"), Pg, "W:D", False, Row({0, 0, 0, 10, 10, 10, 10, 0}, 1.0), Row({20, 0, 20, 10, 30, 10, 30, 0}, 2.0))
         ' weight field, count, method, MaxPOI, count field, MinPOI: MINMAX spreads weights 1 and 2 over 4 to 16.
@@ -98,6 +108,14 @@ Public Class SamplingJobsTests
         Assert.Equal(8, Feats(FeatureClassFactory.CYVOVOUniformPointsinPolygon(pIn, Out("n"), "", 4, "MINMAX", 0, "", 0)).Count)
         ' MINMAX over MinPOI 1 to MaxPOI 20: the lighter polygon still gets its one point, the heavier 20.
         Assert.Equal({1, 20}, Feats(FeatureClassFactory.CYVOVOUniformPointsinPolygon(pIn, Out("mm1"), "W", 0, "MINMAX", 20, "", 1)).GroupBy(Function(f) CInt(Val(f, "SOURCE_ID"))).OrderBy(Function(g) g.Key).Select(Function(g) g.Count()))
+    End Sub
+
+    <Fact>
+    Public Sub UniformPointsToolSpreadsOneOrTwoPointsOverTheSquare()
+        ' What Execute passes with no weight field: count 1 (or 2), method, MaxPOI 0, no count field, MinPOI 0.
+        Dim pIn As IFeatureClass = MakeClass(Out("up1"), Pg, "ID:I", False, Row({0, 0, 0, 10, 10, 10, 10, 0}, 1))
+        Assert.Equal({"5 5"}, Where(FeatureClassFactory.CYVOVOUniformPointsinPolygon(pIn, Out("one"), "", 1, "MINMAX", 0, "", 0)))
+        Assert.Equal({"2.5 2.5", "7.5 7.5"}, Where(FeatureClassFactory.CYVOVOUniformPointsinPolygon(pIn, Out("two"), "", 2, "MINMAX", 0, "", 0)))
     End Sub
 
     <Fact>
@@ -121,6 +139,18 @@ Public Class SamplingJobsTests
         Dim pTiles As IFeatureClass = FeatureClassFactory.CreateTilesExtent(Out("tx"), Extent(30, 10), New UnknownCoordinateSystem, ResourceLoader.GetString(60890), ResourceLoader.GetString(59712), 100, ResourceLoader.GetString(57685))
         Assert.Equal(esriGeometryType.esriGeometryPolygon, pTiles.ShapeType)
         Assert.Equal({"0 0 10 10", "10 0 20 10", "20 0 30 10"}, Where(pTiles))
+    End Sub
+
+    <Fact>
+    Public Sub CreateTilesExtentApiGivesTheLayoutOfTheSizeMode()
+        ' ETGWCore.CreateTilesExtent: layout, lower left 59712, size, size mode.
+        Dim tiles = Function(sName As String, iLayout As Integer, dSize As Double, iMode As Integer) Feats(FeatureClassFactory.CreateTilesFCFromExtent(Out(sName), Extent(30, 10), New UnknownCoordinateSystem, ResourceLoader.GetString(iLayout), ResourceLoader.GetString(59712), dSize, ResourceLoader.GetString(iMode)))
+        ' Hexagons (60875) of edge length (57645) 10; triangles (60903) of side 10 by their diameter (57664) 20 / sqrt 3, covering the extent; squares (60890) of diagonal 10 sqrt 2.
+        Assert.All(tiles("hx", 60875, 10, 57645), Sub(f) Assert.Equal(150 * Math.Sqrt(3), Area(f), 6))
+        Dim pTri = tiles("tr", 60903, 20 / Math.Sqrt(3), 57664)
+        Assert.All(pTri, Sub(f) Assert.Equal(25 * Math.Sqrt(3), Area(f), 6))
+        Assert.Equal(300.0, pTri.Sum(Function(f) Math.Abs(CType(CType(f.Shape, ITopologicalOperator).Intersect(FeatureClassFactory.Cell(0, 0, 30, 10), esriGeometryDimension.esriGeometry2Dimension), IArea).Area)), 6)
+        Assert.All(tiles("sq", 60890, 10 * Math.Sqrt(2), 57664), Sub(f) Assert.Equal(100.0, Area(f), 6))
     End Sub
 
     <Fact>

@@ -104,15 +104,19 @@ Friend Module FeatureClassFactory
     ''' <summary>
     ''' The tile engine: iCols by iRows tiles from the origin (x0, y0), upwards, or downwards when
     ''' sOrientation is the upper left (see IsUpperLeft). sShape picks squares, hexagons or diamonds
-    ''' (the tool's strOptionHexagon, strOptionDiamond); dSize is the spacing of tile centres, or the
-    ''' tile area when sSizeRepresents is the area (see IsArea). vType as in GridKind. Given pClip,
+    ''' (the tool's strOptionHexagon, strOptionDiamond; ETGWCore's layouts hexagon 60875, square 60890,
+    ''' triangle 60903, triangles pointing up and down in turn); dSize is the spacing of tile centres
+    ''' (a triangle's side), or, as sSizeRepresents says, the tile area (see IsArea), ETGWCore's edge
+    ''' length (57645) or diameter (57664, corner to corner). vType as in GridKind. Given pClip,
     ''' the tiles cover that extent instead: those sharing some of its inside, from a tile before
     ''' its corner on.
     ''' </summary>
     Friend Function TilesFC(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String, Optional ByVal pClip As IEnvelope = Nothing) As IFeatureClass
         If dSize <= 0 OrElse iCols < 1 OrElse iRows < 1 Then Return Nothing
-        Dim iSides As Integer = If(String.Equals(sShape, JalneVik.ET_RES.strOptionHexagon, StringComparison.OrdinalIgnoreCase), 6, If(String.Equals(sShape, JalneVik.ET_RES.strOptionDiamond, StringComparison.OrdinalIgnoreCase), 5, 4))
+        Dim iSides As Integer = If(String.Equals(sShape, JalneVik.ET_RES.strOptionHexagon, StringComparison.OrdinalIgnoreCase) OrElse sShape = ResourceLoader.GetString(60875), 6, If(String.Equals(sShape, JalneVik.ET_RES.strOptionDiamond, StringComparison.OrdinalIgnoreCase), 5, If(sShape = ResourceLoader.GetString(60903), 3, 4)))
         Dim bArea As Boolean = IsArea(sSizeRepresents)
+        If sSizeRepresents = ResourceLoader.GetString(57645) AndAlso iSides = 6 Then dSize *= Math.Sqrt(3)
+        If sSizeRepresents = ResourceLoader.GetString(57664) Then dSize *= If(iSides = 4, Math.Sqrt(0.5), Math.Sqrt(3) / 2)
         Dim dDown As Double = If(IsUpperLeft(sOrientation), -1, 1)
         ' d: spacing of centres in a row; dy: spacing of rows; r: centre to corner.
         Dim d As Double, dy As Double, r As Double
@@ -121,6 +125,8 @@ Friend Module FeatureClassFactory
                 r = If(bArea, Math.Sqrt(2 * dSize / (3 * Math.Sqrt(3))), dSize / Math.Sqrt(3)) : d = r * Math.Sqrt(3) : dy = 1.5 * r
             Case 5
                 d = If(bArea, Math.Sqrt(2 * dSize), dSize) : r = d / 2 : dy = d / 2
+            Case 3
+                d = If(bArea, Math.Sqrt(4 * dSize / Math.Sqrt(3)), dSize) / 2 : dy = d * Math.Sqrt(3)
             Case Else
                 d = If(bArea, Math.Sqrt(dSize), dSize) : r = d / 2 : dy = d
         End Select
@@ -134,11 +140,14 @@ Friend Module FeatureClassFactory
         Dim rows As New List(Of Object())
         For iRow As Integer = 0 To iRows - 1
             For iCol As Integer = 0 To iCols - 1
-                Dim cx As Double = x0 + d / 2 + iCol * d + If(iSides <> 4 AndAlso iRow Mod 2 = 1, d / 2, 0)
+                Dim cx As Double = x0 + d / 2 + iCol * d + If(iSides > 4 AndAlso iRow Mod 2 = 1, d / 2, 0)
                 Dim cy As Double = y0 + dDown * (dy / 2 + iRow * dy)
                 Dim pTile As IPolygon
                 If iSides = 4 Then
                     pTile = Cell(cx - r, cy - r, d, d)
+                ElseIf iSides = 3 Then
+                    Dim bUp As Boolean = (iRow + iCol) Mod 2 = 0
+                    pTile = FeatureClassBuilder2.PolygonFrom({New Double() {cx - d, cy + If(bUp, -dy, dy) / 2}, New Double() {cx, cy + If(bUp, dy, -dy) / 2}, New Double() {cx + d, cy + If(bUp, -dy, dy) / 2}}, Nothing)
                 Else
                     Dim n As Integer = If(iSides = 6, 6, 4), a0 As Double = Math.PI / 2
                     pTile = FeatureClassBuilder2.PolygonFrom(Enumerable.Range(0, n).Select(Function(k) New Double() {cx + r * Math.Cos(a0 + k * 2 * Math.PI / n), cy + r * Math.Sin(a0 + k * 2 * Math.PI / n)}), Nothing)
@@ -154,7 +163,7 @@ Friend Module FeatureClassFactory
         Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", rows)
     End Function
 
-    ''' <summary>The size is an area: CYVOVOCore's g_ksillgridArea or ETGWCore's 57685 (after spacing 57645, cell size 57664).</summary>
+    ''' <summary>The size is an area: CYVOVOCore's g_ksillgridArea or ETGWCore's 57685 (after edge length 57645, diameter 57664).</summary>
     Private Function IsArea(ByVal sSizeRepresents As String) As Boolean
         Return sSizeRepresents = JalneVik.g_ksillgridArea OrElse sSizeRepresents = ResourceLoader.GetString(57685)
     End Function
@@ -286,25 +295,34 @@ Friend Module FeatureClassFactory
     End Function
 
     ''' <summary>
-    ''' About n points (n or the value of sNumberField) spread evenly over each polygon: a grid of
-    ''' spacing sqrt(area / n) turned by the angle, keeping points inside and at least dMinToBoundary
-    ''' from the boundary.
+    ''' n points (n or the value of sNumberField) spread evenly over each polygon (see
+    ''' UniformPoints): a grid turned by the angle, keeping points inside and at least
+    ''' dMinToBoundary from the boundary.
     ''' </summary>
     Public Function UniformPointsInPolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IFeatureClass
         Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f) UniformPoints(f, FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber), sAngleFrom, dAngle, sAngleField, dMinToBoundary))
     End Function
 
     ''' <summary>
-    ''' The points of UniformPointsInPolygons in one polygon: n of them, picked evenly from the grid
-    ''' points, the spacing shrinking from sqrt(area / n) until n fit (fewer only when none of 60
-    ''' spacings holds n).
+    ''' The points of UniformPointsInPolygons in one polygon: n of them from a grid of spacing d
+    ''' turned by the angle around the centroid, square or staggered (every second point of a square
+    ''' grid of spacing d / sqrt 2), with a cell corner or a point at the centroid. d shrinks from
+    ''' sqrt(area / n) until one of the four holds n; the one holding fewest is taken and n picked
+    ''' evenly along it, column by column, every second column the other way (fewer only when none
+    ''' of 60 spacings holds n).
     ''' </summary>
     Private Function UniformPoints(ByVal f As IFeature, ByVal n As Double, ByVal sAngleFrom As Object, ByVal dAngle As Double, ByVal sAngleField As Object, ByVal dMinToBoundary As Double) As IEnumerable(Of IGeometry)
         If n < 1 Then Return New IGeometry() {}
-        Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator)
+        Dim pBoundary As IProximityOperator = CType(CType(f.Shape, ITopologicalOperator).Boundary, IProximityOperator), pRel As IRelationalOperator = CType(f.Shape, IRelationalOperator)
+        Dim c As IPoint = CType(f.Shape, IArea).Centroid, pEnv As IEnvelope = f.Shape.Envelope
+        Dim a As Double = AngleTurn(sAngleFrom, FeatureClassBuilder2.NumberOr(f, sAngleField, dAngle)), rMax As Double = Math.Sqrt(Math.Max(c.X - pEnv.XMin, pEnv.XMax - c.X) ^ 2 + Math.Max(c.Y - pEnv.YMin, pEnv.YMax - c.Y) ^ 2)
         Dim d As Double = Math.Sqrt(Math.Abs(CType(f.Shape, IArea).Area) / n), pts As List(Of IGeometry) = Nothing
         For i As Integer = 1 To 60
-            pts = CellsInPolygon(f, Nothing, d, sAngleFrom, dAngle, sAngleField, True, True).Where(Function(p) pBoundary.ReturnDistance(p) >= dMinToBoundary).ToList()
+            Dim grids = From s In {d, d * Math.Sqrt(0.5)} From o In {0.5, 0.0} Let m = CInt(Math.Ceiling(rMax / s)) + 1
+                        Select (From ix In Enumerable.Range(-m, 2 * m + 1) From iy In Enumerable.Range(-m, 2 * m + 1) Where s = d OrElse (ix + iy) Mod 2 = 0
+                                Let xy = Turn(c.X + (ix + o) * s, c.Y + (If(ix Mod 2 = 0, iy, -iy) + o) * s, a, c.X, c.Y) Let p = CType(FeatureClassBuilder2.NewPoint(xy(0), xy(1)), IGeometry)
+                                Where pRel.Contains(p) AndAlso pBoundary.ReturnDistance(p) >= dMinToBoundary Select p).ToList()
+            pts = grids.OrderBy(Function(g) If(g.Count >= n, g.Count, Integer.MaxValue - g.Count)).First()
             If pts.Count >= n Then Exit For
             d *= 0.95
         Next
@@ -345,10 +363,10 @@ Friend Module FeatureClassFactory
     ''' n random points (n or the value of sNumberField) in each polygon, at least dMinBetween apart
     ''' and dMinToBoundary from the boundary. Gives up on a polygon after 1000 tries a point. The
     ''' tool names its ID field (SOURCE_ID, see PerFeatureFC) and its seed: the same seed gives
-    ''' the same points.
+    ''' the same points, no seed or 0 (the tools' empty seed) other points each run.
     ''' </summary>
     Public Function CreateRandomPointGrid(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinBetween As Double, ByVal dMinToBoundary As Double, Optional ByVal iMax As Object = Nothing, Optional ByRef sMsg As Object = Nothing, Optional ByVal sIdField As Object = Nothing, Optional ByVal vSeed As Object = Nothing) As IFeatureClass
-        Dim rnd As Random = If(vSeed Is Nothing, New Random(), New Random(CInt(vSeed)))
+        Dim rnd As Random = If(vSeed Is Nothing OrElse CDbl(vSeed) = 0, m_Rnd, New Random(CInt(vSeed)))
         Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
                                                                                     Dim n As Integer = CInt(FeatureClassBuilder2.NumberOr(f, sNumberField, iNumber))
                                                                                     Dim pEnv As IEnvelope = f.Shape.Envelope
@@ -370,7 +388,7 @@ Friend Module FeatureClassFactory
 
     ''' <summary>n random points (n or the value of sNumberField) along each line, at least dMinToEnds from its ends; the ID field and seed as in CreateRandomPointGrid.</summary>
     Public Function CreateRandomPointsAlongLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sNumberField As Object, ByVal iNumber As Double, ByVal dMinToEnds As Double, Optional ByVal iMax As Object = Nothing, Optional ByRef sMsg As Object = Nothing, Optional ByVal sIdField As Object = Nothing, Optional ByVal vSeed As Object = Nothing) As IFeatureClass
-        Dim rnd As Random = If(vSeed Is Nothing, New Random(), New Random(CInt(vSeed)))
+        Dim rnd As Random = If(vSeed Is Nothing OrElse CDbl(vSeed) = 0, m_Rnd, New Random(CInt(vSeed)))
         Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f)
                                                                                     Dim pCurve As ICurve = CType(f.Shape, ICurve)
                                                                                     Dim dFree As Double = pCurve.Length - 2 * dMinToEnds
