@@ -7,7 +7,8 @@ Imports Xunit
 ''' <summary>
 ''' The polygon jobs of issue 21 (aggregate, clean gaps, transfer, dissolve rules, characteristics,
 ''' eliminate) through the builders their wizards and tools call, with the arguments those pass, on
-''' small classes placed away from the origin (the engine reads a 0 coordinate as a part separator).
+''' small classes; and those of issue 28 (shapes at the origin, eliminate's merge types, clean gaps
+''' without the TIN).
 ''' </summary>
 Public Class PolygonJobsTests
 
@@ -96,6 +97,41 @@ Public Class PolygonJobsTests
         Dim pIn As IFeatureClass = MakeClass(Out("elm"), Pg, "NAME:S", False, Row(Rect(100, 100, 110, 110), "A"), Row(Rect(110, 100, 120, 110), "B"), Row(Rect(100, 110, 111, 111), "S"))
         Dim f As List(Of IFeature) = Feats(PolygonGeneralizer.Eliminate(pIn, Out("elm_out"), ResourceLoader.GetString(58274), 0.5, ResourceLoader.GetString(58364), "", ""))
         Assert.Equal({"A 111", "B 100"}, f.Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' The engine-backed builders (the API's calls) on shapes at the origin and on the axes: the
+    ''' aggregated squares keep the first's attributes, the lines along x = 0 enclose their square,
+    ''' and the Thiessen cell of the point at (0, 0) has its point's name.
+    ''' </summary>
+    <Fact>
+    Public Sub EngineFunctionsTakeShapesAtTheOrigin()
+        Dim sMsg As String = ""
+        Dim pSq As IFeatureClass = MakeClass(Out("o_sq"), Pg, "NAME:S", False, Row(Rect(0, 0, 10, 10), "A"), Row(Rect(11, 0, 21, 10), "B"))
+        Assert.Equal({"A 210"}, Feats(AppPaths.PolyAggregate(pSq, Out("o_agg"), 2, 0, sMsg)).Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
+        Dim pLn As IFeatureClass = MakeClass(Out("o_ln"), Ln, "NAME:S", False, Row(New Double() {0, 0, 0, 10}, "W"), Row(New Double() {0, 10, 10, 10}, "N"), Row(New Double() {10, 10, 10, 0}, "E"), Row(New Double() {10, 0, 0, 0}, "S"))
+        Assert.Equal({100.0}, Feats(AppPaths.BuildPolygons(pLn, Out("o_bp"), False, 0.001, Nothing, sMsg)).Select(Function(x) Area(x)).ToArray())
+        Dim pPt As IFeatureClass = MakeClass(Out("o_pt"), Pt, "NAME:S", False, Row(New Double() {0, 0}, "O"), Row(New Double() {10, 0}, "E"), Row(New Double() {0, 10}, "N"), Row(New Double() {10, 10}, "NE"))
+        Assert.Equal({"O 36", "E 36", "N 36", "NE 36"}, Feats(AppPaths.BuildThiessen(pPt, Out("o_th"), 1, True, sMsg)).Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' The eliminate tool's merge types on a sliver touching the large polygon on 2 and the small one
+    ''' on 10: 58364 and 58394 the longest border, 58381 the largest, 58409 deletes it.
+    ''' </summary>
+    <Fact>
+    Public Sub EliminateToolMergesByTheTypeItIsGiven()
+        Dim pIn As IFeatureClass = MakeClass(Out("elt"), Pg, "NAME:S", False, Row(Rect(100, 100, 120, 120), "L"), Row(Rect(120, 100, 130, 110), "S"), Row(Rect(120, 110, 130, 112), "X"))
+        Dim got = {58364, 58381, 58394, 58409}.Select(Function(n) String.Join(" ", Feats(PolygonGeneralizer.Eliminate(pIn, Out("elt_" & n), ResourceLoader.GetString(58274), 0.5, ResourceLoader.GetString(n), "", "")).Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x))))
+        Assert.Equal({"L 400 S 120", "L 420 S 100", "L 400 S 120", "L 400 S 100"}, got.ToArray())
+    End Sub
+
+    ''' <summary>Clean gaps with the wizard's box ticked (the tool's True) takes the tolerance as a width: the 0.2 wide gap goes at 0.5, not at 0.1.</summary>
+    <Fact>
+    Public Sub CleanGapsWithoutTheTinTakesTheToleranceAsAWidth()
+        Dim pIn As IFeatureClass = FourAroundAGap()
+        Assert.Equal({"L 81.6", "R 80", "B 20.2", "T 20.2"}, Feats(FeatureMerger.getCleanGapsfClassOnly(pIn, Out("cgw_05"), 0.5)).Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
+        Assert.Equal({"L 80", "R 80", "B 20.2", "T 20.2"}, Feats(FeatureMerger.RemoveCrossGaps(pIn, Out("cgw_01"), 0.1)).Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
     End Sub
 
 End Class

@@ -8,9 +8,9 @@ Imports JalneVik
 Namespace App
 ''' <summary>
 ''' The builders behind the TIN tools. Each exports its input to a binary file the TIN engine reads
-''' (PointExporter for points, line records for lines and polygon outlines), runs the matching
-''' runTIN.ti* job and reads the job's output file into a new feature class. Also the step-progress
-''' dialog the exporters and the engine open and close.
+''' (PointExporter for points, line records for lines and polygon outlines; moved off the axes, see
+''' EngineShift), runs the matching runTIN.ti* job and reads the job's output file into a new feature
+''' class. Also the step-progress dialog the exporters and the engine open and close.
 ''' </summary>
 Module AppPaths
 
@@ -73,21 +73,66 @@ Module AppPaths
 
 #Region "Engine files"
     ''' <summary>
-    ''' Writes the parts of the lines (or polygon rings) of pFC as the line records the engine reads
-    ''' (ReadPointBlocks, ReadTopology): the 40-byte extent header, then per part an Int32 part
-    ''' number (from 1), an Int32 point count and X, Y (Double), Z (Single) per point, the last point a
-    ''' (0, 0) separator with Z 2147483647 (a vertex may lie on an axis): the readers keep a part's
-    ''' edges only when a separator follows it. With bTopology
+    ''' The move the engine's files are written with. The engine's line readers take a vertex whose x
+    ''' or y is 0 for the (0, 0) pair that ends a part, and ReadShapeRecords a (0, 0) vertex, so on an
+    ''' axis whose range (the extent of pFC, widened by dMargin where the engine's output reaches past
+    ''' it) holds 0 the coordinates are written moved to start at 1, and the results are moved back: a
+    ''' value written comes back as the input's own (each is kept by its moved value). New
+    ''' EngineShift() moves nothing.
+    ''' </summary>
+    Friend Class EngineShift
+        Private ReadOnly m_D As Double() = {0, 0}
+        Private ReadOnly m_Back As Dictionary(Of Double, Double)() = {New Dictionary(Of Double, Double), New Dictionary(Of Double, Double)}
+        Friend Sub New()
+        End Sub
+        Friend Sub New(ByVal pFC As IFeatureClass, Optional ByVal dMargin As Double = 0)
+            Dim pEnv As IEnvelope = CType(pFC, IGeoDataset).Extent
+            m_D = {If(pEnv.XMin - dMargin > 0 OrElse pEnv.XMax + dMargin < 0, 0, 1 - pEnv.XMin + dMargin), If(pEnv.YMin - dMargin > 0 OrElse pEnv.YMax + dMargin < 0, 0, 1 - pEnv.YMin + dMargin)}
+        End Sub
+        ''' <summary>The moved value of v on axis k (0 x, 1 y).</summary>
+        Friend Function Out(ByVal v As Double, ByVal k As Integer) As Double
+            If m_D(k) = 0 Then Return v
+            Dim w As Double = v + m_D(k)
+            m_Back(k)(w) = v
+            Return w
+        End Function
+        ''' <summary>The engine's x, y moved back.</summary>
+        Friend Function Back(ByVal x As Double, ByVal y As Double) As Double()
+            Dim c As Double() = {x - m_D(0), y - m_D(1)}
+            For k As Integer = 0 To 1
+                Dim v As Double
+                If m_Back(k).TryGetValue({x, y}(k), v) Then c(k) = v
+            Next
+            Return c
+        End Function
+    End Class
+
+    ''' <summary>Moves the X, Y of each 20-byte record of PointExporter's file sFile (the header's two too) by sh.</summary>
+    Private Sub MovePointRecords(ByVal sFile As String, ByVal sh As EngineShift)
+        Dim b As Byte() = File.ReadAllBytes(sFile)
+        For p As Integer = 0 To b.Length - 20 Step 20
+            BitConverter.GetBytes(sh.Out(BitConverter.ToDouble(b, p), 0)).CopyTo(b, p)
+            BitConverter.GetBytes(sh.Out(BitConverter.ToDouble(b, p + 8), 1)).CopyTo(b, p + 8)
+        Next
+        File.WriteAllBytes(sFile, b)
+    End Sub
+
+    ''' <summary>
+    ''' Writes the parts of the lines (or polygon rings) of pFC, moved by sh, as the line records the
+    ''' engine reads (ReadPointBlocks, ReadTopology): the 40-byte extent header, then per part an Int32
+    ''' part number (from 1), an Int32 point count and X, Y (Double), Z (Single) per point, the last
+    ''' point a (0, 0) separator with Z 2147483647: the readers keep a part's edges only when a
+    ''' separator follows it. With bTopology
     ''' the records are segments for clsTopology.createTopology instead: no header, Int32 id, Int32
     ''' count, X, Y (Double) and an Int16 type 0 per point. Returns the number of parts written.
     ''' </summary>
-    Friend Function WriteLineRecords(ByVal pFC As IFeatureClass, ByVal sFile As String, Optional ByVal bTopology As Boolean = False) As Integer
+    Friend Function WriteLineRecords(ByVal pFC As IFeatureClass, ByVal sFile As String, ByVal sh As EngineShift, Optional ByVal bTopology As Boolean = False) As Integer
         Dim n As Integer = 0
         Using bw As New BinaryWriter(File.Open(sFile, FileMode.Create))
             If Not bTopology Then
                 Dim pEnv As IEnvelope = CType(pFC, IGeoDataset).Extent
-                bw.Write(pEnv.XMin) : bw.Write(pEnv.YMin) : bw.Write(0.0F)
-                bw.Write(pEnv.XMax) : bw.Write(pEnv.YMax) : bw.Write(0.0F)
+                bw.Write(sh.Out(pEnv.XMin, 0)) : bw.Write(sh.Out(pEnv.YMin, 1)) : bw.Write(0.0F)
+                bw.Write(sh.Out(pEnv.XMax, 0)) : bw.Write(sh.Out(pEnv.YMax, 1)) : bw.Write(0.0F)
             End If
             For Each pF As IFeature In FeatureClassBuilder2.Features(pFC)
                 Dim pParts As IGeometryCollection = CType(pF.ShapeCopy, IGeometryCollection)
@@ -99,7 +144,7 @@ Module AppPaths
                     bw.Write(pPts.PointCount + If(bTopology, 0, 1))
                     For k As Integer = 0 To pPts.PointCount - 1
                         Dim pt As IPoint = pPts.Point(k)
-                        bw.Write(pt.X) : bw.Write(pt.Y)
+                        bw.Write(sh.Out(pt.X, 0)) : bw.Write(sh.Out(pt.Y, 1))
                         If bTopology Then bw.Write(CShort(0)) Else bw.Write(If(Double.IsNaN(pt.Z), 0.0F, CSng(pt.Z)))
                     Next
                     If Not bTopology Then bw.Write(0.0) : bw.Write(0.0) : bw.Write(CSng(2147483647))
@@ -112,9 +157,9 @@ Module AppPaths
     ''' <summary>
     ''' Reads the shape records the engine's exports write: an Int32 count N, then N X, Y pairs (Double)
     ''' where a (0, 0) pair ends a part. bIdHeader skips the Int32 that ExportMesh writes first.
-    ''' Returns each record as its parts, a part as its X, Y pairs.
+    ''' Returns each record as its parts, a part as its X, Y pairs moved back by sh.
     ''' </summary>
-    Friend Function ReadShapeRecords(ByVal sFile As String, Optional ByVal bIdHeader As Boolean = False) As List(Of List(Of List(Of Double())))
+    Friend Function ReadShapeRecords(ByVal sFile As String, ByVal sh As EngineShift, Optional ByVal bIdHeader As Boolean = False) As List(Of List(Of List(Of Double())))
         Dim recs As New List(Of List(Of List(Of Double())))
         Using br As New BinaryReader(File.OpenRead(sFile))
             If bIdHeader AndAlso br.BaseStream.Length >= 4 Then br.ReadInt32()
@@ -128,7 +173,7 @@ Module AppPaths
                         If part.Count > 0 Then parts.Add(part)
                         part = New List(Of Double())
                     Else
-                        part.Add(New Double() {x, y})
+                        part.Add(sh.Back(x, y))
                     End If
                 Next
                 If part.Count > 0 Then parts.Add(part)
@@ -140,9 +185,10 @@ Module AppPaths
 
     ''' <summary>
     ''' Reads clsTopology.createPolygons' file: an Int32 polygon count, then per polygon an Int32
-    ''' point count and X, Y (Double), type (Int16) per point, where a (0, 0, -1) point ends a ring.
+    ''' point count and X, Y (Double), type (Int16) per point, where a (0, 0, -1) point ends a ring;
+    ''' the X, Y moved back by sh.
     ''' </summary>
-    Friend Function ReadTopologyPolygons(ByVal sFile As String) As List(Of List(Of List(Of Double())))
+    Friend Function ReadTopologyPolygons(ByVal sFile As String, ByVal sh As EngineShift) As List(Of List(Of List(Of Double())))
         Dim recs As New List(Of List(Of List(Of Double())))
         Using br As New BinaryReader(File.OpenRead(sFile))
             Dim nPolys As Integer = br.ReadInt32()
@@ -156,7 +202,7 @@ Module AppPaths
                         If part.Count > 0 Then parts.Add(part)
                         part = New List(Of Double())
                     Else
-                        part.Add(New Double() {x, y})
+                        part.Add(sh.Back(x, y))
                     End If
                 Next
                 recs.Add(parts)
@@ -243,13 +289,13 @@ Module AppPaths
     End Function
 
     ''' <summary>
-    ''' Runs one engine job: exports pInFC to a temporary file (points with PointExporter, Z from
-    ''' sZField; otherwise line records, as topology segments when bTopology), runs fJob(input,
+    ''' Runs one engine job: exports pInFC to a temporary file, moved by sh (points with PointExporter,
+    ''' Z from sZField; otherwise line records, as topology segments when bTopology), runs fJob(input,
     ''' output) and returns its code. A failed export, a job code of 1000000 and above, or a run
     ''' that gives nothing (code 0: no region written; or an empty output file) leaves sMsg set to the
     ''' code and returns Nothing; otherwise the output file's name.
     ''' </summary>
-    Private Function RunJob(ByVal pInFC As IFeatureClass, ByVal fJob As Func(Of String, String, Integer), ByRef sMsg As String,
+    Private Function RunJob(ByVal pInFC As IFeatureClass, ByVal sh As EngineShift, ByVal fJob As Func(Of String, String, Integer), ByRef sMsg As String,
                             Optional ByVal bPoints As Boolean = False, Optional ByVal sZField As String = Nothing, Optional ByVal bTopology As Boolean = False) As String
         Dim sIn As String = Path.GetTempFileName()
         Dim sOut As String = Path.GetTempFileName()
@@ -258,9 +304,10 @@ Module AppPaths
             If bPoints Then
                 n = PointExporter.ETM_WritePointCoords(pInFC, sIn, If(sZField, ResourceLoader.GetString(65553)), Nothing, 0, c_MaxPoints, pInFC.AliasName, sMsg)
             Else
-                n = WriteLineRecords(pInFC, sIn, bTopology)
+                n = WriteLineRecords(pInFC, sIn, sh, bTopology)
             End If
             If n <= 0 Then Return Nothing
+            If bPoints Then MovePointRecords(sIn, sh)
             Dim nRet As Integer = fJob(sIn, sOut)
             If nRet >= 1000000 OrElse nRet = 0 OrElse New FileInfo(sOut).Length = 0 Then
                 sMsg = nRet.ToString()
@@ -300,9 +347,10 @@ Module AppPaths
                                  Optional ByVal bLines As Boolean = False, Optional ByVal bSmooth As Boolean = False) As IFeatureClass
         Try
             Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pInFC, Function(i, o) fJob(i, o, dFuzzy), sMsg, bPoints)
+            Dim sh As New EngineShift(pInFC)
+            Dim sOut As String = RunJob(pInFC, sh, Function(i, o) fJob(i, o, dFuzzy), sMsg, bPoints)
             If sOut Is Nothing Then Return Nothing
-            Dim recs = ReadShapeRecords(sOut, bIdHeader)
+            Dim recs = ReadShapeRecords(sOut, sh, bIdHeader)
             If bSmooth Then SmoothRecords(recs)
             Return WriteRecords(sOut, recs, sOutFName, SpatialRef(pInFC), bLines, dMinHole)
         Catch ex As Exception
@@ -327,13 +375,14 @@ Module AppPaths
                                   ByVal dFuzzy As Double, ByVal pLabelFC As IFeatureClass, ByRef sMsg As String) As IFeatureClass
         Try
             Dim sOut As String
+            Dim sh As New EngineShift(pInFC)
             If bCleanPolylines Then
-                sOut = RunJob(pInFC, Function(i, o) runTIN.tiBuildPolygonsN(i, o, dFuzzy, False, 0), sMsg)
+                sOut = RunJob(pInFC, sh, Function(i, o) runTIN.tiBuildPolygonsN(i, o, dFuzzy, False, 0), sMsg)
             Else
-                sOut = RunJob(pInFC, Function(i, o) runTIN.tiBuildPolygonsP(i, o, False, 0), sMsg, bTopology:=True)
+                sOut = RunJob(pInFC, sh, Function(i, o) runTIN.tiBuildPolygonsP(i, o, False, 0), sMsg, bTopology:=True)
             End If
             If sOut Is Nothing Then Return Nothing
-            Dim recs = If(bCleanPolylines, ReadShapeRecords(sOut), ReadTopologyPolygons(sOut))
+            Dim recs = If(bCleanPolylines, ReadShapeRecords(sOut, sh), ReadTopologyPolygons(sOut, sh))
             File.Delete(sOut)
             Dim pSR As ISpatialReference = SpatialRef(pInFC)
             Dim rows As New List(Of Object())
@@ -364,9 +413,10 @@ Module AppPaths
     Public Function BuildThiessen(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dBuffer As Double, ByVal bAttach As Boolean, ByRef sMsg As String) As IFeatureClass
         Try
             Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreateThiessen(i, o, dFuzzy, dBuffer, False, 0), sMsg, bPoints:=True)
+            Dim sh As New EngineShift(pInFC, Math.Abs(dBuffer))
+            Dim sOut As String = RunJob(pInFC, sh, Function(i, o) runTIN.tiCreateThiessen(i, o, dFuzzy, dBuffer, False, 0), sMsg, bPoints:=True)
             If sOut Is Nothing Then Return Nothing
-            Dim recs = ReadShapeRecords(sOut)
+            Dim recs = ReadShapeRecords(sOut, sh)
             File.Delete(sOut)
             Dim pSR As ISpatialReference = SpatialRef(pInFC)
             Dim pAttrFC As IFeatureClass = If(bAttach, pInFC, Nothing)
@@ -405,17 +455,18 @@ Module AppPaths
 #Region "Polygon Z TIN"
     ''' <summary>
     ''' Reads the triangles of a PolygonZ TIN file (Tin.WriteFile: 40-byte header, then per triangle
-    ''' three X, Y (Double), Z (Single)) into 3D polygons with their SLOPE and ASPECT (degrees) and the
-    ''' HILLSHADE (0-255) under a light from dAzimuth, dAltitude.
+    ''' three X, Y (Double), Z (Single), moved back by sh) into 3D polygons with their SLOPE and ASPECT
+    ''' (degrees) and the HILLSHADE (0-255) under a light from dAzimuth, dAltitude.
     ''' </summary>
-    Private Function WriteTriangles(ByVal sFile As String, ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal dAzimuth As Double, ByVal dAltitude As Double) As IFeatureClass
+    Private Function WriteTriangles(ByVal sFile As String, ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal dAzimuth As Double, ByVal dAltitude As Double, ByVal sh As EngineShift) As IFeatureClass
         Dim rows As New List(Of Object())
         Using br As New BinaryReader(File.OpenRead(sFile))
             br.BaseStream.Position = 40
             Do While br.BaseStream.Position + 60 <= br.BaseStream.Length
                 Dim p(2) As IPoint
                 For k As Integer = 0 To 2
-                    p(k) = FeatureClassBuilder2.NewPoint(br.ReadDouble(), br.ReadDouble(), br.ReadSingle())
+                    Dim c As Double() = sh.Back(br.ReadDouble(), br.ReadDouble())
+                    p(k) = FeatureClassBuilder2.NewPoint(c(0), c(1), br.ReadSingle())
                 Next
                 Dim pPolygon As IPolygon = New Polygon
                 CType(pPolygon, IZAware).ZAware = True
@@ -447,9 +498,10 @@ Module AppPaths
                                      ByVal dLightAzimuth As Double, ByVal dLightAltitude As Double, ByRef sErrMsg As String) As IFeatureClass
         Try
             Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCreatePolygonZTin(i, o, dFuzzy, False, 0), sErrMsg, bPoints:=True, sZField:=sElevationField)
+            Dim sh As New EngineShift(pInFC)
+            Dim sOut As String = RunJob(pInFC, sh, Function(i, o) runTIN.tiCreatePolygonZTin(i, o, dFuzzy, False, 0), sErrMsg, bPoints:=True, sZField:=sElevationField)
             If sOut Is Nothing Then Return Nothing
-            Return WriteTriangles(sOut, sOutFName, SpatialRef(pInFC), dLightAzimuth, dLightAltitude)
+            Return WriteTriangles(sOut, sOutFName, SpatialRef(pInFC), dLightAzimuth, dLightAltitude, sh)
         Catch ex As Exception
             sErrMsg = ex.Message
             Return Nothing
@@ -474,7 +526,7 @@ Module AppPaths
                 File.Delete(sOut)
                 Return Nothing
             End If
-            Return WriteTriangles(sOut, sOutFName, pSR, dLightAzimuth, dLightAltitude)
+            Return WriteTriangles(sOut, sOutFName, pSR, dLightAzimuth, dLightAltitude, New EngineShift())
         Catch ex As Exception
             sErrMsg = ex.Message
             Return Nothing
@@ -575,9 +627,10 @@ Module AppPaths
             Dim pSR As ISpatialReference = SpatialRef(pInFC)
             Dim pDenseFC As IFeatureClass = DenseCopy(pInFC, sDense, Function(g) dAggTol / 2)
             Dim dFuzzy As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pDenseFC, Function(i, o) runTIN.tiAggregatePolygons(i, o, dFuzzy, dAggTol, False, 0), sMsg)
+            Dim sh As New EngineShift(pDenseFC)
+            Dim sOut As String = RunJob(pDenseFC, sh, Function(i, o) runTIN.tiAggregatePolygons(i, o, dFuzzy, dAggTol, False, 0), sMsg)
             If sOut Is Nothing Then Return Nothing
-            Dim recs = ReadShapeRecords(sOut)
+            Dim recs = ReadShapeRecords(sOut, sh)
             File.Delete(sOut)
             Dim rows As New List(Of Object())
             For Each parts As List(Of List(Of Double())) In recs
@@ -609,10 +662,11 @@ Module AppPaths
     Public Function RemSlivers(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByRef sMsg As String) As IFeatureClass
         Try
             Dim dXYTol As Double = NativeMethods.XYTolerance(pInFC)
-            Dim sOut As String = RunJob(pInFC, Function(i, o) runTIN.tiCleanPolygonGaps(i, o, dXYTol, False, 0), sMsg)
+            Dim sh As New EngineShift(pInFC)
+            Dim sOut As String = RunJob(pInFC, sh, Function(i, o) runTIN.tiCleanPolygonGaps(i, o, dXYTol, False, 0), sMsg)
             ' No region (sMsg "0"): the polygons enclose no gap, and stay as they are.
             If sOut Is Nothing AndAlso sMsg <> "0" Then Return Nothing
-            Dim recs = If(sOut Is Nothing, New List(Of List(Of List(Of Double()))), ReadShapeRecords(sOut, True))
+            Dim recs = If(sOut Is Nothing, New List(Of List(Of List(Of Double()))), ReadShapeRecords(sOut, sh, True))
             If sOut IsNot Nothing Then File.Delete(sOut)
             Dim gaps As List(Of IGeometry) = recs.Select(Function(parts) CType(PolygonOfParts(parts, SpatialRef(pInFC)), IGeometry)).Where(Function(g) g IsNot Nothing AndAlso CType(g, ITopologicalOperator).Buffer(-dFuzzy / 2).IsEmpty).ToList()
             Return PolygonGeneralizer.Absorb(pInFC, sOutFName, Function(f) False, gaps, "LONGEST")

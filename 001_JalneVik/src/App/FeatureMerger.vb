@@ -157,8 +157,9 @@ Friend Module FeatureMerger
     End Function
 
     ''' <summary>
-    ''' Clean gaps: every gap between the polygons (a hole of their union) of an area up to dTol
-    ''' (any area when dTol is 0 or less) is merged into the polygon it shares the longest border with.
+    ''' Clean gaps: every gap between the polygons (a hole of their union) that closes at the width
+    ''' dTol (none of it is dTol wide; any gap when dTol is 0 or less) is merged into the polygon it
+    ''' shares the longest border with.
     ''' </summary>
     Public Function getCleanGapsfClassOnly(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Dim pAll As IGeometry = GeometryHelper.UnionAll(GeometryHelper.FeatureList(pInFC).Select(Function(f) f.ShapeCopy))
@@ -169,7 +170,7 @@ Friend Module FeatureMerger
             Dim pRing As IRing = CType(pColl.Geometry(i), IRing)
             If pRing.IsExterior Then Continue For
             Dim pGap As IGeometry = FeatureClassBuilder2.Rebuild(FeatureClassBuilder2.Vertices(pRing), esriGeometryType.esriGeometryPolygon)
-            If pGap IsNot Nothing AndAlso (dTol <= 0 OrElse Math.Abs(CType(pGap, IArea).Area) <= dTol) Then gaps.Add(pGap)
+            If pGap IsNot Nothing AndAlso (dTol <= 0 OrElse CType(pGap, ITopologicalOperator).Buffer(-dTol / 2).IsEmpty) Then gaps.Add(pGap)
         Next
         Return PolygonGeneralizer.Absorb(pInFC, sOutFName, Function(f) False, gaps, "LONGEST")
     End Function

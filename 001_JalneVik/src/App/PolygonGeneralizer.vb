@@ -136,8 +136,9 @@ Friend Module PolygonGeneralizer
 
     ''' <summary>
     ''' Merges the selected features and the extra pieces each into a neighbour of the other
-    ''' features: the one it shares the longest border with, the largest one ("LAGEST",
-    ''' "LARGEST"), or one with its value of field sSameField; "DELETE" drops them. A piece
+    ''' features: the one it shares the longest border with (any other mode, as "LONGEST" and
+    ''' "LEAST_THICKNESS"), the largest one ("LAGEST", "LARGEST"), or one with its value of field
+    ''' sSameField; "DELETE" drops them. A piece
     ''' without a neighbour stays as it is (an extra piece is dropped).
     ''' </summary>
     Friend Function Absorb(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bSelected As Func(Of IFeature, Boolean), ByVal extra As IEnumerable(Of IGeometry), ByVal sMode As String, Optional ByVal sSameField As String = "") As IFeatureClass
@@ -188,9 +189,18 @@ Friend Module PolygonGeneralizer
         Dim sel As Func(Of IFeature, Boolean) = Function(f) If(sSelType = "IDENTIFY", ids.Contains(f.OID), If(sSelType = "SELECT_BY_CIRCULARITY", Circularity(f.Shape) < dQty, Math.Abs(CType(f.Shape, IArea).Area) < dQty))
         Return Absorb(pInFC, sOutFName, sel, {}, sMode, If(UCase(If(sMode, "")) = "BY_FIELD", sField, ""))
     End Function
+    ''' <summary>
+    ''' The tool's and API's eliminate: the selection ids 58274, 58255 (else the expression) and the
+    ''' merge ids 58364, 58381, 58394, 58409, 58424 taken as the wizard's modes in the order of its
+    ''' page (as its selection options follow 58242, 58255, 58274): LEAST_THICKNESS, LARGEST, LONGEST,
+    ''' DELETE, BY_FIELD (with the join field).
+    ''' </summary>
     Public Function Eliminate(ByVal vIn As Object, ByVal sOutFName As String, ByVal sSelection As Object, ByVal dRatio As Object, ByVal sMethod As Object, ByVal sExpression As Object, ByVal sJoinField As Object) As IFeatureClass
         Dim sExpr As String = CStr(If(sExpression, "")), sJoin As String = CStr(If(sJoinField, "")), sSel As String = CStr(If(sSelection, ""))
-        Return EliminateSliverPolygons(GeometryHelper.AsClass(vIn), sOutFName, If(sSel = ResourceLoader.GetString(58274), "SELECT_BY_CIRCULARITY", If(sSel = ResourceLoader.GetString(58255), "SELECT_BY_AREA", "IDENTIFY")), GeometryHelper.Num(dRatio), If(sJoin <> "", "BY_FIELD", CStr(If(sMethod, ""))), sExpr, sJoin)
+        Dim sM As String = CStr(If(sMethod, ""))
+        Dim k As Integer = Array.FindIndex({58364, 58381, 58394, 58409, 58424}, Function(n) ResourceLoader.GetString(n) = sM)
+        If k >= 0 Then sM = {"LEAST_THICKNESS", "LARGEST", "LONGEST", "DELETE", "BY_FIELD"}(k)
+        Return EliminateSliverPolygons(GeometryHelper.AsClass(vIn), sOutFName, If(sSel = ResourceLoader.GetString(58274), "SELECT_BY_CIRCULARITY", If(sSel = ResourceLoader.GetString(58255), "SELECT_BY_AREA", "IDENTIFY")), GeometryHelper.Num(dRatio), sM, sExpr, sJoin)
     End Function
 #End Region
 
