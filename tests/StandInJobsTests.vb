@@ -161,6 +161,83 @@ Public Class StandInJobsTests
     End Sub
 
     <Fact>
+    Public Sub DissolvePolygonsToolTakesAStatisticRowAndItsBuilderWritesIt()
+        Dim pIn As IFeatureClass = MakeClass(Out("lots"), Pg, "NAME:S,VAL:D", False, Row({0, 0, 0, 10, 10, 10, 10, 0, 0, 0}, "a", 2.5), Row({10, 0, 10, 10, 20, 10, 20, 0, 10, 0}, "a", 4.0))
+        Dim tool As IGPFunction = New JalneVik.LORBEVANDissolvePolygons
+        Dim params As IArray = tool.ParameterInfo
+        Dim vals As String() = {Out("lots"), Out("lots_d"), "NAME", "VAL " & ResourceLoader.GetString(114720)}
+        For i = 0 To 3 : CType(params.Element(i), IGPParameter).Value.SetAsText(vals(i)) : Next
+        Dim validated As IGPMessages = tool.Validate(params, True, New GPEnvironmentManager)
+        Assert.DoesNotContain(Enumerable.Range(0, validated.Count), Function(i) validated.GetMessage(i).IsError)
+        ' Behind the key check: the builder Execute calls, each editable field's default with the row's statistic.
+        Dim stats = Enumerable.Range(0, pIn.Fields.FieldCount).Select(Function(i) pIn.Fields.Field(i)).Where(Function(f) f.Editable).ToDictionary(Function(f) f.Name, Function(f) ResourceLoader.GetString(58231))
+        stats("VAL") = CType(CType(params.Element(3), IGPParameter).Value, IGPValueTable).GetValue(0, 1).GetAsText()
+        Assert.Equal(6.5, CDbl(Val(Feats(PolygonGeneralizer.DissolveFeatureClass(pIn, Out("lots_d"), New List(Of String) From {"NAME"}, stats)).Single(), "VAL")))
+        ' RedefineFields' row (field, new name, length, scale) passes its columns' domains as well.
+        tool = New JalneVik.LORBEVANRedefineFields
+        params = tool.ParameterInfo
+        vals = {Out("lots"), Out("lots_r"), "VAL VAL2 12 3"}
+        For i = 0 To 2 : CType(params.Element(i), IGPParameter).Value.SetAsText(vals(i)) : Next
+        validated = tool.Validate(params, True, New GPEnvironmentManager)
+        Assert.DoesNotContain(Enumerable.Range(0, validated.Count), Function(i) validated.GetMessage(i).IsError)
+    End Sub
+
+    ''' <summary>Raises a control's event as a click on it does.</summary>
+    Private Shared Sub Raise(ByVal c As Control, ByVal sMethod As String, ByVal e As EventArgs)
+        c.GetType().GetMethod(sMethod, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance, Nothing, {e.GetType()}, Nothing).Invoke(c, {e})
+    End Sub
+
+    <Fact>
+    Public Sub PolygonWizardsListPolygonLayersAndDissolveWritesTheRulesPicked()
+        Dim app As New AppRef
+        AppContext.MxApplication = app
+        Dim pMap As IMap = CType(app.Document, IMxDocument).FocusMap
+        pMap.AddLayer(New FeatureLayer With {.Name = "lots", .FeatureClass = MakeClass(Out("lots"), Pg, "NAME:S,VAL:D,K:I,T:S", False, Row({0, 0, 0, 10, 10, 10, 10, 0, 0, 0}, "a", 2.5, 3, "x"), Row({10, 0, 10, 10, 20, 10, 20, 0, 10, 0}, "a", 4.0, 7, "y"))})
+        pMap.AddLayer(New FeatureLayer With {.Name = "roads", .FeatureClass = MakeClass(Out("roads"), Ln, "NAME:S", False, Row({0, 0, 100, 0}, "r"))})
+        ' PolygonToMaxInscribed's wizard lists the polygon layers alone.
+        Using wiz As New JalneVik.PolygonToMaxInscribedWizard
+            Assert.Equal({"lots"}, wiz.cmbLay.Items.Cast(Of Object)().Select(Function(o) o.ToString()))
+        End Using
+        Dim info As New AppContext.DatasetNameInfo
+        Assert.True(AppContext.SetDatasetName(Out("lots_w"), info))
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                        f.Close()
+                                    Next
+                                End Sub
+        answer.Start()
+        Try
+            Using wiz As New JalneVik.DissolvePolygonsWizard
+                wiz.Show()
+                ' The output as the output button's dialog fills it.
+                GetType(JalneVik.DissolvePolygonsWizard).GetField("m_template", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
+                wiz.txtResult.Text = info.fullName
+                wiz.cmbLay.SelectedItem = "lots"
+                wiz.Wizard1.cmdNext.PerformClick()
+                wiz.lst1.SelectedItem = "NAME"
+                wiz.cmd0.PerformClick()
+                wiz.Wizard1.cmdNext.PerformClick()
+                ' Rows VAL, K, T: the largest VAL, the smallest K; text has its own rules.
+                Dim lists As New List(Of String)
+                For Each pick In {(0, 2), (1, 1), (2, 0)}
+                    Raise(wiz.pFlexGrid, "OnCellClick", New DataGridViewCellEventArgs(1, pick.Item1))
+                    lists.Add(String.Join(",", wiz.lstOptions.Items.Cast(Of Object)()))
+                    wiz.lstOptions.SelectedIndex = pick.Item2
+                    Raise(wiz.lstOptions, "OnClick", EventArgs.Empty)
+                Next
+                Dim sNumeric As String = "Datestamp," & ResourceLoader.ane(114705) & "," & ResourceLoader.ane(114690)
+                Assert.Equal({sNumeric, sNumeric, "ObjectID," & ResourceLoader.ane(114681)}, lists)
+                wiz.Wizard1.cmdFinish.PerformClick()
+            End Using
+        Finally
+            answer.Stop()
+        End Try
+        Dim f1 As IFeature = Feats(OpenClass("lots_w")).Single()
+        Assert.Equal({4.0, 3.0}, {CDbl(Val(f1, "VAL")), CDbl(Val(f1, "K"))})
+    End Sub
+
+    <Fact>
     Public Sub AttributeAndSpatialIndexToolsLeaveIndexesTheClassLists()
         MakeClass(Out("wells"), Pt, "NUM:I", False, Row({1, 1}, 7), Row({2, 3}, 8))
         Assert.Equal("Succeeded.", RunTool("AttributeIndex", Out("wells"), "NUM", "false", "true"))

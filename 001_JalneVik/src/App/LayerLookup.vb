@@ -146,12 +146,15 @@ Module LayerLookup
         End Select
     End Function
 
-    ''' <summary>The dissolve wizard's kind of a field: "ID" for the object id, "DATE" for a date, else its basic type.</summary>
+    ''' <summary>
+    ''' The dissolve wizard's kind of a field, which picks its rule list: "DATE" (smallest, largest)
+    ''' for a number or a date, "ID" (last) for text or the object id, else its basic type.
+    ''' </summary>
     Public Function Layer_Field_Type(ByVal sLayer As String, ByVal sField As String) As String
         Dim pField As IField = LayerField(sLayer, sField)
         If pField Is Nothing Then Return ""
-        If pField.Type = esriFieldType.esriFieldTypeOID Then Return "ID"
-        If pField.Type = esriFieldType.esriFieldTypeDate Then Return "DATE"
+        If pField.Type = esriFieldType.esriFieldTypeOID OrElse pField.Type = esriFieldType.esriFieldTypeString Then Return "ID"
+        If pField.Type <= esriFieldType.esriFieldTypeDate Then Return "DATE"
         Return getcorrespondingBasicFieldType(sLayer, sField)
     End Function
 #End Region
@@ -387,8 +390,9 @@ Module LayerLookup
     Public Function GetLayerCollection(ByVal kind As Object) As Collection
         Return GetLayerNames(kind)
     End Function
+    ''' <summary>The polygon layers' names, whatever the kind (its caller passes a hidden text).</summary>
     Public Function getPolyLayColl(ByVal kind As Object) As Collection
-        Return GetLayerNames(kind)
+        Return GetLayerNames(esriGeometryType.esriGeometryPolygon)
     End Function
     Public Function GetLayersFromCurrentView(ByVal kind As Object) As Collection
         Return GetLayerNames(kind)

@@ -230,6 +230,11 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Return _rows.Count
             End Get
         End Property
+        Friend ReadOnly Property ColumnCount As Integer
+            Get
+                Return _types.Count
+            End Get
+        End Property
         Public Function GetValue(record As Integer, field As Integer) As IGPValue Implements IGPValueTable.GetValue
             Return _rows(record)(field)
         End Function

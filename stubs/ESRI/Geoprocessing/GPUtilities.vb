@@ -122,17 +122,31 @@ Namespace ESRI.ArcGIS.Geoprocessing
         Inherits IGPDomain
         Sub AddDomain(domain As IGPDomain)
     End Interface
-    ''' <summary>Values that every domain added accepts.</summary>
+    ''' <summary>The domains of a value table's columns, one a column in order (Nothing: any value); a value that is no table, every domain.</summary>
     Public Class GPCompositeDomain
         Implements IGPCompositeDomain
         Private ReadOnly _domains As New List(Of IGPDomain)
         Public Sub AddDomain(domain As IGPDomain) Implements IGPCompositeDomain.AddDomain
-            If domain IsNot Nothing Then _domains.Add(domain)
+            _domains.Add(domain)
         End Sub
         Public Function MemberOf(value As IGPValue) As IGPMessage Implements IGPDomain.MemberOf
-            For Each d In _domains
-                Dim m = d.MemberOf(value)
-                If m.IsError Then Return m
+            Return MemberOfFields(value, Nothing)
+        End Function
+        ''' <summary>Checks each row's cells against their column's domain; a field domain checks a filled cell against fields, when given (InternalValidate passes the dependency's).</summary>
+        Friend Function MemberOfFields(value As IGPValue, fields As IFields) As IGPMessage
+            Dim table = TryCast(value, GPValueTable)
+            Dim rows = If(table Is Nothing, {_domains.Select(Function(d) value).ToArray},
+                          Enumerable.Range(0, table.RecordCount).Select(Function(r) Enumerable.Range(0, Math.Min(_domains.Count, table.ColumnCount)).Select(Function(c) table.GetValue(r, c)).ToArray))
+            For Each cells In rows
+                For c = 0 To cells.Length - 1
+                    Dim m As IGPMessage = New GPMessage
+                    If TypeOf _domains(c) Is GPFieldDomain Then
+                        If fields IsNot Nothing AndAlso Not cells(c).IsEmpty Then m = CType(_domains(c), GPFieldDomain).MemberOfFields(cells(c), fields)
+                    ElseIf _domains(c) IsNot Nothing Then
+                        m = _domains(c).MemberOf(cells(c))
+                    End If
+                    If m.IsError Then Return m
+                Next
             Next
             Return New GPMessage
         End Function
@@ -318,6 +332,9 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 ElseIf TypeOf domain Is GPFieldDomain Then
                     Dim fc = DependencyFeatureClass(param, values)
                     If fc IsNot Nothing Then msg = CType(domain, GPFieldDomain).MemberOfFields(value, fc.Fields)
+                ElseIf TypeOf domain Is GPCompositeDomain Then
+                    Dim fc = DependencyFeatureClass(param, values)
+                    msg = CType(domain, GPCompositeDomain).MemberOfFields(value, If(fc Is Nothing, Nothing, fc.Fields))
                 ElseIf domain IsNot Nothing Then
                     msg = domain.MemberOf(value)
                 End If
