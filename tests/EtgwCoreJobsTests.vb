@@ -469,7 +469,7 @@ Public Class EtgwCoreJobsTests
         Assert.Equal(8.0, g.Sum(Function(x) Area(x)), 6)
         Assert.Equal(8, Feats(FeatureClassFactory.VectorGridExtent(Out("gridp"), pEnv, New UnknownCoordinateSystem, "Points", 1, 1)).Count)
         Dim t As List(Of IFeature) = Feats(FeatureClassFactory.CreateTilesFCFromExtent(Out("tiles"), pEnv, New UnknownCoordinateSystem, ResourceLoader.sFunName(60875), ResourceLoader.sFunName(59712), 1, ResourceLoader.sFunName(57645)))
-        Assert.True(t.Count >= 8 AndAlso t.All(Function(x) Math.Abs(Area(x) - 1) < 0.000001))
+        Assert.True(t.Count >= 8 AndAlso t.All(Function(x) Math.Abs(Area(x) - 1.5 * Math.Sqrt(3)) < 0.000001))
         Assert.True(t.Sum(Function(x) Area(x)) >= 8)
         Assert.All(Feats(FeatureClassFactory.CreateTilesFCFromExtent(Out("tilesa"), pEnv, New UnknownCoordinateSystem, ResourceLoader.sFunName(60875), ResourceLoader.sFunName(61018), 4, ResourceLoader.sFunName(57685))), Sub(x) Assert.Equal(4.0, Area(x), 6))
         Dim pIn As IFeatureClass = Make("upp", Pg, "NAME:S", False, Row({0, 0, 0, 10, 10, 10, 10, 0}, "a"))
