@@ -94,10 +94,39 @@ Public Class ConversionJobsTests
         Dim pSq As IFeatureClass = MakeClass(Out("sq"), Pg, "NAME:S", False, Row({0, 0, 0, 10, 10, 10, 10, 0}, "a"), Row({20, 0, 20, 10, 30, 10, 30, 0}, "b"))
         Dim area = Function(pFC As IFeatureClass) Feats(pFC).Select(Function(f) Math.Round(Math.Abs(CType(f.Shape, IArea).Area), 6)).ToArray()
         Assert.Equal({225.0, 225.0}, area(FeatureClassBuilder2.CreateOutput(pSq, Out("env"), "Polygon", ResourceLoader.GetString(55572), "GEODESIC", 50)))
-        Assert.Equal({225.0, 225.0}, area(FeatureClassBuilder2.CreateOutput(pSq, Out("eh"), "Polygon", "PolysToEH", "GEODESIC", 50)))
+        ' The hull modes show no expand box: the 50 it holds grows nothing there.
+        Assert.Equal({100.0, 100.0}, area(FeatureClassBuilder2.CreateOutput(pSq, Out("eh"), "Polygon", "PolysToEH", "GEODESIC", 50)))
+        Assert.Equal({50.0}, area(FeatureClassBuilder2.CreateOutput(Lines("hl"), Out("hull50"), "Polygon", ResourceLoader.GetString(55559), "GEODESIC", 50)))
         Dim pPts As IFeatureClass = MakeClass(Out("pts"), Pt, "NAME:S", False, Row({5, 5}, "p"))
         Assert.Equal({4.0}, area(FeatureClassBuilder2.CreateOutput(pPts, Out("pts_pg"), "Polygon", "PtsToPolys", "PLANAR", 2)))
         Assert.Equal(1, Feats(FeatureClassBuilder2.AddFeatureClassWithSpatialIndex(Lines("hull"), Out("hull_pg"), "POLYGON", "0", "True", 0.0)).Count)
+    End Sub
+
+    <Fact>
+    Public Sub DirectionLinesAndPiesTakeTheCallersDirectionTypesAndUnits()
+        Dim pIn As IFeatureClass = MakeClass(Out("dd"), Pt, "DIR:D,DIST:D,ANG:D,Q:S", False, Row({0, 0}, 1.0, 10.0, 0.5, "S 30 W"))
+        Dim tip = Function(pFC As IFeatureClass) Feats(pFC).Select(Function(f) Math.Round(CType(f.Shape, IPolyline).ToPoint.X, 3) & " " & Math.Round(CType(f.Shape, IPolyline).ToPoint.Y, 3)).Single()
+        Dim tool = Function(sName As String, sDir As String, iType As Integer, iUnit As Integer) tip(FeatureClassBuilder2.CreateLinesFromPointDirDist(pIn, Out(sName), "DIST", sDir, ResourceLoader.GetString(iType), ResourceLoader.GetString(iUnit)))
+        Assert.Equal("9.998 0.175", tool("polar", "DIR", 63267, 8149))
+        Assert.Equal("8.415 5.403", tool("rad", "DIR", 63743, 63353))
+        Assert.Equal("-5 -8.66", tool("quad", "Q", 63797, 63309))
+        Assert.Equal("5.403 8.415", tip(FeatureClassBuilder2.calcu4points2LinesDirDist(pIn, Out("wiz"), "DIST", "DIR", "Polar", "RAD")))
+        Dim pPie As IArea = CType(Feats(FeatureClassBuilder2.PointTableToPointFromZAFPRUs(pIn, Out("pie"), "DIR", "ANG", "DIST", ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Meters, ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Radians)).Single().Shape, IArea)
+        Assert.Equal(25.0, Math.Abs(pPie.Area), 0)
+        Assert.True(pPie.Centroid.X > pPie.Centroid.Y)
+    End Sub
+
+    <Fact>
+    Public Sub MultipointsToPointsToolGivesAPointAVertex()
+        Dim pIn As IFeatureClass = MakeClass(Out("mp2"), MPt, "NAME:S", False, Row({0, 0, 0, 10, 10, 10}, "a"), Row({20, 0, 30, 0}, "b"))
+        Assert.Equal({"0 0", "0 10", "10 10", "20 0", "30 0"}, XY(FeatureClassBuilder2.CreateFeatureClass(pIn, Out("mp2_pt"), ResourceLoader.GetString(54199), False)))
+    End Sub
+
+    <Fact>
+    Public Sub PointToPolylineToolGroupsByAllItsColumnsAndSorts()
+        Dim pIn As IFeatureClass = MakeClass(Out("grp"), Pt, "GRP:I,ID:I,S:D", False, Row({0, 0}, 1, 1, 2.0), Row({5, 5}, 1, 2, 1.0), Row({1, 0}, 1, 1, 1.0), Row({6, 5}, 1, 2, 2.0))
+        Dim pOut As List(Of IFeature) = Feats(FeatureClassBuilder2.PointToLine(pIn, Out("grp_ln"), "GRP", "", ResourceLoader.GetString(9338), "ID", "", "S"))
+        Assert.Equal({"1 0 0 0", "5 5 6 5"}, pOut.Select(Function(f) String.Join(" ", FeatureClassBuilder2.Vertices(f.Shape).Select(Function(p) p.X & " " & p.Y))).ToArray())
     End Sub
 
     ''' <summary>The names the declared fields get when added to a shapefile, in order.</summary>

@@ -157,6 +157,12 @@ Friend Module FeatureClassBuilder2
         Return CDbl(pFeature.Value(i))
     End Function
 
+    ''' <summary>The value of field sField of a feature, or sField itself when the feature has no such field.</summary>
+    Friend Function FieldOr(ByVal pFeature As IFeature, ByVal sField As Object) As Object
+        Dim i As Integer = If(TypeOf sField Is String AndAlso CStr(sField) <> "", pFeature.Fields.FindField(CStr(sField)), -1)
+        Return If(i < 0, sField, pFeature.Value(i))
+    End Function
+
     ''' <summary>The vertices of a shape (a point is its own vertex).</summary>
     Friend Function Vertices(ByVal pShape As IGeometry) As List(Of IPoint)
         Dim pts As New List(Of IPoint)
@@ -238,8 +244,11 @@ Friend Module FeatureClassBuilder2
     ''' <summary>
     ''' The FeaturesTo* jobs: a polygon of shape kind sKind (see ShapeOfKind) for every input
     ''' feature, with its attributes. Without a known kind the features are copied as they are.
+    ''' The multipoints to points tool passes its keep-Z/M flag as sKind: a point a vertex, as
+    ''' MultipointToPointsExec makes them.
     ''' </summary>
     Public Function CreateFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, Optional ByVal sKind As Object = "", Optional ByVal sShapeField As String = "", Optional ByVal dDist As Double = 0) As IFeatureClass
+        If TypeOf sKind Is Boolean Then Return MultipointToPointsExec(pInFC, sOutFName, sOIDName, CBool(sKind))
         Dim sK As String = If(TypeOf sKind Is String, CStr(sKind), "")
         If ShapeKinds.Contains(sK) Then
             Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(g) New IGeometry() {ShapeOfKind(g, sK, dDist)})
@@ -523,8 +532,9 @@ Friend Module FeatureClassBuilder2
 
     ''' <summary>
     ''' The FeaturesToEH wizard: for every feature a polygon of shape kind sKind (see ShapeOfKind;
-    ''' "PolysToEH" the convex hull) grown by dExpand percent of its size around the centre of its
-    ''' extent; for "PtsToPolys" a square of side dExpand around every point.
+    ''' "PolysToEH" the convex hull); an envelope (55572, the one kind whose expand box the wizard
+    ''' shows) grown by dExpand percent of its size around the centre of its extent; for
+    ''' "PtsToPolys" a square of side dExpand around every point.
     ''' </summary>
     Public Function CreateOutput(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As Object, ByVal sKind As Object, ByVal sOrient As Object, ByVal dExpand As Double) As IFeatureClass
         Dim sK As String = If(TypeOf sKind Is String, CStr(sKind), "")
@@ -533,7 +543,7 @@ Friend Module FeatureClassBuilder2
         End If
         If sK = "PolysToEH" Then sK = ResourceLoader.GetString(55559)
         If Not ShapeKinds.Contains(sK) Then Return Nothing
-        Dim f As Double = 1 + dExpand / 100
+        Dim f As Double = 1 + If(sK = ResourceLoader.GetString(55572), dExpand / 100, 0)
         Return TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(g)
                                                                                              Dim pPoly As IGeometry = ShapeOfKind(g, sK, 0)
                                                                                              If pPoly Is Nothing Then Return New IGeometry() {}
@@ -557,22 +567,23 @@ Friend Module FeatureClassBuilder2
 #Region "Points to lines, polygons and multipoints"
     ''' <summary>
     ''' Joins the points of pInFC into one shape of type vType (polyline, polygon or multipoint,
-    ''' see FieldHelper.ParseGeometryType) for each value of sIdField (all points when no such
-    ''' field), in the order of sOrderField (else as stored), with Z from sZField and M from sMField.
-    ''' Each shape gets the ID value in field ID.
+    ''' see FieldHelper.ParseGeometryType) for each value of sIdField, or each combination of
+    ''' values when sIdField is an array of field names (all points when no such field), in the
+    ''' order of sOrderField, then of sSortField (else as stored), with Z from sZField and M from
+    ''' sMField. Each shape gets the ID value (the values joined by commas) in field ID.
     ''' </summary>
-    Friend Function PointsToShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, Optional ByVal sZField As Object = Nothing, Optional ByVal sMField As Object = Nothing) As IFeatureClass
+    Friend Function PointsToShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, Optional ByVal sZField As Object = Nothing, Optional ByVal sMField As Object = Nothing, Optional ByVal sSortField As Object = Nothing) As IFeatureClass
         If pInFC Is Nothing Then Return Nothing
         Dim eType As esriGeometryType = FieldHelper.ParseGeometryType(If(vType, ""))
         If eType = esriGeometryType.esriGeometryNull OrElse eType = esriGeometryType.esriGeometryPoint Then eType = esriGeometryType.esriGeometryPolyline
-        Dim iId As Integer = If(TypeOf sIdField Is String AndAlso CStr(sIdField) <> "", pInFC.FindField(CStr(sIdField)), -1)
+        Dim ids As Integer() = If(TypeOf sIdField Is Object(), CType(sIdField, Object()), {sIdField}).Select(Function(x) If(TypeOf x Is String AndAlso CStr(x) <> "", pInFC.FindField(CStr(x)), -1)).Where(Function(i) i >= 0).ToArray()
         Dim bZ As Boolean = TypeOf sZField Is String AndAlso pInFC.FindField(CStr(sZField)) >= 0
         Dim bM As Boolean = TypeOf sMField Is String AndAlso pInFC.FindField(CStr(sMField)) >= 0
         Dim groups = From f In Features(pInFC)
                      Let p As IPoint = CType(f.ShapeCopy, IPoint)
-                     Select Key = If(iId < 0, "", CStr(If(IsDBNull(f.Value(iId)), "", f.Value(iId)))), Order = NumberOr(f, sOrderField, f.OID), Pt = NewPoint(p.X, p.Y, If(bZ, NumberOr(f, sZField, 0), Double.NaN)), M = NumberOr(f, sMField, 0)
+                     Select Key = String.Join(",", ids.Select(Function(i) CStr(If(IsDBNull(f.Value(i)), "", f.Value(i))))), Order = NumberOr(f, sOrderField, 0), SortN = NumberOr(f, sSortField, 0), SortS = Convert.ToString(FieldOr(f, sSortField)), Pt = NewPoint(p.X, p.Y, If(bZ, NumberOr(f, sZField, 0), Double.NaN)), M = NumberOr(f, sMField, 0)
                      Group By Key Into Members = Group
-        Return WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "ID:S", groups.Select(Function(gr) New Object() {Rebuild(gr.Members.OrderBy(Function(x) x.Order).Select(Function(x)
+        Return WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "ID:S", groups.Select(Function(gr) New Object() {Rebuild(gr.Members.OrderBy(Function(x) x.Order).ThenBy(Function(x) x.SortN).ThenBy(Function(x) x.SortS).Select(Function(x)
                                                                                                                                                                                                               If bM Then
                                                                                                                                                                                                                   CType(x.Pt, IMAware).MAware = True
                                                                                                                                                                                                                   x.Pt.M = x.M
@@ -588,7 +599,7 @@ Friend Module FeatureClassBuilder2
         Return PointsToShapes(pInFC, sOutFName, sIdField, sOrderField, esriGeometryType.esriGeometryPolyline, sZField, sMField)
     End Function
     Public Function PointToLine(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, ByVal sGroupField As Object, ByVal sField2 As Object, ByVal pSort As Object) As IFeatureClass
-        Return PointsToShapes(pInFC, sOutFName, sIdField, sOrderField, vType)
+        Return PointsToShapes(pInFC, sOutFName, New Object() {sIdField, sGroupField, sField2}, sOrderField, vType, Nothing, Nothing, pSort)
     End Function
     Public Function PointToMultiPoint(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sZField As Object, ByVal vType As Object, ByVal sXField As Object, ByVal sYField As Object, ByVal sSortField As Object) As IFeatureClass
         Return PointsToShapes(pInFC, sOutFName, sIdField, sSortField, vType, sZField)
@@ -600,28 +611,48 @@ Friend Module FeatureClassBuilder2
 
 #Region "Lines, pies and inverses from directions and distances"
     ''' <summary>
-    ''' A direction in arithmetic radians from a value in the callers' units: radians or grads when
-    ''' sUnits says so (else degrees); an azimuth (from north, clockwise) unless sType says
-    ''' arithmetic ("arith") or polar.
+    ''' A direction in arithmetic radians from a value v (a number, or a text such as "12-30-15" or
+    ''' "N 45 E") of the callers' type and units. sType: an azimuth from north (the default; the
+    ''' tool's 63743, the wizard's "Azimuth" and "Grid"), from south (63770), polar, counterclockwise
+    ''' from east (63267, "Polar") or a quadrant bearing (63797, "Cardinal With Sign"). sUnits:
+    ''' degrees (the default), degrees minutes seconds (63830, 63309: packed DDD.MMSS or a text of
+    ''' two or three numbers), grads (63336, "GRAD", the wizard's GONS "ABSOLUTE CARTESIAN", the pie
+    ''' tool's two grad units), radians (63353, "RAD", the pie tool's) or mils ("MILS").
     ''' </summary>
-    Friend Function ToRadians(ByVal dValue As Double, ByVal sType As Object, ByVal sUnits As Object) As Double
-        Dim u As String = CStr(If(sUnits, "")).ToLowerInvariant(), t As String = CStr(If(sType, "")).ToLowerInvariant()
-        Dim r As Double = If(u.Contains("grad") OrElse u.Contains("gon"), dValue * Math.PI / 200, If(u.Contains("rad"), dValue, dValue * Math.PI / 180))
-        Return If(t.Contains("arith") OrElse t.Contains("polar"), r, Math.PI / 2 - r)
+    Friend Function ToRadians(ByVal v As Object, ByVal sType As Object, ByVal sUnits As Object) As Double
+        Dim u As String = CStr(If(sUnits, "")), t As String = CStr(If(sType, "")), inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
+        Dim s As String = Convert.ToString(v, inv).Trim().ToUpperInvariant()
+        Dim parts As Double() = Text.RegularExpressions.Regex.Matches(s, "\d+(\.\d+)?").Cast(Of Text.RegularExpressions.Match)().Select(Function(m) Double.Parse(m.Value, inv)).ToArray()
+        Dim d As Double = If(IsNumeric(v), CDbl(v), If(parts.Length > 0, parts(0), 0))
+        If u = ResourceLoader.GetString(63830) OrElse u = ResourceLoader.GetString(63309) Then
+            Dim r As Double = (Math.Abs(d) - Math.Floor(Math.Abs(d))) * 100
+            d = If(parts.Length > 1 AndAlso Not IsNumeric(v), parts(0) + parts(1) / 60 + If(parts.Length > 2, parts(2) / 3600, 0), Math.Floor(Math.Abs(d)) + Math.Floor(r) / 60 + (r - Math.Floor(r)) * 100 / 3600) * If(s.StartsWith("-"), -1, 1)
+        ElseIf {"RAD", ResourceLoader.GetString(63353), ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Radians}.Contains(u) Then
+            d *= 180 / Math.PI
+        ElseIf {"GRAD", "ABSOLUTE CARTESIAN", ResourceLoader.GetString(63336), ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Gradians, ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Grads_400}.Contains(u) Then
+            d *= 0.9
+        ElseIf u = "MILS" Then
+            d *= 360 / 6400
+        End If
+        If t = "Polar" OrElse t = ResourceLoader.GetString(63267) Then Return d * Math.PI / 180
+        If t = ResourceLoader.GetString(63770) Then d += 180
+        If t = "Cardinal With Sign" OrElse t = ResourceLoader.GetString(63797) Then d = If(s.StartsWith("S"), 180 - d, d) * If(s.EndsWith("W"), -1, 1)
+        Return Math.PI / 2 - d * Math.PI / 180
     End Function
 
     ''' <summary>
     ''' For every point, a line of the length in field sDistField (or the number it holds) in the
-    ''' direction of field sDirField; with sAngleField a pie of that opening angle instead.
+    ''' direction of field sDirField (see ToRadians); with sAngleField a pie of that opening angle,
+    ''' in the same units, instead.
     ''' </summary>
     Friend Function LinesFromPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object, Optional ByVal sAngleField As Object = Nothing) As IFeatureClass
         Dim bPie As Boolean = sAngleField IsNot Nothing
         Return TransformFeatures(pInFC, sOutFName, If(bPie, esriGeometryType.esriGeometryPolygon, esriGeometryType.esriGeometryPolyline), Function(f As IFeature, g As IGeometry)
                                                                                                                                                Dim p As IPoint = CType(g, IPoint)
                                                                                                                                                Dim d As Double = NumberOr(f, sDistField, If(IsNumeric(sDistField), CDbl(sDistField), 0))
-                                                                                                                                               Dim a As Double = ToRadians(NumberOr(f, sDirField, If(IsNumeric(sDirField), CDbl(sDirField), 0)), sDirType, sDirUnits)
+                                                                                                                                               Dim a As Double = ToRadians(FieldOr(f, sDirField), sDirType, sDirUnits)
                                                                                                                                                If Not bPie Then Return New IGeometry() {PolylineFrom({p, NewPoint(p.X + d * Math.Cos(a), p.Y + d * Math.Sin(a))})}
-                                                                                                                                               Dim w As Double = NumberOr(f, sAngleField, If(IsNumeric(sAngleField), CDbl(sAngleField), 0)) * Math.PI / 180
+                                                                                                                                               Dim w As Double = ToRadians(FieldOr(f, sAngleField), ResourceLoader.GetString(63267), sDirUnits)
                                                                                                                                                Dim arc = Enumerable.Range(0, 33).Select(Function(k) New Double() {p.X + d * Math.Cos(a - w / 2 + k * w / 32), p.Y + d * Math.Sin(a - w / 2 + k * w / 32)})
                                                                                                                                                Return New IGeometry() {If(d > 0 AndAlso w > 0, PolygonFrom({New Double() {p.X, p.Y}}.Concat(arc), Nothing), Nothing)}
                                                                                                                                            End Function, 0)
@@ -630,11 +661,11 @@ Friend Module FeatureClassBuilder2
     Public Function LinesFromPointUsingDirectionAndDistance(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
         Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits)
     End Function
-    Public Function CreateLinesFromPointDirDist(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sUnits As Object, ByVal sDirUnits As Object) As IFeatureClass
-        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirUnits, sDirUnits)
+    Public Function CreateLinesFromPointDirDist(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
+        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits)
     End Function
     Public Function calcu4points2LinesDirDist(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDistUnits As Object) As IFeatureClass
-        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirType)
+        Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDistUnits)
     End Function
     Public Function PointsToPolygonSegmentsUsingDirectionDistanceAndAngle(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
         Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits, sAngleField)
@@ -643,7 +674,7 @@ Friend Module FeatureClassBuilder2
         Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits, sAngleField)
     End Function
     Public Function PointTableToPointFromZAFPRUs(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sRadiusField As Object, ByVal sUnits As Object, ByVal sDirUnits As Object) As IFeatureClass
-        Return LinesFromPoints(pInFC, sOutFName, sRadiusField, sDirField, sDirUnits, sDirUnits, sAngleField)
+        Return LinesFromPoints(pInFC, sOutFName, sRadiusField, sDirField, Nothing, sDirUnits, sAngleField)
     End Function
 
     ''' <summary>
