@@ -111,8 +111,8 @@ Public Class ConversionJobsTests
         Assert.Equal("8.415 5.403", tool("rad", "DIR", 63743, 63353))
         Assert.Equal("-5 -8.66", tool("quad", "Q", 63797, 63309))
         Assert.Equal("5.403 8.415", tip(FeatureClassBuilder2.calcu4points2LinesDirDist(pIn, Out("wiz"), "DIST", "DIR", "Polar", "RAD")))
-        Dim pPie As IArea = CType(Feats(FeatureClassBuilder2.PointTableToPointFromZAFPRUs(pIn, Out("pie"), "DIR", "ANG", "DIST", ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Meters, ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Radians)).Single().Shape, IArea)
-        Assert.Equal(25.0, Math.Abs(pPie.Area), 0)
+        Dim pPie As IArea = CType(Feats(FeatureClassBuilder2.PointTableToPointFromZAFPRUs(pIn, Out("pie"), "DIR", "ANG", "DIST", ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Feet, ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Radians)).Single().Shape, IArea)
+        Assert.Equal(0.5 * 3.048 ^ 2 * 0.5, Math.Abs(pPie.Area), 2)
         Assert.True(pPie.Centroid.X > pPie.Centroid.Y)
     End Sub
 

@@ -641,15 +641,15 @@ Friend Module FeatureClassBuilder2
     End Function
 
     ''' <summary>
-    ''' For every point, a line of the length in field sDistField (or the number it holds) in the
-    ''' direction of field sDirField (see ToRadians); with sAngleField a pie of that opening angle,
+    ''' For every point, a line of the length in field sDistField (or the number it holds, times
+    ''' dUnit map units) in the direction of field sDirField (see ToRadians); with sAngleField a pie of that opening angle,
     ''' in the same units, instead.
     ''' </summary>
-    Friend Function LinesFromPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object, Optional ByVal sAngleField As Object = Nothing) As IFeatureClass
+    Friend Function LinesFromPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object, Optional ByVal sAngleField As Object = Nothing, Optional ByVal dUnit As Double = 1) As IFeatureClass
         Dim bPie As Boolean = sAngleField IsNot Nothing
         Return TransformFeatures(pInFC, sOutFName, If(bPie, esriGeometryType.esriGeometryPolygon, esriGeometryType.esriGeometryPolyline), Function(f As IFeature, g As IGeometry)
                                                                                                                                                Dim p As IPoint = CType(g, IPoint)
-                                                                                                                                               Dim d As Double = NumberOr(f, sDistField, If(IsNumeric(sDistField), CDbl(sDistField), 0))
+                                                                                                                                               Dim d As Double = dUnit * NumberOr(f, sDistField, If(IsNumeric(sDistField), CDbl(sDistField), 0))
                                                                                                                                                Dim a As Double = ToRadians(FieldOr(f, sDirField), sDirType, sDirUnits)
                                                                                                                                                If Not bPie Then Return New IGeometry() {PolylineFrom({p, NewPoint(p.X + d * Math.Cos(a), p.Y + d * Math.Sin(a))})}
                                                                                                                                                Dim w As Double = ToRadians(FieldOr(f, sAngleField), ResourceLoader.GetString(63267), sDirUnits)
@@ -673,8 +673,10 @@ Friend Module FeatureClassBuilder2
     Public Function CreatePie(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
         Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits, sAngleField)
     End Function
+    ''' <summary>The pie tool: the radius in its distance unit (metres, feet, yards or miles), the angles in its angle unit.</summary>
     Public Function PointTableToPointFromZAFPRUs(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sRadiusField As Object, ByVal sUnits As Object, ByVal sDirUnits As Object) As IFeatureClass
-        Return LinesFromPoints(pInFC, sOutFName, sRadiusField, sDirField, Nothing, sDirUnits, sAngleField)
+        Dim u As String = CStr(If(sUnits, ""))
+        Return LinesFromPoints(pInFC, sOutFName, sRadiusField, sDirField, Nothing, sDirUnits, sAngleField, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Feet, 0.3048, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Yards, 0.9144, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Miles, 1609.344, 1))))
     End Function
 
     ''' <summary>
