@@ -65,8 +65,12 @@ Friend Module OutputBuilder
         Return KeepApart(vIn, sOutFName, dTol, If(CBool(If(bUsePriority, False)), sField, Nothing))
     End Function
 
-    ''' <summary>Points at the same place spread evenly on a circle of radius dDist around it; lone points stay.</summary>
-    Friend Function Disperse(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double) As IFeatureClass
+    ''' <summary>
+    ''' Points at the same place spread around it, lone points staying: evenly on a circle of radius
+    ''' dDist, or with bRandom each at a random place within dDist. With bGeodesic, on geographic
+    ''' coordinates, dDist is in metres on the earth.
+    ''' </summary>
+    Friend Function Disperse(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double, Optional ByVal bRandom As Boolean = False, Optional ByVal bGeodesic As Boolean = False) As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn)
         If pInFC Is Nothing Then Return Nothing
         Dim groups = FeatureClassBuilder2.Features(pInFC).GroupBy(Function(f) CType(f.Shape, IPoint).X & " " & CType(f.Shape, IPoint).Y).Select(Function(gr) gr.Select(Function(f) f.OID).ToList()).ToList()
@@ -76,20 +80,26 @@ Friend Module OutputBuilder
                 slot(gr(i)) = New Integer() {i, gr.Count}
             Next
         Next
+        Dim rnd As New Random, bDeg As Boolean = bGeodesic AndAlso TypeOf CType(pInFC, IGeoDataset).SpatialReference Is IGeographicCoordinateSystem
         Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPoint, Function(f As IFeature, g As IGeometry)
                                                                                                               Dim s As Integer() = slot(f.OID), p As IPoint = CType(g, IPoint)
                                                                                                               If s(1) < 2 Then Return New IGeometry() {g}
-                                                                                                              Return New IGeometry() {FeatureClassBuilder2.NewPoint(p.X + dDist * Math.Cos(2 * Math.PI * s(0) / s(1)), p.Y + dDist * Math.Sin(2 * Math.PI * s(0) / s(1)))}
+                                                                                                              Dim r As Double = If(bRandom, dDist * Math.Sqrt(rnd.NextDouble()), dDist), t As Double = 2 * Math.PI * If(bRandom, rnd.NextDouble(), s(0) / s(1))
+                                                                                                              Dim k As Double = If(bDeg, 180 / Math.PI / 6371008.8, 1)
+                                                                                                              Return New IGeometry() {FeatureClassBuilder2.NewPoint(p.X + k * r * Math.Cos(t) / If(bDeg, Math.Cos(p.Y * Math.PI / 180), 1), p.Y + k * r * Math.Sin(t))}
                                                                                                           End Function)
     End Function
+    ''' <summary>The tool: vFlag True for its geodesic distance method.</summary>
     Public Function DisperseFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double, ByVal vFlag As Object) As IFeatureClass
-        Return Disperse(vIn, sOutFName, dDist)
+        Return Disperse(vIn, sOutFName, dDist, bGeodesic:=CBool(vFlag))
     End Function
+    ''' <summary>The API: vFlag True for its second method (random), False (its first and its fallback) for regular.</summary>
     Public Function DispersePoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double, ByVal vFlag As Object) As IFeatureClass
-        Return Disperse(vIn, sOutFName, dDist)
+        Return Disperse(vIn, sOutFName, dDist, CBool(vFlag))
     End Function
+    ''' <summary>The wizard: vFlag True for Regular, False for Random.</summary>
     Public Function createDispersedPointLayer(ByVal vIn As Object, ByVal sOutFName As String, ByVal dDist As Double, ByVal vFlag As Object) As IFeatureClass
-        Return Disperse(vIn, sOutFName, dDist)
+        Return Disperse(vIn, sOutFName, dDist, Not CBool(vFlag))
     End Function
 #End Region
 
@@ -242,18 +252,26 @@ Friend Module OutputBuilder
     ''' Around each point, a regular polygon of iSides (a rectangle of width by height when iSides
     ''' is 0) turned by the angle; each size or angle is the value of the field of that name or
     ''' the number given. A rectangle is centred on the point unless sLocation names a corner (CornerOf).
+    ''' A polygon's size is its radius, or what fRadius makes a radius of. With eType polyline the outlines are written.
     ''' </summary>
-    Friend Function ShapesAroundPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal vSize As Object, ByVal vHeight As Object, ByVal vAngle As Object, Optional ByVal sLocation As Object = "") As IFeatureClass
+    Friend Function ShapesAroundPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal vSize As Object, ByVal vHeight As Object, ByVal vAngle As Object, Optional ByVal sLocation As Object = "", Optional ByVal fRadius As Func(Of Double, Double) = Nothing, Optional ByVal eType As esriGeometryType = esriGeometryType.esriGeometryPolygon) As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn)
         If pInFC Is Nothing Then Return Nothing
         Dim iCorner As Integer = CornerOf(sLocation)
-        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f As IFeature, g As IGeometry)
+        Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, eType, Function(f As IFeature, g As IGeometry)
                                                                                                                 Dim p As IPoint = CType(g, IPoint)
                                                                                                                 Dim w As Double = FeatureClassBuilder2.NumberOr(f, vSize, Num(vSize, 0)), h As Double = FeatureClassBuilder2.NumberOr(f, vHeight, Num(vHeight, w)), a As Double = FeatureClassBuilder2.NumberOr(f, vAngle, Num(vAngle, 0))
                                                                                                                 If w <= 0 OrElse h <= 0 Then Return New IGeometry() {}
                                                                                                                 If iSides = 0 Then Return New IGeometry() {FeatureClassFactory.Cell(p.X - If(iCorner < 0, w / 2, If(iCorner >= 2, w, 0)), p.Y - If(iCorner < 0, h / 2, If(iCorner = 1 OrElse iCorner = 2, h, 0)), w, h, a, p.X, p.Y)}
-                                                                                                                Return New IGeometry() {FeatureClassBuilder2.PolygonFrom(Enumerable.Range(0, iSides).Select(Function(k) New Double() {p.X + w * Math.Cos(a * Math.PI / 180 + k * 2 * Math.PI / iSides), p.Y + w * Math.Sin(a * Math.PI / 180 + k * 2 * Math.PI / iSides)}), Nothing)}
+                                                                                                                Dim r As Double = If(fRadius Is Nothing, w, fRadius(w))
+                                                                                                                Dim pPolygon As IPolygon = FeatureClassBuilder2.PolygonFrom(Enumerable.Range(0, iSides).Select(Function(k) New Double() {p.X + r * Math.Cos(a * Math.PI / 180 + k * 2 * Math.PI / iSides), p.Y + r * Math.Sin(a * Math.PI / 180 + k * 2 * Math.PI / iSides)}), Nothing)
+                                                                                                                Return New IGeometry() {If(eType = esriGeometryType.esriGeometryPolyline, CType(pPolygon, ITopologicalOperator).Boundary, pPolygon)}
                                                                                                             End Function)
+    End Function
+
+    ''' <summary>The radius of a regular polygon of n sides whose area is d.</summary>
+    Private Function RadiusOfArea(ByVal n As Integer, ByVal d As Double) As Double
+        Return Math.Sqrt(2 * d / n / Math.Sin(2 * Math.PI / n))
     End Function
 
     ''' <summary>
@@ -269,23 +287,31 @@ Friend Module OutputBuilder
         Return -1
     End Function
 
+    ''' <summary>The API and (in the same order) the tool: each size a field name or the number.</summary>
     Public Function PointsToRectangles(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal b1 As Object, ByVal sWField As Object, ByVal dH As Object, ByVal b2 As Object, ByVal sHField As Object, ByVal dA As Object, ByVal b3 As Object, ByVal sAField As Object, ByVal sLocation As Object) As IFeatureClass
         Return ShapesAroundPoints(vIn, sOutFName, 0, If(CStr(If(sWField, "")) <> "", sWField, dW), If(CStr(If(sHField, "")) <> "", sHField, dH), If(CStr(If(sAField, "")) <> "", sAField, dA), sLocation)
     End Function
+    ''' <summary>The wizard: each size the field named when its flag is set, else the number.</summary>
     Public Function nw(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal bWField As Object, ByVal sWMode As Object, ByVal dH As Object, ByVal bHField As Object, ByVal sHMode As Object, ByVal dA As Object, ByVal bAField As Object, ByVal sAMode As Object, ByVal sLocation As Object) As IFeatureClass
-        Return ShapesAroundPoints(vIn, sOutFName, 0, dW, dH, dA, sLocation)
+        Return ShapesAroundPoints(vIn, sOutFName, 0, If(CBool(bWField), sWMode, dW), If(CBool(bHField), sHMode, dH), If(CBool(bAField), sAMode, dA), sLocation)
     End Function
-    Public Function CreateRectanglesFromPoints(ByVal vIn As Object, ByVal sWField As Object, ByVal dW As Object, ByVal b1 As Object, ByVal sHField As Object, ByVal dH As Object, ByVal b2 As Object, ByVal sAField As Object, ByVal dA As Object, ByVal b3 As Object, ByVal sOutFName As String, ByVal sUnit As Object) As IFeatureClass
-        Return ShapesAroundPoints(vIn, sOutFName, 0, If(CStr(If(sWField, "")) <> "", sWField, dW), If(CStr(If(sHField, "")) <> "", sHField, dH), If(CStr(If(sAField, "")) <> "", sAField, dA), sUnit)
+    Public Function CreateRectanglesFromPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal b1 As Object, ByVal sWField As Object, ByVal dH As Object, ByVal b2 As Object, ByVal sHField As Object, ByVal dA As Object, ByVal b3 As Object, ByVal sAField As Object, ByVal sLocation As Object) As IFeatureClass
+        Return PointsToRectangles(vIn, sOutFName, dW, b1, sWField, dH, b2, sHField, dA, b3, sAField, sLocation)
     End Function
+    ''' <summary>The API: sSizeRepresents 57645 the edge length, 57664 the diameter, 57685 the area (in the order its doc lists them).</summary>
     Public Function CreateRegularPolygonsFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal sSizeRepresents As Object, ByVal dSize As Double, ByVal bGeometric As Object, ByVal sSizeField As Object, ByVal dAngle As Double) As IFeatureClass
-        Return ShapesAroundPoints(vIn, sOutFName, Math.Max(3, iSides), If(CStr(If(sSizeField, "")) <> "", sSizeField, dSize), Nothing, dAngle)
+        Dim n As Integer = Math.Max(3, iSides), s As String = CStr(If(sSizeRepresents, ""))
+        Return ShapesAroundPoints(vIn, sOutFName, n, If(CStr(If(sSizeField, "")) <> "", sSizeField, dSize), Nothing, dAngle, fRadius:=Function(d) If(s = ResourceLoader.GetString(57645), d / 2 / Math.Sin(Math.PI / n), If(s = ResourceLoader.GetString(57664), d / 2, If(s = ResourceLoader.GetString(57685), RadiusOfArea(n, d), d))))
     End Function
+    ''' <summary>The tool: sField names its area field, else dSize is the distance to the corners (Apex, Vertex) or to the edge midpoints (Midpoint).</summary>
     Public Function RegularFeaturesPolygon(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal vEdge As Object, ByVal dAngle As Double, ByVal bDouble As Object, ByVal sField As Object, ByVal dSize As Double) As IFeatureClass
-        Return ShapesAroundPoints(vIn, sOutFName, Math.Max(3, iSides), If(CStr(If(sField, "")) <> "", sField, dSize), Nothing, dAngle)
+        Dim n As Integer = Math.Max(3, iSides), bMid As Boolean = CStr(If(vEdge, "")) = "Midpoint", bArea As Boolean = CStr(If(sField, "")) <> ""
+        Return ShapesAroundPoints(vIn, sOutFName, n, If(bArea, sField, dSize), Nothing, dAngle, fRadius:=Function(d) If(bArea, RadiusOfArea(n, d), d / If(bMid, Math.Cos(Math.PI / n), 1)))
     End Function
+    ''' <summary>The wizard: dSize (or the field's value) the maximum width; sType ESRIGEOMETRYPOLYLINE writes the outlines.</summary>
     Public Function ny(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal sType As Object, ByVal dSize As Double, ByVal bUseField As Object, ByVal sField As Object, ByVal dAngle As Double) As IFeatureClass
-        Return ShapesAroundPoints(vIn, sOutFName, Math.Max(3, iSides), If(CBool(If(bUseField, False)), sField, dSize), Nothing, dAngle)
+        Dim n As Integer = Math.Max(3, iSides)
+        Return ShapesAroundPoints(vIn, sOutFName, n, If(CBool(If(bUseField, False)), sField, dSize), Nothing, dAngle, fRadius:=Function(d) d / 2 / Math.Sin(Math.PI * (n \ 2) / n), eType:=If(CStr(If(sType, "")) = "ESRIGEOMETRYPOLYLINE", esriGeometryType.esriGeometryPolyline, esriGeometryType.esriGeometryPolygon))
     End Function
 #End Region
 End Module
