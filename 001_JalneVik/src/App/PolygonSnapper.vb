@@ -102,8 +102,9 @@ Friend Module PolygonSnapper
         Dim deg = GeometryHelper.FeatureList(pInFC).SelectMany(Function(f) PartsOf(f.Shape).SelectMany(Function(pts) {pts.First(), pts.Last()})).GroupBy(Function(p) p.X & " " & p.Y).ToDictionary(Function(gr) gr.Key, Function(gr) gr.Count())
         Return SnapTo(pInFC, pRefFC, sOutFName, dTol, Not CBool(o9), True, pSkip:=New HashSet(Of String)(deg.Keys.Where(Function(k) (bV AndAlso deg(k) = 2) OrElse (bE AndAlso deg(k) > 2))))
     End Function
+    ''' <summary>The API: o9 its Snap Z (o7, o8 its snap choice, only its fallback False, 54558 reaching here).</summary>
     Public Function FindEndsForPolylines(ByVal pInFC As IFeatureClass, ByVal pRefFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double, ByVal bVertex As Object, ByVal bNearest As Object, ByVal o7 As Object, ByVal o8 As Object, ByVal o9 As Object) As IFeatureClass
-        Return SnapTo(pInFC, pRefFC, sOutFName, dTol, CBool(bVertex) AndAlso Not CBool(bNearest), True)
+        Return SnapTo(pInFC, pRefFC, sOutFName, dTol, CBool(bVertex) AndAlso Not CBool(bNearest), True, bZ:=CBool(o9))
     End Function
 
     ''' <summary>
