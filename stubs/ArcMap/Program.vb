@@ -33,7 +33,7 @@ Public Module Program
     End Function
 
     ''' <summary>The map's layers in a list, a bar with the command bars' captions, a button a command and the embedded tool control.</summary>
-    Private Function MainWindow(ByVal shapefiles() As String) As Form
+    Public Function MainWindow(ByVal shapefiles() As String) As Form
         Dim app As New AppRef
         Dim map As IMap = CType(app.Document, IMxDocument).FocusMap
         Dim win As New Form With {.Text = "ArcMap", .Width = 900, .Height = 600}
@@ -50,7 +50,7 @@ Public Module Program
         For Each cmd In Commands()
             cmd.OnCreate(app)
             Dim btn As New Button With {.Text = cmd.Caption, .Image = cmd.Bitmap, .AutoSize = True, .Enabled = cmd.Enabled}
-            AddHandler btn.Click, Sub() cmd.OnClick()
+            AddHandler btn.Click, Sub() Click(cmd)
             bar.Controls.Add(btn)
             If TypeOf cmd Is IToolControl Then
                 Dim hWnd As Integer = CType(cmd, IToolControl).hWnd
@@ -61,6 +61,15 @@ Public Module Program
         win.Controls.Add(bar)
         Return win
     End Function
+
+    ''' <summary>Runs a command's OnClick; an exception it throws is shown in a message, as the host does, and the window keeps running.</summary>
+    Private Sub Click(ByVal cmd As ICommand)
+        Try
+            cmd.OnClick()
+        Catch ex As Exception
+            MessageBox.Show(ex.Message, cmd.Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
+        End Try
+    End Sub
 
     ''' <summary>The layer for an argument: a TIN layer for a folder (in the host a TIN is a folder), a feature layer for a shapefile.</summary>
     Public Function OpenLayer(ByVal f As String) As ILayer
@@ -86,7 +95,7 @@ Public Module Program
 
     ''' <summary>
     ''' Refuses a tool that is not licensed, as the toolbox does; otherwise fills the tool's parameters from the
-    ''' values in order, validates, executes when valid, and prints the messages between the toolbox's own opening and closing lines.
+    ''' values in order (Fill), validates, executes when valid, and prints the messages between the toolbox's own opening and closing lines.
     ''' </summary>
     Private Function RunTool(ByVal name As String, ByVal values() As String) As Integer
         Dim factory As IGPFunctionFactory = New JalneVik.LORBEVANFactory
@@ -95,10 +104,7 @@ Public Module Program
         Console.WriteLine("Executing: " & name & " " & String.Join(" ", values))
         If Not tool.IsLicensed Then Console.WriteLine("ERROR: The tool is not licensed.") : Console.WriteLine("Failed to execute (" & name & ").") : Return 1
         Dim params As IArray = tool.ParameterInfo
-        For i = 0 To Math.Min(values.Length, params.Count) - 1
-            Dim p = CType(params.Element(i), IGPParameter)
-            If p.Value Is Nothing Then CType(p, IGPParameterEdit).Value = p.DataType.CreateValue(values(i)) Else p.Value.SetAsText(values(i))
-        Next
+        Fill(params, values)
         Dim env As New GPEnvironmentManager
         Dim failed As Boolean = Print(tool.Validate(params, True, env))
         If Not failed Then
@@ -109,6 +115,17 @@ Public Module Program
         Console.WriteLine(If(failed, "Failed to execute (" & name & ").", "Succeeded."))
         Return If(failed, 1, 0)
     End Function
+
+    ''' <summary>
+    ''' Gives the parameters, in order, a value made from the text by the parameter's data type, as the host makes
+    ''' one from what the user picks (a TIN folder becomes a TIN layer value, whatever value the tool presets).
+    ''' </summary>
+    Public Sub Fill(ByVal params As IArray, ByVal values() As String)
+        For i = 0 To Math.Min(values.Length, params.Count) - 1
+            Dim p = CType(params.Element(i), IGPParameter)
+            CType(p, IGPParameterEdit).Value = p.DataType.CreateValue(values(i))
+        Next
+    End Sub
 
     ''' <summary>Prints the messages that have a text; True when one is an error.</summary>
     Private Function Print(ByVal messages As IGPMessages) As Boolean

@@ -5,6 +5,13 @@ Friend Class ResultForm
         Me.Close()
     End Sub
 
+    ''' <summary>Keeps the box in the setting closeMainDialog, which the next load reads back, and closes.</summary>
+    Private Sub OkButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles OkButton.Click
+        SettingsAccessor.Settings.closeMainDialog = Me.CloseMainCheckBox.Checked
+        SettingsAccessor.Settings.Save()
+        Me.Close()
+    End Sub
+
     ''' <summary>
     ''' Result fields are blanked on every load. The box follows the stored setting: only "TRUE" in
     ''' any case checks it, and empty or Nothing unchecks it.

@@ -1,0 +1,102 @@
+Imports System.IO
+Imports App
+Imports ESRI.ArcGIS.Geoprocessing
+Imports Xunit
+
+''' <summary>
+''' The start's buttons and the commands behind them (also behind WizardForm's Settings and Log buttons),
+''' and the start's `tool` fill of a TIN layer parameter.
+''' </summary>
+Public Class CommandJobsTests
+
+    ''' <summary>Calls act with every modal form as soon as it shows (a timer on the dialog's message loop); closes one still open after.</summary>
+    Private Shared Sub WhileModal(ByVal act As Action(Of Form), ByVal run As Action)
+        Dim answer As New Timer With {.Interval = 100}
+        Dim seen As New HashSet(Of Form)
+        AddHandler answer.Tick, Sub()
+                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                        If seen.Add(f) Then act(f) Else f.Close()
+                                    Next
+                                End Sub
+        answer.Start()
+        Try
+            run()
+        Finally
+            answer.Stop()
+        End Try
+    End Sub
+
+    ''' <summary>The Purchase button's launcher is missing here: its exception becomes a message, and the window stays.</summary>
+    <Fact>
+    Public Sub AThrowingCommandsButtonShowsAMessageAndTheStartKeepsRunning()
+        Dim shown As New List(Of String)
+        Using win = ArcMap.Program.MainWindow({})
+            win.Show()
+            Dim purchase = win.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = New JalneVik.ETGWPurchase().Caption)
+            WhileModal(Sub(f)
+                           shown.Add(f.Text)
+                           f.Close()
+                       End Sub, Sub() purchase.PerformClick())
+            Assert.False(win.IsDisposed)
+        End Using
+        Assert.Equal({New JalneVik.ETGWPurchase().Caption}, shown)
+    End Sub
+
+    ''' <summary>Settings: the close-main box ticked and OK is read back (from the saved file) by the next open.</summary>
+    <Fact>
+    Public Sub SettingsOkKeepsTheCloseMainBoxForTheNextOpen()
+        Dim before As Boolean = SettingsAccessor.Settings.closeMainDialog
+        Dim reopened As Boolean? = Nothing
+        Try
+            For Each tick In {True, False}
+                WhileModal(Sub(f)
+                               Dim form = CType(f, ResultForm)
+                               form.CloseMainCheckBox.Checked = tick
+                               form.OkButton.PerformClick()
+                           End Sub, Sub() Call New JalneVik.ETGWSettings().OnClick())
+                SettingsAccessor.Settings.Reload()
+                WhileModal(Sub(f)
+                               reopened = CType(f, ResultForm).CloseMainCheckBox.Checked
+                               CType(f, ResultForm).CancelButton.PerformClick()
+                           End Sub, Sub() Call New JalneVik.ETGWSettings().OnClick())
+                Assert.Equal(tick, reopened)
+            Next
+        Finally
+            SettingsAccessor.Settings.closeMainDialog = before
+            SettingsAccessor.Settings.Save()
+        End Try
+    End Sub
+
+    ''' <summary>View Log shows the lines of the extension's log, the last one written just before.</summary>
+    <Fact>
+    Public Sub ViewLogShowsTheLogsLines()
+        Dim line As String = "view log " & Guid.NewGuid().ToString("N")
+        Assert.True(DialogHelper.ShowMessage(line, "", False))
+        Dim shown As String() = Nothing
+        WhileModal(Sub(f)
+                       shown = CType(f, LogForm).LogTextBox.Lines
+                       CType(f, LogForm).CloseButton.PerformClick()
+                   End Sub, Sub() Call New JalneVik.ETGWViewLog().OnClick())
+        Assert.Equal(File.ReadAllLines(DialogHelper.LogPath), shown)
+        Assert.Equal(line, shown.Last())
+    End Sub
+
+    ''' <summary>A TIN folder filled as the start's `tool` fills it passes the tool's Validate as a TIN layer.</summary>
+    <Fact>
+    Public Sub TheStartsFillMakesATinFolderATinLayerValue()
+        Dim folder = JobData.NewFolder("tinfill")
+        Dim tin = Path.Combine(folder, "square")
+        Directory.CreateDirectory(tin)
+        Try
+            Dim tool As IGPFunction = New JalneVik.LORBEVANEsriTINToPolygonZ
+            Dim params = tool.ParameterInfo
+            ArcMap.Program.Fill(params, {tin, Path.Combine(folder, "tri.shp")})
+            Dim messages = tool.Validate(params, True, New GPEnvironmentManager)
+            For i = 0 To messages.Count - 1
+                Assert.False(messages.GetMessage(i).IsError, messages.GetMessage(i).Description)
+            Next
+        Finally
+            Directory.Delete(folder, True)
+        End Try
+    End Sub
+End Class
