@@ -30,15 +30,16 @@ Public Class CommandJobsTests
     <Fact>
     Public Sub AThrowingCommandsButtonShowsAMessageAndTheStartKeepsRunning()
         Dim shown As New List(Of String)
-        Using win = ArcMap.Program.MainWindow({})
-            win.Show()
-            Dim purchase = win.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = New JalneVik.ETGWPurchase().Caption)
-            WhileModal(Sub(f)
-                           shown.Add(f.Text)
-                           f.Close()
-                       End Sub, Sub() purchase.PerformClick())
-            Assert.False(win.IsDisposed)
-        End Using
+        Dim win = ArcMap.Program.MainWindow({})
+        win.Show()
+        Dim purchase = win.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = New JalneVik.ETGWPurchase().Caption)
+        WhileModal(Sub(f)
+                       shown.Add(f.Text)
+                       f.Close()
+                   End Sub, Sub() purchase.PerformClick())
+        Assert.True(win.Visible)
+        ' Hidden, not disposed: the embedded panel is the extension's one (AppContext.GeoWizardCommand), which later tests embed again.
+        win.Hide()
         Assert.Equal({New JalneVik.ETGWPurchase().Caption}, shown)
     End Sub
 

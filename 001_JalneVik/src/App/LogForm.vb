@@ -19,6 +19,7 @@ Friend Class LogForm
 	Private Sub LogForm_Load(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles MyBase.Load
 		LogTextBox.Clear()
         LogTextBox.Multiline = True
+        LogTextBox.WordWrap = False
         LogTextBox.ScrollBars = ScrollBars.Both
         LogTextBox.Size = New Drawing.Size(640, 360)
         If IO.File.Exists(DialogHelper.LogPath) Then LogTextBox.Lines = IO.File.ReadAllLines(DialogHelper.LogPath)
