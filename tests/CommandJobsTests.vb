@@ -26,17 +26,24 @@ Public Class CommandJobsTests
         End Try
     End Sub
 
-    ''' <summary>The Purchase button's launcher is missing here: its exception becomes a message, and the window stays.</summary>
+    ''' <summary>The Purchase button's launcher is missing: its exception becomes a message, and the window stays.</summary>
     <Fact>
     Public Sub AThrowingCommandsButtonShowsAMessageAndTheStartKeepsRunning()
         Dim shown As New List(Of String)
         Dim win = ArcMap.Program.MainWindow({})
         win.Show()
         Dim purchase = win.Controls.OfType(Of FlowLayoutPanel)().Single().Controls.OfType(Of Button)().Single(Function(b) b.Text = New JalneVik.ETGWPurchase().Caption)
-        WhileModal(Sub(f)
-                       shown.Add(f.Text)
-                       f.Close()
-                   End Sub, Sub() purchase.PerformClick())
+        ' No launcher on the path: the command's Process.Start throws, whatever this machine has installed.
+        Dim sPath As String = Environment.GetEnvironmentVariable("PATH")
+        Environment.SetEnvironmentVariable("PATH", JobData.NewFolder("nolauncher"))
+        Try
+            WhileModal(Sub(f)
+                           shown.Add(f.Text)
+                           f.Close()
+                       End Sub, Sub() purchase.PerformClick())
+        Finally
+            Environment.SetEnvironmentVariable("PATH", sPath)
+        End Try
         Assert.True(win.Visible)
         ' Hidden, not disposed: the embedded panel is the extension's one (AppContext.GeoWizardCommand), which later tests embed again.
         win.Hide()
