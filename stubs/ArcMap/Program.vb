@@ -118,12 +118,14 @@ Public Module Program
 
     ''' <summary>
     ''' Gives the parameters, in order, a value made from the text by the parameter's data type, as the host makes
-    ''' one from what the user picks (a TIN folder becomes a TIN layer value, whatever value the tool presets).
+    ''' one from what the user picks (a TIN folder becomes a TIN layer value, whatever value the tool presets); a text
+    ''' the data type refuses is set on the preset value.
     ''' </summary>
     Public Sub Fill(ByVal params As IArray, ByVal values() As String)
         For i = 0 To Math.Min(values.Length, params.Count) - 1
             Dim p = CType(params.Element(i), IGPParameter)
-            CType(p, IGPParameterEdit).Value = p.DataType.CreateValue(values(i))
+            Dim v As IGPValue = p.DataType.CreateValue(values(i))
+            If v IsNot Nothing OrElse p.Value Is Nothing Then CType(p, IGPParameterEdit).Value = v Else p.Value.SetAsText(values(i))
         Next
     End Sub
 

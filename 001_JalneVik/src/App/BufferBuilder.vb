@@ -138,7 +138,7 @@ Friend Module BufferBuilder
                            Dim i As Integer = f1.Fields.FindField(kv.Key)
                            If i < 0 Then Continue For
                            Dim v1 As Object = f1.Value(i), v2 As Object = f2.Value(i)
-                           Dim c As Integer = If(IsNumeric(v1) AndAlso IsNumeric(v2), CDbl(v1).CompareTo(CDbl(v2)), String.Compare(CStr(If(IsDBNull(v1), "", v1)), CStr(If(IsDBNull(v2), "", v2)), StringComparison.Ordinal))
+                           Dim c As Integer = If(TypeOf v1 Is Date AndAlso TypeOf v2 Is Date, CDate(v1).CompareTo(CDate(v2)), If(IsNumeric(v1) AndAlso IsNumeric(v2), CDbl(v1).CompareTo(CDbl(v2)), String.Compare(CStr(If(IsDBNull(v1), "", v1)), CStr(If(IsDBNull(v2), "", v2)), StringComparison.Ordinal)))
                            If c <> 0 Then Return If(CStr(kv.Value).Trim().ToUpperInvariant().StartsWith("D") OrElse CStr(kv.Value) = ResourceLoader.GetString(159975), -c, c)
                        Next
                        Return f1.OID.CompareTo(f2.OID)
