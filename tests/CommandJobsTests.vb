@@ -107,4 +107,31 @@ Public Class CommandJobsTests
             Directory.Delete(folder, True)
         End Try
     End Sub
+    ''' <summary>The close-main setting: on, WizardForm closes once the wizard opened from it (Go) ends; off, it stays open.</summary>
+    <Fact>
+    Public Sub WizardFormClosesAfterItsWizardOnlyWithTheCloseMainSetting()
+        Dim before As Boolean = SettingsAccessor.Settings.closeMainDialog
+        Dim sShp As String = Path.Combine(JobData.NewFolder("closemain"), "wells.shp")
+        JobData.MakeClass(sShp, ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint, "NAME:S", False, JobData.Row({1.0, 1.0}, "a"))
+        ArcMap.Program.MainWindow({sShp})
+        Try
+            For Each closeMain In {True, False}
+                SettingsAccessor.Settings.closeMainDialog = closeMain
+                Using wf As New WizardForm
+                    wf.Show()
+                    wf.BndPoints.PerformClick()
+                    wf.DgvWizards.CurrentCell = wf.DgvWizards.Rows.Cast(Of DataGridViewRow)().First(Function(r) CStr(r.Cells(0).Value).StartsWith("DispersePoints")).Cells(0)
+                    Dim opened As Form = Nothing
+                    WhileModal(Sub(f)
+                                   opened = f
+                                   f.Close()
+                               End Sub, Sub() wf.BtnGo.PerformClick())
+                    Assert.IsType(Of JalneVik.DispersePointsWizard)(opened)
+                    Assert.Equal(Not closeMain, wf.Visible)
+                End Using
+            Next
+        Finally
+            SettingsAccessor.Settings.closeMainDialog = before
+        End Try
+    End Sub
 End Class

@@ -311,12 +311,18 @@ Partial Friend Class WizardForm
         Return CType(Activator.CreateInstance(t, If(row.Tag Is Nothing, New Object() {}, {row.Tag})), Form)
     End Function
 
-    ''' <summary>Opens the wizard of a row, modal; a wizard that closed itself while created (no layer to offer) is not shown.</summary>
+    ''' <summary>
+    ''' Opens the wizard of a row, modal; a wizard that closed itself while created (no layer to offer)
+    ''' is not shown. With the setting closeMainDialog on, this window closes once the wizard ends.
+    ''' </summary>
     Private Sub openWizard(ByVal rowIndex As Integer)
         If rowIndex < 0 Or rowIndex >= DgvWizards.Rows.Count Then Exit Sub
         Try
             Dim wiz = wizardOf(rowIndex)
-            If wiz IsNot Nothing AndAlso Not wiz.IsDisposed Then wiz.ShowDialog(Me)
+            If wiz IsNot Nothing AndAlso Not wiz.IsDisposed Then
+                wiz.ShowDialog(Me)
+                If UCase(New ErrorReport().Get_CloseMainForm()) = "TRUE" Then Me.Close()
+            End If
         Catch ex As System.Reflection.TargetInvocationException
             MsgBox(ex.InnerException.Message)
         End Try
