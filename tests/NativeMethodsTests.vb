@@ -135,4 +135,19 @@ Public Class NativeMethodsTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub KmlOfTheGoogleEarthToolGivesAPointLayerAnIconStyleItsPlacemarksName()
+        Dim points = OpenClass("kp", ShapeType.Point, "POINT(10 50)")
+        ' The point layer's settings as the tool's Execute builds them.
+        Dim settings As New NativeMethods.LayerSettings With {.layerName = "kp", .layerType = JalneVik.LORBEVANGlobals88.kPoint_CV, .styleDictionary = New Dictionary(Of String, String) From {
+            {JalneVik.LORBEVANGlobals88.kDefault_CV, JalneVik.LORBEVANGlobals88.kProject_CV},
+            {JalneVik.LORBEVANGlobals88.kProject_CV, "ffff0000" & JalneVik.LORBEVANGlobals88.kComma1 & "ff808080" & JalneVik.LORBEVANGlobals88.kComma1 & "1"}}}
+        Dim sKml As String = Path.Combine(m_Folder, "kp.kml")
+        Dim writer = GetType(JalneVik.LORBEVANExportToGoogleEarth).GetMethod("bCreateKml", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.True(CBool(writer.Invoke(New JalneVik.LORBEVANExportToGoogleEarth(), New Object() {points, sKml, settings, 6})))
+        Dim kml = XDocument.Load(sKml).Descendants()
+        Dim iconStyles = kml.Where(Function(e) e.Name.LocalName = "IconStyle").Select(Function(e) "#" & e.Parent.Attribute("id").Value)
+        Assert.Equal(iconStyles.ToArray(), kml.Where(Function(e) e.Name.LocalName = "styleUrl").Select(Function(e) e.Value).ToArray())
+    End Sub
+
 End Class

@@ -1867,18 +1867,20 @@ Module NativeMethods
 
     ''' <summary>
     ''' Writes a layer's KML styles: one Style for each symbol class of layer.styleDictionary (whose
-    ''' values hold fill colour, line colour and size, split by the separator 63065), with the icon of
-    ''' the layer's label symbol taken from iconTable for point layers.
+    ''' values hold fill colour, line colour and size split by the separator 63065, as the wizard joins
+    ''' them, or line colour, fill colour and size joined by kComma1, as the tool joins them), with the
+    ''' icon of the layer's label symbol taken from iconTable for point layers.
     ''' </summary>
     Public Sub KmlStyles(ByVal layer As LayerSettings, ByVal writer As System.Xml.XmlWriter, ByVal iconTable As Dictionary(Of String, String))
         If layer.styleDictionary Is Nothing Then Return
         For Each cls As KeyValuePair(Of String, String) In layer.styleDictionary
             If cls.Key = ResourceLoader.ane(75361) Then Continue For
-            Dim parts() As String = Split(cls.Value, ResourceLoader.ane(63065))
+            Dim parts() As String = Split(cls.Value, ResourceLoader.ane(63065)), lineAt As Integer = 1
+            If parts.Length < 3 Then parts = Split(cls.Value, JalneVik.LORBEVANGlobals88.kComma1) : lineAt = 0
             If parts.Length < 3 Then Continue For
             writer.WriteStartElement("Style")
             writer.WriteAttributeString("id", KmlStyleId(layer.layerName, cls.Key))
-            If layer.layerType = ResourceLoader.ane(16459) OrElse layer.layerType = ResourceLoader.ane(54208) Then
+            If layer.layerType = ResourceLoader.ane(16459) OrElse layer.layerType = ResourceLoader.ane(54208) OrElse layer.layerType = JalneVik.LORBEVANGlobals88.kPoint_CV OrElse layer.layerType = JalneVik.LORBEVANGlobals88.kMultiPoint_CV Then
                 writer.WriteStartElement("IconStyle")
                 writer.WriteElementString("color", parts(0))
                 writer.WriteElementString("scale", parts(2))
@@ -1888,11 +1890,11 @@ Module NativeMethods
                 writer.WriteEndElement()
             Else
                 writer.WriteStartElement("LineStyle")
-                writer.WriteElementString("color", parts(1))
+                writer.WriteElementString("color", parts(lineAt))
                 writer.WriteElementString("width", parts(2))
                 writer.WriteEndElement()
                 writer.WriteStartElement("PolyStyle")
-                writer.WriteElementString("color", parts(0))
+                writer.WriteElementString("color", parts(1 - lineAt))
                 writer.WriteEndElement()
             End If
             writer.WriteEndElement()
@@ -1922,7 +1924,8 @@ Module NativeMethods
     ''' Writes one feature as a KML Placemark named name: its shape projected to gcs (through the
     ''' layer's transformation when it has one), coordinates rounded to precision decimals, heights
     ''' raised by zOffset, with the altitude mode, extrude and tessellate values the caller passes. The
-    ''' style is the layer's style for the class after the separator 66599 in name, if any.
+    ''' style is the layer's style for the class after the separator 66599 in name, if any, else for
+    ''' the class its default entry names (the tool's kDefault_CV, the wizard's 75361 of one symbol).
     ''' </summary>
     Public Sub Placemark(ByVal feature As G.IFeature, ByVal layer As LayerSettings, ByVal writer As System.Xml.XmlWriter, ByVal precision As Integer, ByVal zOffset As Double, ByVal altitudeMode As String, ByVal extrude As String, ByVal tessellate As String, ByVal name As String, ByVal gcs As GC.ISpatialReference)
         Dim shp As GC.IGeometry = feature.ShapeCopy
@@ -1937,7 +1940,9 @@ Module NativeMethods
         Dim parts() As String = Split(name, ResourceLoader.ane(66599))
         writer.WriteStartElement("Placemark")
         writer.WriteElementString("name", name)
-        writer.WriteElementString("styleUrl", "#" & KmlStyleId(layer.layerName, If(parts.Length > 1, parts(1), layer.layerName)))
+        Dim dflt As String = Nothing
+        If layer.styleDictionary Is Nothing OrElse Not (layer.styleDictionary.TryGetValue(JalneVik.LORBEVANGlobals88.kDefault_CV, dflt) OrElse layer.styleDictionary.TryGetValue(ResourceLoader.ane(75361), dflt)) Then dflt = layer.layerName
+        writer.WriteElementString("styleUrl", "#" & KmlStyleId(layer.layerName, If(parts.Length > 1, parts(1), dflt)))
         Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim coords = Function(pc As GC.IPointCollection) As String
                          Dim sb As New System.Text.StringBuilder
