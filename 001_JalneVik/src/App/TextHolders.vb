@@ -97,7 +97,7 @@ Friend Module LORBEVANGlobals88
     Friend ReadOnly kStringDebug As String = ResourceLoader.GetString(NameOf(kStringDebug))
     Friend ReadOnly kStringError As String = ResourceLoader.GetString(NameOf(kStringError))
     Friend ReadOnly kExcept As String = ResourceLoader.GetString(NameOf(kExcept))
-    Friend ReadOnly extKMZ As String = ".KMZ"
+    Friend ReadOnly extKMZ As String = "KMZ"
     Friend ReadOnly kCreatingGE As String = ResourceLoader.GetString(NameOf(kCreatingGE))
     Friend ReadOnly kKML As String = ResourceLoader.GetString(NameOf(kKML))
     Friend ReadOnly kXmlns As String = ResourceLoader.GetString(NameOf(kXmlns))
@@ -340,7 +340,7 @@ Namespace ET
 ''' <summary>Texts the files read under these names; each is a placeholder as ResourceLoader gives it.</summary>
 Friend Module Catalog
     Friend ReadOnly kStringFolder As String = "\"
-    Friend ReadOnly extKMZ As String = JalneVik.LORBEVANGlobals88.extKMZ
+    Friend ReadOnly extKMZ As String = ".KMZ"
     Friend ReadOnly extKML As String = JalneVik.LORBEVANGlobals88.extKML
 End Module
 ''' <summary>Texts the files read under these names; each is a placeholder as ResourceLoader gives it.</summary>
