@@ -129,6 +129,17 @@ Public Class ConversionJobsTests
         Assert.Equal({"1 0 0 0", "5 5 6 5"}, pOut.Select(Function(f) String.Join(" ", FeatureClassBuilder2.Vertices(f.Shape).Select(Function(p) p.X & " " & p.Y))).ToArray())
     End Sub
 
+    <Fact>
+    Public Sub PointsToPolylinesZMWizardWritesEachModesKindWithItsLinkValue()
+        Dim pIn As IFeatureClass = MakeClass(Out("zm"), Pt, "GRP:S,LNK:S", False, Row({0, 0}, "A", "x"), Row({9, 0}, "A", "x"), Row({9, 9}, "A", "x"), Row({20, 0}, "B", "y"), Row({29, 0}, "B", "y"), Row({29, 9}, "B", "y"))
+        Dim modes As String() = {"PointsToLine", "PointsToArc", "Points to Polyline"}
+        For k As Integer = 0 To 2
+            Dim pOut As List(Of IFeature) = Feats(FeatureClassBuilder2.fPointsToLine(pIn, Out("zm" & k), "GRP", "", modes(k), "", "", "LNK"))
+            Assert.Equal({Ln, Pg, MPt}(k), pOut(0).Shape.GeometryType)
+            Assert.Equal({"x", "y"}, pOut.Select(Function(f) CStr(Val(f, "LINKS"))).ToArray())
+        Next
+    End Sub
+
     ''' <summary>The names the declared fields get when added to a shapefile, in order.</summary>
     Private Function StoredNames(ByVal sName As String, ParamArray ByVal declared As String()) As String()
         Dim pFC As IFeatureClass = MakeClass(Out(sName), Pt, "ID:I", False)

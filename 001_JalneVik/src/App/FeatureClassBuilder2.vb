@@ -570,33 +570,37 @@ Friend Module FeatureClassBuilder2
     ''' see FieldHelper.ParseGeometryType) for each value of sIdField, or each combination of
     ''' values when sIdField is an array of field names (all points when no such field), in the
     ''' order of sOrderField, then of sSortField (else as stored), with Z from sZField and M from
-    ''' sMField. Each shape gets the ID value (the values joined by commas) in field ID.
+    ''' sMField. Each shape gets the ID value (the values joined by commas) in field ID, and with a
+    ''' field sLinkField its points' values of that field (each once, joined by commas) in field LINKS.
     ''' </summary>
-    Friend Function PointsToShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, Optional ByVal sZField As Object = Nothing, Optional ByVal sMField As Object = Nothing, Optional ByVal sSortField As Object = Nothing) As IFeatureClass
+    Friend Function PointsToShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, Optional ByVal sZField As Object = Nothing, Optional ByVal sMField As Object = Nothing, Optional ByVal sSortField As Object = Nothing, Optional ByVal sLinkField As Object = Nothing) As IFeatureClass
         If pInFC Is Nothing Then Return Nothing
         Dim eType As esriGeometryType = FieldHelper.ParseGeometryType(If(vType, ""))
         If eType = esriGeometryType.esriGeometryNull OrElse eType = esriGeometryType.esriGeometryPoint Then eType = esriGeometryType.esriGeometryPolyline
         Dim ids As Integer() = If(TypeOf sIdField Is Object(), CType(sIdField, Object()), {sIdField}).Select(Function(x) If(TypeOf x Is String AndAlso CStr(x) <> "", pInFC.FindField(CStr(x)), -1)).Where(Function(i) i >= 0).ToArray()
         Dim bZ As Boolean = TypeOf sZField Is String AndAlso pInFC.FindField(CStr(sZField)) >= 0
         Dim bM As Boolean = TypeOf sMField Is String AndAlso pInFC.FindField(CStr(sMField)) >= 0
+        Dim iLink As Integer = If(TypeOf sLinkField Is String AndAlso CStr(sLinkField) <> "", pInFC.FindField(CStr(sLinkField)), -1)
         Dim groups = From f In Features(pInFC)
                      Let p As IPoint = CType(f.ShapeCopy, IPoint)
-                     Select Key = String.Join(",", ids.Select(Function(i) CStr(If(IsDBNull(f.Value(i)), "", f.Value(i))))), Order = NumberOr(f, sOrderField, 0), SortN = NumberOr(f, sSortField, 0), SortS = Convert.ToString(FieldOr(f, sSortField)), Pt = NewPoint(p.X, p.Y, If(bZ, NumberOr(f, sZField, 0), Double.NaN)), M = NumberOr(f, sMField, 0)
+                     Select Key = String.Join(",", ids.Select(Function(i) CStr(If(IsDBNull(f.Value(i)), "", f.Value(i))))), Order = NumberOr(f, sOrderField, 0), SortN = NumberOr(f, sSortField, 0), SortS = Convert.ToString(FieldOr(f, sSortField)), Pt = NewPoint(p.X, p.Y, If(bZ, NumberOr(f, sZField, 0), Double.NaN)), M = NumberOr(f, sMField, 0), Link = If(iLink >= 0, Convert.ToString(f.Value(iLink)), "")
                      Group By Key Into Members = Group
-        Return WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "ID:S", groups.Select(Function(gr) New Object() {Rebuild(gr.Members.OrderBy(Function(x) x.Order).ThenBy(Function(x) x.SortN).ThenBy(Function(x) x.SortS).Select(Function(x)
+        Return WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "ID:S" & If(iLink >= 0, ",LINKS:S", ""), groups.Select(Function(gr) New Object() {Rebuild(gr.Members.OrderBy(Function(x) x.Order).ThenBy(Function(x) x.SortN).ThenBy(Function(x) x.SortS).Select(Function(x)
                                                                                                                                                                                                               If bM Then
                                                                                                                                                                                                                   CType(x.Pt, IMAware).MAware = True
                                                                                                                                                                                                                   x.Pt.M = x.M
                                                                                                                                                                                                               End If
                                                                                                                                                                                                               Return x.Pt
-                                                                                                                                                                                                          End Function), eType, If(bZ, Function(p As IPoint) p.Z, Nothing), If(bM, Function(p As IPoint) p.M, Nothing)), gr.Key}), bZ)
+                                                                                                                                                                                                          End Function), eType, If(bZ, Function(p As IPoint) p.Z, Nothing), If(bM, Function(p As IPoint) p.M, Nothing)), gr.Key, Left(String.Join(",", gr.Members.Select(Function(x) x.Link).Distinct()), 100)}), bZ)
     End Function
 
     Public Function Point2PolygonExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, ByVal sZField As Object, ByVal sMField As Object, ByVal sLinkField As Object) As IFeatureClass
-        Return PointsToShapes(pInFC, sOutFName, sIdField, sOrderField, vType, sZField, sMField)
+        Return PointsToShapes(pInFC, sOutFName, sIdField, sOrderField, vType, sZField, sMField, Nothing, sLinkField)
     End Function
+    ''' <summary>The wizard's modes write the kind of the API method each is titled after: "PointsToLine" polylines (ETGWCore.PointsToPolylines), "PointsToArc" polygons (PointsToPolygons), "Points to Polyline" multipoints (PointsToMultipoints).</summary>
     Public Function fPointsToLine(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal sMode As Object, ByVal sZField As Object, ByVal sMField As Object, ByVal sLinkField As Object) As IFeatureClass
-        Return PointsToShapes(pInFC, sOutFName, sIdField, sOrderField, esriGeometryType.esriGeometryPolyline, sZField, sMField)
+        Dim vType As String = ResourceLoader.GetString(If(CStr(sMode) = "PointsToArc", 9171, If(CStr(sMode) = "Points to Polyline", 54208, 9338)))
+        Return Point2PolygonExec(pInFC, sOutFName, sIdField, sOrderField, vType, sZField, sMField, sLinkField)
     End Function
     Public Function PointToLine(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, ByVal sGroupField As Object, ByVal sField2 As Object, ByVal pSort As Object) As IFeatureClass
         Return PointsToShapes(pInFC, sOutFName, New Object() {sIdField, sGroupField, sField2}, sOrderField, vType, Nothing, Nothing, pSort)
