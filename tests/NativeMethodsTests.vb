@@ -150,4 +150,18 @@ Public Class NativeMethodsTests
         Assert.Equal(iconStyles.ToArray(), kml.Where(Function(e) e.Name.LocalName = "styleUrl").Select(Function(e) e.Value).ToArray())
     End Sub
 
+    ''' <summary>The tool's .kmz output is an archive holding the layer's KML, not a KML under that name.</summary>
+    <Fact>
+    Public Sub KmzOfTheGoogleEarthToolIsAnArchiveOfItsKml()
+        Dim points = OpenClass("kz", ShapeType.Point, "POINT(10 50)")
+        Dim settings As New NativeMethods.LayerSettings With {.layerName = "kz", .layerType = JalneVik.LORBEVANGlobals88.kPoint_CV}
+        Dim sKmz As String = Path.Combine(m_Folder, "kz.kmz")
+        Dim writer = GetType(JalneVik.LORBEVANExportToGoogleEarth).GetMethod("bCreateKml", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.True(CBool(writer.Invoke(New JalneVik.LORBEVANExportToGoogleEarth(), New Object() {points, sKmz, settings, 6})))
+        Dim zip As New ESRI.ArcGIS.esriSystem.ZipArchive
+        zip.OpenArchive(sKmz)
+        Assert.Equal("kz.KML", zip.GetFileNames().Next())
+        zip.CloseArchive()
+    End Sub
+
 End Class
