@@ -42,6 +42,14 @@ Public Class PolygonJobsTests
         Assert.Equal({"A 210", "C 100"}, f.Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
     End Sub
 
+    ''' <summary>The aggregate wizard's call (distance 2, area 0) on squares with ID 1..3: the far one comes out alone with its own ID.</summary>
+    <Fact>
+    Public Sub AggregateKeepsTheIdOfTheInputPolygon()
+        Dim pIn As IFeatureClass = MakeClass(Out("aid"), Pg, "ID:I", False, Row(Rect(100, 100, 110, 110), 1), Row(Rect(111, 100, 121, 110), 2), Row(Rect(200, 200, 210, 210), 3))
+        Dim sMsg As String = ""
+        Assert.Equal({1, 3}, Feats(AppPaths.CreateOverlappingRegionsOrSplitAreas(pIn, Out("aid_out"), 2, 0, sMsg)).Select(Function(x) CInt(Val(x, "ID"))).ToArray())
+    End Sub
+
     ''' <summary>The default clean gaps (the wizard's box unticked) at 0.5: the four polygons, the gap given to the one with the longest border.</summary>
     <Fact>
     Public Sub CleanGapsGivesAGapNarrowerThanTheToleranceToANeighbour()

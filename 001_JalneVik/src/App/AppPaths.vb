@@ -242,16 +242,19 @@ Module AppPaths
         Return pLine
     End Function
 
-    ''' <summary>"ID:I" and the attribute fields of pFC (when given) in WriteShapes' notation.</summary>
+    ''' <summary>"ID" (of the type of pFC's ID field, else "I") and the attribute fields of pFC (when given) in WriteShapes' notation.</summary>
     Private Function FieldList(ByVal pFC As IFeatureClass) As String
         Dim s As String = "ID:I"
         If pFC Is Nothing Then Return s
-        For Each i As Integer In AttributeIndexes(pFC)
+        Dim iId As Integer = IdIndex(pFC)
+        If iId >= 0 Then s = ""
+        For Each i As Integer In If(iId >= 0, {iId}, New Integer() {}).Concat(AttributeIndexes(pFC))
             Dim pField As IField = pFC.Fields.Field(i)
+            Dim sName As String = If(i = iId, "ID", pField.Name)
             Select Case pField.Type
-                Case esriFieldType.esriFieldTypeDouble, esriFieldType.esriFieldTypeSingle : s &= "," & pField.Name & ":D"
-                Case esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeSmallInteger : s &= "," & pField.Name & ":I"
-                Case Else : s &= "," & pField.Name & ":S"
+                Case esriFieldType.esriFieldTypeDouble, esriFieldType.esriFieldTypeSingle : s &= "," & sName & ":D"
+                Case esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeSmallInteger : s &= "," & sName & ":I"
+                Case Else : s &= "," & sName & ":S"
             End Select
         Next
         Return s
@@ -268,10 +271,21 @@ Module AppPaths
         Return idx
     End Function
 
-    ''' <summary>A WriteShapes row: the shape, the id, then the attributes of pF (or empty ones).</summary>
+    ''' <summary>The index of pFC's attribute field named ID, or -1.</summary>
+    Private Function IdIndex(ByVal pFC As IFeatureClass) As Integer
+        For i As Integer = 0 To pFC.Fields.FieldCount - 1
+            Dim pField As IField = pFC.Fields.Field(i)
+            If pField.Type = esriFieldType.esriFieldTypeOID OrElse pField.Type = esriFieldType.esriFieldTypeGeometry Then Continue For
+            If String.Equals(pField.Name, "ID", StringComparison.OrdinalIgnoreCase) Then Return i
+        Next
+        Return -1
+    End Function
+
+    ''' <summary>A WriteShapes row: the shape, the ID of pF (when pFC has an ID field, else id), then the attributes of pF (or empty ones).</summary>
     Private Function RowOf(ByVal pShape As IGeometry, ByVal id As Integer, ByVal pFC As IFeatureClass, ByVal pF As IFeature) As Object()
         Dim row As New List(Of Object) From {pShape, id}
         If pFC IsNot Nothing Then
+            If pF IsNot Nothing AndAlso IdIndex(pFC) >= 0 Then row(1) = pF.Value(IdIndex(pFC))
             For Each i As Integer In AttributeIndexes(pFC)
                 row.Add(If(pF Is Nothing, Nothing, pF.Value(i)))
             Next
