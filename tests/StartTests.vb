@@ -55,4 +55,46 @@ Public Class StartTests
         Assert.Equal({"Executing: PointCoordinates " & Path.Combine(copy, "points.shp"), "Succeeded."}, {printed.First(), printed.Last()})
         Directory.Delete(copy, True)
     End Sub
+
+    ''' <summary>
+    ''' The start's main window: an event of a control that throws, raised by the message loop (a focus
+    ''' message), shows the error in a message, and the window stays open.
+    ''' </summary>
+    <Fact>
+    Public Sub AnErrorInAFormsEventIsShownAndTheStartKeepsRunning()
+        Dim shown As New List(Of String)
+        Dim stillOpen As Boolean
+        Dim box As New TextBox
+        AddHandler box.GotFocus, Sub() Throw New InvalidCastException("an edit that fails")
+        Dim answer As New Timer With {.Interval = 100}
+        AddHandler answer.Tick, Sub()
+                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                        shown.Add(f.Text) : f.Close()
+                                    Next
+                                End Sub
+        Dim script As New Timer With {.Interval = 300}
+        AddHandler script.Tick, Sub()
+                                    script.Stop()
+                                    Dim win = Application.OpenForms.Cast(Of Form)().Single(Function(f) Not f.Modal)
+                                    win.Controls.Add(box)
+                                    box.Focus()
+                                    stillOpen = Not win.IsDisposed AndAlso win.Visible
+                                    If win.IsDisposed Then Return
+                                    ' The embedded panel is the extension's one, which later tests embed again: kept out of the closing.
+                                    Dim bar = win.Controls.OfType(Of FlowLayoutPanel)().Single()
+                                    For Each c In bar.Controls.Cast(Of Control)().Where(Function(k) Not TypeOf k Is Button AndAlso Not TypeOf k Is Label).ToList()
+                                        bar.Controls.Remove(c)
+                                    Next
+                                    win.Close()
+                                End Sub
+        answer.Start() : script.Start()
+        Try
+            Assert.Equal(0, ArcMap.Program.Main({}))
+        Finally
+            answer.Stop()
+            RemoveHandler Application.ThreadException, AddressOf ArcMap.Program.ShowError
+        End Try
+        Assert.Equal("ArcMap", Assert.Single(shown.Distinct()))
+        Assert.True(stillOpen)
+    End Sub
 End Class

@@ -28,6 +28,8 @@ Public Module Program
     <STAThread()> Public Function Main(ByVal args() As String) As Integer
         If args.Length = 1 AndAlso args(0) = "tools" Then Return ListTools()
         If args.Length > 1 AndAlso args(0) = "tool" Then Return RunTool(args(1), args.Skip(2).ToArray())
+        Application.SetUnhandledExceptionMode(UnhandledExceptionMode.CatchException)
+        AddHandler Application.ThreadException, AddressOf ShowError
         Application.Run(MainWindow(args))
         Return 0
     End Function
@@ -69,6 +71,11 @@ Public Module Program
         Catch ex As Exception
             MessageBox.Show(ex.Message, cmd.Caption, MessageBoxButtons.OK, MessageBoxIcon.Error)
         End Try
+    End Sub
+
+    ''' <summary>An exception raised in an event of a form (a page move, an edit, a button) is shown in a message, as the host does, and the program keeps running.</summary>
+    Public Sub ShowError(ByVal sender As Object, ByVal e As Threading.ThreadExceptionEventArgs)
+        MessageBox.Show(e.Exception.Message, "ArcMap", MessageBoxButtons.OK, MessageBoxIcon.Error)
     End Sub
 
     ''' <summary>The layer for an argument: a TIN layer for a folder (in the host a TIN is a folder), a feature layer for a shapefile.</summary>
