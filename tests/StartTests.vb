@@ -75,7 +75,7 @@ Public Class StartTests
         Dim script As New Timer With {.Interval = 300}
         AddHandler script.Tick, Sub()
                                     script.Stop()
-                                    Dim win = Application.OpenForms.Cast(Of Form)().Single(Function(f) Not f.Modal)
+                                    Dim win = Application.OpenForms.Cast(Of Form)().Last(Function(f) f.Visible AndAlso Not f.Modal AndAlso f.Text = "ArcMap")
                                     win.Controls.Add(box)
                                     box.Focus()
                                     stillOpen = Not win.IsDisposed AndAlso win.Visible
