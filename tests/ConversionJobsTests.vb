@@ -140,6 +140,16 @@ Public Class ConversionJobsTests
         Next
     End Sub
 
+    ''' <summary>The wizard's geometry entry takes the points' own Z; an M field without Z gives the lines their measures.</summary>
+    <Fact>
+    Public Sub PointsToPolylinesZMWizardTakesZFromTheGeometryAndMWithoutZ()
+        Dim pIn As IFeatureClass = MakeClass(Out("zg"), Pt, "GRP:S,MV:D", True, Row({0, 0, 5}, "A", 1.0), Row({9, 0, 7}, "A", 2.0))
+        Dim pZ As IPointCollection = Feats(FeatureClassBuilder2.fPointsToLine(pIn, Out("zg0"), "GRP", "", "PointsToLine", ResourceLoader.GetString(84061), "", ""))(0).Shape
+        Assert.Equal({5.0, 7.0}, {pZ.Point(0).Z, pZ.Point(1).Z})
+        Dim pM As IPointCollection = Feats(FeatureClassBuilder2.fPointsToLine(pIn, Out("zg1"), "GRP", "", "PointsToLine", "", "MV", ""))(0).Shape
+        Assert.Equal({1.0, 2.0}, {pM.Point(0).M, pM.Point(1).M})
+    End Sub
+
     ''' <summary>The names the declared fields get when added to a shapefile, in order.</summary>
     Private Function StoredNames(ByVal sName As String, ParamArray ByVal declared As String()) As String()
         Dim pFC As IFeatureClass = MakeClass(Out(sName), Pt, "ID:I", False)

@@ -64,11 +64,11 @@ Friend Module FeatureClassBuilder2
     End Function
 
     ''' <summary>
-    ''' Creates sOutFName (eType, pSR, Z when bZ) with the fields listed in sFields ("NAME:D" a
+    ''' Creates sOutFName (eType, pSR, Z when bZ, M when bM) with the fields listed in sFields ("NAME:D" a
     ''' double, "NAME:I" an integer, "NAME:S" a text) and inserts each row: its shape, then one
     ''' value a field. Rows without a shape are skipped.
     ''' </summary>
-    Friend Function WriteShapes(ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal pSR As ISpatialReference, ByVal sFields As String, ByVal rows As IEnumerable(Of Object()), Optional ByVal bZ As Boolean = False) As IFeatureClass
+    Friend Function WriteShapes(ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal pSR As ISpatialReference, ByVal sFields As String, ByVal rows As IEnumerable(Of Object()), Optional ByVal bZ As Boolean = False, Optional ByVal bM As Boolean = False) As IFeatureClass
         Try
             Dim names As String() = sFields.Split(","c).Where(Function(x) x <> "").ToArray()
             Dim pFields As IFieldsEdit = CType(New Fields, IFieldsEdit)
@@ -82,7 +82,7 @@ Friend Module FeatureClassBuilder2
                 End Select
                 pFields.AddField(CType(pField, IField))
             Next
-            Dim pOutFC As IFeatureClass = FieldHelper.CreateFCUsingSchema(sOutFName, "FID", eType, pSR, "Shape", bZ, False, CType(pFields, IFields))
+            Dim pOutFC As IFeatureClass = FieldHelper.CreateFCUsingSchema(sOutFName, "FID", eType, pSR, "Shape", bZ, bM, CType(pFields, IFields))
             If pOutFC Is Nothing Then Return Nothing
             Dim idx As Integer() = names.Select(Function(x) pOutFC.FindField(x.Split(":"c)(0))).ToArray()
             Dim pInsert As IFeatureCursor = pOutFC.Insert(True)
@@ -570,7 +570,7 @@ Friend Module FeatureClassBuilder2
     ''' see FieldHelper.ParseGeometryType) for each value of sIdField, or each combination of
     ''' values when sIdField is an array of field names (all points when no such field), in the
     ''' order of sOrderField, then of sSortField (else as stored), with Z from sZField and M from
-    ''' sMField. Each shape gets the ID value (the values joined by commas) in field ID, and with a
+    ''' sMField (the points' own Z or M for the wizard's geometry entry 84061). Each shape gets the ID value (the values joined by commas) in field ID, and with a
     ''' field sLinkField its points' values of that field (each once, joined by commas) in field LINKS.
     ''' </summary>
     Friend Function PointsToShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, Optional ByVal sZField As Object = Nothing, Optional ByVal sMField As Object = Nothing, Optional ByVal sSortField As Object = Nothing, Optional ByVal sLinkField As Object = Nothing) As IFeatureClass
@@ -578,12 +578,13 @@ Friend Module FeatureClassBuilder2
         Dim eType As esriGeometryType = FieldHelper.ParseGeometryType(If(vType, ""))
         If eType = esriGeometryType.esriGeometryNull OrElse eType = esriGeometryType.esriGeometryPoint Then eType = esriGeometryType.esriGeometryPolyline
         Dim ids As Integer() = If(TypeOf sIdField Is Object(), CType(sIdField, Object()), {sIdField}).Select(Function(x) If(TypeOf x Is String AndAlso CStr(x) <> "", pInFC.FindField(CStr(x)), -1)).Where(Function(i) i >= 0).ToArray()
-        Dim bZ As Boolean = TypeOf sZField Is String AndAlso pInFC.FindField(CStr(sZField)) >= 0
-        Dim bM As Boolean = TypeOf sMField Is String AndAlso pInFC.FindField(CStr(sMField)) >= 0
+        Dim sGeometry As String = ResourceLoader.GetString(84061)
+        Dim bZ As Boolean = TypeOf sZField Is String AndAlso (pInFC.FindField(CStr(sZField)) >= 0 OrElse CStr(sZField) = sGeometry)
+        Dim bM As Boolean = TypeOf sMField Is String AndAlso (pInFC.FindField(CStr(sMField)) >= 0 OrElse CStr(sMField) = sGeometry)
         Dim iLink As Integer = If(TypeOf sLinkField Is String AndAlso CStr(sLinkField) <> "", pInFC.FindField(CStr(sLinkField)), -1)
         Dim groups = From f In Features(pInFC)
                      Let p As IPoint = CType(f.ShapeCopy, IPoint)
-                     Select Key = String.Join(",", ids.Select(Function(i) CStr(If(IsDBNull(f.Value(i)), "", f.Value(i))))), Order = NumberOr(f, sOrderField, 0), SortN = NumberOr(f, sSortField, 0), SortS = Convert.ToString(FieldOr(f, sSortField)), Pt = NewPoint(p.X, p.Y, If(bZ, NumberOr(f, sZField, 0), Double.NaN)), M = NumberOr(f, sMField, 0), Link = If(iLink >= 0, Convert.ToString(f.Value(iLink)), "")
+                     Select Key = String.Join(",", ids.Select(Function(i) CStr(If(IsDBNull(f.Value(i)), "", f.Value(i))))), Order = NumberOr(f, sOrderField, 0), SortN = NumberOr(f, sSortField, 0), SortS = Convert.ToString(FieldOr(f, sSortField)), Pt = NewPoint(p.X, p.Y, If(bZ, If(CStr(sZField) = sGeometry, p.Z, NumberOr(f, sZField, 0)), Double.NaN)), M = If(CStr(sMField) = sGeometry, p.M, NumberOr(f, sMField, 0)), Link = If(iLink >= 0, Convert.ToString(f.Value(iLink)), "")
                      Group By Key Into Members = Group
         Return WriteShapes(sOutFName, eType, CType(pInFC, IGeoDataset).SpatialReference, "ID:S" & If(iLink >= 0, ",LINKS:S", ""), groups.Select(Function(gr) New Object() {Rebuild(gr.Members.OrderBy(Function(x) x.Order).ThenBy(Function(x) x.SortN).ThenBy(Function(x) x.SortS).Select(Function(x)
                                                                                                                                                                                                               If bM Then
@@ -591,7 +592,7 @@ Friend Module FeatureClassBuilder2
                                                                                                                                                                                                                   x.Pt.M = x.M
                                                                                                                                                                                                               End If
                                                                                                                                                                                                               Return x.Pt
-                                                                                                                                                                                                          End Function), eType, If(bZ, Function(p As IPoint) p.Z, Nothing), If(bM, Function(p As IPoint) p.M, Nothing)), gr.Key, Left(String.Join(",", gr.Members.Select(Function(x) x.Link).Distinct()), 100)}), bZ)
+                                                                                                                                                                                                          End Function), eType, If(bZ, Function(p As IPoint) p.Z, Nothing), If(bM, Function(p As IPoint) p.M, Nothing)), gr.Key, Left(String.Join(",", gr.Members.Select(Function(x) x.Link).Distinct()), 100)}), bZ, bM)
     End Function
 
     Public Function Point2PolygonExec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, ByVal sZField As Object, ByVal sMField As Object, ByVal sLinkField As Object) As IFeatureClass
