@@ -139,7 +139,7 @@ Public Class NativeMethodsTests
     Public Sub KmlOfTheGoogleEarthToolGivesAPointLayerAnIconStyleItsPlacemarksName()
         Dim points = OpenClass("kp", ShapeType.Point, "POINT(10 50)")
         ' The point layer's settings as the tool's Execute builds them.
-        Dim settings As New NativeMethods.LayerSettings With {.layerName = "kp", .layerType = JalneVik.LORBEVANGlobals88.kPoint_CV, .styleDictionary = New Dictionary(Of String, String) From {
+        Dim settings As New NativeMethods.LayerSettings With {.layerName = "kp", .layerType = JalneVik.LORBEVANGlobals88.kPoint_CV, .bLabel = True, .labelScale = 2, .styleDictionary = New Dictionary(Of String, String) From {
             {JalneVik.LORBEVANGlobals88.kDefault_CV, JalneVik.LORBEVANGlobals88.kProject_CV},
             {JalneVik.LORBEVANGlobals88.kProject_CV, "ffff0000" & JalneVik.LORBEVANGlobals88.kComma1 & "ff808080" & JalneVik.LORBEVANGlobals88.kComma1 & "1"}}}
         Dim sKml As String = Path.Combine(m_Folder, "kp.kml")
@@ -148,6 +148,8 @@ Public Class NativeMethodsTests
         Dim kml = XDocument.Load(sKml).Descendants()
         Dim iconStyles = kml.Where(Function(e) e.Name.LocalName = "IconStyle").Select(Function(e) "#" & e.Parent.Attribute("id").Value)
         Assert.Equal(iconStyles.ToArray(), kml.Where(Function(e) e.Name.LocalName = "styleUrl").Select(Function(e) e.Value).ToArray())
+        ' The label box and scale reach the style the placemarks name.
+        Assert.Equal("2", kml.Single(Function(e) e.Name.LocalName = "IconStyle").Parent.Elements().Single(Function(e) e.Name.LocalName = "LabelStyle").Value)
     End Sub
 
     ''' <summary>The tool's .kmz output is an archive holding the layer's KML, not a KML under that name.</summary>

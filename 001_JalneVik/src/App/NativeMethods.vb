@@ -1869,7 +1869,8 @@ Module NativeMethods
     ''' Writes a layer's KML styles: one Style for each symbol class of layer.styleDictionary (whose
     ''' values hold fill colour, line colour and size split by the separator 63065, as the wizard joins
     ''' them, or line colour, fill colour and size joined by kComma1, as the tool joins them), with the
-    ''' icon of the layer's label symbol taken from iconTable for point layers.
+    ''' icon of the layer's label symbol taken from iconTable for point layers, and the layer's labels
+    ''' at its label scale (hidden, scale 0, when it is not labelled), as the placemarks name these styles.
     ''' </summary>
     Public Sub KmlStyles(ByVal layer As LayerSettings, ByVal writer As System.Xml.XmlWriter, ByVal iconTable As Dictionary(Of String, String))
         If layer.styleDictionary Is Nothing Then Return
@@ -1897,6 +1898,9 @@ Module NativeMethods
                 writer.WriteElementString("color", parts(1 - lineAt))
                 writer.WriteEndElement()
             End If
+            writer.WriteStartElement("LabelStyle")
+            writer.WriteElementString("scale", If(layer.bLabel, layer.labelScale, 0).ToString(Globalization.CultureInfo.InvariantCulture))
+            writer.WriteEndElement()
             writer.WriteEndElement()
         Next
     End Sub
