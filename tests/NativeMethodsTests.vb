@@ -166,4 +166,15 @@ Public Class NativeMethodsTests
         zip.CloseArchive()
     End Sub
 
+    ''' <summary>The tool's height relative to the ground from a field: each placemark is raised by its feature's value.</summary>
+    <Fact>
+    Public Sub KmlOfTheGoogleEarthToolTakesHeightsFromTheChosenField()
+        Dim points = JobData.MakeClass(Path.Combine(m_Folder, "kh.shp"), ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint, "H:D", False, JobData.Row({10.0, 50.0}, 12.0))
+        Dim settings As New NativeMethods.LayerSettings With {.layerName = "kh", .layerType = JalneVik.LORBEVANGlobals88.kPoint_CV, .layerZFrom = JalneVik.LORBEVANGlobals88.kRelativeC_CV, .layerZValue = "H", .settingAltitude = JalneVik.LORBEVANGlobals88.kRelativeToGround_CV}
+        Dim sKml As String = Path.Combine(m_Folder, "kh.kml")
+        Dim writer = GetType(JalneVik.LORBEVANExportToGoogleEarth).GetMethod("bCreateKml", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.True(CBool(writer.Invoke(New JalneVik.LORBEVANExportToGoogleEarth(), New Object() {points, sKml, settings, 6})))
+        Assert.Equal("10,50,12", XDocument.Load(sKml).Descendants().Single(Function(e) e.Name.LocalName = "coordinates").Value)
+    End Sub
+
 End Class

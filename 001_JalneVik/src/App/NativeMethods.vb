@@ -1927,7 +1927,8 @@ Module NativeMethods
     ''' <summary>
     ''' Writes one feature as a KML Placemark named name: its shape projected to gcs (through the
     ''' layer's transformation when it has one), coordinates rounded to precision decimals, heights
-    ''' raised by zOffset, with the altitude mode, extrude and tessellate values the caller passes. The
+    ''' raised by zOffset and, for a height from a field (the tool's kRelativeC_CV, the wizard's 75831,
+    ''' layerZValue naming the field), by the feature's value of that field, with the altitude mode, extrude and tessellate values the caller passes. The
     ''' style is the layer's style for the class after the separator 66599 in name, if any, else for
     ''' the class its default entry names (the tool's kDefault_CV, the wizard's 75361 of one symbol).
     ''' </summary>
@@ -1947,6 +1948,8 @@ Module NativeMethods
         Dim dflt As String = Nothing
         If layer.styleDictionary Is Nothing OrElse Not (layer.styleDictionary.TryGetValue(JalneVik.LORBEVANGlobals88.kDefault_CV, dflt) OrElse layer.styleDictionary.TryGetValue(ResourceLoader.ane(75361), dflt)) Then dflt = layer.layerName
         writer.WriteElementString("styleUrl", "#" & KmlStyleId(layer.layerName, If(parts.Length > 1, parts(1), dflt)))
+        Dim iZ As Integer = If(layer.layerZFrom = JalneVik.LORBEVANGlobals88.kRelativeC_CV OrElse layer.layerZFrom = ResourceLoader.ane(75831), feature.Fields.FindField(If(layer.layerZValue, "")), -1)
+        If iZ >= 0 AndAlso IsNumeric(feature.Value(iZ)) Then zOffset += CDbl(feature.Value(iZ))
         Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim coords = Function(pc As GC.IPointCollection) As String
                          Dim sb As New System.Text.StringBuilder
