@@ -285,7 +285,8 @@ Module AppPaths
     Private Function RowOf(ByVal pShape As IGeometry, ByVal id As Integer, ByVal pFC As IFeatureClass, ByVal pF As IFeature) As Object()
         Dim row As New List(Of Object) From {pShape, id}
         If pFC IsNot Nothing Then
-            If pF IsNot Nothing AndAlso IdIndex(pFC) >= 0 Then row(1) = pF.Value(IdIndex(pFC))
+            Dim iId As Integer = IdIndex(pFC)
+            If pF IsNot Nothing AndAlso iId >= 0 Then row(1) = pF.Value(iId)
             For Each i As Integer In AttributeIndexes(pFC)
                 row.Add(If(pF Is Nothing, Nothing, pF.Value(i)))
             Next

@@ -64,9 +64,9 @@ Friend Module FeatureClassBuilder2
     End Function
 
     ''' <summary>
-    ''' Creates sOutFName (eType, pSR, Z when bZ, M when bM) with the fields listed in sFields ("NAME:D" a
-    ''' double, "NAME:I" an integer, "NAME:S" a text) and inserts each row: its shape, then one
-    ''' value a field. Rows without a shape are skipped.
+    ''' Creates sOutFName (eType, pSR, Z when bZ, M when bM) with the fields listed in sFields
+    ''' ("NAME:D" a double, "NAME:I" an integer, "NAME:S" a text) and inserts each row: its shape,
+    ''' then one value a field. Rows without a shape are skipped.
     ''' </summary>
     Friend Function WriteShapes(ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal pSR As ISpatialReference, ByVal sFields As String, ByVal rows As IEnumerable(Of Object()), Optional ByVal bZ As Boolean = False, Optional ByVal bM As Boolean = False) As IFeatureClass
         Try
@@ -570,8 +570,9 @@ Friend Module FeatureClassBuilder2
     ''' see FieldHelper.ParseGeometryType) for each value of sIdField, or each combination of
     ''' values when sIdField is an array of field names (all points when no such field), in the
     ''' order of sOrderField, then of sSortField (else as stored), with Z from sZField and M from
-    ''' sMField (the points' own Z or M for the wizard's geometry entry 84061). Each shape gets the ID value (the values joined by commas) in field ID, and with a
-    ''' field sLinkField its points' values of that field (each once, joined by commas) in field LINKS.
+    ''' sMField (the points' own Z or M for the wizard's geometry entry 84061). Each shape gets the
+    ''' ID value (the values joined by commas) in field ID, and with a field sLinkField its points'
+    ''' values of that field (each once, joined by commas) in field LINKS.
     ''' </summary>
     Friend Function PointsToShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal sOrderField As Object, ByVal vType As Object, Optional ByVal sZField As Object = Nothing, Optional ByVal sMField As Object = Nothing, Optional ByVal sSortField As Object = Nothing, Optional ByVal sLinkField As Object = Nothing) As IFeatureClass
         If pInFC Is Nothing Then Return Nothing

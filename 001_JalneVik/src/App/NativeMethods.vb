@@ -1928,8 +1928,8 @@ Module NativeMethods
     ''' Writes one feature as a KML Placemark named name: its shape projected to gcs (through the
     ''' layer's transformation when it has one), coordinates rounded to precision decimals, heights
     ''' raised by zOffset and, for a height from a field (the tool's kRelativeC_CV, the wizard's 75831,
-    ''' layerZValue naming the field), by the feature's value of that field, with the altitude mode, extrude and tessellate values the caller passes. The
-    ''' style is the layer's style for the class after the separator 66599 in name, if any, else for
+    ''' layerZValue naming the field), by the feature's value of that field, with the altitude mode,
+    ''' extrude and tessellate values the caller passes. The style is the layer's style for the class after the separator 66599 in name, if any, else for
     ''' the class its default entry names (the tool's kDefault_CV, the wizard's 75361 of one symbol).
     ''' </summary>
     Public Sub Placemark(ByVal feature As G.IFeature, ByVal layer As LayerSettings, ByVal writer As System.Xml.XmlWriter, ByVal precision As Integer, ByVal zOffset As Double, ByVal altitudeMode As String, ByVal extrude As String, ByVal tessellate As String, ByVal name As String, ByVal gcs As GC.ISpatialReference)
