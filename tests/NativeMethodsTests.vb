@@ -20,9 +20,9 @@ Public Class NativeMethodsTests
         Directory.CreateDirectory(m_Folder)
     End Sub
 
-    ''' <summary>Writes one shape as a shapefile named name and opens it through the workspace factory.</summary>
-    Private Function OpenClass(ByVal name As String, ByVal type As ShapeType, ByVal wkt As String) As IFeatureClass
-        Dim options As New Shapefiles.Writers.ShapefileWriterOptions(type, New Dbf.Fields.DbfField() {New Dbf.Fields.DbfCharacterField("NAME", 10)})
+    ''' <summary>Writes one shape as a shapefile named name (with the .prj text given) and opens it through the workspace factory.</summary>
+    Private Function OpenClass(ByVal name As String, ByVal type As ShapeType, ByVal wkt As String, Optional ByVal prj As String = Nothing) As IFeatureClass
+        Dim options As New Shapefiles.Writers.ShapefileWriterOptions(type, New Dbf.Fields.DbfField() {New Dbf.Fields.DbfCharacterField("NAME", 10)}) With {.Projection = prj}
         Using writer = Shapefile.OpenWrite(Path.Combine(m_Folder, name & ".shp"), options)
             writer.Geometry = New NetTopologySuite.IO.WKTReader().Read(wkt)
             writer.Fields(0).Value = name
@@ -175,6 +175,39 @@ Public Class NativeMethodsTests
         Dim writer = GetType(JalneVik.LORBEVANExportToGoogleEarth).GetMethod("bCreateKml", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
         Assert.True(CBool(writer.Invoke(New JalneVik.LORBEVANExportToGoogleEarth(), New Object() {points, sKml, settings, 6})))
         Assert.Equal("10,50,12", XDocument.Load(sKml).Descendants().Single(Function(e) e.Name.LocalName = "coordinates").Value)
+    End Sub
+
+    ''' <summary>The tool's height unit: a KML altitude is in metres, so heights in feet are converted.</summary>
+    <Fact>
+    Public Sub KmlOfTheGoogleEarthToolWritesHeightsInFeetAsMetres()
+        Dim points = JobData.MakeClass(Path.Combine(m_Folder, "kf.shp"), ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPoint, "H:D", True, JobData.Row({10.0, 50.0, 100.0}, 0.0))
+        Dim writer = GetType(JalneVik.LORBEVANExportToGoogleEarth).GetMethod("bCreateKml", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        For Each unitAndZ In {(JalneVik.LORBEVANGlobals88.kFt_CV, "10,50,33.528"), (JalneVik.LORBEVANGlobals88.kMeters_CV, "10,50,110")}
+            ' The layer's own Z raised by a constant 10, in the unit chosen.
+            Dim settings As New NativeMethods.LayerSettings With {.layerName = "kf", .layerType = JalneVik.LORBEVANGlobals88.kPoint_CV, .hasZ = True, .layerZFrom = JalneVik.LORBEVANGlobals88.kAbsoluteC_CV, .layerZValue = "10", .layerZUnits = unitAndZ.Item1, .settingAltitude = JalneVik.LORBEVANGlobals88.kAbsolute_CV}
+            Dim sKml As String = Path.Combine(m_Folder, "kf.kml")
+            Assert.True(CBool(writer.Invoke(New JalneVik.LORBEVANExportToGoogleEarth(), New Object() {points, sKml, settings, 6})))
+            Assert.Equal(unitAndZ.Item2, XDocument.Load(sKml).Descendants().Single(Function(e) e.Name.LocalName = "coordinates").Value)
+        Next
+    End Sub
+
+    ''' <summary>A layer in a projected system (UTM 33N, as gdal writes its .prj) goes on to the KML in degrees.</summary>
+    <Fact>
+    Public Sub KmlOfTheGoogleEarthToolProjectsAProjectedLayerToGeographicCoordinates()
+        Const utm As String = "PROJCS[""WGS_1984_UTM_Zone_33N"",GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137.0,298.257223563]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]],PROJECTION[""Transverse_Mercator""],PARAMETER[""False_Easting"",500000.0],PARAMETER[""False_Northing"",0.0],PARAMETER[""Central_Meridian"",15.0],PARAMETER[""Scale_Factor"",0.9996],PARAMETER[""Latitude_Of_Origin"",0.0],UNIT[""Meter"",1.0]]"
+        Dim points = OpenClass("ku", ShapeType.Point, "POINT(500000 4649776)", utm)
+        Dim sr = CType(points, IGeoDataset).SpatialReference
+        ' Execute goes on (not unknown) and projects on the same datum; layers sharing the .prj are one reference.
+        Assert.IsAssignableFrom(Of IProjectedCoordinateSystem)(sr)
+        Assert.True(NativeMethods.PrjVerify(sr, New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(4326)))
+        Assert.True(NativeMethods.IsSameSpatialReference(sr, CType(OpenClass("ku2", ShapeType.Point, "POINT(0 0)", utm), IGeoDataset).SpatialReference))
+        Dim settings As New NativeMethods.LayerSettings With {.layerName = "ku", .layerType = JalneVik.LORBEVANGlobals88.kPoint_CV, .spatialReference = sr, .projectionType = JalneVik.LORBEVANGlobals88.kProject_CV}
+        Dim sKml As String = Path.Combine(m_Folder, "ku.kml")
+        Dim writer = GetType(JalneVik.LORBEVANExportToGoogleEarth).GetMethod("bCreateKml", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance)
+        Assert.True(CBool(writer.Invoke(New JalneVik.LORBEVANExportToGoogleEarth(), New Object() {points, sKml, settings, 6})))
+        Dim xyz = XDocument.Load(sKml).Descendants().Single(Function(e) e.Name.LocalName = "coordinates").Value.Split(","c).Select(Function(v) Double.Parse(v, Globalization.CultureInfo.InvariantCulture)).ToArray()
+        Assert.Equal(15.0, xyz(0), 4)
+        Assert.Equal(42.0, xyz(1), 3)
     End Sub
 
 End Class

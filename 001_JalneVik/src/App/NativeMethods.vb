@@ -1929,8 +1929,10 @@ Module NativeMethods
     ''' layer's transformation when it has one), coordinates rounded to precision decimals, heights
     ''' raised by zOffset and, for a height from a field (the tool's kRelativeC_CV, the wizard's 75831,
     ''' layerZValue naming the field), by the feature's value of that field, with the altitude mode,
-    ''' extrude and tessellate values the caller passes. The style is the layer's style for the class after the separator 66599 in name, if any, else for
-    ''' the class its default entry names (the tool's kDefault_CV, the wizard's 75361 of one symbol).
+    ''' extrude and tessellate values the caller passes; heights in feet (the tool's kFt_CV) are written
+    ''' in metres. The style is the layer's style for the class after the separator 66599 in name, if
+    ''' any, else for the class its default entry names (the tool's kDefault_CV, the wizard's 75361 of
+    ''' one symbol).
     ''' </summary>
     Public Sub Placemark(ByVal feature As G.IFeature, ByVal layer As LayerSettings, ByVal writer As System.Xml.XmlWriter, ByVal precision As Integer, ByVal zOffset As Double, ByVal altitudeMode As String, ByVal extrude As String, ByVal tessellate As String, ByVal name As String, ByVal gcs As GC.ISpatialReference)
         Dim shp As GC.IGeometry = feature.ShapeCopy
@@ -1950,12 +1952,14 @@ Module NativeMethods
         writer.WriteElementString("styleUrl", "#" & KmlStyleId(layer.layerName, If(parts.Length > 1, parts(1), dflt)))
         Dim iZ As Integer = If(layer.layerZFrom = JalneVik.LORBEVANGlobals88.kRelativeC_CV OrElse layer.layerZFrom = ResourceLoader.ane(75831), feature.Fields.FindField(If(layer.layerZValue, "")), -1)
         If iZ >= 0 AndAlso IsNumeric(feature.Value(iZ)) Then zOffset += CDbl(feature.Value(iZ))
+        ' KML altitudes are in metres.
+        Dim zFactor As Double = If(layer.layerZUnits = JalneVik.LORBEVANGlobals88.kFt_CV, 0.3048, 1)
         Dim inv As Globalization.CultureInfo = Globalization.CultureInfo.InvariantCulture
         Dim coords = Function(pc As GC.IPointCollection) As String
                          Dim sb As New System.Text.StringBuilder
                          For i As Integer = 0 To pc.PointCount - 1
                              Dim p As GC.IPoint = pc.Point(i)
-                             Dim z As Double = If(layer.hasZ AndAlso Not Double.IsNaN(p.Z), p.Z, 0) + zOffset
+                             Dim z As Double = (If(layer.hasZ AndAlso Not Double.IsNaN(p.Z), p.Z, 0) + zOffset) * zFactor
                              sb.Append(Math.Round(p.X, precision).ToString(inv)).Append(",").Append(Math.Round(p.Y, precision).ToString(inv)).Append(",").Append(z.ToString(inv)).Append(" ")
                          Next
                          Return sb.ToString().TrimEnd()

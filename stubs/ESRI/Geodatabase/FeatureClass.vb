@@ -195,7 +195,8 @@ Namespace ESRI.ArcGIS.Geodatabase
                 ElseIf _prj.TrimStart().StartsWith("GEOGCS", StringComparison.OrdinalIgnoreCase) Then
                     sr = New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)
                 Else
-                    sr = New UnknownCoordinateSystem With {.Name = _prj.Split(""""c).ElementAtOrDefault(1)}
+                    sr = ProjectedCoordinateSystem.FromWkt(_prj)
+                    If sr Is Nothing Then sr = New UnknownCoordinateSystem With {.Name = _prj.Split(""""c).ElementAtOrDefault(1)}
                 End If
                 If Not String.IsNullOrEmpty(_prj) Then PrjText.Add(sr, _prj)
                 SetShape(type, st.EndsWith("ZM"), st.EndsWith("M") AndAlso Not zOnly, sr)

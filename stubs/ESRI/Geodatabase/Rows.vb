@@ -58,7 +58,7 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         Public Property Shape As IGeometry Implements IFeature.Shape, IFeatureBuffer.Shape
             Get
-                If _shape Is Nothing AndAlso _nts IsNot Nothing Then _shape = NtsBridge.FromNts(_nts, _fc.HasZ, _fc.HasM, _fc.ShapeType)
+                If _shape Is Nothing AndAlso _nts IsNot Nothing Then _shape = StoredShape()
                 Return _shape
             End Get
             Set(value As IGeometry)
@@ -67,10 +67,16 @@ Namespace ESRI.ArcGIS.Geodatabase
         End Property
         Public ReadOnly Property ShapeCopy As IGeometry Implements IFeature.ShapeCopy
             Get
-                If _shape Is Nothing Then Return If(_nts Is Nothing, Nothing, NtsBridge.FromNts(_nts, _fc.HasZ, _fc.HasM, _fc.ShapeType))
+                If _shape Is Nothing Then Return If(_nts Is Nothing, Nothing, StoredShape())
                 Return CType(CType(_shape, IClone).Clone(), IGeometry)
             End Get
         End Property
+        ''' <summary>The stored shape, in the class's spatial reference as the host hands it out.</summary>
+        Private Function StoredShape() As IGeometry
+            Dim g = NtsBridge.FromNts(_nts, _fc.HasZ, _fc.HasM, _fc.ShapeType)
+            g.SpatialReference = _fc.SpatialReference
+            Return g
+        End Function
         Public ReadOnly Property Extent As IEnvelope Implements IFeature.Extent
             Get
                 Return Shape?.Envelope

@@ -56,13 +56,26 @@ Namespace ESRI.ArcGIS.Geometry
             e.SpatialReference = _sr
         End Sub
 
-        ''' <summary>Spatial references are plain objects here: projecting takes on the new reference, coordinates stay.</summary>
+        ''' <summary>
+        ''' Takes on the new reference; the coordinates are converted to it when both references have a known
+        ''' definition (see SpatialReferenceBase.Convert), else they stay.
+        ''' </summary>
         Public Sub Project(newReferenceSystem As ISpatialReference) Implements IGeometry.Project
+            Dim pts = AllPoints().ToList()
+            If SpatialReferenceBase.Convert(_sr, newReferenceSystem, pts) AndAlso TypeOf Me Is Envelope Then
+                ' An envelope hands out copies of its corners: it becomes the box around all four converted.
+                Dim e = DirectCast(Me, Envelope), corners = {New Point(e.XMin, e.YMax, e.ZMax), New Point(e.XMax, e.YMin, e.ZMin)}
+                SpatialReferenceBase.Convert(_sr, newReferenceSystem, corners)
+                e.SetEmpty()
+                For Each p In pts.Concat(corners)
+                    e.Include(p.X, p.Y, p.Z)
+                Next
+            End If
             _sr = newReferenceSystem
         End Sub
-        ''' <summary>As Project; the transformation changes no coordinates either.</summary>
+        ''' <summary>As Project; no datum transformation is defined here, so the one given is not applied.</summary>
         Public Sub ProjectEx(newReferenceSystem As ISpatialReference, direction As esriTransformDirection, GeoTransformation As IGeoTransformation, bAngularDensify As Boolean, maxSegmentLength As Double, maxDeviation As Double) Implements IGeometry2.ProjectEx
-            _sr = newReferenceSystem
+            Project(newReferenceSystem)
         End Sub
 
 

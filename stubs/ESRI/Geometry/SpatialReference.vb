@@ -1,5 +1,7 @@
-' Stand-in for the host's spatial references (ESRI.ArcGIS.Geometry): plain objects holding what is set on them.
+' Stand-in for the host's spatial references (ESRI.ArcGIS.Geometry): plain objects holding what is set on them; a
+' known definition (WGS 1984, a projected system read from a .prj) converts coordinates through ProjNET.
 Imports ESRI.ArcGIS.esriSystem
+Imports Proj = ProjNet.CoordinateSystems
 
 Namespace ESRI.ArcGIS.Geometry
 
@@ -63,6 +65,8 @@ Namespace ESRI.ArcGIS.Geometry
     Public MustInherit Class SpatialReferenceBase
         Implements ISpatialReference2, ISpatialReferenceTolerance, IClone
         Protected _code As Integer
+        ''' <summary>The system's definition in ProjNET, when known: what coordinates are converted through.</summary>
+        Friend Definition As Proj.CoordinateSystem
         Private _xyUnits As Double, _falseX As Double, _falseY As Double
         Private _xMin As Double = Double.NaN, _xMax As Double = Double.NaN, _yMin As Double = Double.NaN, _yMax As Double = Double.NaN
         Private _zMin As Double = Double.NaN, _zMax As Double = Double.NaN, _mMin As Double = Double.NaN, _mMax As Double = Double.NaN
@@ -120,6 +124,21 @@ Namespace ESRI.ArcGIS.Geometry
         Public Function IsIdentical(other As IClone) As Boolean Implements IClone.IsIdentical
             Return other Is Me
         End Function
+
+        ''' <summary>
+        ''' Converts the points (X, Y; Z and M kept) from one reference to another when both have a known
+        ''' definition and the two differ; true when they were converted.
+        ''' </summary>
+        Friend Shared Function Convert(source As ISpatialReference, target As ISpatialReference, points As IEnumerable(Of Point)) As Boolean
+            Dim a = TryCast(source, SpatialReferenceBase)?.Definition, b = TryCast(target, SpatialReferenceBase)?.Definition
+            If a Is Nothing OrElse b Is Nothing OrElse a.EqualParams(b) Then Return False
+            Dim t = New Proj.Transformations.CoordinateTransformationFactory().CreateFromCoordinateSystems(a, b).MathTransform
+            For Each p In points
+                Dim xy = t.Transform(New Double() {p.X, p.Y})
+                p.X = xy(0) : p.Y = xy(1)
+            Next
+            Return True
+        End Function
     End Class
 
     Public Class UnknownCoordinateSystem
@@ -149,13 +168,33 @@ Namespace ESRI.ArcGIS.Geometry
         End Sub
         Public ReadOnly Property CoordinateUnit As ILinearUnit Implements IProjectedCoordinateSystem.CoordinateUnit
         Public ReadOnly Property GeographicCoordinateSystem As IGeographicCoordinateSystem Implements IProjectedCoordinateSystem.GeographicCoordinateSystem
+
+        ''' <summary>
+        ''' The projected system a .prj's PROJCS text defines, on its GEOGCS (WGS 1984 as the factory makes
+        ''' it); Nothing when the text is no projected system ProjNET can read.
+        ''' </summary>
+        Friend Shared Function FromWkt(wkt As String) As ProjectedCoordinateSystem
+            Dim pcs As Proj.ProjectedCoordinateSystem
+            Try
+                pcs = TryCast(New Proj.CoordinateSystemFactory().CreateFromWkt(wkt), Proj.ProjectedCoordinateSystem)
+            Catch ex As Exception
+                Return Nothing
+            End Try
+            If pcs Is Nothing Then Return Nothing
+            Dim g = pcs.GeographicCoordinateSystem
+            Dim gcs = If(g.EqualParams(Proj.GeographicCoordinateSystem.WGS84),
+                         New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984),
+                         New GeographicCoordinateSystem(CInt(Math.Max(0, g.AuthorityCode)), g.Name, g.AngularUnit.Name) With {.Definition = g})
+            Return New ProjectedCoordinateSystem(CInt(Math.Max(0, pcs.AuthorityCode)), pcs.Name, gcs, pcs.LinearUnit.Name) With {.Definition = pcs}
+        End Function
     End Class
 
     ''' <summary>Creates spatial references by their factory code.</summary>
     Public Class SpatialReferenceEnvironment
         Implements ISpatialReferenceFactory
         Public Function CreateGeographicCoordinateSystem(gcsType As Integer) As IGeographicCoordinateSystem Implements ISpatialReferenceFactory.CreateGeographicCoordinateSystem
-            Return New GeographicCoordinateSystem(gcsType, If(gcsType = esriSRGeoCSType.esriSRGeoCS_WGS1984, "GCS_WGS_1984", "GCS_" & gcsType))
+            If gcsType = esriSRGeoCSType.esriSRGeoCS_WGS1984 Then Return New GeographicCoordinateSystem(gcsType, "GCS_WGS_1984") With {.Definition = Proj.GeographicCoordinateSystem.WGS84}
+            Return New GeographicCoordinateSystem(gcsType, "GCS_" & gcsType)
         End Function
     End Class
     Public Class SpatialReferenceEnvironmentClass : Inherits SpatialReferenceEnvironment
