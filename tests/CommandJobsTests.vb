@@ -9,23 +9,6 @@ Imports Xunit
 ''' </summary>
 Public Class CommandJobsTests
 
-    ''' <summary>Calls act with every modal form as soon as it shows (a timer on the dialog's message loop); closes one still open after.</summary>
-    Private Shared Sub WhileModal(ByVal act As Action(Of Form), ByVal run As Action)
-        Dim answer As New Timer With {.Interval = 100}
-        Dim seen As New HashSet(Of Form)
-        AddHandler answer.Tick, Sub()
-                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                        If seen.Add(f) Then act(f) Else f.Close()
-                                    Next
-                                End Sub
-        answer.Start()
-        Try
-            run()
-        Finally
-            answer.Stop()
-        End Try
-    End Sub
-
     ''' <summary>The Purchase button's launcher is missing: its exception becomes a message, and the window stays.</summary>
     <Fact>
     Public Sub AThrowingCommandsButtonShowsAMessageAndTheStartKeepsRunning()

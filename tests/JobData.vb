@@ -5,7 +5,8 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' Small data for the job tests: shapefiles made in a temp folder of their own, and their rows read back.
+''' Small data for the job tests: shapefiles made in a temp folder of their own, and their rows read back;
+''' and the answer to the modal forms a job shows.
 ''' </summary>
 Friend Module JobData
 
@@ -52,5 +53,22 @@ Friend Module JobData
         Assert.True(i >= 0, "no field " & sField)
         Return f.Value(i)
     End Function
+
+    ''' <summary>Calls act with every modal form as soon as it shows (a timer on the dialog's message loop); closes one still open after.</summary>
+    Friend Sub WhileModal(ByVal act As Action(Of Form), ByVal run As Action)
+        Dim answer As New Timer With {.Interval = 100}
+        Dim seen As New HashSet(Of Form)
+        AddHandler answer.Tick, Sub()
+                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
+                                        If seen.Add(f) Then act(f) Else f.Close()
+                                    Next
+                                End Sub
+        answer.Start()
+        Try
+            run()
+        Finally
+            answer.Stop()
+        End Try
+    End Sub
 
 End Module

@@ -200,39 +200,31 @@ Public Class StandInJobsTests
         End Using
         Dim info As New AppContext.DatasetNameInfo
         Assert.True(AppContext.SetDatasetName(Out("lots_w"), info))
-        Dim answer As New Timer With {.Interval = 100}
-        AddHandler answer.Tick, Sub()
-                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                        f.Close()
-                                    Next
-                                End Sub
-        answer.Start()
-        Try
-            Using wiz As New JalneVik.DissolvePolygonsWizard
-                wiz.Show()
-                ' The output as the output button's dialog fills it.
-                GetType(JalneVik.DissolvePolygonsWizard).GetField("m_template", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
-                wiz.txtResult.Text = info.fullName
-                wiz.cmbLay.SelectedItem = "lots"
-                wiz.Wizard1.cmdNext.PerformClick()
-                wiz.lst1.SelectedItem = "NAME"
-                wiz.cmd0.PerformClick()
-                wiz.Wizard1.cmdNext.PerformClick()
-                ' Rows VAL, K, T: the largest VAL, the smallest K; text has its own rules.
-                Dim lists As New List(Of String)
-                For Each pick In {(0, 2), (1, 1), (2, 0)}
-                    Raise(wiz.pFlexGrid, "OnCellClick", New DataGridViewCellEventArgs(1, pick.Item1))
-                    lists.Add(String.Join(",", wiz.lstOptions.Items.Cast(Of Object)()))
-                    wiz.lstOptions.SelectedIndex = pick.Item2
-                    Raise(wiz.lstOptions, "OnClick", EventArgs.Empty)
-                Next
-                Dim sNumeric As String = "Datestamp," & ResourceLoader.ane(114705) & "," & ResourceLoader.ane(114690)
-                Assert.Equal({sNumeric, sNumeric, "ObjectID," & ResourceLoader.ane(114681)}, lists)
-                wiz.Wizard1.cmdFinish.PerformClick()
-            End Using
-        Finally
-            answer.Stop()
-        End Try
+        WhileModal(Sub(f) f.Close(),
+                   Sub()
+                       Using wiz As New JalneVik.DissolvePolygonsWizard
+                           wiz.Show()
+                           ' The output as the output button's dialog fills it.
+                           GetType(JalneVik.DissolvePolygonsWizard).GetField("m_template", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
+                           wiz.txtResult.Text = info.fullName
+                           wiz.cmbLay.SelectedItem = "lots"
+                           wiz.Wizard1.cmdNext.PerformClick()
+                           wiz.lst1.SelectedItem = "NAME"
+                           wiz.cmd0.PerformClick()
+                           wiz.Wizard1.cmdNext.PerformClick()
+                           ' Rows VAL, K, T: the largest VAL, the smallest K; text has its own rules.
+                           Dim lists As New List(Of String)
+                           For Each pick In {(0, 2), (1, 1), (2, 0)}
+                               Raise(wiz.pFlexGrid, "OnCellClick", New DataGridViewCellEventArgs(1, pick.Item1))
+                               lists.Add(String.Join(",", wiz.lstOptions.Items.Cast(Of Object)()))
+                               wiz.lstOptions.SelectedIndex = pick.Item2
+                               Raise(wiz.lstOptions, "OnClick", EventArgs.Empty)
+                           Next
+                           Dim sNumeric As String = "Datestamp," & ResourceLoader.ane(114705) & "," & ResourceLoader.ane(114690)
+                           Assert.Equal({sNumeric, sNumeric, "ObjectID," & ResourceLoader.ane(114681)}, lists)
+                           wiz.Wizard1.cmdFinish.PerformClick()
+                       End Using
+                   End Sub)
         Dim f1 As IFeature = Feats(OpenClass("lots_w")).Single()
         Assert.Equal({4.0, 3.0}, {CDbl(Val(f1, "VAL")), CDbl(Val(f1, "K"))})
     End Sub

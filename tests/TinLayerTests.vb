@@ -72,31 +72,23 @@ Public Class TinLayerTests
         AppContext.MxApplication = app
         CType(app.Document, IMxDocument).FocusMap.AddLayer(ArcMap.Program.OpenLayer(m_Tin))
         ' The result form is modal; it is closed as soon as it shows.
-        Dim answer As New Timer With {.Interval = 100}
-        AddHandler answer.Tick, Sub()
-                                    For Each f In Application.OpenForms.Cast(Of Form)().Where(Function(x) x.Modal).ToList()
-                                        f.Close()
-                                    Next
-                                End Sub
-        answer.Start()
-        Try
-            Using wiz As New JalneVik.ESRITINToPolygonZWizard
-                wiz.Show()
-                Assert.Equal({"square"}, wiz.cmbLay.Items.Cast(Of Object)().Select(Function(o) o.ToString()))
-                wiz.cmbLay.SelectedIndex = 0
-                ' The output as the output button's dialog fills it.
-                Dim info As New AppContext.DatasetNameInfo
-                Assert.True(AppContext.SetDatasetName(Path.Combine(m_Folder, "tri.shp"), info))
-                GetType(JalneVik.ESRITINToPolygonZWizard).GetField("TinP", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
-                wiz.txtResult.Text = info.fullName
-                wiz.Wizard1.cmdNext.PerformClick()
-                wiz.AzimuthBox.Text = "315"
-                wiz.AltitudeBox.Text = "45"
-                wiz.Wizard1.cmdFinish.PerformClick()
-            End Using
-        Finally
-            answer.Stop()
-        End Try
+        WhileModal(Sub(f) f.Close(),
+                   Sub()
+                       Using wiz As New JalneVik.ESRITINToPolygonZWizard
+                           wiz.Show()
+                           Assert.Equal({"square"}, wiz.cmbLay.Items.Cast(Of Object)().Select(Function(o) o.ToString()))
+                           wiz.cmbLay.SelectedIndex = 0
+                           ' The output as the output button's dialog fills it.
+                           Dim info As New AppContext.DatasetNameInfo
+                           Assert.True(AppContext.SetDatasetName(Path.Combine(m_Folder, "tri.shp"), info))
+                           GetType(JalneVik.ESRITINToPolygonZWizard).GetField("TinP", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
+                           wiz.txtResult.Text = info.fullName
+                           wiz.Wizard1.cmdNext.PerformClick()
+                           wiz.AzimuthBox.Text = "315"
+                           wiz.AltitudeBox.Text = "45"
+                           wiz.Wizard1.cmdFinish.PerformClick()
+                       End Using
+                   End Sub)
         AssertSquareTriangles(CType(New ShapefileWorkspaceFactory().OpenFromFile(m_Folder, 0), IFeatureWorkspace).OpenFeatureClass("tri"))
     End Sub
 
