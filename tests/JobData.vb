@@ -36,6 +36,44 @@ Friend Module JobData
         Return FeatureClassBuilder2.WriteShapes(sPath, eType, New UnknownCoordinateSystem, sFields, shapes.ToList(), bZ)
     End Function
 
+    Private ReadOnly m_Utm As New Lazy(Of ISpatialReference)(Function() ReferenceOf("PROJCS[""WGS_1984_UTM_Zone_33N"",GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137.0,298.257223563]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]],PROJECTION[""Transverse_Mercator""],PARAMETER[""False_Easting"",500000.0],PARAMETER[""False_Northing"",0.0],PARAMETER[""Central_Meridian"",15.0],PARAMETER[""Scale_Factor"",0.9996],PARAMETER[""Latitude_Of_Origin"",0.0],UNIT[""Meter"",1.0]]"))
+    Private ReadOnly m_Wgs As New Lazy(Of ISpatialReference)(Function() ReferenceOf("GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137.0,298.257223563]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]]"))
+
+    ''' <summary>WGS 84 / UTM zone 33N and WGS 84, as layers with gdal's .prj hand them out.</summary>
+    Friend ReadOnly Property Utm33N As ISpatialReference
+        Get
+            Return m_Utm.Value
+        End Get
+    End Property
+    Friend ReadOnly Property Wgs84 As ISpatialReference
+        Get
+            Return m_Wgs.Value
+        End Get
+    End Property
+
+    ''' <summary>The reference of a layer whose .prj holds the text given.</summary>
+    Friend Function ReferenceOf(ByVal sPrj As String) As ISpatialReference
+        Dim sFolder As String = NewFolder("prj")
+        Dim options As New NetTopologySuite.IO.Esri.Shapefiles.Writers.ShapefileWriterOptions(NetTopologySuite.IO.Esri.ShapeType.Point, New NetTopologySuite.IO.Esri.Dbf.Fields.DbfField() {New NetTopologySuite.IO.Esri.Dbf.Fields.DbfNumericInt32Field("ID")}) With {.Projection = sPrj}
+        Using writer = NetTopologySuite.IO.Esri.Shapefile.OpenWrite(Path.Combine(sFolder, "r.shp"), options)
+            writer.Geometry = New NetTopologySuite.Geometries.Point(0, 0)
+            writer.Write()
+        End Using
+        Dim pFC As IFeatureClass = CType(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(sFolder, 0), IFeatureWorkspace).OpenFeatureClass("r")
+        Return CType(pFC, IGeoDataset).SpatialReference
+    End Function
+
+    ''' <summary>As MakeClass, in the reference pSR (with its .prj): the vertices, given in UTM zone 33N, are projected into it.</summary>
+    Friend Function MakeClassIn(ByVal pSR As ISpatialReference, ByVal sPath As String, ByVal eType As esriGeometryType, ByVal sFields As String, ByVal bZ As Boolean, ParamArray ByVal rows As Object()()) As IFeatureClass
+        Dim l As List(Of IFeature) = Feats(MakeClass(Path.Combine(NewFolder("utm"), "u.shp"), eType, sFields, bZ, rows))
+        Return FeatureClassBuilder2.WriteShapes(sPath, eType, pSR, sFields, l.Select(Function(f)
+                                                                                        Dim g As IGeometry = f.ShapeCopy
+                                                                                        g.SpatialReference = Utm33N
+                                                                                        g.Project(pSR)
+                                                                                        Return New Object() {g}.Concat(sFields.Split(","c).Select(Function(d) Val(f, d.Split(":"c)(0)))).ToArray()
+                                                                                    End Function).ToList(), bZ)
+    End Function
+
     ''' <summary>One row for MakeClass: the vertex list, then the field values.</summary>
     Friend Function Row(ByVal coords As Double(), ParamArray ByVal values As Object()) As Object()
         Return New Object() {coords}.Concat(values).ToArray()

@@ -65,10 +65,30 @@ Friend Module GeometryHelper
                                                   End Function))
     End Function
 
-    ''' <summary>The features of a class (with a shape), read into a list.</summary>
-    Friend Function FeatureList(ByVal pFC As IFeatureClass) As List(Of IFeature)
+    ''' <summary>
+    ''' The features of a class (with a shape), read into a list. With vTo (a class, layer or spatial
+    ''' reference) each shape is projected into that reference, as a second layer is brought to the
+    ''' reference the job works in.
+    ''' </summary>
+    Friend Function FeatureList(ByVal pFC As IFeatureClass, Optional ByVal vTo As Object = Nothing) As List(Of IFeature)
         If pFC Is Nothing Then Return New List(Of IFeature)
-        Return FeatureClassBuilder2.Features(pFC).ToList()
+        Dim l As List(Of IFeature) = FeatureClassBuilder2.Features(pFC).ToList()
+        For Each f As IFeature In l
+            Projected(f.Shape, vTo, False)
+        Next
+        Return l
+    End Function
+
+    ''' <summary>
+    ''' A shape, point or extent projected into the reference of vTo (a class, layer or spatial
+    ''' reference): a copy, or with bCopy False the shape itself; as it is when vTo has none.
+    ''' </summary>
+    Friend Function Projected(ByVal g As IGeometry, ByVal vTo As Object, Optional ByVal bCopy As Boolean = True) As IGeometry
+        Dim pSR As ISpatialReference = If(TypeOf vTo Is IGeoDataset, CType(vTo, IGeoDataset).SpatialReference, TryCast(vTo, ISpatialReference))
+        If g Is Nothing OrElse pSR Is Nothing Then Return g
+        If bCopy Then g = CType(CType(g, ESRI.ArcGIS.esriSystem.IClone).Clone(), IGeometry)
+        g.Project(pSR)
+        Return g
     End Function
 
     ''' <summary>NetTopologySuite's geometry with the vertices of a shape (polygon rings by even-odd rule).</summary>
