@@ -66,11 +66,12 @@ Friend Module FeatureClassFactory
         Return FeatureClassBuilder2.WriteShapes(sOutFName, eType, pSR, "ROW:I,COL:I", From r In Enumerable.Range(0, iRows) From c In Enumerable.Range(0, iCols) Select New Object() {AsKind(Cell(x0 + c * dW + (r Mod 2) * dShift, y0 + r * dH, dW, dH), eType), r + 1, c + 1})
     End Function
 
-    ''' <summary>GridFC over an extent: as many cells as cover it.</summary>
+    ''' <summary>GridFC over an extent (projected into pSR): as many cells as cover it.</summary>
     Friend Function GridExtentFC(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal dW As Double, ByVal dH As Double) As IFeatureClass
         dH = RowStep(vType, dW, dH)
         If pExtent Is Nothing OrElse dW <= 0 OrElse dH <= 0 Then Return Nothing
         If pSR Is Nothing Then pSR = pExtent.SpatialReference
+        pExtent = CType(GeometryHelper.Projected(pExtent, pSR), IEnvelope)
         Return GridFC(sOutFName, pSR, vType, pExtent.XMin, pExtent.YMin, Math.Max(1, CInt(Math.Ceiling(pExtent.Width / dW - 0.000000001))), Math.Max(1, CInt(Math.Ceiling(pExtent.Height / dH - 0.000000001))), dW, dH)
     End Function
 
@@ -173,10 +174,11 @@ Friend Module FeatureClassFactory
         Return sOrientation = JalneVik.g_kstillGridOriginUpperLEFT OrElse sOrientation = ResourceLoader.GetString(61018)
     End Function
 
-    ''' <summary>TilesFC covering an extent.</summary>
+    ''' <summary>TilesFC covering an extent (projected into pSR).</summary>
     Private Function TilesExtentFC(ByVal sOutFName As String, ByVal pExtent As IEnvelope, ByVal pSR As ISpatialReference, ByVal vType As Object, ByVal sShape As String, ByVal dSize As Double, ByVal sOrientation As String, ByVal sSizeRepresents As String) As IFeatureClass
         If pExtent Is Nothing OrElse dSize <= 0 Then Return Nothing
         If pSR Is Nothing Then pSR = pExtent.SpatialReference
+        pExtent = CType(GeometryHelper.Projected(pExtent, pSR), IEnvelope)
         Return TilesFC(sOutFName, pSR, vType, sShape, 0, 0, 1, 1, dSize, sOrientation, sSizeRepresents, pExtent)
     End Function
 
@@ -190,7 +192,7 @@ Friend Module FeatureClassFactory
     ''' projected reference), else in map units.
     ''' </summary>
     Public Function CreateTileGridOrigin(ByVal sOutFName As String, ByVal pSR As ISpatialReference, ByVal sShape As String, ByVal x0 As Double, ByVal y0 As Double, ByVal iCols As Integer, ByVal iRows As Integer, ByVal sSizeFormat As String, ByVal dSize As Double, Optional ByVal sOrientation As String = "") As IFeatureClass
-        If sSizeFormat = JalneVik.ET_RES.strOptionDecimalDegrees AndAlso TypeOf pSR Is IProjectedCoordinateSystem Then dSize = dSize * 111319.49079327357 / LengthCalculator.UnitSize(CType(pSR, IProjectedCoordinateSystem).CoordinateUnit.Name, False)
+        If sSizeFormat = JalneVik.ET_RES.strOptionDecimalDegrees AndAlso TypeOf pSR Is IProjectedCoordinateSystem Then dSize = dSize * 111319.49079327357 / LengthCalculator.MapUnit(pSR)
         Dim bHexagon As Boolean = String.Equals(sShape, JalneVik.ET_RES.strOptionHexagon, StringComparison.OrdinalIgnoreCase), bDiamond As Boolean = String.Equals(sShape, JalneVik.ET_RES.strOptionDiamond, StringComparison.OrdinalIgnoreCase)
         ' The spacing of centres TilesFC takes: twice the centre-to-side distance (twice that by the square root of 2 for a diamond), or the side times 1, the square root of 3 (hexagon) or of 2 (diamond).
         Dim d As Double = If(sOrientation = JalneVik.ET_RES.strInputOrientationTip1, 2 * dSize * If(bDiamond, Math.Sqrt(2), 1), dSize * If(bHexagon, Math.Sqrt(3), If(bDiamond, Math.Sqrt(2), 1)))
@@ -274,12 +276,12 @@ Friend Module FeatureClassFactory
     End Function
     ''' <summary>
     ''' The tool's form: cells dSize high and dWidth (or the value of sWidthField) wide, a side
-    ''' standing for the other when one is 0, both in sUnits (see LengthCalculator.UnitSize), cut to
-    ''' each polygon, turned along the long side of its smallest-area rectangle when bRotated;
-    ''' SOURCE_ID holds the value of the ID field sIdField.
+    ''' standing for the other when one is 0, both in sUnits (see LengthCalculator.UnitSize) taken into
+    ''' the layer's unit (see LengthCalculator.MapUnit), cut to each polygon, turned along the long side
+    ''' of its smallest-area rectangle when bRotated; SOURCE_ID holds the value of the ID field sIdField.
     ''' </summary>
     Public Function CreateSquareGridFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal dSize As Double, ByVal sUnits As Object, ByVal dWidth As Double, ByVal sWidthField As Object, ByVal bRotated As Boolean) As IFeatureClass
-        Dim k As Double = LengthCalculator.UnitSize(sUnits, False)
+        Dim k As Double = LengthCalculator.UnitSize(sUnits, False) / LengthCalculator.MapUnit(TryCast(pInFC, IGeoDataset)?.SpatialReference)
         Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f)
                                                                                       Dim w As Double = FeatureClassBuilder2.NumberOr(f, sWidthField, dWidth) * k
                                                                                       Dim h As Double = If(dSize > 0, dSize * k, w)

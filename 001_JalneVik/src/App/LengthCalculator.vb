@@ -23,28 +23,37 @@ Friend Module LengthCalculator
         Return If(bArea, d * d, d)
     End Function
 
-    ''' <summary>Adds field sField (LENGTH, or AREA with bArea, when empty) holding each shape's length or area in sUnits.</summary>
-    Friend Function AddMeasure(ByVal pFC As IFeatureClass, ByVal sUnits As Object, ByVal sField As Object, ByVal bArea As Boolean, ByRef sError As String) As Boolean
+    ''' <summary>Metres in one unit of a reference: its projected system's coordinate unit (see UnitSize); 1 for any other.</summary>
+    Friend Function MapUnit(ByVal pSR As ISpatialReference) As Double
+        Return If(TypeOf pSR Is IProjectedCoordinateSystem, UnitSize(CType(pSR, IProjectedCoordinateSystem).CoordinateUnit.Name, False), 1)
+    End Function
+
+    ''' <summary>
+    ''' Adds field sField (LENGTH, or AREA with bArea, when empty) holding each shape's length or area in
+    ''' sUnits, measured projected into pSR when one is given, in its unit or else the class's (see MapUnit).
+    ''' </summary>
+    Friend Function AddMeasure(ByVal pFC As IFeatureClass, ByVal sUnits As Object, ByVal sField As Object, ByVal bArea As Boolean, ByRef sError As String, Optional ByVal pSR As Object = Nothing) As Boolean
         Try
-            Dim f0 As Double = UnitSize(sUnits, bArea)
+            Dim pTo As ISpatialReference = If(TryCast(pSR, ISpatialReference), CType(pFC, IGeoDataset).SpatialReference)
+            Dim f0 As Double = UnitSize(sUnits, bArea) / MapUnit(pTo) ^ If(bArea, 2, 1)
             Dim sName As String = If(String.IsNullOrEmpty(CStr(If(sField, ""))), If(bArea, "AREA", "LENGTH"), CStr(sField))
-            Return GeometryHelper.AddValues(pFC, sName & ":D", Function(f, k) If(f.Shape Is Nothing, Nothing, New Object() {If(bArea, Math.Abs(CType(f.Shape, IArea).Area), CType(f.Shape, ICurve).Length) / f0}))
+            Return GeometryHelper.AddValues(pFC, sName & ":D", Function(f, k) If(f.Shape Is Nothing, Nothing, New Object() {If(bArea, Math.Abs(CType(GeometryHelper.Projected(f.Shape, pTo), IArea).Area), CType(GeometryHelper.Projected(f.Shape, pTo), ICurve).Length) / f0}))
         Catch ex As Exception
             sError = ex.Message
             Return False
         End Try
     End Function
     Public Function CalculateLength(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
-        Return AddMeasure(pFC, sUnits, sField, False, sError)
+        Return AddMeasure(pFC, sUnits, sField, False, sError, pSR)
     End Function
     Public Function dd(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
-        Return AddMeasure(pFC, sUnits, sField, False, sError)
+        Return AddMeasure(pFC, sUnits, sField, False, sError, pSR)
     End Function
     Public Function CalculateArea(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
-        Return AddMeasure(pFC, sUnits, sField, True, sError)
+        Return AddMeasure(pFC, sUnits, sField, True, sError, pSR)
     End Function
     Public Function pCalculatorArea(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
-        Return AddMeasure(pFC, sUnits, sField, True, sError)
+        Return AddMeasure(pFC, sUnits, sField, True, sError, pSR)
     End Function
 
     ''' <summary>Adds the fields sDefs, named as the workspace stores them (a shapefile keeps 10 characters), filled with coordinates f gives for each shape.</summary>
