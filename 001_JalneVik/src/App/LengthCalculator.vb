@@ -8,7 +8,7 @@ Namespace App
 Friend Module LengthCalculator
 
     ''' <summary>
-    ''' Map units (metres) in one unit named sUnits (kilometres, miles, feet, yards, hectares, acres, or
+    ''' Map units (metres) in one unit named sUnits (kilometres, miles, feet, yards, hectares, ares, acres, or
     ''' the area unit texts of ETGlobals); 1 for any other name. Squared for areas of length units.
     ''' </summary>
     Friend Function UnitSize(ByVal sUnits As Object, ByVal bArea As Boolean) As Double
@@ -19,6 +19,7 @@ Friend Module LengthCalculator
         Next
         If bArea AndAlso s.Contains("HECT") Then Return 10000
         If bArea AndAlso s.Contains("ACRE") Then Return 4046.8564224
+        If bArea AndAlso s = "ARES" Then Return 100
         Dim d As Double = If(s.Contains("KILOM"), 1000, If(s.Contains("MILE"), 1609.344, If(s.Contains("FEET") OrElse s.Contains("FOOT"), 0.3048, If(s.Contains("YARD"), 0.9144, 1))))
         Return If(bArea, d * d, d)
     End Function
