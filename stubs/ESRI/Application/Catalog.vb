@@ -146,12 +146,32 @@ Namespace ESRI.ArcGIS.CatalogUI
         Function DoModalEdit(spatialReference As ESRI.ArcGIS.Geometry.ISpatialReference, editXY As Boolean, editZ As Boolean, editM As Boolean, editXYResolution As Boolean, editZMResolution As Boolean, hParent As Integer) As ESRI.ArcGIS.Geometry.ISpatialReference
     End Interface
 
-    ''' <summary>The spatial reference dialog: shows the reference's name and edits nothing; OK gives the reference back, Cancel gives Nothing.</summary>
+    ''' <summary>
+    ''' The spatial reference dialog: shows the reference's name and imports one from a .prj file, typed in its box
+    ''' or picked with Import... (read as a layer's .prj is); OK gives the shown reference back, Cancel gives Nothing.
+    ''' </summary>
     Public Class SpatialReferenceDialog
         Implements ISpatialReferenceDialog
         Public Function DoModalEdit(spatialReference As ESRI.ArcGIS.Geometry.ISpatialReference, editXY As Boolean, editZ As Boolean, editM As Boolean, editXYResolution As Boolean, editZMResolution As Boolean, hParent As Integer) As ESRI.ArcGIS.Geometry.ISpatialReference Implements ISpatialReferenceDialog.DoModalEdit
-            Dim text = If(spatialReference Is Nothing, "Unknown", spatialReference.Name)
-            If MessageBox.Show(text, "Spatial Reference Properties", MessageBoxButtons.OKCancel) <> DialogResult.OK Then Return Nothing
+            Using form As New Form With {.Text = "Spatial Reference Properties", .ClientSize = New Drawing.Size(400, 100), .FormBorderStyle = FormBorderStyle.FixedDialog}
+                Dim shown As New Label With {.Text = If(spatialReference Is Nothing, "Unknown", spatialReference.Name), .Bounds = New Drawing.Rectangle(10, 10, 380, 20)}
+                Dim prj As New TextBox With {.Bounds = New Drawing.Rectangle(10, 38, 290, 22)}, import As New Button With {.Text = "Import...", .Bounds = New Drawing.Rectangle(310, 36, 80, 24)}
+                Dim ok As New Button With {.Text = "OK", .DialogResult = DialogResult.OK, .Bounds = New Drawing.Rectangle(220, 68, 80, 24)}
+                Dim cancel As New Button With {.Text = "Cancel", .DialogResult = DialogResult.Cancel, .Bounds = New Drawing.Rectangle(310, 68, 80, 24)}
+                AddHandler prj.TextChanged, Sub()
+                                                If Not prj.Text.EndsWith(".prj", StringComparison.OrdinalIgnoreCase) OrElse Not File.Exists(prj.Text) Then Return
+                                                spatialReference = ESRI.ArcGIS.Geodatabase.ShapefileFeatureClass.ReadPrj(File.ReadAllText(prj.Text))
+                                                shown.Text = spatialReference.Name
+                                            End Sub
+                AddHandler import.Click, Sub()
+                                             Using dlg As New OpenFileDialog With {.Title = "Import", .Filter = "Projection files (*.prj)|*.prj"}
+                                                 If dlg.ShowDialog(form) = DialogResult.OK Then prj.Text = dlg.FileName
+                                             End Using
+                                         End Sub
+                form.Controls.AddRange({shown, prj, import, ok, cancel})
+                form.AcceptButton = ok : form.CancelButton = cancel
+                If form.ShowDialog() <> DialogResult.OK Then Return Nothing
+            End Using
             Return spatialReference
         End Function
     End Class

@@ -178,6 +178,24 @@ Namespace ESRI.ArcGIS.Geodatabase
             Return 2 * words <= xyz OrElse BitConverter.ToDouble(b, 84) < -1.0E+38
         End Function
 
+        ''' <summary>
+        ''' The reference a .prj's text defines (unknown when empty, WGS 1984 for a GEOGCS, else the PROJCS
+        ''' as ProjNET reads it), the text kept for it so that a class written in it gets the same .prj.
+        ''' </summary>
+        Friend Shared Function ReadPrj(prj As String) As ISpatialReference
+            Dim sr As ISpatialReference
+            If String.IsNullOrEmpty(prj) Then
+                sr = New UnknownCoordinateSystem
+            ElseIf prj.TrimStart().StartsWith("GEOGCS", StringComparison.OrdinalIgnoreCase) Then
+                sr = New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)
+            Else
+                sr = ProjectedCoordinateSystem.FromWkt(prj)
+                If sr Is Nothing Then sr = New UnknownCoordinateSystem With {.Name = prj.Split(""""c).ElementAtOrDefault(1)}
+            End If
+            If Not String.IsNullOrEmpty(prj) Then PrjText.Add(sr, prj)
+            Return sr
+        End Function
+
         Private Sub Load()
             Records.Clear()
             ' Shapes are read as they are, invalid ones too; Z shapes without measures get none.
@@ -189,16 +207,7 @@ Namespace ESRI.ArcGIS.Geodatabase
                 Dim type = If(st.StartsWith("Point"), esriGeometryType.esriGeometryPoint, If(st.StartsWith("MultiPoint"), esriGeometryType.esriGeometryMultipoint,
                            If(st.StartsWith("PolyLine"), esriGeometryType.esriGeometryPolyline, esriGeometryType.esriGeometryPolygon)))
                 _prj = reader.Projection
-                Dim sr As ISpatialReference
-                If String.IsNullOrEmpty(_prj) Then
-                    sr = New UnknownCoordinateSystem
-                ElseIf _prj.TrimStart().StartsWith("GEOGCS", StringComparison.OrdinalIgnoreCase) Then
-                    sr = New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)
-                Else
-                    sr = ProjectedCoordinateSystem.FromWkt(_prj)
-                    If sr Is Nothing Then sr = New UnknownCoordinateSystem With {.Name = _prj.Split(""""c).ElementAtOrDefault(1)}
-                End If
-                If Not String.IsNullOrEmpty(_prj) Then PrjText.Add(sr, _prj)
+                Dim sr = ReadPrj(_prj)
                 SetShape(type, st.EndsWith("ZM"), st.EndsWith("M") AndAlso Not zOnly, sr)
                 For i = 0 To reader.Fields.Count - 1
                     _fields.AddField(FromDbf(reader.Fields(i)))

@@ -105,8 +105,27 @@ Namespace ESRI.ArcGIS.Geometry
             _falseX = falseX : _falseY = falseY : _xyUnits = xyUnits
         End Sub
 
-        ''' <summary>The XY tolerance starts at the host's default, 0.001 units.</summary>
-        Public Property XYTolerance As Double = 0.001 Implements ISpatialReferenceTolerance.XYTolerance
+        Private _xyTolerance As Double = Double.NaN
+        ''' <summary>
+        ''' The XY tolerance starts at the host's default, 0.001 m in the system's unit: in a geographic system
+        ''' that length in its angle on the ellipsoid's semi-major axis (WGS 1984's when unknown), in a projected
+        ''' one in its linear unit; 0.001 in an unknown system. A value set stays.
+        ''' </summary>
+        Public Property XYTolerance As Double Implements ISpatialReferenceTolerance.XYTolerance
+            Get
+                If Not Double.IsNaN(_xyTolerance) Then Return _xyTolerance
+                Dim g = TryCast(Definition, Proj.GeographicCoordinateSystem), p = TryCast(Definition, Proj.ProjectedCoordinateSystem)
+                If TypeOf Me Is IGeographicCoordinateSystem Then
+                    If g Is Nothing Then Return 0.001 / (6378137 * Math.PI / 180)
+                    Return 0.001 / (g.HorizontalDatum.Ellipsoid.SemiMajorAxis * g.HorizontalDatum.Ellipsoid.AxisUnit.MetersPerUnit * g.AngularUnit.RadiansPerUnit)
+                End If
+                If TypeOf Me Is IProjectedCoordinateSystem AndAlso p IsNot Nothing Then Return 0.001 / p.LinearUnit.MetersPerUnit
+                Return 0.001
+            End Get
+            Set(v As Double)
+                _xyTolerance = v
+            End Set
+        End Property
 
         Public Function Clone() As IClone Implements IClone.Clone
             Return DirectCast(MemberwiseClone(), IClone)

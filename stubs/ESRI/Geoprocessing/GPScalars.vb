@@ -143,7 +143,7 @@ Namespace ESRI.ArcGIS.Geoprocessing
     Public Interface IGPSpatialReference
         Property SpatialReference As ISpatialReference
     End Interface
-    ''' <summary>A spatial reference; its text is the reference's name.</summary>
+    ''' <summary>A spatial reference; its text is the reference's name, or the path of the .prj file it was read from.</summary>
     Public Class GPSpatialReference : Inherits GPTextValue
         Implements IGPSpatialReference
         Private _sr As ISpatialReference
@@ -161,6 +161,12 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Text = If(v Is Nothing, "", v.Name)
             End Set
         End Property
+        ''' <summary>A .prj file's path as the text: the reference is read from the file as a layer's .prj is.</summary>
+        Public Overrides Function SetAsText(s As String) As IGPMessage
+            Dim msg = MyBase.SetAsText(s)
+            If Text.EndsWith(".prj", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(Text) Then _sr = ShapefileFeatureClass.ReadPrj(IO.File.ReadAllText(Text))
+            Return msg
+        End Function
         Public Overrides Sub Empty()
             _sr = Nothing : Text = ""
         End Sub
@@ -171,9 +177,10 @@ Namespace ESRI.ArcGIS.Geoprocessing
     Public Interface IGPEnvelope
         Property Extent As IEnvelope
     End Interface
-    ''' <summary>An extent; its text is "XMin YMin XMax YMax".</summary>
+    ''' <summary>An extent; its text is "XMin YMin XMax YMax"; one set from an envelope keeps its reference.</summary>
     Public Class GPEnvelope : Inherits GPTextValue
         Implements IGPEnvelope
+        Private _sr As ISpatialReference
         Public Overrides ReadOnly Property DataType As IGPDataType
             Get
                 Return New GPEnvelopeType
@@ -193,10 +200,12 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 If c Is Nothing Then Return Nothing
                 Dim e As IEnvelope = New Envelope
                 e.PutCoords(c(0), c(1), c(2), c(3))
+                e.SpatialReference = _sr
                 Return e
             End Get
             Set(v As IEnvelope)
                 Text = If(v Is Nothing OrElse v.IsEmpty, "", String.Join(" ", CStr(v.XMin), CStr(v.YMin), CStr(v.XMax), CStr(v.YMax)))
+                _sr = If(v Is Nothing, Nothing, v.SpatialReference)
             End Set
         End Property
     End Class
