@@ -17,14 +17,15 @@ Friend Module BufferBuilder
     ''' Buffers every polyline by dDist (or, with bUseField, by the value of field sField) on both
     ''' sides ("Both" / 55840), the left ("Left" / 55820) or the right; round ends when bRound,
     ''' flat otherwise. With bDissolve the buffers are merged into one polygon. The tool passes its
-    ''' unit (METROS, KILOMETROS or PIES, applied to the distance) as sSide, its side flag (True for
-    ''' the left side only, False for both) as bRound and its flat ends as bDissolve, and never
-    ''' dissolves.
+    ''' unit (METROS, KILOMETROS or PIES, applied to the distance, taken in the layer's unit of a
+    ''' projected reference) as sSide, its side flag (True for the left side only, False for both)
+    ''' as bRound and its flat ends as bDissolve, and never dissolves.
     ''' </summary>
     Public Function BufferPolylines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sSide As String, ByVal bRound As Boolean, ByVal bDissolve As Boolean, ByVal bUseField As Boolean, ByVal dDist As Double, ByVal sField As String, ByRef sError As String) As IFeatureClass
         Try
-            Dim dUnit As Double = If(sSide = "KILOMETROS", 1000, If(sSide = "PIES", 0.3048, 1))
-            If sSide = "METROS" OrElse dUnit <> 1 Then sSide = If(bRound, "Left", "Both") : bRound = Not bDissolve : bDissolve = False
+            Dim pSR As ISpatialReference = CType(pInFC, IGeoDataset).SpatialReference, bTool As Boolean = {"METROS", "KILOMETROS", "PIES"}.Contains(sSide)
+            Dim dUnit As Double = If(sSide = "KILOMETROS", 1000, If(sSide = "PIES", 0.3048, 1)) / If(bTool AndAlso TypeOf pSR Is IProjectedCoordinateSystem, LengthCalculator.UnitSize(CType(pSR, IProjectedCoordinateSystem).CoordinateUnit.Name, False), 1)
+            If bTool Then sSide = If(bRound, "Left", "Both") : bRound = Not bDissolve : bDissolve = False
             Dim iSide As Integer = If(sSide = "Both" OrElse sSide = ResourceLoader.GetString(55840), 0, If(sSide = "Left" OrElse sSide = ResourceLoader.GetString(55820), 1, -1))
             Dim pars As New BufferParameters() With {.EndCapStyle = If(bRound, NetTopologySuite.Operation.Buffer.EndCapStyle.Round, NetTopologySuite.Operation.Buffer.EndCapStyle.Flat), .IsSingleSided = iSide <> 0}
             Dim buf = Function(f As IFeature, g As IGeometry) As IGeometry
@@ -96,7 +97,7 @@ Friend Module BufferBuilder
     Public Function ScaleShapes(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sRefKind As Object, ByVal ox As Double, ByVal oy As Double, ByVal a As Double, ByVal b As Double, ByVal sKind As Object, ByVal pRef As Object) As IFeatureClass
         Dim pRefFC As IFeatureClass = GeometryHelper.AsClass(pRef)
         If pRefFC IsNot Nothing Then
-            Dim pFirst As IFeature = GeometryHelper.FeatureList(pRefFC).FirstOrDefault()
+            Dim pFirst As IFeature = GeometryHelper.FeatureList(pRefFC, pInFC).FirstOrDefault()
             If pFirst IsNot Nothing Then ox = pFirst.Shape.Envelope.XMin : oy = pFirst.Shape.Envelope.YMin
         End If
         Dim bScale As Boolean = CStr(If(sKind, "")) = ResourceLoader.GetString(54878)
@@ -111,7 +112,7 @@ Friend Module BufferBuilder
     Public Function ShapeMove(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMethod As Object, ByVal dx As Double, ByVal dy As Double, ByVal dz As Double, ByVal dm As Double, ByVal pTo As Object) As IFeatureClass
         Dim pToFC As IFeatureClass = GeometryHelper.AsClass(pTo)
         If pToFC IsNot Nothing Then
-            Dim pFirst As IFeature = GeometryHelper.FeatureList(pToFC).FirstOrDefault()
+            Dim pFirst As IFeature = GeometryHelper.FeatureList(pToFC, pInFC).FirstOrDefault()
             Dim pExt As IEnvelope = CType(pInFC, IGeoDataset).Extent
             If pFirst IsNot Nothing Then dx = pFirst.Shape.Envelope.XMin - (pExt.XMin + pExt.XMax) / 2 : dy = pFirst.Shape.Envelope.YMin - (pExt.YMin + pExt.YMax) / 2
         End If
@@ -155,7 +156,7 @@ Friend Module BufferBuilder
     ''' </summary>
     Public Function NearFeature(ByVal pInFC As IFeatureClass, ByVal pNearFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         If pInFC Is Nothing OrElse pNearFC Is Nothing Then Return Nothing
-        Dim others As List(Of IFeature) = GeometryHelper.FeatureList(pNearFC)
+        Dim others As List(Of IFeature) = GeometryHelper.FeatureList(pNearFC, pInFC)
         Dim bSelf As Boolean = pInFC Is pNearFC
         Return GeometryHelper.EmitWith(pInFC, sOutFName, pInFC.ShapeType, "NEAR_FID:I,NEAR_DIST:D", GeometryHelper.FeatureList(pInFC).Select(Function(f)
                                                                                                                                                   Dim d As Double
@@ -198,7 +199,7 @@ Friend Module BufferBuilder
     ''' </summary>
     Public Function GenerateJoinedLayer(ByVal pInFC As IFeatureClass, ByVal pJoinFC As IFeatureClass, ByVal sOutFName As String, ByVal sJoinType As Object, ByVal bKeepAll As Boolean, ByVal dTol As Double, ByVal sClosest As Object) As IFeatureClass
         If pInFC Is Nothing OrElse pJoinFC Is Nothing Then Return Nothing
-        Dim joins As List(Of IFeature) = GeometryHelper.FeatureList(pJoinFC)
+        Dim joins As List(Of IFeature) = GeometryHelper.FeatureList(pJoinFC, pInFC)
         Dim fields As New List(Of IField)
         For i As Integer = 0 To pJoinFC.Fields.FieldCount - 1
             Dim t As esriFieldType = pJoinFC.Fields.Field(i).Type
@@ -218,16 +219,22 @@ Friend Module BufferBuilder
         Return GenerateJoinedLayer(pInFC, pJoinFC, sOutFName, sJoinType, bKeepAll, dTol, sClosest)
     End Function
 
-    ''' <summary>Spider diagram: a line from the nearest centre (within dCutOff when positive) to every destination, with the destination's attributes, CENTER_FID and DISTANCE.</summary>
+    ''' <summary>Spider diagram: a line from the nearest centre (within dCutOff when positive) to every destination, with the destination's attributes, CENTER_FID and DISTANCE; in pSR when it is a spatial reference (both classes projected into it and measured there), else in the destinations' reference.</summary>
     Public Function SpiderDiagram(ByVal pDestFC As IFeatureClass, ByVal pCentersFC As IFeatureClass, ByVal sOutFName As String, ByVal dCutOff As Double, ByVal pSR As Object) As IFeatureClass
         If pDestFC Is Nothing OrElse pCentersFC Is Nothing Then Return Nothing
-        Dim centres As List(Of IFeature) = GeometryHelper.FeatureList(pCentersFC)
-        Return GeometryHelper.EmitWith(pDestFC, sOutFName, esriGeometryType.esriGeometryPolyline, "CENTER_FID:I,DISTANCE:D", GeometryHelper.FeatureList(pDestFC).Select(Function(f)
+        ' An empty class with the destinations' fields in pSR is the template the output is written from.
+        Dim pTemplate As IFeatureClass = If(TypeOf pSR Is ISpatialReference, FieldHelper.CreateFCUsingSchema(FieldHelper.GetTempFCName("", "spider"), "FID", pDestFC.ShapeType, CType(pSR, ISpatialReference), "Shape", NativeMethods.HasZ(pDestFC), NativeMethods.HasM(pDestFC), pDestFC.Fields), pDestFC)
+        Try
+            Dim centres As List(Of IFeature) = GeometryHelper.FeatureList(pCentersFC, pTemplate)
+            Return GeometryHelper.EmitWith(pTemplate, sOutFName, esriGeometryType.esriGeometryPolyline, "CENTER_FID:I,DISTANCE:D", GeometryHelper.FeatureList(pDestFC, pTemplate).Select(Function(f)
                                                                                                                                                                       Dim d As Double
                                                                                                                                                                       Dim c As IFeature = GeometryHelper.Nearest(f.Shape, centres, dCutOff, d)
                                                                                                                                                                       If c Is Nothing Then Return New Object() {Nothing}
                                                                                                                                                                       Return New Object() {FeatureClassBuilder2.PolylineFrom({Centre(c.Shape), Centre(f.Shape)}), f, c.OID, d}
                                                                                                                                                                   End Function))
+        Finally
+            If pTemplate IsNot pDestFC Then FieldHelper.DeleteFeatureClass(pTemplate)
+        End Try
     End Function
     Public Function Generate(ByVal pDestFC As IFeatureClass, ByVal pCentersFC As IFeatureClass, ByVal sOutFName As String, ByVal dCutOff As Double, ByVal pSR As Object) As IFeatureClass
         Return SpiderDiagram(pDestFC, pCentersFC, sOutFName, dCutOff, pSR)
@@ -242,7 +249,7 @@ Friend Module BufferBuilder
     ''' </summary>
     Public Function SpiderDiagramAttributeLink(ByVal pCentersFC As IFeatureClass, ByVal sCentersLink As String, ByVal pDestFC As IFeatureClass, ByVal sDestLink As String, ByVal sOutFName As String, ByVal bClosestOnly As Boolean, ByVal bMiddle As Boolean, ByVal dCutOff As Double) As IFeatureClass
         If pCentersFC Is Nothing OrElse pDestFC Is Nothing Then Return Nothing
-        Dim dests As List(Of IFeature) = GeometryHelper.FeatureList(pDestFC)
+        Dim dests As List(Of IFeature) = GeometryHelper.FeatureList(pDestFC, pCentersFC)
         Dim rows As New List(Of Object())
         For Each c As IFeature In GeometryHelper.FeatureList(pCentersFC)
             Dim k As String = GeometryHelper.Key(c, {sCentersLink})
@@ -324,7 +331,7 @@ Friend Module BufferBuilder
         If pInFC Is Nothing OrElse pSplitFC Is Nothing Then Return False
         Dim feats As List(Of IFeature) = GeometryHelper.FeatureList(pInFC)
         Dim ok As Boolean = True
-        For Each s As IFeature In GeometryHelper.FeatureList(pSplitFC)
+        For Each s As IFeature In GeometryHelper.FeatureList(pSplitFC, pInFC)
             Dim sName As String = If(pSplitFC.FindField(If(sField, "")) >= 0, GeometryHelper.Key(s, {sField}), CStr(s.OID))
             Dim hits = feats.Where(Function(f) CType(s.Shape, IProximityOperator).ReturnDistance(f.Shape) <= Math.Max(dTol, 0)).ToList()
             If hits.Count = 0 Then Continue For

@@ -11,13 +11,14 @@ Friend Module FacilityAllocator
     ''' Chooses iCount facilities (all when iCount is 0 or less or not smaller than their number)
     ''' one by one, each time the one that most lowers the customers' total distance to their
     ''' nearest chosen facility; links every customer within dCutOff (any distance when 0 or less)
-    ''' to its nearest chosen facility. Writes the links (customer attributes, FAC_FID, DISTANCE) to
-    ''' sLinkFName and returns them; with sFacFName also the chosen facilities with their
+    ''' to its nearest chosen facility. Distances are measured in the facilities' reference. Writes
+    ''' the links (customer attributes, FAC_FID, DISTANCE) to sLinkFName, in the customers'
+    ''' reference, and returns them; with sFacFName also the chosen facilities with their
     ''' customer count (CUSTOMERS).
     ''' </summary>
     Public Function Allocate(ByVal pFacFC As IFeatureClass, ByVal pCustFC As IFeatureClass, ByVal sLinkFName As String, ByVal sFacFName As String, ByVal vCount As Object, ByVal v6 As Object, ByVal v7 As Object, ByVal v8 As Object, ByVal dCutOff As Object, Optional ByRef sMsg As String = "") As IFeatureClass
         Try
-            Dim facs As List(Of IFeature) = GeometryHelper.FeatureList(pFacFC), custs As List(Of IFeature) = GeometryHelper.FeatureList(pCustFC)
+            Dim facs As List(Of IFeature) = GeometryHelper.FeatureList(pFacFC), custs As List(Of IFeature) = GeometryHelper.FeatureList(pCustFC, pFacFC)
             If facs.Count = 0 OrElse custs.Count = 0 Then Return Nothing
             Dim dist As Double(,) = New Double(facs.Count - 1, custs.Count - 1) {}
             For i As Integer = 0 To facs.Count - 1
@@ -40,7 +41,9 @@ Friend Module FacilityAllocator
                 Dim i As Integer = chosen.OrderBy(Function(k) dist(k, jj)).First()
                 If dCut > 0 AndAlso dist(i, j) > dCut Then Continue For
                 counts(i) = If(counts.ContainsKey(i), counts(i), 0) + 1
-                links.Add(New Object() {FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.Vertices(facs(i).Shape)(0), FeatureClassBuilder2.Vertices(custs(j).Shape)(0)}), custs(j), facs(i).OID, dist(i, j)})
+                Dim pLink As IGeometry = FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.Vertices(facs(i).Shape)(0), FeatureClassBuilder2.Vertices(custs(j).Shape)(0)})
+                pLink.SpatialReference = CType(pFacFC, IGeoDataset).SpatialReference
+                links.Add(New Object() {GeometryHelper.Projected(pLink, pCustFC, False), custs(j), facs(i).OID, dist(i, j)})
             Next
             If Not String.IsNullOrEmpty(sFacFName) Then GeometryHelper.EmitWith(pFacFC, sFacFName, pFacFC.ShapeType, "CUSTOMERS:I", chosen.Select(Function(i) New Object() {facs(i).ShapeCopy, facs(i), If(counts.ContainsKey(i), counts(i), 0)}))
             Return GeometryHelper.EmitWith(pCustFC, sLinkFName, esriGeometryType.esriGeometryPolyline, "FAC_FID:I,DISTANCE:D", links)
