@@ -24,7 +24,7 @@ Friend Module BufferBuilder
     Public Function BufferPolylines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sSide As String, ByVal bRound As Boolean, ByVal bDissolve As Boolean, ByVal bUseField As Boolean, ByVal dDist As Double, ByVal sField As String, ByRef sError As String) As IFeatureClass
         Try
             Dim pSR As ISpatialReference = CType(pInFC, IGeoDataset).SpatialReference, bTool As Boolean = {"METROS", "KILOMETROS", "PIES"}.Contains(sSide)
-            Dim dUnit As Double = If(sSide = "KILOMETROS", 1000, If(sSide = "PIES", 0.3048, 1)) / If(bTool AndAlso TypeOf pSR Is IProjectedCoordinateSystem, LengthCalculator.UnitSize(CType(pSR, IProjectedCoordinateSystem).CoordinateUnit.Name, False), 1)
+            Dim dUnit As Double = If(sSide = "KILOMETROS", 1000, If(sSide = "PIES", 0.3048, 1)) / If(bTool, LengthCalculator.MapUnit(pSR), 1)
             If bTool Then sSide = If(bRound, "Left", "Both") : bRound = Not bDissolve : bDissolve = False
             Dim iSide As Integer = If(sSide = "Both" OrElse sSide = ResourceLoader.GetString(55840), 0, If(sSide = "Left" OrElse sSide = ResourceLoader.GetString(55820), 1, -1))
             Dim pars As New BufferParameters() With {.EndCapStyle = If(bRound, NetTopologySuite.Operation.Buffer.EndCapStyle.Round, NetTopologySuite.Operation.Buffer.EndCapStyle.Flat), .IsSingleSided = iSide <> 0}
