@@ -7,9 +7,9 @@ Namespace App
 ''' <summary>Surface jobs over a TIN stored as polygonZ triangles: Z of features, contours, points on contours, slope and aspect.</summary>
 Friend Module Interpolator
 
-    ''' <summary>The first three vertices (x, y, z) of every triangle of the class.</summary>
-    Private Function Triangles(ByVal pTinFC As IFeatureClass) As List(Of IPoint())
-        Return GeometryHelper.FeatureList(pTinFC).Select(Function(f) FeatureClassBuilder2.Vertices(f.Shape).Take(3).ToArray()).Where(Function(t) t.Length = 3).ToList()
+    ''' <summary>The first three vertices (x, y, z) of every triangle of the class (projected into vTo's reference when given).</summary>
+    Private Function Triangles(ByVal pTinFC As IFeatureClass, Optional ByVal vTo As Object = Nothing) As List(Of IPoint())
+        Return GeometryHelper.FeatureList(pTinFC, vTo).Select(Function(f) FeatureClassBuilder2.Vertices(f.Shape).Take(3).ToArray()).Where(Function(t) t.Length = 3).ToList()
     End Function
 
     ''' <summary>Z at (x, y) on the plane of the triangle that holds the point; NaN outside every triangle.</summary>
@@ -26,7 +26,7 @@ Friend Module Interpolator
 
     ''' <summary>The input's features with Z from the TIN at every vertex; features with a vertex off the TIN are left out.</summary>
     Public Function InterpolateZ(ByVal vIn As Object, ByVal vTin As Object, ByVal sOutFName As String) As IFeatureClass
-        Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vIn), tris As List(Of IPoint()) = Triangles(GeometryHelper.AsClass(vTin))
+        Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vIn), tris As List(Of IPoint()) = Triangles(GeometryHelper.AsClass(vTin), pInFC)
         If pInFC Is Nothing OrElse tris.Count = 0 Then Return Nothing
         Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, pInFC.ShapeType, Function(f As IFeature, g As IGeometry)
                                                                                        If TypeOf g Is IPoint Then

@@ -107,15 +107,15 @@ Friend Module OutputBuilder
     ''' <summary>
     ''' Points every dStep along each line from its start (and its end), set off dOffset to the
     ''' left, or to the right when sSide is 55829 (both sides when it is 55840), each with
-    ''' its distance along the line in STATION.
+    ''' its distance along the line in STATION; with pSR measured and written in that reference.
     ''' </summary>
-    Friend Function Stations(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, Optional ByVal dOffset As Double = 0, Optional ByVal sSide As Object = "") As IFeatureClass
+    Friend Function Stations(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, Optional ByVal dOffset As Double = 0, Optional ByVal sSide As Object = "", Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn)
         If pInFC Is Nothing OrElse dStep <= 0 Then Return Nothing
         Dim s As String = CStr(If(TypeOf sSide Is String, sSide, ""))
         Dim sides As Double() = If(dOffset = 0, {0.0}, If(s = ResourceLoader.GetString(55840), {1.0, -1.0}, {If(s = ResourceLoader.GetString(55829), -1.0, 1.0)}))
         Dim rows As New List(Of Object())
-        For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
+        For Each f As IFeature In GeometryHelper.FeatureList(pInFC, pSR)
             Dim pCurve As ICurve = CType(f.Shape, ICurve)
             Dim stops As New List(Of Double)
             Dim d As Double = 0
@@ -133,14 +133,14 @@ Friend Module OutputBuilder
                 Next
             Next
         Next
-        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I,STATION:D", rows)
+        Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, If(pSR, CType(pInFC, IGeoDataset).SpatialReference), "SOURCE_ID:I,STATION:D", rows)
     End Function
 
     Public Function CreateStationPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, Optional ByVal pSR As Object = Nothing) As IFeatureClass
-        Return Stations(vIn, sOutFName, dStep)
+        Return Stations(vIn, sOutFName, dStep, pSR:=TryCast(pSR, ISpatialReference))
     End Function
     Public Function PointStationProcessing(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal pSR As Object) As IFeatureClass
-        Return Stations(vIn, sOutFName, dStep)
+        Return Stations(vIn, sOutFName, dStep, pSR:=TryCast(pSR, ISpatialReference))
     End Function
     Public Function PointsAlongPolylinesAtDefinedDistanceAndOffset(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal sSide As Object, ByVal dOffset As Double) As IFeatureClass
         Return Stations(vIn, sOutFName, dStep, dOffset, sSide)
@@ -164,7 +164,7 @@ Friend Module OutputBuilder
     Friend Function AgainstReference(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal iMode As Integer) As IFeatureClass
         Dim pInFC As IFeatureClass = ClassOf(vIn), pRefFC As IFeatureClass = ClassOf(vRef)
         If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
-        Dim refs As List(Of IGeometry) = FeatureClassBuilder2.Features(pRefFC).Select(Function(f) f.ShapeCopy).ToList()
+        Dim refs As List(Of IGeometry) = GeometryHelper.FeatureList(pRefFC, pInFC).Select(Function(f) f.ShapeCopy).ToList()
         Dim rows As New List(Of Object())
         For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
             Dim best As IGeometry = refs.OrderBy(Function(g) CType(g, IProximityOperator).ReturnDistance(f.Shape)).FirstOrDefault()
@@ -208,7 +208,7 @@ Friend Module OutputBuilder
         Dim pInFC As IFeatureClass = ClassOf(vIn), pRefFC As IFeatureClass = ClassOf(vRef)
         If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
         Dim seen As New HashSet(Of String), rows As New List(Of Object())
-        Dim refs As List(Of IGeometry) = FeatureClassBuilder2.Features(pRefFC).Select(Function(f) If(TypeOf f.Shape Is IPolygon, CType(f.Shape, ITopologicalOperator).Boundary, f.ShapeCopy)).ToList()
+        Dim refs As List(Of IGeometry) = GeometryHelper.FeatureList(pRefFC, pInFC).Select(Function(f) If(TypeOf f.Shape Is IPolygon, CType(f.Shape, ITopologicalOperator).Boundary, f.ShapeCopy)).ToList()
         For Each f As IFeature In FeatureClassBuilder2.Features(pInFC)
             For Each g As IGeometry In refs
                 If CType(f.Shape, IRelationalOperator).Disjoint(g) Then Continue For
@@ -238,7 +238,7 @@ Friend Module OutputBuilder
         Dim pInFC As IFeatureClass = ClassOf(vIn), pLoc As IFeatureClass = ClassOf(vLocator)
         If pInFC Is Nothing OrElse pLoc Is Nothing Then Return Nothing
         Dim names As String() = If(TypeOf sField Is IDictionary(Of String, String), CType(sField, IDictionary(Of String, String)).Keys.ToArray(), {CStr(If(sField, ""))}).Where(Function(n) pLoc.FindField(n) >= 0).ToArray()
-        Dim locs As List(Of IFeature) = FeatureClassBuilder2.Features(pLoc).ToList()
+        Dim locs As List(Of IFeature) = GeometryHelper.FeatureList(pLoc, pInFC)
         Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPoint, CType(pInFC, IGeoDataset).SpatialReference, "SOURCE_ID:I" & String.Concat(names.Select(Function(n) "," & n & ":S")), FeatureClassBuilder2.Features(pInFC).Select(Function(f)
                                                                                                                                                                                                                           Dim best As IFeature = locs.OrderBy(Function(l) CType(l.Shape, IProximityOperator).ReturnDistance(f.Shape)).FirstOrDefault()
                                                                                                                                                                                                                           Dim bHit As Boolean = best IsNot Nothing AndAlso (dTol <= 0 OrElse CType(best.Shape, IProximityOperator).ReturnDistance(f.Shape) <= dTol)

@@ -90,11 +90,12 @@ Friend Module RouteBuilder
     ''' options of the wizard), measured by the distance along when fSpan is Nothing; else fSpan gives
     ''' each line its measures at its first and last vertex (from the measure the route has reached where
     ''' it enters the line, and whether it enters at the first vertex), interpolated along the line.
+    ''' With pSR (the wizard's chosen reference) the lines are measured and written in it.
     ''' </summary>
-    Friend Function Routes(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal fSpan As Func(Of IFeature, Double, Boolean, Double()), Optional ByVal vLoc As Object = Nothing, Optional ByVal bSelected As Boolean = False) As IFeatureClass
+    Friend Function Routes(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal fSpan As Func(Of IFeature, Double, Boolean, Double()), Optional ByVal vLoc As Object = Nothing, Optional ByVal bSelected As Boolean = False, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vIn)
         If pInFC Is Nothing OrElse pInFC.FindField(sIdField) < 0 Then Return Nothing
-        Dim feats As List(Of IFeature) = GeometryHelper.FeatureList(pInFC)
+        Dim feats As List(Of IFeature) = GeometryHelper.FeatureList(pInFC, pSR)
         Dim pLayer As ESRI.ArcGIS.Carto.IFeatureLayer = If(bSelected, LayerLookup.MapLayers().OfType(Of ESRI.ArcGIS.Carto.IFeatureLayer)().FirstOrDefault(Function(l) l.FeatureClass Is pInFC), Nothing)
         If pLayer IsNot Nothing Then
             Dim pCursor As ICursor = Nothing, ids As New HashSet(Of Integer)
@@ -121,19 +122,19 @@ Friend Module RouteBuilder
                                                      Return sp(2) + (sp(3) - sp(2)) * If(sp(1) = sp(0), 0, (d - sp(0)) / (sp(1) - sp(0)))
                                                  End Function), grp.Key}
         End Function).ToList()
-        Return WriteRoutes(sOutFName, CType(pInFC, IGeoDataset).SpatialReference, rows)
+        Return WriteRoutes(sOutFName, If(pSR, CType(pInFC, IGeoDataset).SpatialReference), rows)
     End Function
     ''' <summary>Routes of the lines (the selected ones when bSelected) started at the corner vLoc; measured along, or each line as long as its value of the field vM when one is named.</summary>
-    Public Function kp(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal vLoc As Object, ByVal bSelected As Object, ByVal vM As Object) As IFeatureClass
+    Public Function kp(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal vLoc As Object, ByVal bSelected As Object, ByVal vM As Object, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Dim sM As String = CStr(If(vM, ""))
         Return Routes(vIn, sOutFName, sIdField, If(sM = "", Nothing, New Func(Of IFeature, Double, Boolean, Double())(Function(f, m0, bFirst)
             Dim v As Double = FeatureClassBuilder2.NumberOr(f, sM, 0)
             Return If(bFirst, New Double() {m0, m0 + v}, New Double() {m0 + v, m0})
-        End Function)), vLoc, CBool(If(bSelected, False)))
+        End Function)), vLoc, CBool(If(bSelected, False)), pSR)
     End Function
     ''' <summary>Routes of the lines, each line measured from its sFromField value at its first vertex to its sToField value at its last.</summary>
-    Public Function ko(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sFromField As String, ByVal sToField As String) As IFeatureClass
-        Return Routes(vIn, sOutFName, sIdField, Function(f, m0, bFirst) New Double() {FeatureClassBuilder2.NumberOr(f, sFromField, 0), FeatureClassBuilder2.NumberOr(f, sToField, 0)})
+    Public Function ko(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sFromField As String, ByVal sToField As String, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
+        Return Routes(vIn, sOutFName, sIdField, Function(f, m0, bFirst) New Double() {FeatureClassBuilder2.NumberOr(f, sFromField, 0), FeatureClassBuilder2.NumberOr(f, sToField, 0)}, pSR:=pSR)
     End Function
 
     ''' <summary>The measure at the point of a route nearest p (interpolated between the M of its segment's ends, or the distance along the parts when they have none) and the distance to it.</summary>
@@ -158,14 +159,15 @@ Friend Module RouteBuilder
     ''' <summary>
     ''' Calibrates routes with points: each route (sIdField) is measured again through the points
     ''' of the same id (sEventId) within dBuffer, taking their sMeasureField values at their places
-    ''' along it, linearly between them and beyond the first and last.
+    ''' along it, linearly between them and beyond the first and last; in pSR (the wizard's chosen
+    ''' reference) when given, else in the lines' reference.
     ''' </summary>
-    Public Function kq(ByVal vLines As Object, ByVal vPoints As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sEventId As String, ByVal o6 As Object, ByVal sMeasureField As String, ByVal o8 As Object, ByVal o9 As Object, ByVal o10 As Object, ByVal dBuffer As Object) As IFeatureClass
-        Dim pts As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vPoints))
+    Public Function kq(ByVal vLines As Object, ByVal vPoints As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sEventId As String, ByVal o6 As Object, ByVal sMeasureField As String, ByVal o8 As Object, ByVal o9 As Object, ByVal o10 As Object, ByVal dBuffer As Object, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
+        Dim pts As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vPoints), If(CObj(pSR), GeometryHelper.AsClass(vLines)))
         Dim dTol As Double = GeometryHelper.Num(dBuffer, 0)
         Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vLines)
         If pInFC Is Nothing Then Return Nothing
-        Dim rows = GeometryHelper.FeatureList(pInFC).GroupBy(Function(f) GeometryHelper.Key(f, {sIdField})).Select(Function(grp)
+        Dim rows = GeometryHelper.FeatureList(pInFC, pSR).GroupBy(Function(f) GeometryHelper.Key(f, {sIdField})).Select(Function(grp)
                                                                                                                        Dim pRoute As IGeometry = Measured(grp.Select(Function(f) f.ShapeCopy), Function(d, t) d)
                                                                                                                        Dim cal = pts.Where(Function(p) GeometryHelper.Key(p, {sEventId}) = grp.Key).Select(Function(p)
                                                                                                                                                                                                           Dim off As Double
@@ -179,7 +181,7 @@ Friend Module RouteBuilder
                                                                                                                                                                                                       End Function)
                                                                                                                        Return New Object() {pRoute, grp.Key}
                                                                                                                    End Function).ToList()
-        Return WriteRoutes(sOutFName, CType(pInFC, IGeoDataset).SpatialReference, rows)
+        Return WriteRoutes(sOutFName, If(pSR, CType(pInFC, IGeoDataset).SpatialReference), rows)
     End Function
 
     ''' <summary>
@@ -188,7 +190,7 @@ Friend Module RouteBuilder
     ''' distance (DISTANCE). The routes come first, as the wizard passes them.
     ''' </summary>
     Public Function LocatePoints(ByVal vRoutes As Object, ByVal vPoints As Object, ByVal sIdField As String, ByVal sOutFName As String, ByVal dTol As Double, ByVal sOper As Object, ByVal pMap As Object) As Boolean
-        Dim pPtFC As IFeatureClass = GeometryHelper.AsClass(vPoints, pMap), routes As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vRoutes, pMap))
+        Dim pPtFC As IFeatureClass = GeometryHelper.AsClass(vPoints, pMap), routes As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vRoutes, pMap), pPtFC)
         If pPtFC Is Nothing OrElse routes.Count = 0 Then Return False
         Return GeometryHelper.EmitWith(pPtFC, sOutFName, pPtFC.ShapeType, "RID:S,MEAS:D,DISTANCE:D", GeometryHelper.FeatureList(pPtFC).Select(Function(f)
                                                                                                                                                     Dim d As Double
@@ -205,7 +207,7 @@ Friend Module RouteBuilder
     ''' vMethod asks (WithM: by default the route's measures, interpolated at the cuts), written to sOutFName.
     ''' </summary>
     Public Function FindObjectLocatePolygons(ByVal vPolygons As Object, ByVal vRoutes As Object, ByVal sIdField As Object, ByVal sOutFName As String, ByVal vMethod As Object, ByVal pMap As Object, ByRef sMessage As String) As Boolean
-        Dim pRouteFC As IFeatureClass = GeometryHelper.AsClass(vRoutes, pMap), polys As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vPolygons, pMap))
+        Dim pRouteFC As IFeatureClass = GeometryHelper.AsClass(vRoutes, pMap), polys As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vPolygons, pMap), pRouteFC)
         If pRouteFC Is Nothing OrElse polys.Count = 0 Then Return False
         Return GeometryHelper.EmitWith(pRouteFC, sOutFName, esriGeometryType.esriGeometryPolyline, "POLY_FID:I", GeometryHelper.FeatureList(pRouteFC).GroupBy(Function(r) GeometryHelper.Key(r, {CStr(sIdField)})).SelectMany(Function(grp)
             Dim shapes As List(Of IGeometry) = grp.Select(Function(r) r.ShapeCopy).ToList()
@@ -243,9 +245,10 @@ Friend Module RouteBuilder
     Public Function spatialDeformationEvents(ByVal vIn As Object, ByVal sTarget As String, ByVal sOutFName As String, ByVal bIntersect As Boolean, ByVal sOp As String, ByVal pMap As Object) As Boolean
         Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vIn, pMap), pOtherFC As IFeatureClass = GeometryHelper.AsClass(sTarget, pMap)
         If pInFC Is Nothing OrElse pOtherFC Is Nothing Then Return False
-        Dim pm As New NetTopologySuite.Geometries.PrecisionModel(10000000.0)
+        ' A grid of 1e-7 degrees or 0.1 mm, so that events of a layer projected from another system meet those of the input.
+        Dim pm As New NetTopologySuite.Geometries.PrecisionModel(If(TypeOf CType(pInFC, IGeoDataset).SpatialReference Is IGeographicCoordinateSystem, 10000000.0, 10000.0))
         Dim ov = Function(g As IGeometry, h As NetTopologySuite.Geometries.Geometry, op As NetTopologySuite.Operation.Overlay.SpatialFunction) WithM(GeometryHelper.FromNts(NetTopologySuite.Operation.OverlayNG.OverlayNG.Overlay(GeometryHelper.ToNts(g), h, op, pm), esriGeometryType.esriGeometryPolyline), {g}, Nothing)
-        Dim evA As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), evB As List(Of IFeature) = GeometryHelper.FeatureList(pOtherFC)
+        Dim evA As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), evB As List(Of IFeature) = GeometryHelper.FeatureList(pOtherFC, pInFC)
         Dim fields As List(Of Integer) = Enumerable.Range(0, pOtherFC.Fields.FieldCount).Where(Function(i) pOtherFC.Fields.Field(i).Type <= esriFieldType.esriFieldTypeString).ToList()
         Dim sDefs As String = String.Join(",", fields.Select(Function(i)
                                                                   Dim pField As IField = pOtherFC.Fields.Field(i)

@@ -188,7 +188,7 @@ Public Class CalibrateRoutesWizard
 
             ' Ejecutando método directamente:
             pfcResultLayer = RouteBuilder.kq(pFClassLine, pFClassEvents, outputFullName, inputIdField, inputEventId, _
-             inputRealLines, measureField, criteriaType, outputRefSysType, SmoothOption, buffer)
+             inputRealLines, measureField, criteriaType, outputRefSysType, SmoothOption, buffer, sr)
 
             ' A Nothing result shows the failure text. Otherwise the new class is added to the
             ' focus map.

@@ -1,0 +1,79 @@
+Imports System.IO
+Imports App
+Imports ESRI.ArcGIS.Geometry
+Imports ESRI.ArcGIS.Geodatabase
+Imports Xunit
+
+''' <summary>
+''' The jobs on a second layer (issue 39) with the input in UTM zone 33N and the second layer in
+''' WGS 84 over the same ground, each builder called as its wizard or API method calls it; and a
+''' chosen reference handed to the stations' and routes' builders (issue 40).
+''' </summary>
+Public Class MixedReferenceRouteTests
+
+    Private ReadOnly m_Folder As String = NewFolder("mxr")
+
+    Private Function Out(ByVal sName As String) As String
+        Return Path.Combine(m_Folder, sName & ".shp")
+    End Function
+
+    ''' <summary>The vertices of each feature as "x y" (and " z" when asked) rounded to the centimetre, sorted.</summary>
+    Private Shared Function Where(ByVal pFC As IFeatureClass, Optional ByVal bZ As Boolean = False) As String()
+        Return Feats(pFC).Select(Function(f) String.Join(", ", FeatureClassBuilder2.Vertices(f.Shape).Select(Function(q) Math.Round(q.X, 2) & " " & Math.Round(q.Y, 2) & If(bZ, " " & Math.Round(q.Z, 2), "")))).OrderBy(Function(s) s).ToArray()
+    End Function
+
+    <Fact>
+    Public Sub OverlayEventsBringsTheSecondLayerIntoTheInputsReference()
+        MakeClassIn(Utm33N, Out("ea"), Ln, "RID:S", False, Row({500000, 4649776, 500050, 4649776}, "r1"))
+        MakeClassIn(Utm33N, Out("ebu"), Ln, "EID:S", False, Row({500030, 4649776, 500080, 4649776}, "e1"))
+        ' Its WGS 84 twin as gdal's ogr2ogr -t_srs writes it.
+        FeatureClassBuilder2.WriteShapes(Out("ebw"), Ln, Wgs84, "EID:S", {New Object() {FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.NewPoint(15.0003622417377, 41.9999979745568), FeatureClassBuilder2.NewPoint(15.0009659779672, 41.9999979710641)}), "e1"}})
+        Dim sOut As String()() = {"u", "w"}.Select(Function(s)
+                                                      Assert.True(RouteBuilder.spatialDeformationEvents(Out("ea"), Out("eb" & s), Out("ov" & s), False, "Deformation", Nothing))
+                                                      Return Where(FieldHelper.GetFCFromPath(Out("ov" & s)))
+                                                  End Function).ToArray()
+        Assert.Equal({"500000 4649776, 500030 4649776", "500030 4649776, 500050 4649776", "500050 4649776, 500080 4649776"}, sOut(0))
+        Assert.Equal(sOut(0), sOut(1))
+    End Sub
+
+    <Fact>
+    Public Sub PerpendicularsReachTheReferenceInTheOtherSystem()
+        Dim pIn As IFeatureClass = MakeClassIn(Utm33N, Out("pp"), Pt, "NAME:S", False, Row({500010, 4649786}, "a"))
+        Dim pRef As IFeatureClass = MakeClassIn(Wgs84, Out("pp_ref"), Ln, "NAME:S", False, Row({500000, 4649776, 500050, 4649776}, "r"))
+        Dim pOut As IFeatureClass = OutputBuilder.PerpendicularsToPolylines(pIn, pRef, Out("pp_out"), 0)
+        Assert.Equal({"500010 4649786, 500010 4649776"}, Where(pOut))
+        Assert.Equal(10.0, CDbl(Val(Feats(pOut).Single(), "DISTANCE")), 3)
+    End Sub
+
+    <Fact>
+    Public Sub LocatePointsFindsRoutesInTheOtherSystem()
+        MakeClassIn(Wgs84, Out("lr"), Ln, "RID:S", False, Row({500000, 4649776, 500100, 4649776}, "r1"))
+        MakeClassIn(Utm33N, Out("lp"), Pt, "NAME:S", False, Row({500040, 4649779}, "a"))
+        Assert.True(RouteBuilder.LocatePoints(Out("lr"), Out("lp"), "RID", Out("lo"), 5.0, "CONTAINED", Nothing))
+        Dim f As IFeature = Feats(FieldHelper.GetFCFromPath(Out("lo"))).Single()
+        Assert.Equal("r1", CStr(Val(f, "RID")))
+        Assert.Equal({40.0, 3.0}, {Math.Round(CDbl(Val(f, "MEAS")), 3), Math.Round(CDbl(Val(f, "DISTANCE")), 3)})
+    End Sub
+
+    <Fact>
+    Public Sub FeaturesTo3DTakesZFromASurfaceInTheOtherSystem()
+        MakeClassIn(Wgs84, Out("tin"), Pg, "NAME:S", True, Row({499900, 4649700, 0, 499900, 4649900, 0, 500200, 4649700, 30}, "t"))
+        MakeClassIn(Utm33N, Out("ln"), Ln, "NAME:S", False, Row({500000, 4649720, 500050, 4649720}, "a"))
+        Dim sMessage As String = ""
+        Assert.True(Interpolator.ConvertFeaturesTo3D(Out("ln"), Out("tin"), Out("ln3d"), m_Folder, Nothing, sMessage))
+        Assert.Equal({"500000 4649720 10, 500050 4649720 15"}, Where(FieldHelper.GetFCFromPath(Out("ln3d")), True))
+    End Sub
+
+    <Fact>
+    Public Sub StationPointsAreMeasuredAndWrittenInTheChosenReference()
+        Dim pIn As IFeatureClass = MakeClassIn(Utm33N, Out("st"), Ln, "NAME:S", False, Row({500000, 4649776, 500100, 4649776}, "a"))
+        ' The wizard hands on the reference chosen; here WGS 84, on the layer's own geographic system.
+        Dim pOut As IFeatureClass = OutputBuilder.PointStationProcessing(pIn, Out("st_out"), 0.0005, Wgs84)
+        Assert.Equal(Wgs84.Name, CType(pOut, IGeoDataset).SpatialReference.Name)
+        Dim pEnd As IPoint = FeatureClassBuilder2.Vertices(GeometryHelper.Projected(Feats(pIn).Single().Shape, Wgs84)).Last()
+        Dim l As List(Of IFeature) = Feats(pOut)
+        Assert.Equal(4, l.Count)
+        Assert.Equal({Math.Round(pEnd.X, 9), Math.Round(pEnd.Y, 9)}, {Math.Round(CType(l.Last().Shape, IPoint).X, 9), Math.Round(CType(l.Last().Shape, IPoint).Y, 9)})
+    End Sub
+
+End Class
