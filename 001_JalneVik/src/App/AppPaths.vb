@@ -297,7 +297,7 @@ Module AppPaths
     ''' <summary>The first feature of pFC whose shape lies in pPolygon, or Nothing.</summary>
     Private Function FeatureWithin(ByVal pFC As IFeatureClass, ByVal pPolygon As IPolygon) As IFeature
         If pFC Is Nothing Then Return Nothing
-        For Each pF As IFeature In FeatureClassBuilder2.Features(pFC)
+        For Each pF As IFeature In GeometryHelper.FeatureList(pFC, pPolygon.SpatialReference)
             If CType(pPolygon, IRelationalOperator).Contains(pF.Shape) Then Return pF
         Next
         Return Nothing

@@ -717,7 +717,7 @@ Friend Module FeatureClassBuilder
     Public Function SplitPolylinesWithFeatureClass(ByVal pInFC As IFeatureClass, ByVal pSplitFC As IFeatureClass, ByVal sOutFName As String, ByVal dSearchTol As Double, ByVal updateRules As IDictionary(Of String, String), ByVal fldPairs As Object) As IFeatureClass
         Dim bPoints As Boolean = pSplitFC.ShapeType = esriGeometryType.esriGeometryPoint OrElse pSplitFC.ShapeType = esriGeometryType.esriGeometryMultipoint
         Dim cutters As New List(Of List(Of IPoint))
-        For Each f As IFeature In FeatureClassBuilder2.Features(pSplitFC)
+        For Each f As IFeature In GeometryHelper.FeatureList(pSplitFC, pInFC)
             If bPoints Then cutters.AddRange(FeatureClassBuilder2.Vertices(f.Shape).Select(Function(p) New List(Of IPoint) From {p})) Else cutters.AddRange(PartsOf(f.Shape))
         Next
         Return SplitLines(pInFC, sOutFName, Function(pts)

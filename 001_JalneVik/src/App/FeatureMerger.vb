@@ -47,7 +47,7 @@ Friend Module FeatureMerger
     ''' <summary>The parts of either class's features that the other class does not cover, with their attributes.</summary>
     Public Function SymmetricalDifference(ByVal pInFC As IFeatureClass, ByVal pRefFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
         If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
-        Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pRefFC)
+        Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pRefFC, pInFC)
         Dim ua As IGeometry = GeometryHelper.UnionAll(a.Select(Function(f) f.ShapeCopy)), ub As IGeometry = GeometryHelper.UnionAll(b.Select(Function(f) f.ShapeCopy))
         Return GeometryHelper.Emit(pInFC, sOutFName, pInFC.ShapeType, a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, False), f}).Concat(b.Select(Function(f) New Object() {Cut(f.ShapeCopy, ua, False), f})))
     End Function
@@ -81,7 +81,7 @@ Friend Module FeatureMerger
     Friend Function MergeAll(ByVal classes As IEnumerable(Of IFeatureClass), ByVal sOutFName As String) As IFeatureClass
         Dim l As List(Of IFeatureClass) = classes.Where(Function(c) c IsNot Nothing).Distinct().ToList()
         If l.Count = 0 OrElse l.Any(Function(c) c.ShapeType <> l(0).ShapeType) Then Return Nothing
-        Return GeometryHelper.Emit(l(0), sOutFName, l(0).ShapeType, l.SelectMany(Function(c) GeometryHelper.FeatureList(c)).Select(Function(f) New Object() {f.ShapeCopy, f}))
+        Return GeometryHelper.Emit(l(0), sOutFName, l(0).ShapeType, l.SelectMany(Function(c) GeometryHelper.FeatureList(c, l(0))).Select(Function(f) New Object() {f.ShapeCopy, f}))
     End Function
     Public Function MergeTwo(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal s1 As Object = Nothing, Optional ByVal s2 As Object = Nothing, Optional ByVal s3 As Object = Nothing) As IFeatureClass
         Return MergeAll({pInFC, pMergeFC}, sOutFName)
@@ -107,7 +107,7 @@ Friend Module FeatureMerger
     Public Function AdvancedMerge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByVal iPriority As Integer) As IFeatureClass
         If pInFC Is Nothing OrElse pMergeFC Is Nothing Then Return Nothing
         If iPriority < 0 OrElse iPriority > 2 Then Return MergeAll({pInFC, pMergeFC}, sOutFName)
-        Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pMergeFC)
+        Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pMergeFC, pInFC)
         Dim ua As IGeometry = GeometryHelper.UnionAll(a.Select(Function(f) f.ShapeCopy)), ub As IGeometry = GeometryHelper.UnionAll(b.Select(Function(f) f.ShapeCopy))
         Dim rows = a.Select(Function(f) New Object() {If(iPriority = 0, f.ShapeCopy, Cut(f.ShapeCopy, ub, False)), f}).Concat(b.Select(Function(f) New Object() {If(iPriority = 1, f.ShapeCopy, Cut(f.ShapeCopy, ua, False)), f}))
         If iPriority = 2 Then rows = rows.Concat(a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, True), f}))
@@ -130,7 +130,7 @@ Friend Module FeatureMerger
     ''' </summary>
     Public Function TransferAttributes(ByVal pTargetFC As IFeatureClass, ByVal pSourceFC As IFeatureClass, ByVal sOutFName As String, ByVal transfer As Dictionary(Of String, String)) As IFeatureClass
         If pTargetFC Is Nothing OrElse pSourceFC Is Nothing OrElse transfer Is Nothing Then Return Nothing
-        Dim src As List(Of IFeature) = GeometryHelper.FeatureList(pSourceFC)
+        Dim src As List(Of IFeature) = GeometryHelper.FeatureList(pSourceFC, pTargetFC)
         Dim keys As List(Of String) = transfer.Keys.Where(Function(k) pSourceFC.FindField(k) >= 0).ToList()
         Dim sDefs As String = String.Join(",", keys.Select(Function(k)
                                                                 Dim t As esriFieldType = pSourceFC.Fields.Field(pSourceFC.FindField(k)).Type

@@ -251,7 +251,7 @@ Friend Module GeometryHelper
     ''' <summary>Every shape of pInFC turned by op with the union of pOtherFC's shapes (Nothing or empty drops it), with the input's attributes.</summary>
     Friend Function Overlay(ByVal pInFC As IFeatureClass, ByVal pOtherFC As IFeatureClass, ByVal sOutFName As String, ByVal op As Func(Of IGeometry, IGeometry, IGeometry)) As IFeatureClass
         If pInFC Is Nothing OrElse pOtherFC Is Nothing Then Return Nothing
-        Dim pOther As IGeometry = UnionAll(FeatureList(pOtherFC).Select(Function(f) f.ShapeCopy))
+        Dim pOther As IGeometry = UnionAll(FeatureList(pOtherFC, pInFC).Select(Function(f) f.ShapeCopy))
         Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, pInFC.ShapeType, Function(g)
                                                                                                Dim r As IGeometry = op(g, pOther)
                                                                                                Return If(r Is Nothing OrElse r.IsEmpty, New IGeometry() {}, New IGeometry() {r})

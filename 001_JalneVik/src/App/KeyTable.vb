@@ -964,8 +964,12 @@ Module KeyTable
     Public Function GetWorkspaceName(ByVal inClass As IFeatureClass, ByRef message As String, ByVal otherClass As IFeatureClass) As Boolean
         Return ew(inClass, message, otherClass)
     End Function
+    ''' <summary>SnapPolygonsWizard's check: ew, then both classes in one spatial reference (on a mismatch the tools' message 153277).</summary>
     Public Function HaveSameSpatialReference(ByVal inClass As IFeatureClass, ByRef message As String, ByVal otherClass As IFeatureClass) As Boolean
-        Return ew(inClass, message, otherClass)
+        If Not ew(inClass, message, otherClass) Then Return False
+        If otherClass Is Nothing OrElse NativeMethods.IsSameSpatialReference(CType(inClass, IGeoDataset).SpatialReference, CType(otherClass, IGeoDataset).SpatialReference) Then Return True
+        message = ResourceLoader.GetString(153277)
+        Return False
     End Function
     Public Function IntersectFC(ByVal inClass As IFeatureClass, ByRef message As String, ByVal otherClass As IFeatureClass) As Boolean
         Return ew(inClass, message, otherClass)

@@ -209,7 +209,7 @@ Friend Module PolygonGeneralizer
     Public Function PartitionPolygons(ByVal vIn As Object, ByVal vCut As Object, ByVal sOutFName As String) As IFeatureClass
         Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vIn), pCutFC As IFeatureClass = GeometryHelper.AsClass(vCut)
         If pInFC Is Nothing OrElse pCutFC Is Nothing Then Return Nothing
-        Dim pCut As Nts.Geometry = GeometryHelper.ToNts(GeometryHelper.UnionAll(GeometryHelper.FeatureList(pCutFC).Select(Function(f) f.ShapeCopy)))
+        Dim pCut As Nts.Geometry = GeometryHelper.ToNts(GeometryHelper.UnionAll(GeometryHelper.FeatureList(pCutFC, pInFC).Select(Function(f) f.ShapeCopy)))
         Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(g)
                                                                                                            Dim p As Nts.Geometry = GeometryHelper.ToNts(g)
                                                                                                            Dim pz As New NetTopologySuite.Operation.Polygonize.Polygonizer()

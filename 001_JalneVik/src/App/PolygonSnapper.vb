@@ -17,7 +17,7 @@ Friend Module PolygonSnapper
     ''' </summary>
     Friend Function SnapTo(ByVal pInFC As IFeatureClass, ByVal pRefFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double, ByVal bVertexOnly As Boolean, ByVal bEndsOnly As Boolean, Optional ByVal bEdgeOnly As Boolean = False, Optional ByVal bZ As Boolean = False, Optional ByVal bNodes As Boolean = False, Optional ByVal bInsert As Boolean = False, Optional ByVal pSkip As HashSet(Of String) = Nothing) As IFeatureClass
         If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
-        Dim refs As List(Of List(Of IPoint)) = GeometryHelper.FeatureList(pRefFC).SelectMany(Function(f) PartsOf(f.ShapeCopy)).ToList()
+        Dim refs As List(Of List(Of IPoint)) = GeometryHelper.FeatureList(pRefFC, pInFC).SelectMany(Function(f) PartsOf(f.ShapeCopy)).ToList()
         Dim verts As List(Of IPoint) = refs.SelectMany(Function(pts) If(bNodes, {pts.First(), pts.Last()}, pts.ToArray())).ToList()
         Dim snap = Function(p As IPoint) As IPoint
                        Dim best As IPoint = Nothing, dBest As Double = dTol
