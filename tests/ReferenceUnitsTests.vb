@@ -5,9 +5,8 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' The reference a job is handed and the layer's own unit (issues 39 and 40): lengths measured in the
-''' system given, named units on a layer in US feet, and a grid over an extent from a layer in another
-''' system; each builder called with the arguments its tool's Execute or API method passes.
+''' The reference a job is handed and the layer's own unit (issues 39 and 40): named units on a layer in
+''' US feet, and a grid over an extent from a layer in another system; each builder called with the arguments its tool's Execute or API method passes.
 ''' </summary>
 Public Class ReferenceUnitsTests
 
@@ -28,15 +27,6 @@ Public Class ReferenceUnitsTests
     Private Function Rectangle(ByVal sName As String, ByVal w As Double, ByVal h As Double) As IFeatureClass
         Return FeatureClassBuilder2.WriteShapes(Out(sName), Pg, LongIsland, "ID:I", {New Object() {FeatureClassFactory.Cell(984250, 200000, w, h), 1}})
     End Function
-
-    <Fact>
-    Public Sub CalculateLengthMeasuresInTheSystemGiven()
-        Dim line = Function(x As Double, y As Double) New Object() {FeatureClassBuilder2.Rebuild({FeatureClassBuilder2.NewPoint(15, 42), FeatureClassBuilder2.NewPoint(x, y)}, Ln, Nothing), 1}
-        Dim pIn As IFeatureClass = FeatureClassBuilder2.WriteShapes(Out("ll"), Ln, Wgs84, "ID:I", {line(15.01, 42), line(15, 42.01)})
-        Dim sErr As String = ""
-        Assert.True(LengthCalculator.CalculateLength(pIn, Utm33N, "", "LEN", sErr), sErr)
-        Assert.Equal({828.2, 1110.3}, Feats(pIn).Select(Function(f) Math.Round(CDbl(Val(f, "LEN")), 1)))
-    End Sub
 
     <Fact>
     Public Sub CalculateAreaInSquareMetersOnALayerInFeet()

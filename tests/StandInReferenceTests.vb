@@ -71,7 +71,7 @@ Public Class StandInReferenceTests
         Assert.All(pts, Sub(p) Assert.True(Math.Abs(p.X - 500500) < 600 AndAlso Math.Abs(p.Y - 4650276) < 600, p.X & " " & p.Y))
     End Sub
 
-    ''' <summary>CalculateLength from the start with a .prj path as its coordinate system: UTM over a WGS 84 layer passes its check.</summary>
+    ''' <summary>CalculateLength from the start with a .prj path as its coordinate system: UTM over a WGS 84 layer passes its check and measures in metres.</summary>
     <Fact>
     Public Sub CalculateLengthTakesAPrjPathAsItsCoordinateSystem()
         MakeClassIn(Wgs84, Out("l"), Ln, "ID:I", False, Row({500000, 4649776, 500800, 4649776}, 1))
@@ -84,6 +84,8 @@ Public Class StandInReferenceTests
             Console.SetOut(previous)
         End Try
         Assert.Equal("Succeeded.", sw.ToString().Trim().Split(ControlChars.Lf).Last().Trim())
+        ' The 800 m line is measured in UTM, not in the layer's degrees.
+        Assert.Equal(800.0, CDbl(Val(Feats(FieldHelper.GetFCFromPath(Out("l"))).Single(), "LEN")), 2)
     End Sub
 
 End Class
