@@ -37,6 +37,7 @@ Friend Module JobData
     End Function
 
     Private ReadOnly m_Utm As New Lazy(Of ISpatialReference)(Function() ReferenceOf("PROJCS[""WGS_1984_UTM_Zone_33N"",GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137.0,298.257223563]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]],PROJECTION[""Transverse_Mercator""],PARAMETER[""False_Easting"",500000.0],PARAMETER[""False_Northing"",0.0],PARAMETER[""Central_Meridian"",15.0],PARAMETER[""Scale_Factor"",0.9996],PARAMETER[""Latitude_Of_Origin"",0.0],UNIT[""Meter"",1.0]]"))
+    Private ReadOnly m_Feet As New Lazy(Of ISpatialReference)(Function() ReferenceOf("PROJCS[""NAD_1983_StatePlane_New_York_Long_Island_FIPS_3104_Feet"",GEOGCS[""GCS_North_American_1983"",DATUM[""D_North_American_1983"",SPHEROID[""GRS_1980"",6378137.0,298.257222101]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]],PROJECTION[""Lambert_Conformal_Conic""],PARAMETER[""False_Easting"",984250.0],PARAMETER[""False_Northing"",0.0],PARAMETER[""Central_Meridian"",-74.0],PARAMETER[""Standard_Parallel_1"",41.0333333333333],PARAMETER[""Standard_Parallel_2"",40.6666666666667],PARAMETER[""Latitude_Of_Origin"",40.1666666666667],UNIT[""US survey foot"",0.304800609601219]]"))
     Private ReadOnly m_Wgs As New Lazy(Of ISpatialReference)(Function() ReferenceOf("GEOGCS[""GCS_WGS_1984"",DATUM[""D_WGS_1984"",SPHEROID[""WGS_1984"",6378137.0,298.257223563]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]]"))
 
     ''' <summary>WGS 84 / UTM zone 33N and WGS 84, as layers with gdal's .prj hand them out.</summary>
@@ -48,6 +49,13 @@ Friend Module JobData
     Friend ReadOnly Property Wgs84 As ISpatialReference
         Get
             Return m_Wgs.Value
+        End Get
+    End Property
+
+    ''' <summary>NAD83 / New York Long Island in US feet (EPSG:2263), as gdal writes its .prj.</summary>
+    Friend ReadOnly Property LongIsland As ISpatialReference
+        Get
+            Return m_Feet.Value
         End Get
     End Property
 

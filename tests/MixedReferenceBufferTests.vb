@@ -58,8 +58,7 @@ Public Class MixedReferenceBufferTests
 
     <Fact>
     Public Sub BufferToolsMetresAreTakenInTheLayersFeet()
-        Dim pFeet As ISpatialReference = ReferenceOf("PROJCS[""NAD_1983_StatePlane_New_York_Long_Island_FIPS_3104_Feet"",GEOGCS[""GCS_North_American_1983"",DATUM[""D_North_American_1983"",SPHEROID[""GRS_1980"",6378137.0,298.257222101]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]],PROJECTION[""Lambert_Conformal_Conic""],PARAMETER[""False_Easting"",984250.0],PARAMETER[""False_Northing"",0.0],PARAMETER[""Central_Meridian"",-74.0],PARAMETER[""Standard_Parallel_1"",41.0333333333333],PARAMETER[""Standard_Parallel_2"",40.6666666666667],PARAMETER[""Latitude_Of_Origin"",40.1666666666667],UNIT[""US survey foot"",0.304800609601219]]")
-        Dim pIn As IFeatureClass = FeatureClassBuilder2.WriteShapes(Out("bf_in"), Ln, pFeet, "ID:I", {New Object() {FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.NewPoint(1000000, 200000), FeatureClassBuilder2.NewPoint(1001000, 200000)}), 1}})
+        Dim pIn As IFeatureClass = FeatureClassBuilder2.WriteShapes(Out("bf_in"), Ln, LongIsland, "ID:I", {New Object() {FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.NewPoint(1000000, 200000), FeatureClassBuilder2.NewPoint(1001000, 200000)}), 1}})
         ' The tool: its unit as the side, False for both sides, False for round ends; 100 METROS.
         Dim pEnv As IEnvelope = Feats(BufferBuilder.BufferPolylines(pIn, Out("bf_out"), "METROS", False, False, False, 100, "", "")).Single().Shape.Envelope
         Assert.Equal(328.08, Math.Round(pEnv.Height / 2, 2))

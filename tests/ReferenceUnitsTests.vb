@@ -16,13 +16,6 @@ Public Class ReferenceUnitsTests
         Return Path.Combine(m_Folder, sName & ".shp")
     End Function
 
-    ''' <summary>NAD83 / New York Long Island in US feet (EPSG:2263), as gdal writes its .prj.</summary>
-    Private Shared ReadOnly Property LongIsland As ISpatialReference
-        Get
-            Return ReferenceOf("PROJCS[""NAD_1983_StatePlane_New_York_Long_Island_FIPS_3104_Feet"",GEOGCS[""GCS_North_American_1983"",DATUM[""D_North_American_1983"",SPHEROID[""GRS_1980"",6378137.0,298.257222101]],PRIMEM[""Greenwich"",0.0],UNIT[""Degree"",0.0174532925199433]],PROJECTION[""Lambert_Conformal_Conic""],PARAMETER[""False_Easting"",984250.0],PARAMETER[""False_Northing"",0.0],PARAMETER[""Central_Meridian"",-74.0],PARAMETER[""Standard_Parallel_1"",41.0333333333333],PARAMETER[""Standard_Parallel_2"",40.6666666666667],PARAMETER[""Latitude_Of_Origin"",40.1666666666667],UNIT[""US survey foot"",0.304800609601219]]")
-        End Get
-    End Property
-
     ''' <summary>A class of one w by h rectangle at (984250, 200000) on EPSG:2263.</summary>
     Private Function Rectangle(ByVal sName As String, ByVal w As Double, ByVal h As Double) As IFeatureClass
         Return FeatureClassBuilder2.WriteShapes(Out(sName), Pg, LongIsland, "ID:I", {New Object() {FeatureClassFactory.Cell(984250, 200000, w, h), 1}})
