@@ -100,6 +100,11 @@ Friend Module JobData
         Return f.Value(i)
     End Function
 
+    ''' <summary>The vertices of each feature as "x y" text (" z" too with bZ), to the millimetre.</summary>
+    Friend Function Where(ByVal pFC As IFeatureClass, Optional ByVal bZ As Boolean = False) As List(Of String)
+        Return Feats(pFC).Select(Function(f) String.Join(", ", FeatureClassBuilder2.Vertices(f.Shape).Select(Function(q) Math.Round(q.X, 3) & " " & Math.Round(q.Y, 3) & If(bZ, " " & Math.Round(q.Z, 3), "")))).ToList()
+    End Function
+
     ''' <summary>Calls act with every modal form as soon as it shows (a timer on the dialog's message loop); closes one still open after.</summary>
     Friend Sub WhileModal(ByVal act As Action(Of Form), ByVal run As Action)
         Dim answer As New Timer With {.Interval = 100}

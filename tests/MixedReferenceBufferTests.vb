@@ -17,11 +17,6 @@ Public Class MixedReferenceBufferTests
         Return Path.Combine(m_Folder, sName & ".shp")
     End Function
 
-    ''' <summary>The vertices of each feature as "x y" text, to the millimetre.</summary>
-    Private Shared Function Where(ByVal pFC As IFeatureClass) As List(Of String)
-        Return Feats(pFC).Select(Function(f) String.Join(", ", FeatureClassBuilder2.Vertices(f.Shape).Select(Function(q) Math.Round(q.X, 3) & " " & Math.Round(q.Y, 3)))).ToList()
-    End Function
-
     <Fact>
     Public Sub NearFeatureProjectsTheNearLayer()
         Dim pts = {Row({500000, 4649776}, 1), Row({500100, 4649776}, 2), Row({500200, 4649776}, 3)}

@@ -17,11 +17,6 @@ Public Class MixedReferenceRouteTests
         Return Path.Combine(m_Folder, sName & ".shp")
     End Function
 
-    ''' <summary>The vertices of each feature as "x y" (and " z" when asked) rounded to the centimetre, sorted.</summary>
-    Private Shared Function Where(ByVal pFC As IFeatureClass, Optional ByVal bZ As Boolean = False) As String()
-        Return Feats(pFC).Select(Function(f) String.Join(", ", FeatureClassBuilder2.Vertices(f.Shape).Select(Function(q) Math.Round(q.X, 2) & " " & Math.Round(q.Y, 2) & If(bZ, " " & Math.Round(q.Z, 2), "")))).OrderBy(Function(s) s).ToArray()
-    End Function
-
     <Fact>
     Public Sub OverlayEventsBringsTheSecondLayerIntoTheInputsReference()
         MakeClassIn(Utm33N, Out("ea"), Ln, "RID:S", False, Row({500000, 4649776, 500050, 4649776}, "r1"))
@@ -30,7 +25,7 @@ Public Class MixedReferenceRouteTests
         FeatureClassBuilder2.WriteShapes(Out("ebw"), Ln, Wgs84, "EID:S", {New Object() {FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.NewPoint(15.0003622417377, 41.9999979745568), FeatureClassBuilder2.NewPoint(15.0009659779672, 41.9999979710641)}), "e1"}})
         Dim sOut As String()() = {"u", "w"}.Select(Function(s)
                                                       Assert.True(RouteBuilder.spatialDeformationEvents(Out("ea"), Out("eb" & s), Out("ov" & s), False, "Deformation", Nothing))
-                                                      Return Where(FieldHelper.GetFCFromPath(Out("ov" & s)))
+                                                      Return Where(FieldHelper.GetFCFromPath(Out("ov" & s))).OrderBy(Function(x) x).ToArray()
                                                   End Function).ToArray()
         Assert.Equal({"500000 4649776, 500030 4649776", "500030 4649776, 500050 4649776", "500050 4649776, 500080 4649776"}, sOut(0))
         Assert.Equal(sOut(0), sOut(1))
