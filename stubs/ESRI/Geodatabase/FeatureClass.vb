@@ -180,10 +180,12 @@ Namespace ESRI.ArcGIS.Geodatabase
 
         ''' <summary>
         ''' The reference a .prj's text defines (unknown when empty, WGS 1984 for a GEOGCS, else the PROJCS
-        ''' as ProjNET reads it), the text kept for it so that a class written in it gets the same .prj.
+        ''' as ProjNET reads it), the text kept for it (without the blank lines around it) so that a class written
+        ''' in it gets the same .prj.
         ''' </summary>
         Friend Shared Function ReadPrj(prj As String) As ISpatialReference
             Dim sr As ISpatialReference
+            prj = prj?.Trim()
             If String.IsNullOrEmpty(prj) Then
                 sr = New UnknownCoordinateSystem
             ElseIf prj.TrimStart().StartsWith("GEOGCS", StringComparison.OrdinalIgnoreCase) Then
