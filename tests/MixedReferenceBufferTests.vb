@@ -49,6 +49,20 @@ Public Class MixedReferenceBufferTests
         Assert.True(TypeOf CType(mixed, IGeoDataset).SpatialReference Is IProjectedCoordinateSystem)
         Assert.Equal(Where(utm), Where(mixed))
         Assert.Equal(Feats(utm).Select(Function(f) Math.Round(CDbl(Val(f, "DISTANCE")), 3)), Feats(mixed).Select(Function(f) Math.Round(CDbl(Val(f, "DISTANCE")), 3)))
+        ' The API hands on no reference: the centres' is taken.
+        Assert.Equal(Where(utm), Where(BufferBuilder.SpiderDiagram(MakeClassIn(Wgs84, Out("sd_dw2"), Pt, "ID:I", False, dests), centres, Out("sd_api"), 0, Nothing)))
+    End Sub
+
+    <Fact>
+    Public Sub AllocateWritesTheLinksInTheFacilitiesReference()
+        Dim custs = {Row({500000, 4649776}, 1), Row({500300, 4649776}, 2)}
+        Dim pFac As IFeatureClass = MakeClassIn(Utm33N, Out("al_f"), Pt, "ID:I", False, Row({500050, 4649800}, 1), Row({500250, 4649700}, 2))
+        ' As the wizard and the API call it: the facilities first, all of them chosen.
+        Dim run = Function(pCust As IFeatureClass, sName As String) FacilityAllocator.Allocate(pFac, pCust, Out(sName), "", 0, "ID", "", "ID", 0.0)
+        Dim utm As IFeatureClass = run(MakeClassIn(Utm33N, Out("al_cu"), Pt, "ID:I", False, custs), "al_uu")
+        Dim mixed As IFeatureClass = run(MakeClassIn(Wgs84, Out("al_cw"), Pt, "ID:I", False, custs), "al_uw")
+        Assert.True(NativeMethods.IsSameSpatialReference(CType(mixed, IGeoDataset).SpatialReference, Utm33N))
+        Assert.Equal(Where(utm), Where(mixed))
     End Sub
 
     <Fact>

@@ -42,12 +42,15 @@ Public Class MixedReferenceRouteTests
 
     <Fact>
     Public Sub LocatePointsFindsRoutesInTheOtherSystem()
-        MakeClassIn(Wgs84, Out("lr"), Ln, "RID:S", False, Row({500000, 4649776, 500100, 4649776}, "r1"))
-        MakeClassIn(Utm33N, Out("lp"), Pt, "NAME:S", False, Row({500040, 4649779}, "a"))
+        ' The wizard's first layer, the routes, gives the reference, where the tolerance is typed.
+        MakeClassIn(Utm33N, Out("lr"), Ln, "RID:S", False, Row({500000, 4649776, 500100, 4649776}, "r1"))
+        MakeClassIn(Wgs84, Out("lp"), Pt, "NAME:S", False, Row({500040, 4649779}, "a"))
         Assert.True(RouteBuilder.LocatePoints(Out("lr"), Out("lp"), "RID", Out("lo"), 5.0, "CONTAINED", Nothing))
-        Dim f As IFeature = Feats(FieldHelper.GetFCFromPath(Out("lo"))).Single()
+        Dim pOut As IFeatureClass = FieldHelper.GetFCFromPath(Out("lo"))
+        Dim f As IFeature = Feats(pOut).Single()
         Assert.Equal("r1", CStr(Val(f, "RID")))
         Assert.Equal({40.0, 3.0}, {Math.Round(CDbl(Val(f, "MEAS")), 3), Math.Round(CDbl(Val(f, "DISTANCE")), 3)})
+        Assert.Equal({"500040 4649779"}, Where(pOut))
     End Sub
 
     <Fact>

@@ -219,22 +219,17 @@ Friend Module BufferBuilder
         Return GenerateJoinedLayer(pInFC, pJoinFC, sOutFName, sJoinType, bKeepAll, dTol, sClosest)
     End Function
 
-    ''' <summary>Spider diagram: a line from the nearest centre (within dCutOff when positive) to every destination, with the destination's attributes, CENTER_FID and DISTANCE; in pSR when it is a spatial reference (both classes projected into it and measured there), else in the destinations' reference.</summary>
+    ''' <summary>Spider diagram: a line from the nearest centre (within dCutOff when positive) to every destination, with the destination's attributes, CENTER_FID and DISTANCE; in pSR when it is a spatial reference, else in the centres' reference (both classes projected into it and measured there).</summary>
     Public Function SpiderDiagram(ByVal pDestFC As IFeatureClass, ByVal pCentersFC As IFeatureClass, ByVal sOutFName As String, ByVal dCutOff As Double, ByVal pSR As Object) As IFeatureClass
         If pDestFC Is Nothing OrElse pCentersFC Is Nothing Then Return Nothing
-        ' An empty class with the destinations' fields in pSR is the template the output is written from.
-        Dim pTemplate As IFeatureClass = If(TypeOf pSR Is ISpatialReference, FieldHelper.CreateFCUsingSchema(FieldHelper.GetTempFCName("", "spider"), "FID", pDestFC.ShapeType, CType(pSR, ISpatialReference), "Shape", NativeMethods.HasZ(pDestFC), NativeMethods.HasM(pDestFC), pDestFC.Fields), pDestFC)
-        Try
-            Dim centres As List(Of IFeature) = GeometryHelper.FeatureList(pCentersFC, pTemplate)
-            Return GeometryHelper.EmitWith(pTemplate, sOutFName, esriGeometryType.esriGeometryPolyline, "CENTER_FID:I,DISTANCE:D", GeometryHelper.FeatureList(pDestFC, pTemplate).Select(Function(f)
+        Dim pTo As ISpatialReference = If(TryCast(pSR, ISpatialReference), CType(pCentersFC, IGeoDataset).SpatialReference)
+        Dim centres As List(Of IFeature) = GeometryHelper.FeatureList(pCentersFC, pTo)
+        Return GeometryHelper.EmitWith(pDestFC, sOutFName, esriGeometryType.esriGeometryPolyline, "CENTER_FID:I,DISTANCE:D", GeometryHelper.FeatureList(pDestFC, pTo).Select(Function(f)
                                                                                                                                                                       Dim d As Double
                                                                                                                                                                       Dim c As IFeature = GeometryHelper.Nearest(f.Shape, centres, dCutOff, d)
                                                                                                                                                                       If c Is Nothing Then Return New Object() {Nothing}
                                                                                                                                                                       Return New Object() {FeatureClassBuilder2.PolylineFrom({Centre(c.Shape), Centre(f.Shape)}), f, c.OID, d}
-                                                                                                                                                                  End Function))
-        Finally
-            If pTemplate IsNot pDestFC Then FieldHelper.DeleteFeatureClass(pTemplate)
-        End Try
+                                                                                                                                                                  End Function), pTo)
     End Function
     Public Function Generate(ByVal pDestFC As IFeatureClass, ByVal pCentersFC As IFeatureClass, ByVal sOutFName As String, ByVal dCutOff As Double, ByVal pSR As Object) As IFeatureClass
         Return SpiderDiagram(pDestFC, pCentersFC, sOutFName, dCutOff, pSR)

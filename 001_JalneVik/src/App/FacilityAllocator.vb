@@ -12,7 +12,7 @@ Friend Module FacilityAllocator
     ''' one by one, each time the one that most lowers the customers' total distance to their
     ''' nearest chosen facility; links every customer within dCutOff (any distance when 0 or less)
     ''' to its nearest chosen facility. Distances are measured in the facilities' reference. Writes
-    ''' the links (customer attributes, FAC_FID, DISTANCE) to sLinkFName, in the customers'
+    ''' the links (customer attributes, FAC_FID, DISTANCE) to sLinkFName, in the facilities'
     ''' reference, and returns them; with sFacFName also the chosen facilities with their
     ''' customer count (CUSTOMERS).
     ''' </summary>
@@ -41,12 +41,10 @@ Friend Module FacilityAllocator
                 Dim i As Integer = chosen.OrderBy(Function(k) dist(k, jj)).First()
                 If dCut > 0 AndAlso dist(i, j) > dCut Then Continue For
                 counts(i) = If(counts.ContainsKey(i), counts(i), 0) + 1
-                Dim pLink As IGeometry = FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.Vertices(facs(i).Shape)(0), FeatureClassBuilder2.Vertices(custs(j).Shape)(0)})
-                pLink.SpatialReference = CType(pFacFC, IGeoDataset).SpatialReference
-                links.Add(New Object() {GeometryHelper.Projected(pLink, pCustFC, False), custs(j), facs(i).OID, dist(i, j)})
+                links.Add(New Object() {FeatureClassBuilder2.PolylineFrom({FeatureClassBuilder2.Vertices(facs(i).Shape)(0), FeatureClassBuilder2.Vertices(custs(j).Shape)(0)}), custs(j), facs(i).OID, dist(i, j)})
             Next
             If Not String.IsNullOrEmpty(sFacFName) Then GeometryHelper.EmitWith(pFacFC, sFacFName, pFacFC.ShapeType, "CUSTOMERS:I", chosen.Select(Function(i) New Object() {facs(i).ShapeCopy, facs(i), If(counts.ContainsKey(i), counts(i), 0)}))
-            Return GeometryHelper.EmitWith(pCustFC, sLinkFName, esriGeometryType.esriGeometryPolyline, "FAC_FID:I,DISTANCE:D", links)
+            Return GeometryHelper.EmitWith(pCustFC, sLinkFName, esriGeometryType.esriGeometryPolyline, "FAC_FID:I,DISTANCE:D", links, CType(pFacFC, IGeoDataset).SpatialReference)
         Catch ex As Exception
             sMsg = ex.Message
             Return Nothing

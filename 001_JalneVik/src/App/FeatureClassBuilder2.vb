@@ -22,14 +22,14 @@ Friend Module FeatureClassBuilder2
 
     ''' <summary>
     ''' TransformFeatures whose fTransform also reads the input feature; the output has Z (M) when
-    ''' iZM bit 1 (2) is set, or as the input when iZM is -1.
+    ''' iZM bit 1 (2) is set, or as the input when iZM is -1, and the reference pSR, or the input's.
     ''' </summary>
-    Friend Function TransformFeatures(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal eOutType As esriGeometryType, ByVal fTransform As Func(Of IFeature, IGeometry, IEnumerable(Of IGeometry)), Optional ByVal iZM As Integer = -1) As IFeatureClass
+    Friend Function TransformFeatures(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal eOutType As esriGeometryType, ByVal fTransform As Func(Of IFeature, IGeometry, IEnumerable(Of IGeometry)), Optional ByVal iZM As Integer = -1, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Try
             Dim pMap As New Dictionary(Of String, String)
             Dim pFields As IFields = FieldHelper.ConvertFieldsTo(pInFC.Fields, FieldHelper.GetWorkspaceType(sOutFName) <> ResourceLoader.GetString(66182), pMap)
             Dim pInDef As IGeometryDef = pInFC.Fields.Field(pInFC.FindField(pInFC.ShapeFieldName)).GeometryDef
-            Dim pOutFC As IFeatureClass = FieldHelper.CreateFCUsingSchema(sOutFName, "FID", eOutType, CType(pInFC, IGeoDataset).SpatialReference, "Shape", If(iZM < 0, pInDef.HasZ, (iZM And 1) = 1), If(iZM < 0, pInDef.HasM, (iZM And 2) = 2), pFields)
+            Dim pOutFC As IFeatureClass = FieldHelper.CreateFCUsingSchema(sOutFName, "FID", eOutType, If(pSR, CType(pInFC, IGeoDataset).SpatialReference), "Shape", If(iZM < 0, pInDef.HasZ, (iZM And 1) = 1), If(iZM < 0, pInDef.HasM, (iZM And 2) = 2), pFields)
             If pOutFC Is Nothing Then Return Nothing
             Dim pairs As New List(Of Integer())
             For i As Integer = 0 To pOutFC.Fields.FieldCount - 1

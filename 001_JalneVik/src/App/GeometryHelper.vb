@@ -190,8 +190,8 @@ Friend Module GeometryHelper
     ''' Creates sOutFName with the fields of pTemplate and eType, and inserts each row: its shape,
     ''' then the feature whose attributes it takes (matched by name; Nothing leaves them empty).
     ''' </summary>
-    Friend Function Emit(ByVal pTemplate As IFeatureClass, ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal rows As IEnumerable(Of Object())) As IFeatureClass
-        Dim pOutFC As IFeatureClass = FeatureClassBuilder2.TransformFeatures(pTemplate, sOutFName, eType, Function(g) New IGeometry() {})
+    Friend Function Emit(ByVal pTemplate As IFeatureClass, ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal rows As IEnumerable(Of Object()), Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
+        Dim pOutFC As IFeatureClass = FeatureClassBuilder2.TransformFeatures(pTemplate, sOutFName, eType, Function(f As IFeature, g As IGeometry) New IGeometry() {}, -1, pSR)
         If pOutFC Is Nothing Then Return Nothing
         Dim pInsert As IFeatureCursor = pOutFC.Insert(True)
         Dim pBuffer As IFeatureBuffer = pOutFC.CreateFeatureBuffer
@@ -241,9 +241,9 @@ Friend Module GeometryHelper
     End Function
 
     ''' <summary>Emit followed by AddValues: each row is {shape, source feature, value...} for the extra fields sDefs.</summary>
-    Friend Function EmitWith(ByVal pTemplate As IFeatureClass, ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal sDefs As String, ByVal rows As IEnumerable(Of Object())) As IFeatureClass
+    Friend Function EmitWith(ByVal pTemplate As IFeatureClass, ByVal sOutFName As String, ByVal eType As esriGeometryType, ByVal sDefs As String, ByVal rows As IEnumerable(Of Object()), Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Dim l As List(Of Object()) = rows.Where(Function(r) r(0) IsNot Nothing AndAlso Not CType(r(0), IGeometry).IsEmpty).ToList()
-        Dim pOutFC As IFeatureClass = Emit(pTemplate, sOutFName, eType, l)
+        Dim pOutFC As IFeatureClass = Emit(pTemplate, sOutFName, eType, l, pSR)
         If pOutFC Is Nothing OrElse Not AddValues(pOutFC, sDefs, Function(f, k) l(k).Skip(2).ToArray()) Then Return Nothing
         Return pOutFC
     End Function

@@ -187,18 +187,19 @@ Friend Module RouteBuilder
     ''' <summary>
     ''' Locates points along routes: each point of vPoints within dTol of a route of vRoutes becomes a
     ''' point of sOutFName with the route's value of sIdField (RID), the measure there (MEAS) and the
-    ''' distance (DISTANCE). The routes come first, as the wizard passes them.
+    ''' distance (DISTANCE). The routes come first, as the wizard passes them; the points are taken
+    ''' into the routes' reference, where the tolerance is given, and written in it.
     ''' </summary>
     Public Function LocatePoints(ByVal vRoutes As Object, ByVal vPoints As Object, ByVal sIdField As String, ByVal sOutFName As String, ByVal dTol As Double, ByVal sOper As Object, ByVal pMap As Object) As Boolean
-        Dim pPtFC As IFeatureClass = GeometryHelper.AsClass(vPoints, pMap), routes As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vRoutes, pMap), pPtFC)
+        Dim pPtFC As IFeatureClass = GeometryHelper.AsClass(vPoints, pMap), pRouteFC As IFeatureClass = GeometryHelper.AsClass(vRoutes, pMap), routes As List(Of IFeature) = GeometryHelper.FeatureList(pRouteFC)
         If pPtFC Is Nothing OrElse routes.Count = 0 Then Return False
-        Return GeometryHelper.EmitWith(pPtFC, sOutFName, pPtFC.ShapeType, "RID:S,MEAS:D,DISTANCE:D", GeometryHelper.FeatureList(pPtFC).Select(Function(f)
+        Return GeometryHelper.EmitWith(pPtFC, sOutFName, pPtFC.ShapeType, "RID:S,MEAS:D,DISTANCE:D", GeometryHelper.FeatureList(pPtFC, pRouteFC).Select(Function(f)
                                                                                                                                                     Dim d As Double
                                                                                                                                                     Dim r As IFeature = GeometryHelper.Nearest(f.Shape, routes, dTol, d)
                                                                                                                                                     If r Is Nothing Then Return New Object() {Nothing}
                                                                                                                                                     Dim off As Double
                                                                                                                                                     Return New Object() {f.ShapeCopy, f, GeometryHelper.Key(r, {sIdField}), MeasureAt(r.Shape, FeatureClassBuilder2.Vertices(f.Shape)(0), off), d}
-                                                                                                                                                End Function)) IsNot Nothing
+                                                                                                                                                End Function), CType(pRouteFC, IGeoDataset).SpatialReference) IsNot Nothing
     End Function
 
     ''' <summary>
