@@ -62,16 +62,12 @@ Public Class GeometryBuildersTests
     End Sub
 
     <Fact>
-    Public Sub ClipKeepsTheInsideAndEraseTheOutsideWithinTheFuzzyTolerance()
+    Public Sub ClipKeepsTheInsideAndEraseTheOutside()
         Dim pLines As IFeatureClass = Shapes("cl", esriGeometryType.esriGeometryPolyline, {-5, 0.5, 5, 0.5})
         Dim pClip As IFeatureClass = Shapes("cp", esriGeometryType.esriGeometryPolygon, {0, 0, 0, 1, 1, 1, 1, 0})
         Dim len = Function(pFC As IFeatureClass) FeatureClassBuilder2.Features(pFC).Sum(Function(f) CType(f.Shape, ICurve).Length)
         Assert.Equal(1.0, len(FeatureMerger.Clip(pLines, pClip, Out("clipped"), 0)), 6)
         Assert.Equal(9.0, len(FeatureMerger.Erase1(pLines, pClip, Out("erased"), 0)), 6)
-        ' The fuzzy tolerance: an eraser whose edge stops 0.0004 short of the line's end leaves no sliver within 0.001.
-        Dim pShort As IFeatureClass = Shapes("ep", esriGeometryType.esriGeometryPolygon, {-4.9996, 0, -4.9996, 1, 6, 1, 6, 0})
-        Assert.Equal(1, FeatureClassBuilder2.Features(FeatureMerger.Erase1(pLines, pShort, Out("erased_0"), 0)).Count())
-        Assert.Empty(FeatureClassBuilder2.Features(FeatureMerger.Erase1(pLines, pShort, Out("erased_f"), 0.001)))
     End Sub
 
     <Fact>

@@ -11,22 +11,17 @@ Namespace App
 Friend Module FeatureMerger
 
 #Region "Clip, erase, symmetrical difference"
-    ''' <summary>
-    ''' The part of a shape inside (bInside) or outside the other shape; points are kept or dropped whole.
-    ''' With the fuzzy tolerance dFuzzy a point within it counts as inside, and the other shape is first
-    ''' snapped to the shape's vertices within it.
-    ''' </summary>
-    Private Function Cut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean, ByVal dFuzzy As Double) As IGeometry
+    ''' <summary>The part of a shape inside (bInside) or outside the other shape; points are kept or dropped whole.</summary>
+    Private Function Cut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean) As IGeometry
         If pOther Is Nothing Then Return If(bInside, Nothing, g)
-        If TypeOf g Is IPoint Then Return If(CType(g, IProximityOperator).ReturnDistance(pOther) > dFuzzy Xor bInside, g, Nothing)
-        If dFuzzy > 0 Then pOther = GeometryHelper.FromNts(New NetTopologySuite.Operation.Overlay.Snap.GeometrySnapper(GeometryHelper.ToNts(pOther)).SnapTo(GeometryHelper.ToNts(g), dFuzzy), pOther.GeometryType, pOther.SpatialReference)
+        If TypeOf g Is IPoint Then Return If(CType(g, IRelationalOperator).Disjoint(pOther) Xor bInside, g, Nothing)
         If bInside Then Return CType(g, ITopologicalOperator).Intersect(pOther, g.Dimension)
         Return CType(g, ITopologicalOperator).Difference(pOther)
     End Function
 
-    ''' <summary>The input's features cut to the clip polygons (see Cut for dFuzzy), with their attributes.</summary>
+    ''' <summary>The input's features cut to the clip polygons, with their attributes.</summary>
     Public Function Clip(ByVal pInFC As IFeatureClass, ByVal pClipFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, Optional ByVal s1 As Object = Nothing, Optional ByVal s2 As Object = Nothing, Optional ByVal s3 As Object = Nothing) As IFeatureClass
-        Return GeometryHelper.Overlay(pInFC, pClipFC, sOutFName, Function(g, o) Cut(g, o, True, dFuzzy))
+        Return GeometryHelper.Overlay(pInFC, pClipFC, sOutFName, Function(g, o) Cut(g, o, True))
     End Function
     Public Function DoClip(ByVal pInFC As IFeatureClass, ByVal pClipFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByVal s1 As Object, ByVal s2 As Object, ByVal s3 As Object) As IFeatureClass
         Return Clip(pInFC, pClipFC, sOutFName, dFuzzy)
@@ -38,9 +33,9 @@ Friend Module FeatureMerger
         Return Clip(pInFC, pClipFC, sOutFName, dFuzzy)
     End Function
 
-    ''' <summary>The input's features less the erase polygons (see Cut for dFuzzy), with their attributes.</summary>
+    ''' <summary>The input's features less the erase polygons, with their attributes.</summary>
     Public Function Erase1(ByVal pInFC As IFeatureClass, ByVal pEraseFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
-        Return GeometryHelper.Overlay(pInFC, pEraseFC, sOutFName, Function(g, o) Cut(g, o, False, dFuzzy))
+        Return GeometryHelper.Overlay(pInFC, pEraseFC, sOutFName, Function(g, o) Cut(g, o, False))
     End Function
     Public Function EraseFeatures(ByVal pInFC As IFeatureClass, ByVal pEraseFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
         Return Erase1(pInFC, pEraseFC, sOutFName, dFuzzy)
@@ -49,36 +44,35 @@ Friend Module FeatureMerger
         Return Erase1(pInFC, pEraseFC, sOutFName, dFuzzy)
     End Function
 
-    ''' <summary>The parts of either class's features that the other class does not cover (see Cut for dFuzzy), with their attributes.</summary>
+    ''' <summary>The parts of either class's features that the other class does not cover, with their attributes.</summary>
     Public Function SymmetricalDifference(ByVal pInFC As IFeatureClass, ByVal pRefFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
         If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
         Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pRefFC, pInFC)
         Dim ua As IGeometry = GeometryHelper.UnionAll(a.Select(Function(f) f.ShapeCopy)), ub As IGeometry = GeometryHelper.UnionAll(b.Select(Function(f) f.ShapeCopy))
-        Return GeometryHelper.Emit(pInFC, sOutFName, pInFC.ShapeType, a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, False, dFuzzy), f}).Concat(b.Select(Function(f) New Object() {Cut(f.ShapeCopy, ua, False, dFuzzy), f})))
+        Return GeometryHelper.Emit(pInFC, sOutFName, pInFC.ShapeType, a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, False), f}).Concat(b.Select(Function(f) New Object() {Cut(f.ShapeCopy, ua, False), f})))
     End Function
 
     ''' <summary>
     ''' Clips (or, with sOp 56406, erases) every class of the list with pOtherFC into the workspace
-    ''' sWs, each named sPrefix + its name + sSuffix, with the fuzzy tolerance dFuzzy. True when every
-    ''' output was written.
+    ''' sWs, each named sPrefix + its name + sSuffix. True when every output was written.
     ''' </summary>
-    Friend Function Batch(ByVal classes As IEnumerable(Of IFeatureClass), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal sPrefix As String, ByVal sSuffix As String, ByVal bErase As Boolean, ByVal dFuzzy As Double) As Boolean
+    Friend Function Batch(ByVal classes As IEnumerable(Of IFeatureClass), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal sPrefix As String, ByVal sSuffix As String, ByVal bErase As Boolean) As Boolean
         Dim ok As Boolean = pOtherFC IsNot Nothing
         For Each pFC As IFeatureClass In classes.Where(Function(c) c IsNot Nothing)
             If Not ok Then Exit For
             Dim sOut As String = GeometryHelper.OutPath(sWs, sPrefix & CType(pFC, IDataset).Name & sSuffix)
-            ok = If(bErase, Erase1(pFC, pOtherFC, sOut, dFuzzy), Clip(pFC, pOtherFC, sOut, dFuzzy)) IsNot Nothing
+            ok = If(bErase, Erase1(pFC, pOtherFC, sOut, 0), Clip(pFC, pOtherFC, sOut, 0)) IsNot Nothing
         Next
         Return ok
     End Function
     Public Function BatchOverlay(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal dFuzzy As Double, ByVal sSuffix As String, ByVal sGdb As Object, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
-        Return Batch(classes, pOtherFC, sWs, "", sSuffix, CStr(sOp) = ResourceLoader.GetString(56406), dFuzzy)
+        Return Batch(classes, pOtherFC, sWs, "", sSuffix, CStr(sOp) = ResourceLoader.GetString(56406))
     End Function
     Public Function ClipLayers(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal dFuzzy As Double, ByVal sSuffix As String, ByVal sInvSuffix As Object, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
-        Return Batch(classes, pOtherFC, sWs, "", sSuffix, False, dFuzzy)
+        Return Batch(classes, pOtherFC, sWs, "", sSuffix, False)
     End Function
     Public Function BatchErase(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sConnection As String, ByVal dFuzzy As Double, ByVal sPrefix As String, ByVal sWs As String, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
-        Return Batch(classes, pOtherFC, If(String.IsNullOrEmpty(sWs), sConnection, sWs), sPrefix, "", True, dFuzzy)
+        Return Batch(classes, pOtherFC, If(String.IsNullOrEmpty(sWs), sConnection, sWs), sPrefix, "", True)
     End Function
 #End Region
 
@@ -115,8 +109,8 @@ Friend Module FeatureMerger
         If iPriority < 0 OrElse iPriority > 2 Then Return MergeAll({pInFC, pMergeFC}, sOutFName)
         Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pMergeFC, pInFC)
         Dim ua As IGeometry = GeometryHelper.UnionAll(a.Select(Function(f) f.ShapeCopy)), ub As IGeometry = GeometryHelper.UnionAll(b.Select(Function(f) f.ShapeCopy))
-        Dim rows = a.Select(Function(f) New Object() {If(iPriority = 0, f.ShapeCopy, Cut(f.ShapeCopy, ub, False, dFuzzy)), f}).Concat(b.Select(Function(f) New Object() {If(iPriority = 1, f.ShapeCopy, Cut(f.ShapeCopy, ua, False, dFuzzy)), f}))
-        If iPriority = 2 Then rows = rows.Concat(a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, True, dFuzzy), f}))
+        Dim rows = a.Select(Function(f) New Object() {If(iPriority = 0, f.ShapeCopy, Cut(f.ShapeCopy, ub, False)), f}).Concat(b.Select(Function(f) New Object() {If(iPriority = 1, f.ShapeCopy, Cut(f.ShapeCopy, ua, False)), f}))
+        If iPriority = 2 Then rows = rows.Concat(a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, True), f}))
         Return GeometryHelper.Emit(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, rows.ToList())
     End Function
     Public Function Advanced_Merge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Object, ByVal vPriority As Object) As IFeatureClass
