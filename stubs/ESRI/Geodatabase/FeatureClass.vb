@@ -188,7 +188,7 @@ Namespace ESRI.ArcGIS.Geodatabase
             prj = prj?.Trim()
             If String.IsNullOrEmpty(prj) Then
                 sr = New UnknownCoordinateSystem
-            ElseIf prj.TrimStart().StartsWith("GEOGCS", StringComparison.OrdinalIgnoreCase) Then
+            ElseIf prj.StartsWith("GEOGCS", StringComparison.OrdinalIgnoreCase) Then
                 sr = New SpatialReferenceEnvironment().CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)
             Else
                 sr = ProjectedCoordinateSystem.FromWkt(prj)
