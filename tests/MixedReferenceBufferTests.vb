@@ -6,8 +6,8 @@ Imports Xunit
 
 ''' <summary>
 ''' The jobs of BufferBuilder on two layers in two coordinate systems (issue 39), SpiderDiagram's
-''' result reference and the buffer tool's unit on a layer in feet (issue 40): each builder called
-''' as its tool's Execute (after the key check) or its API method calls it.
+''' result reference and the buffer tool's unit on a layer in feet (issue 40) and in degrees (issue
+''' 43): each builder called as its tool's Execute (after the key check) or its API method calls it.
 ''' </summary>
 Public Class MixedReferenceBufferTests
 
@@ -71,6 +71,14 @@ Public Class MixedReferenceBufferTests
         ' The tool: its unit as the side, False for both sides, False for round ends; 100 METROS.
         Dim pEnv As IEnvelope = Feats(BufferBuilder.BufferPolylines(pIn, Out("bf_out"), "METROS", False, False, False, 100, "", "")).Single().Shape.Envelope
         Assert.Equal(328.08, Math.Round(pEnv.Height / 2, 2))
+    End Sub
+
+    <Fact>
+    Public Sub BufferToolsMetresAreOnTheGroundOnALayerInDegrees()
+        Dim pIn As IFeatureClass = MakeClassIn(Wgs84, Out("bw_in"), Ln, "ID:I", False, Row({500000, 4649776, 501000, 4649776}, 1))
+        ' The tool, 100 METROS on both sides with round ends, on a 1 km line; measured in UTM 33N.
+        Dim pEnv As IEnvelope = GeometryHelper.Projected(Feats(BufferBuilder.BufferPolylines(pIn, Out("bw_out"), "METROS", False, False, False, 100, "", "")).Single().Shape, Utm33N).Envelope
+        Assert.Equal({1200.0, 200.0}, {Math.Round(pEnv.Width), Math.Round(pEnv.Height)})
     End Sub
 
 End Class

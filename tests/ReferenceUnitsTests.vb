@@ -5,8 +5,9 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' The reference a job is handed and the layer's own unit (issues 39 and 40): named units on a layer in
-''' US feet, and a grid over an extent from a layer in another system; each builder called with the arguments its tool's Execute or API method passes.
+''' The reference a job is handed and the layer's own unit (issues 39, 40 and 43): named units on a layer in
+''' US feet and on the ground on a layer in degrees, and a grid over an extent from a layer in another system;
+''' each builder called with the arguments its tool's Execute or API method passes.
 ''' </summary>
 Public Class ReferenceUnitsTests
 
@@ -36,6 +37,29 @@ Public Class ReferenceUnitsTests
         ' 1 m cells over a 10 ft square: 4 by 4, the whole ones 10.76 square feet.
         Assert.Equal(16, Feats(pOut).Count)
         Assert.Equal(10.76, Feats(pOut).Max(Function(f) Math.Round(Math.Abs(CType(f.Shape, IArea).Area), 2)))
+    End Sub
+
+    <Fact>
+    Public Sub PieRadiusTakesItsUnitAgainstTheLayersFeetAndOnTheGroundInDegrees()
+        Dim pFeet As IFeatureClass = FeatureClassBuilder2.WriteShapes(Out("pf"), Pt, LongIsland, "DIR:D,ANG:D,DIST:D", {New Object() {FeatureClassBuilder2.NewPoint(984250, 200000), 0.0, 360.0, 10.0}})
+        Dim pWgs As IFeatureClass = MakeClassIn(Wgs84, Out("pw"), Pt, "DIR:D,ANG:D,DIST:D", False, Row({500000, 4649776}, 0.0, 360.0, 10.0))
+        ' The tool: direction, angle and radius fields, its radius unit, degrees; a whole circle's half width and height in pSR.
+        Dim radii = Function(pIn As IFeatureClass, sUnit As String, pSR As ISpatialReference, sName As String)
+                        Dim pEnv As IEnvelope = GeometryHelper.Projected(Feats(FeatureClassBuilder2.PointTableToPointFromZAFPRUs(pIn, Out(sName), "DIR", "ANG", "DIST", sUnit, ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Dec_Degrees)).Single().Shape, pSR).Envelope
+                        Return {Math.Round(pEnv.Width / 2, 2), Math.Round(pEnv.Height / 2, 2)}
+                    End Function
+        Assert.Equal({32.81, 32.81}, radii(pFeet, ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Meters, Nothing, "pf_m"))
+        Assert.Equal({10.0, 10.0}, radii(pFeet, ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Feet, Nothing, "pf_f"))
+        Assert.Equal({10.0, 10.0}, radii(pWgs, ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Meters, Utm33N, "pw_m"))
+    End Sub
+
+    <Fact>
+    Public Sub SquareGridsInPolygonsTakesMetresOnTheGroundOnALayerInDegrees()
+        Dim pIn As IFeatureClass = MakeClassIn(Wgs84, Out("sqw"), Pg, "ID:I", False, Row({500000, 4649776, 500000, 4649786, 500010, 4649786, 500010, 4649776}, 1))
+        ' 1 m cells over a 10 m square, measured in UTM 33N: 10 by 10, each 1 m by 1 m.
+        Dim envs = Feats(FeatureClassFactory.CreateSquareGridFromPolygon(pIn, Out("sqw_g"), "ID", 1, "Meters", 0, Nothing, False)).Select(Function(f) GeometryHelper.Projected(f.Shape, Utm33N).Envelope).ToList()
+        Assert.Equal(100, envs.Count)
+        Assert.Equal({1.0, 1.0}, {envs.Max(Function(e) Math.Round(e.Width, 2)), envs.Max(Function(e) Math.Round(e.Height, 2))})
     End Sub
 
     <Fact>

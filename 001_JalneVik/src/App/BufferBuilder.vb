@@ -18,8 +18,9 @@ Friend Module BufferBuilder
     ''' sides ("Both" / 55840), the left ("Left" / 55820) or the right; round ends when bRound,
     ''' flat otherwise. With bDissolve the buffers are merged into one polygon. The tool passes its
     ''' unit (METROS, KILOMETROS or PIES, applied to the distance, taken in the layer's unit of a
-    ''' projected reference) as sSide, its side flag (True for the left side only, False for both)
-    ''' as bRound and its flat ends as bDissolve, and never dissolves.
+    ''' projected reference, on the ground on a geographic one, see LengthCalculator.OnGround) as
+    ''' sSide, its side flag (True for the left side only, False for both) as bRound and its flat
+    ''' ends as bDissolve, and never dissolves.
     ''' </summary>
     Public Function BufferPolylines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sSide As String, ByVal bRound As Boolean, ByVal bDissolve As Boolean, ByVal bUseField As Boolean, ByVal dDist As Double, ByVal sField As String, ByRef sError As String) As IFeatureClass
         Try
@@ -37,7 +38,7 @@ Friend Module BufferBuilder
                 Dim pAll As IGeometry = GeometryHelper.UnionAll(GeometryHelper.FeatureList(pInFC).Select(Function(f) buf(f, f.ShapeCopy)))
                 Return FeatureClassBuilder2.WriteShapes(sOutFName, esriGeometryType.esriGeometryPolygon, CType(pInFC, IGeoDataset).SpatialReference, "ID:I", {New Object() {pAll, 1}})
             End If
-            Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f As IFeature, g As IGeometry) New IGeometry() {buf(f, g)}, 0)
+            Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f As IFeature, g As IGeometry) LengthCalculator.OnGround(g, bTool, Function(x) New IGeometry() {buf(f, x)}), 0)
         Catch ex As Exception
             sError = ex.Message
             Return Nothing

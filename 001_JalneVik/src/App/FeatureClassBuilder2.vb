@@ -648,12 +648,13 @@ Friend Module FeatureClassBuilder2
 
     ''' <summary>
     ''' For every point, a line of the length in field sDistField (or the number it holds, times
-    ''' dUnit map units) in the direction of field sDirField (see ToRadians); with sAngleField a pie of that opening angle,
+    ''' dUnit map units, laid on the ground with bNamed, see LengthCalculator.OnGround) in the
+    ''' direction of field sDirField (see ToRadians); with sAngleField a pie of that opening angle,
     ''' in the same units, instead.
     ''' </summary>
-    Friend Function LinesFromPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object, Optional ByVal sAngleField As Object = Nothing, Optional ByVal dUnit As Double = 1) As IFeatureClass
+    Friend Function LinesFromPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object, Optional ByVal sAngleField As Object = Nothing, Optional ByVal dUnit As Double = 1, Optional ByVal bNamed As Boolean = False) As IFeatureClass
         Dim bPie As Boolean = sAngleField IsNot Nothing
-        Return TransformFeatures(pInFC, sOutFName, If(bPie, esriGeometryType.esriGeometryPolygon, esriGeometryType.esriGeometryPolyline), Function(f As IFeature, g As IGeometry)
+        Return TransformFeatures(pInFC, sOutFName, If(bPie, esriGeometryType.esriGeometryPolygon, esriGeometryType.esriGeometryPolyline), Function(f As IFeature, g0 As IGeometry) LengthCalculator.OnGround(g0, bNamed, Function(g)
                                                                                                                                                Dim p As IPoint = CType(g, IPoint)
                                                                                                                                                Dim d As Double = dUnit * NumberOr(f, sDistField, If(IsNumeric(sDistField), CDbl(sDistField), 0))
                                                                                                                                                Dim a As Double = ToRadians(FieldOr(f, sDirField), sDirType, sDirUnits)
@@ -661,7 +662,7 @@ Friend Module FeatureClassBuilder2
                                                                                                                                                Dim w As Double = ToRadians(FieldOr(f, sAngleField), ResourceLoader.GetString(63267), sDirUnits)
                                                                                                                                                Dim arc = Enumerable.Range(0, 33).Select(Function(k) New Double() {p.X + d * Math.Cos(a - w / 2 + k * w / 32), p.Y + d * Math.Sin(a - w / 2 + k * w / 32)})
                                                                                                                                                Return New IGeometry() {If(d > 0 AndAlso w > 0, PolygonFrom({New Double() {p.X, p.Y}}.Concat(arc), Nothing), Nothing)}
-                                                                                                                                           End Function, 0)
+                                                                                                                                           End Function), 0)
     End Function
 
     Public Function LinesFromPointUsingDirectionAndDistance(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
@@ -679,10 +680,13 @@ Friend Module FeatureClassBuilder2
     Public Function CreatePie(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDistField As Object, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sDirType As Object, ByVal sDirUnits As Object) As IFeatureClass
         Return LinesFromPoints(pInFC, sOutFName, sDistField, sDirField, sDirType, sDirUnits, sAngleField)
     End Function
-    ''' <summary>The pie tool: the radius in its distance unit (metres, feet, yards or miles), the angles in its angle unit.</summary>
+    ''' <summary>
+    ''' The pie tool: the radius in its distance unit (metres, feet, yards or miles) taken into the
+    ''' layer's unit (see LengthCalculator.MapUnit), on the ground; the angles in its angle unit.
+    ''' </summary>
     Public Function PointTableToPointFromZAFPRUs(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sDirField As Object, ByVal sAngleField As Object, ByVal sRadiusField As Object, ByVal sUnits As Object, ByVal sDirUnits As Object) As IFeatureClass
         Dim u As String = CStr(If(sUnits, ""))
-        Return LinesFromPoints(pInFC, sOutFName, sRadiusField, sDirField, Nothing, sDirUnits, sAngleField, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Feet, 0.3048, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Yards, 0.9144, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Miles, 1609.344, 1))))
+        Return LinesFromPoints(pInFC, sOutFName, sRadiusField, sDirField, Nothing, sDirUnits, sAngleField, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Feet, 0.3048, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Yards, 0.9144, If(u = ETGWCommon.ETGeoWizDBBase.rsDomain_SourceUnits_Miles, 1609.344, 1))) / LengthCalculator.MapUnit(CType(pInFC, IGeoDataset).SpatialReference), True)
     End Function
 
     ''' <summary>

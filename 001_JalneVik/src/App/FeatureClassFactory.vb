@@ -277,12 +277,13 @@ Friend Module FeatureClassFactory
     ''' <summary>
     ''' The tool's form: cells dSize high and dWidth (or the value of sWidthField) wide, a side
     ''' standing for the other when one is 0, both in sUnits (see LengthCalculator.UnitSize) taken into
-    ''' the layer's unit (see LengthCalculator.MapUnit), cut to each polygon, turned along the long side
+    ''' the layer's unit (see LengthCalculator.MapUnit), on the ground on a geographic layer (see
+    ''' LengthCalculator.OnGround), cut to each polygon, turned along the long side
     ''' of its smallest-area rectangle when bRotated; SOURCE_ID holds the value of the ID field sIdField.
     ''' </summary>
     Public Function CreateSquareGridFromPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sIdField As Object, ByVal dSize As Double, ByVal sUnits As Object, ByVal dWidth As Double, ByVal sWidthField As Object, ByVal bRotated As Boolean) As IFeatureClass
         Dim k As Double = LengthCalculator.UnitSize(sUnits, False) / LengthCalculator.MapUnit(TryCast(pInFC, IGeoDataset)?.SpatialReference)
-        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f)
+        Return PerFeatureFC(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(f) LengthCalculator.OnGround(f.Shape, True, Function(g)
                                                                                       Dim w As Double = FeatureClassBuilder2.NumberOr(f, sWidthField, dWidth) * k
                                                                                       Dim h As Double = If(dSize > 0, dSize * k, w)
                                                                                       Dim a As Double = 0
@@ -293,7 +294,7 @@ Friend Module FeatureClassFactory
                                                                                           a = Math.Atan2(pLong.Y - p0.Y, pLong.X - p0.X) * 180 / Math.PI
                                                                                       End If
                                                                                       Return CellsInPolygon(f, Nothing, h, Nothing, a, Nothing, False, False, w, True)
-                                                                                  End Function, sIdField)
+                                                                                  End Function), sIdField)
     End Function
 
     ''' <summary>

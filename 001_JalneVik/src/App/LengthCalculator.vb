@@ -30,6 +30,23 @@ Friend Module LengthCalculator
     End Function
 
     ''' <summary>
+    ''' The shapes f makes from shape g, with a length named in a unit (bNamed) laid on the ground: on a
+    ''' geographic reference g is projected (in place) into the WGS 1984 UTM zone of its centre, where
+    ''' MapUnit is a metre, and the shapes made are projected back; on any other reference as f makes them.
+    ''' </summary>
+    Friend Function OnGround(ByVal g As IGeometry, ByVal bNamed As Boolean, ByVal f As Func(Of IGeometry, IEnumerable(Of IGeometry))) As IEnumerable(Of IGeometry)
+        Dim pSR As ISpatialReference = g?.SpatialReference
+        If Not bNamed OrElse Not TypeOf pSR Is IGeographicCoordinateSystem OrElse g.IsEmpty Then Return f(g)
+        Dim pEnv As IEnvelope = g.Envelope, iZone As Integer = Math.Min(60, CInt(Math.Floor(((pEnv.XMin + pEnv.XMax) / 2 + 180) / 6)) + 1)
+        Dim pUtm As ISpatialReference = New SpatialReferenceEnvironment().CreateProjectedCoordinateSystem(If(pEnv.YMin + pEnv.YMax < 0, 32700, 32600) + iZone)
+        Dim l As List(Of IGeometry) = f(GeometryHelper.Projected(g, pUtm, False)).ToList()
+        For Each x As IGeometry In l.Where(Function(y) y IsNot Nothing)
+            x.SpatialReference = pUtm : x.Project(pSR)
+        Next
+        Return l
+    End Function
+
+    ''' <summary>
     ''' Adds field sField (LENGTH, or AREA with bArea, when empty) holding each shape's length or area in
     ''' sUnits, measured projected into pSR when one is given, in its unit or else the class's (see MapUnit).
     ''' </summary>

@@ -59,6 +59,7 @@ Namespace ESRI.ArcGIS.Geometry
 
     Public Interface ISpatialReferenceFactory
         Function CreateGeographicCoordinateSystem(gcsType As Integer) As IGeographicCoordinateSystem
+        Function CreateProjectedCoordinateSystem(pcsType As Integer) As IProjectedCoordinateSystem
     End Interface
 
     ''' <summary>Common holder of a spatial reference's name, code, domains, origin and units.</summary>
@@ -214,6 +215,12 @@ Namespace ESRI.ArcGIS.Geometry
         Public Function CreateGeographicCoordinateSystem(gcsType As Integer) As IGeographicCoordinateSystem Implements ISpatialReferenceFactory.CreateGeographicCoordinateSystem
             If gcsType = esriSRGeoCSType.esriSRGeoCS_WGS1984 Then Return New GeographicCoordinateSystem(gcsType, "GCS_WGS_1984") With {.Definition = Proj.GeographicCoordinateSystem.WGS84}
             Return New GeographicCoordinateSystem(gcsType, "GCS_" & gcsType)
+        End Function
+        ''' <summary>A projected system by its code: a WGS 1984 UTM zone (32601-32660 north, 32701-32760 south) defined through ProjNET; any other code undefined.</summary>
+        Public Function CreateProjectedCoordinateSystem(pcsType As Integer) As IProjectedCoordinateSystem Implements ISpatialReferenceFactory.CreateProjectedCoordinateSystem
+            Dim zone As Integer = pcsType Mod 100, gcs = CreateGeographicCoordinateSystem(esriSRGeoCSType.esriSRGeoCS_WGS1984)
+            If (pcsType \ 100 = 326 OrElse pcsType \ 100 = 327) AndAlso zone >= 1 AndAlso zone <= 60 Then Return New ProjectedCoordinateSystem(pcsType, "WGS_1984_UTM_Zone_" & zone & If(pcsType \ 100 = 326, "N", "S"), gcs) With {.Definition = Proj.ProjectedCoordinateSystem.WGS84_UTM(zone, pcsType \ 100 = 326)}
+            Return New ProjectedCoordinateSystem(pcsType, "PCS_" & pcsType, gcs)
         End Function
     End Class
     Public Class SpatialReferenceEnvironmentClass : Inherits SpatialReferenceEnvironment
