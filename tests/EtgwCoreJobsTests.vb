@@ -349,6 +349,14 @@ Public Class EtgwCoreJobsTests
         Dim f As List(Of IFeature) = Feats(PolygonGeneralizer.PartitionPolygons(pIn, pCut, Out("prt_out")))
         Assert.Equal({2.0, 2.0}, f.Select(Function(x) Math.Round(Area(x), 6)).ToArray())
         Assert.True(f.All(Function(x) CStr(Val(x, "NAME")) = "a"))
+        ' A rectangle 6 by 2 tilted 30 degrees, cut across at 2 and 4 (and a line ending inside): 3 pieces, no .prj and in WGS 84.
+        Dim r = Function(c As Double()) Enumerable.Range(0, c.Length \ 2).SelectMany(Function(k) {500000 + c(2 * k) * Math.Cos(Math.PI / 6) - c(2 * k + 1) * Math.Sin(Math.PI / 6), 4649776 + c(2 * k) * Math.Sin(Math.PI / 6) + c(2 * k + 1) * Math.Cos(Math.PI / 6)}).ToArray()
+        Dim rows = {Row(r({0, 0, 0, 2, 6, 2, 6, 0}), "a"), Row(r({2, -1, 2, 3}), "c"), Row(r({4, -1, 4, 3}), "c"), Row(r({5, -1, 5, 1}), "c")}
+        For Each pair In {({Make("prt2", Pg, "NAME:S", False, rows(0)), Make("prtc2", Ln, "NAME:S", False, rows.Skip(1).ToArray())}), ({MakeClassIn(Wgs84, Out("prt3"), Pg, "NAME:S", False, rows(0)), MakeClassIn(Wgs84, Out("prtc3"), Ln, "NAME:S", False, rows.Skip(1).ToArray())})}
+            f = Feats(PolygonGeneralizer.PartitionPolygons(pair(0), pair(1), Out("prt_out" & f.Count)))
+            Assert.Equal(3, f.Count)
+            Assert.True(f.All(Function(x) CStr(Val(x, "NAME")) = "a" AndAlso Area(x) > Area(Feats(pair(0)).Single()) / 3.01))
+        Next
     End Sub
 
     <Fact>

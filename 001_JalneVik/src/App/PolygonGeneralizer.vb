@@ -213,7 +213,7 @@ Friend Module PolygonGeneralizer
         Return FeatureClassBuilder2.TransformFeatures(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, Function(g)
                                                                                                            Dim p As Nts.Geometry = GeometryHelper.ToNts(g)
                                                                                                            Dim pz As New NetTopologySuite.Operation.Polygonize.Polygonizer()
-                                                                                                           pz.Add(p.Boundary.Union(pCut.Intersection(p)))
+                                                                                                           pz.Add(p.Boundary.Union(pCut))
                                                                                                            Return pz.GetPolygons().Where(Function(x) p.Contains(x.InteriorPoint)).Select(Function(x) GeometryHelper.FromNts(x, esriGeometryType.esriGeometryPolygon, g.SpatialReference)).ToList()
                                                                                                        End Function)
     End Function
