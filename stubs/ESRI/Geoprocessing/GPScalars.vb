@@ -161,10 +161,13 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Text = If(v Is Nothing, "", v.Name)
             End Set
         End Property
-        ''' <summary>A .prj file's path as the text: the reference is read from the file as a layer's .prj is.</summary>
+        ''' <summary>A .prj file's path as the text: the reference is read from the file as a layer's .prj is; any other text is refused.</summary>
+        Protected Overrides Function Accepts(s As String) As Boolean
+            Return s.EndsWith(".prj", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(s)
+        End Function
         Public Overrides Function SetAsText(s As String) As IGPMessage
             Dim msg = MyBase.SetAsText(s)
-            If Text.EndsWith(".prj", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(Text) Then _sr = ShapefileFeatureClass.ReadPrj(IO.File.ReadAllText(Text))
+            If Not msg.IsError AndAlso Text <> "" Then _sr = ShapefileFeatureClass.ReadPrj(IO.File.ReadAllText(Text))
             Return msg
         End Function
         Public Overrides Sub Empty()
