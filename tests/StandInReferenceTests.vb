@@ -71,21 +71,33 @@ Public Class StandInReferenceTests
         Assert.All(pts, Sub(p) Assert.True(Math.Abs(p.X - 500500) < 600 AndAlso Math.Abs(p.Y - 4650276) < 600, p.X & " " & p.Y))
     End Sub
 
-    ''' <summary>CalculateLength from the start with a .prj path as its coordinate system: UTM over a WGS 84 layer passes its check and measures in metres.</summary>
+    ''' <summary>
+    ''' CalculateLength from the start with a .prj path as its coordinate system: UTM over a WGS 84 layer passes its check and
+    ''' measures in metres; a mistyped path or a system's name is refused by name and nothing is measured.
+    ''' </summary>
     <Fact>
     Public Sub CalculateLengthTakesAPrjPathAsItsCoordinateSystem()
         MakeClassIn(Wgs84, Out("l"), Ln, "ID:I", False, Row({500000, 4649776, 500800, 4649776}, 1))
         MakeClassIn(Utm33N, Out("u"), Pt, "ID:I", False, Row({500000, 4649776}, 1))
-        Dim sw As New StringWriter(), previous = Console.Out
-        Console.SetOut(sw)
-        Try
-            ArcMap.Program.Main({"tool", "CalculateLength", Out("l"), Path.ChangeExtension(Out("u"), ".prj"), "", "LEN"})
-        Finally
-            Console.SetOut(previous)
-        End Try
-        Assert.Equal("Succeeded.", sw.ToString().Trim().Split(ControlChars.Lf).Last().Trim())
+        Dim run = Function(sSR As String, sField As String) As String()
+                      Dim sw As New StringWriter(), previous = Console.Out
+                      Console.SetOut(sw)
+                      Try
+                          ArcMap.Program.Main({"tool", "CalculateLength", Out("l"), sSR, "", sField})
+                      Finally
+                          Console.SetOut(previous)
+                      End Try
+                      Return sw.ToString().Trim().Split(ControlChars.Lf).Select(Function(x) x.Trim()).ToArray()
+                  End Function
+        Assert.Equal("Succeeded.", run(Path.ChangeExtension(Out("u"), ".prj"), "LEN").Last())
         ' The 800 m line is measured in UTM, not in the layer's degrees.
         Assert.Equal(800.0, CDbl(Val(Feats(FieldHelper.GetFCFromPath(Out("l"))).Single(), "LEN")), 2)
+        For Each sBad In {Path.ChangeExtension(Out("v"), ".prj"), "WGS 1984 UTM Zone 33N"}
+            Dim lines As String() = run(sBad, "LEN2")
+            Assert.Contains(lines, Function(x) x.StartsWith("ERROR") AndAlso x.EndsWith(sBad))
+            Assert.Equal("Failed to execute (CalculateLength).", lines.Last())
+        Next
+        Assert.True(FieldHelper.GetFCFromPath(Out("l")).FindField("LEN2") < 0)
     End Sub
 
 End Class

@@ -111,9 +111,8 @@ Public Module Program
         Console.WriteLine("Executing: " & name & " " & String.Join(" ", values))
         If Not tool.IsLicensed Then Console.WriteLine("ERROR: The tool is not licensed.") : Console.WriteLine("Failed to execute (" & name & ").") : Return 1
         Dim params As IArray = tool.ParameterInfo
-        Fill(params, values)
         Dim env As New GPEnvironmentManager
-        Dim failed As Boolean = Print(tool.Validate(params, True, env))
+        Dim failed As Boolean = Fill(params, values) Or Print(tool.Validate(params, True, env))
         If Not failed Then
             Dim messages As New GPMessages
             tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, env, messages)
@@ -126,15 +125,21 @@ Public Module Program
     ''' <summary>
     ''' Gives the parameters, in order, a value made from the text by the parameter's data type, as the host makes
     ''' one from what the user picks (a TIN folder becomes a TIN layer value, whatever value the tool presets); a text
-    ''' the data type refuses is set on the preset value.
+    ''' the data type refuses is set on the preset value; True, with the toolbox's error printed, when that refuses it too.
     ''' </summary>
-    Public Sub Fill(ByVal params As IArray, ByVal values() As String)
+    Public Function Fill(ByVal params As IArray, ByVal values() As String) As Boolean
+        Dim failed As Boolean
         For i = 0 To Math.Min(values.Length, params.Count) - 1
             Dim p = CType(params.Element(i), IGPParameter)
             Dim v As IGPValue = p.DataType.CreateValue(values(i))
-            If v IsNot Nothing OrElse p.Value Is Nothing Then CType(p, IGPParameterEdit).Value = v Else p.Value.SetAsText(values(i))
+            If v IsNot Nothing OrElse p.Value Is Nothing Then
+                CType(p, IGPParameterEdit).Value = v
+            ElseIf p.Value.SetAsText(values(i)).IsError Then
+                Console.WriteLine("ERROR 628: Cannot set input into parameter " & p.DisplayName & ": " & values(i)) : failed = True
+            End If
         Next
-    End Sub
+        Return failed
+    End Function
 
     ''' <summary>Prints the messages that have a text; True when one is an error.</summary>
     Private Function Print(ByVal messages As IGPMessages) As Boolean
