@@ -59,6 +59,26 @@ Public Class PolygonJobsTests
     End Sub
 
     ''' <summary>
+    ''' The default clean gaps (the wizard's call) on four polygons round a 0.2 x 0.2 gap, each corner
+    ''' on the next one's edge and no vertex shared, in UTM 33N and in WGS 84 (there the corners lie
+    ''' about 1e-11 degree off the edges, within the XY tolerance): the gap is filled in both (area in UTM).
+    ''' </summary>
+    <Fact>
+    Public Sub CleanGapsFillsTheGapWhereShapesMeetWithinTheXYTolerance()
+        Dim rows = {Rect(65.3, 22.3, 80.2, 40), Rect(80.2, 23.4, 94.5, 40.2), Rect(80, 40.2, 93.7, 59.6), Rect(69, 40, 80, 56.6)}.Select(Function(r, k) Row(r.Select(Function(c, i) c + If(i Mod 2 = 0, 500000, 4649776)).ToArray(), k + 1)).ToArray()
+        For Each pSR As ISpatialReference In {Utm33N, Wgs84}
+            Dim sMsg As String = ""
+            Dim pIn As IFeatureClass = MakeClassIn(pSR, Out("tol_" & pSR.Name), Pg, "ID:I", False, rows)
+            Dim f As List(Of IFeature) = Feats(AppPaths.getCleanGapsfClass(pIn, Out("tol_out_" & pSR.Name), If(TypeOf pSR Is IGeographicCoordinateSystem, 0.00001, 0.5), sMsg))
+            Assert.Equal(952.39, Math.Round(f.Sum(Function(x)
+                                                      Dim g As IGeometry = x.ShapeCopy
+                                                      g.Project(Utm33N)
+                                                      Return CType(g, IArea).Area
+                                                  End Function), 2))
+        Next
+    End Sub
+
+    ''' <summary>
     ''' An engine run that gives nothing (a centerline type the engine does not know, as the wizard
     ''' passes it) is a failure with its code, not an empty class; clean gaps where no gap is enclosed
     ''' keeps the polygons as they are.
@@ -71,6 +91,24 @@ Public Class PolygonJobsTests
         Assert.Equal("0", sMsg)
         Assert.False(File.Exists(Out("cl_out")))
         Assert.Equal({"A 100", "B 100"}, Feats(AppPaths.RemSlivers(pIn, Out("nogap_out"), 0.5, sMsg)).Select(Function(x) CStr(Val(x, "NAME")) & " " & Area(x)).ToArray())
+    End Sub
+
+    ''' <summary>
+    ''' Measures written on a WGS 84 layer keep the digits degrees need (read from the .dbf): the area
+    ''' tool's call with no system on 10 m and 20 m squares (square degrees, 4 times apart) and the
+    ''' near tool's distance between points 1.414 m apart, to 1e-9 degree (0.1 mm).
+    ''' </summary>
+    <Fact>
+    Public Sub MeasuresOnALayerInDegreesKeepTheirDigits()
+        Dim pSq As IFeatureClass = MakeClassIn(Wgs84, Out("deg_sq"), Pg, "ID:I", False, Row(Rect(500000, 4649776, 500010, 4649786), 1), Row(Rect(500100, 4649776, 500120, 4649796), 2))
+        Assert.True(LengthCalculator.pCalculatorArea(pSq, Nothing, "Square Feet", "Area_Calc1", ""))
+        Dim pPt As IFeatureClass = MakeClassIn(Wgs84, Out("deg_pt"), Pt, "ID:I", False, Row({500000.05, 4649776.05}, 1), Row({500001.05, 4649777.05}, 2))
+        Dim p As List(Of IPoint) = Feats(pPt).Select(Function(f) CType(f.Shape, IPoint)).ToList()
+        Assert.NotNull(BufferBuilder.NearFeature(pPt, pPt, Out("deg_near"), 0))
+        Dim dbf = Function(sName As String, sField As String) NetTopologySuite.IO.Esri.Shapefile.ReadAllFeatures(Out(sName)).Select(Function(x) CDbl(x.Attributes(sField))).ToArray()
+        Dim a As Double() = dbf("deg_sq", "Area_Calc1")
+        Assert.Equal(4.0, a(1) / a(0), 3)
+        Assert.Equal(Math.Sqrt((p(1).X - p(0).X) ^ 2 + (p(1).Y - p(0).Y) ^ 2), dbf("deg_near", "NEAR_DIST")(0), 9)
     End Sub
 
     ''' <summary>The transfer wizard's dictionary: the source field, then the type the wizard's grid shows.</summary>

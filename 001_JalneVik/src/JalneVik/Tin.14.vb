@@ -144,7 +144,7 @@ Partial Public Class Tin
 
     ''' <summary>
     ''' The return type depends on where the point falls: a clsVertex within _epsilon of a vertex, a
-    ''' clsHEdge when the point lies on an edge, a clsTriangle when it lies inside one, or the
+    ''' clsHEdge when the point lies on (or within _epsilon of) an edge, a clsTriangle when it lies inside one, or the
     ''' Integer 1000099 after an error. Callers must test the type before use.
     ''' </summary>
     Private Function LocateContainingTriangle(ByVal px As Double, ByVal py As Double) As Object
@@ -275,7 +275,8 @@ Partial Public Class Tin
                     connec = connec.nextHE.nextHE.twinHE
                 End If
             End While
-            LocateContainingTriangle = ckf
+            ' A point within _epsilon of an edge of its triangle lies on that edge, slanted or not.
+            LocateContainingTriangle = If(CType(FindNearestHalfEdge(New clsPoint(px, py, 0), ckf), Object), ckf)
         Catch ex As Exception
             Dim msg As String = ResourceLoader.GetString(62936) + ex.Message + NativeMethods.GetNewLine()
             Dim caption As String = ResourceLoader.GetString(198149)
