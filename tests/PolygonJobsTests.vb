@@ -105,10 +105,12 @@ Public Class PolygonJobsTests
         Dim pPt As IFeatureClass = MakeClassIn(Wgs84, Out("deg_pt"), Pt, "ID:I", False, Row({500000.05, 4649776.05}, 1), Row({500001.05, 4649777.05}, 2))
         Dim p As List(Of IPoint) = Feats(pPt).Select(Function(f) CType(f.Shape, IPoint)).ToList()
         Assert.NotNull(BufferBuilder.NearFeature(pPt, pPt, Out("deg_near"), 0))
+        Assert.True(LengthCalculator.DE_PointCoordinates(pPt, Nothing, False, Nothing, ""))
         Dim dbf = Function(sName As String, sField As String) NetTopologySuite.IO.Esri.Shapefile.ReadAllFeatures(Out(sName)).Select(Function(x) CDbl(x.Attributes(sField))).ToArray()
         Dim a As Double() = dbf("deg_sq", "Area_Calc1")
         Assert.Equal(4.0, a(1) / a(0), 3)
         Assert.Equal(Math.Sqrt((p(1).X - p(0).X) ^ 2 + (p(1).Y - p(0).Y) ^ 2), dbf("deg_near", "NEAR_DIST")(0), 9)
+        Assert.Equal(p(1).Y, dbf("deg_pt", "Y_COORD")(1), 9)
     End Sub
 
     ''' <summary>The transfer wizard's dictionary: the source field, then the type the wizard's grid shows.</summary>

@@ -213,15 +213,14 @@ Friend Module GeometryHelper
 
     ''' <summary>
     ''' Adds the fields sDefs ("NAME:D" double, "NAME:I" integer, "NAME:S" text) to pFC and fills
-    ''' them row by row in order with f (one value a field; Nothing skips the row). A double keeps 6
-    ''' decimals, or 12 on a class in degrees (1e-12 degree is a tenth of a micrometre on the ground).
+    ''' them row by row in order with f (one value a field; Nothing skips the row).
     ''' </summary>
     Friend Function AddValues(ByVal pFC As IFeatureClass, ByVal sDefs As String, ByVal f As Func(Of IFeature, Integer, Object())) As Boolean
         If pFC Is Nothing Then Return False
         Dim names As String() = sDefs.Split(","c)
         For Each sDef As String In names
             Dim t As String = sDef.Split(":"c)(1)
-            If Not FieldHelper.AddField(pFC, sDef.Split(":"c)(0), If(t = "S", esriFieldType.esriFieldTypeString, If(t = "I", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)), If(t = "S", 254, 0), If(t = "D", If(TypeOf CType(pFC, IGeoDataset).SpatialReference Is IGeographicCoordinateSystem, 12, 6), 0)) Then Return False
+            If Not FieldHelper.AddField(pFC, sDef.Split(":"c)(0), If(t = "S", esriFieldType.esriFieldTypeString, If(t = "I", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)), If(t = "S", 254, 0), Decimals(pFC, t)) Then Return False
         Next
         Dim idx As Integer() = names.Select(Function(s) pFC.FindField(s.Split(":"c)(0))).ToArray()
         Dim pCursor As IFeatureCursor = pFC.Update(Nothing, False)
@@ -239,6 +238,11 @@ Friend Module GeometryHelper
         Loop
         pCursor.Flush()
         Return True
+    End Function
+
+    ''' <summary>The decimals of a new field of type t ("D" double): 6, or 12 on a class in degrees (1e-12 degree is a tenth of a micrometre on the ground); 0 for others.</summary>
+    Friend Function Decimals(ByVal pFC As IFeatureClass, ByVal t As String) As Integer
+        Return If(t = "D", If(TypeOf CType(pFC, IGeoDataset).SpatialReference Is IGeographicCoordinateSystem, 12, 6), 0)
     End Function
 
     ''' <summary>Emit followed by AddValues: each row is {shape, source feature, value...} for the extra fields sDefs.</summary>

@@ -80,7 +80,7 @@ Friend Module LengthCalculator
             Dim stored As New List(Of String)
             For Each sDef As String In sDefs.Split(","c)
                 Dim sName As String = sDef.Split(":"c)(0), t As String = sDef.Split(":"c)(1), n As Integer = pFC.Fields.FieldCount
-                If pFC.FindField(sName) < 0 AndAlso Not FieldHelper.AddField(pFC, sName, If(t = "S", esriFieldType.esriFieldTypeString, If(t = "I", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)), If(t = "S", 254, 0), If(t = "D", 6, 0)) AndAlso pFC.Fields.FieldCount > n Then sName = pFC.Fields.Field(n).Name
+                If pFC.FindField(sName) < 0 AndAlso Not FieldHelper.AddField(pFC, sName, If(t = "S", esriFieldType.esriFieldTypeString, If(t = "I", esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeDouble)), If(t = "S", 254, 0), GeometryHelper.Decimals(pFC, t)) AndAlso pFC.Fields.FieldCount > n Then sName = pFC.Fields.Field(n).Name
                 stored.Add(sName & ":" & t)
             Next
             Return GeometryHelper.AddValues(pFC, String.Join(",", stored), Function(x, k) If(x.Shape Is Nothing OrElse x.Shape.IsEmpty, Nothing, f(x.Shape)))
