@@ -8,7 +8,7 @@ Imports Xunit
 ''' Overlay, merge, transfer and snap jobs with the second layer in another system (issue 39): each
 ''' builder called as its API method or wizard calls it, with the input in UTM zone 33N and the second
 ''' layer in WGS 84 over the same ground, gives what it gives with both in UTM; SnapPolygons' check
-''' refuses such a pair.
+''' refuses such a pair. And (issue 43) the overlays' fuzzy tolerance, and clean gaps within the XY tolerance.
 ''' </summary>
 Public Class MixedReferenceOverlayTests
 
@@ -81,6 +81,57 @@ Public Class MixedReferenceOverlayTests
         Assert.True(KeyTable.HaveSameSpatialReference(Square("sg_a"), sMsg, Square("sg_b")))
         Assert.False(KeyTable.HaveSameSpatialReference(Square("sg_c"), sMsg, MakeClassIn(Wgs84, Out("sg_w"), Pg, "NAME:S", False, Row({500000, 4649776, 500000, 4649876, 500100, 4649876}, "w"))))
         Assert.Equal(ResourceLoader.GetString(153277), sMsg)
+    End Sub
+
+    ''' <summary>The corners of the rectangle x1..x2, y1..y2 (in UTM 33N).</summary>
+    Private Shared Function Rect(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double()
+        Return {x1, y1, x1, y2, x2, y2, x2, y1}
+    End Function
+
+    <Fact>
+    Public Sub ClipAndEraseTakeCoordinatesWithinTheFuzzyToleranceAsOne()
+        ' As CYVOVOCore's Clip and Erase call them: two squares side by side and a strip whose edge lies 0.005 inside
+        ' them keep 0.005 wide slivers exactly (0), none at 0.01. The batch clip's default (the clip layer's XY
+        ' tolerance, 0.001 m) on an input in WGS 84 is 0.001 m there too: its slivers stay.
+        Dim rows = {Row(Rect(500000, 4649776, 500100, 4649876), "a"), Row(Rect(500100, 4649776, 500200, 4649876), "b")}
+        Dim pIn As IFeatureClass = MakeClassIn(Utm33N, Out("fz"), Pg, "NAME:S", False, rows)
+        Dim pBelow As IFeatureClass = MakeClassIn(Utm33N, Out("fz_below"), Pg, "NAME:S", False, Row(Rect(499900, 4649700, 500300, 4649776.005), "c"))
+        Dim pAbove As IFeatureClass = MakeClassIn(Utm33N, Out("fz_above"), Pg, "NAME:S", False, Row(Rect(499900, 4649776.005, 500300, 4649900), "e"))
+        Dim counts = Function(d As Double) {Feats(FeatureMerger.Clip(pIn, pBelow, Out("fz_c" & d), d, ResourceLoader.GetMessage(54199), ResourceLoader.GetMessage(56417), ResourceLoader.GetMessage(56462))).Count, Feats(FeatureMerger.Erase1(pIn, pAbove, Out("fz_e" & d), d)).Count}
+        Assert.Equal({2, 2}, counts(0))
+        Assert.Equal({0, 0}, counts(0.01))
+        Assert.True(FeatureMerger.BatchOverlay({MakeClassIn(Wgs84, Out("fzw"), Pg, "NAME:S", False, rows)}, pBelow, m_Folder, NativeMethods.XYTolerance(pBelow), "_b", "", ResourceLoader.GetString(56322), False, Nothing))
+        Assert.Equal(2, Feats(FieldHelper.GetFCFromPath(Out("fzw_b"))).Count)
+    End Sub
+
+    <Fact>
+    Public Sub AdvancedMergeWithTheFuzzyToleranceLeavesNoGapOrOverlap()
+        ' As the wizard calls it, at 0.01 with each priority: a square in the hole of a frame of four pieces, the hole
+        ' 0.005 off (a gap on two sides, an overlap on the other two): valid pieces that fill the frame's outline once.
+        Dim pIn As IFeatureClass = MakeClassIn(Utm33N, Out("am"), Pg, "NAME:S", False, Row(Rect(500000, 4649776, 500100, 4649876), "a"))
+        Dim pFrame As IFeatureClass = MakeClassIn(Utm33N, Out("am_f"), Pg, "NAME:S", False, Row(Rect(499900, 4649676, 500200, 4649775.995), "b"), Row(Rect(499900, 4649875.995, 500200, 4649976), "t"),
+                                                  Row(Rect(499900, 4649775.995, 499999.995, 4649875.995), "l"), Row(Rect(500099.995, 4649775.995, 500200, 4649875.995), "r"))
+        For Each hor As Short In {0, 1, 2}
+            Dim pOut As IFeatureClass = FeatureMerger.Advanced_Merge(pIn, pFrame, Out("am_" & hor), 0.01, hor)
+            Dim shapes = NetTopologySuite.IO.Esri.Shapefile.ReadAllGeometries(Out("am_" & hor))
+            Dim u As NetTopologySuite.Geometries.Geometry = NetTopologySuite.Operation.Union.UnaryUnionOp.Union(shapes)
+            Assert.True(shapes.All(Function(g) g.IsValid))
+            Assert.Equal(90000, shapes.Sum(Function(g) g.Area), 6)
+            Assert.Equal(90000, u.Area, 6)
+        Next
+    End Sub
+
+    <Fact>
+    Public Sub CleanGapsFindsTheGapOfALayerReprojectedToWgs84()
+        ' As the wizard calls it with its box ticked, at about 0.5 m in the layer's unit: four polygons round a 0.2 m
+        ' gap, corners on edges, made in UTM 33N and reprojected to WGS 84: the gap goes to L or R (as long a border)
+        ' on both, areas in UTM.
+        Dim rows = {Row(Rect(500000, 4649777, 500010, 4649785), "L"), Row(Rect(500010.2, 4649777, 500020.2, 4649785), "R"),
+                    Row(Rect(500000, 4649776, 500020.2, 4649777), "B"), Row(Rect(500000, 4649785, 500020.2, 4649786), "T")}
+        For Each c In {(Utm33N, 0.5), (Wgs84, 0.000005)}
+            Dim pOut As IFeatureClass = FeatureMerger.getCleanGapsfClassOnly(MakeClassIn(c.Item1, Out("cg" & c.Item1.Name), Pg, "NAME:S", False, rows), Out("cg_out" & c.Item1.Name), c.Item2)
+            Assert.Equal({20.2, 20.2, 80, 81.6}, Feats(pOut).Select(Function(f) Math.Round(CType(GeometryHelper.Projected(f.ShapeCopy, Utm33N), IArea).Area, 3)).OrderBy(Function(a) a).ToArray())
+        Next
     End Sub
 
 End Class

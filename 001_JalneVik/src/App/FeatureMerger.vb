@@ -11,17 +11,27 @@ Namespace App
 Friend Module FeatureMerger
 
 #Region "Clip, erase, symmetrical difference"
-    ''' <summary>The part of a shape inside (bInside) or outside the other shape; points are kept or dropped whole.</summary>
-    Private Function Cut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean) As IGeometry
-        If pOther Is Nothing Then Return If(bInside, Nothing, g)
-        If TypeOf g Is IPoint Then Return If(CType(g, IRelationalOperator).Disjoint(pOther) Xor bInside, g, Nothing)
-        If bInside Then Return CType(g, ITopologicalOperator).Intersect(pOther, g.Dimension)
-        Return CType(g, ITopologicalOperator).Difference(pOther)
+    ''' <summary>
+    ''' The part of a shape inside (bInside) or outside the other shape; points are kept or dropped whole. With
+    ''' the fuzzy tolerance dFuzzy the other shape near it is first snapped to the shape and the shape to it
+    ''' (GeometryHelper.Snapped; with bSnapped they were snapped before), as the host takes coordinates within its
+    ''' cluster tolerance as one; polygons that moved are cut by GeometryHelper.RobustCut.
+    ''' </summary>
+    Private Function Cut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean, Optional ByVal dFuzzy As Double = 0, Optional ByVal bSnapped As Boolean = False) As IGeometry
+        Dim pNear As IGeometry = GeometryHelper.Near(pOther, g, 2 * dFuzzy)
+        Dim o As IGeometry = If(bSnapped, pNear, GeometryHelper.Snapped(pNear, g, dFuzzy)), h As IGeometry = If(bSnapped, g, GeometryHelper.Snapped(g, o, dFuzzy))
+        If h Is g AndAlso o Is pNear AndAlso Not bSnapped Then o = pOther
+        If h Is Nothing Then Return Nothing
+        If o Is Nothing Then Return If(bInside, Nothing, h)
+        If TypeOf h Is IPoint Then Return If(CType(h, IRelationalOperator).Disjoint(o) Xor bInside, h, Nothing)
+        If TypeOf h Is IPolygon AndAlso o IsNot pOther Then Return GeometryHelper.RobustCut(h, o, bInside)
+        If bInside Then Return CType(h, ITopologicalOperator).Intersect(o, h.Dimension)
+        Return CType(h, ITopologicalOperator).Difference(o)
     End Function
 
     ''' <summary>The input's features cut to the clip polygons, with their attributes.</summary>
     Public Function Clip(ByVal pInFC As IFeatureClass, ByVal pClipFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, Optional ByVal s1 As Object = Nothing, Optional ByVal s2 As Object = Nothing, Optional ByVal s3 As Object = Nothing) As IFeatureClass
-        Return GeometryHelper.Overlay(pInFC, pClipFC, sOutFName, Function(g, o) Cut(g, o, True))
+        Return GeometryHelper.Overlay(pInFC, pClipFC, sOutFName, Function(g, o) Cut(g, o, True, dFuzzy))
     End Function
     Public Function DoClip(ByVal pInFC As IFeatureClass, ByVal pClipFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByVal s1 As Object, ByVal s2 As Object, ByVal s3 As Object) As IFeatureClass
         Return Clip(pInFC, pClipFC, sOutFName, dFuzzy)
@@ -35,7 +45,7 @@ Friend Module FeatureMerger
 
     ''' <summary>The input's features less the erase polygons, with their attributes.</summary>
     Public Function Erase1(ByVal pInFC As IFeatureClass, ByVal pEraseFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
-        Return GeometryHelper.Overlay(pInFC, pEraseFC, sOutFName, Function(g, o) Cut(g, o, False))
+        Return GeometryHelper.Overlay(pInFC, pEraseFC, sOutFName, Function(g, o) Cut(g, o, False, dFuzzy))
     End Function
     Public Function EraseFeatures(ByVal pInFC As IFeatureClass, ByVal pEraseFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double) As IFeatureClass
         Return Erase1(pInFC, pEraseFC, sOutFName, dFuzzy)
@@ -49,30 +59,32 @@ Friend Module FeatureMerger
         If pInFC Is Nothing OrElse pRefFC Is Nothing Then Return Nothing
         Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pRefFC, pInFC)
         Dim ua As IGeometry = GeometryHelper.UnionAll(a.Select(Function(f) f.ShapeCopy)), ub As IGeometry = GeometryHelper.UnionAll(b.Select(Function(f) f.ShapeCopy))
-        Return GeometryHelper.Emit(pInFC, sOutFName, pInFC.ShapeType, a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, False), f}).Concat(b.Select(Function(f) New Object() {Cut(f.ShapeCopy, ua, False), f})))
+        Return GeometryHelper.Emit(pInFC, sOutFName, pInFC.ShapeType, a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, False, dFuzzy), f}).Concat(b.Select(Function(f) New Object() {Cut(f.ShapeCopy, ua, False, dFuzzy), f})))
     End Function
 
     ''' <summary>
     ''' Clips (or, with sOp 56406, erases) every class of the list with pOtherFC into the workspace
-    ''' sWs, each named sPrefix + its name + sSuffix. True when every output was written.
+    ''' sWs, each named sPrefix + its name + sSuffix, with the fuzzy tolerance dFuzzy; the other class's XY tolerance
+    ''' (the tools' and API's default) is each class's own. True when every output was written.
     ''' </summary>
-    Friend Function Batch(ByVal classes As IEnumerable(Of IFeatureClass), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal sPrefix As String, ByVal sSuffix As String, ByVal bErase As Boolean) As Boolean
+    Friend Function Batch(ByVal classes As IEnumerable(Of IFeatureClass), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal sPrefix As String, ByVal sSuffix As String, ByVal bErase As Boolean, ByVal dFuzzy As Double) As Boolean
         Dim ok As Boolean = pOtherFC IsNot Nothing
         For Each pFC As IFeatureClass In classes.Where(Function(c) c IsNot Nothing)
             If Not ok Then Exit For
             Dim sOut As String = GeometryHelper.OutPath(sWs, sPrefix & CType(pFC, IDataset).Name & sSuffix)
-            ok = If(bErase, Erase1(pFC, pOtherFC, sOut, 0), Clip(pFC, pOtherFC, sOut, 0)) IsNot Nothing
+            Dim d As Double = If(dFuzzy = NativeMethods.XYTolerance(pOtherFC), NativeMethods.XYTolerance(pFC), dFuzzy)
+            ok = If(bErase, Erase1(pFC, pOtherFC, sOut, d), Clip(pFC, pOtherFC, sOut, d)) IsNot Nothing
         Next
         Return ok
     End Function
     Public Function BatchOverlay(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal dFuzzy As Double, ByVal sSuffix As String, ByVal sGdb As Object, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
-        Return Batch(classes, pOtherFC, sWs, "", sSuffix, CStr(sOp) = ResourceLoader.GetString(56406))
+        Return Batch(classes, pOtherFC, sWs, "", sSuffix, CStr(sOp) = ResourceLoader.GetString(56406), dFuzzy)
     End Function
     Public Function ClipLayers(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sWs As String, ByVal dFuzzy As Double, ByVal sSuffix As String, ByVal sInvSuffix As Object, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
-        Return Batch(classes, pOtherFC, sWs, "", sSuffix, False)
+        Return Batch(classes, pOtherFC, sWs, "", sSuffix, False, dFuzzy)
     End Function
     Public Function BatchErase(ByVal classes As IFeatureClass(), ByVal pOtherFC As IFeatureClass, ByVal sConnection As String, ByVal dFuzzy As Double, ByVal sPrefix As String, ByVal sWs As String, ByVal sOp As Object, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
-        Return Batch(classes, pOtherFC, If(String.IsNullOrEmpty(sWs), sConnection, sWs), sPrefix, "", True)
+        Return Batch(classes, pOtherFC, If(String.IsNullOrEmpty(sWs), sConnection, sWs), sPrefix, "", True, dFuzzy)
     End Function
 #End Region
 
@@ -102,15 +114,21 @@ Friend Module FeatureMerger
     ''' <summary>
     ''' Merges two polygon classes where they overlap by priority: 0 the first class keeps the
     ''' overlaps, 1 the second, 2 overlaps become features of their own (with the first's
-    ''' attributes); any other value merges them as they are.
+    ''' attributes); any other value merges them as they are. With the fuzzy tolerance dFuzzy the second's shapes
+    ''' are first snapped to the first's and the first's to them (GeometryHelper.Snapped), so their pieces meet.
     ''' </summary>
     Public Function AdvancedMerge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Double, ByVal iPriority As Integer) As IFeatureClass
         If pInFC Is Nothing OrElse pMergeFC Is Nothing Then Return Nothing
         If iPriority < 0 OrElse iPriority > 2 Then Return MergeAll({pInFC, pMergeFC}, sOutFName)
         Dim a As List(Of IFeature) = GeometryHelper.FeatureList(pInFC), b As List(Of IFeature) = GeometryHelper.FeatureList(pMergeFC, pInFC)
-        Dim ua As IGeometry = GeometryHelper.UnionAll(a.Select(Function(f) f.ShapeCopy)), ub As IGeometry = GeometryHelper.UnionAll(b.Select(Function(f) f.ShapeCopy))
-        Dim rows = a.Select(Function(f) New Object() {If(iPriority = 0, f.ShapeCopy, Cut(f.ShapeCopy, ub, False)), f}).Concat(b.Select(Function(f) New Object() {If(iPriority = 1, f.ShapeCopy, Cut(f.ShapeCopy, ua, False)), f}))
-        If iPriority = 2 Then rows = rows.Concat(a.Select(Function(f) New Object() {Cut(f.ShapeCopy, ub, True), f}))
+        Dim ga As List(Of IGeometry) = a.Select(Function(f) f.ShapeCopy).ToList(), gb As List(Of IGeometry) = b.Select(Function(f) f.ShapeCopy).ToList()
+        Dim ua As IGeometry = GeometryHelper.UnionAll(ga)
+        Dim sb As List(Of IGeometry) = gb.Select(Function(g) GeometryHelper.Snapped(g, GeometryHelper.Near(ua, g, 2 * dFuzzy), dFuzzy)).ToList(), ub As IGeometry = GeometryHelper.UnionAll(sb)
+        Dim sa As List(Of IGeometry) = ga.Select(Function(g) GeometryHelper.Snapped(g, GeometryHelper.Near(ub, g, 2 * dFuzzy), dFuzzy)).ToList()
+        ua = GeometryHelper.UnionAll(sa)
+        Dim bMoved As Boolean = sa.Where(Function(g, i) g IsNot ga(i)).Concat(sb.Where(Function(g, i) g IsNot gb(i))).Any()
+        Dim rows = a.Select(Function(f, i) New Object() {If(iPriority = 0, sa(i), Cut(sa(i), ub, False, If(bMoved, dFuzzy, 0), bMoved)), f}).Concat(b.Select(Function(f, i) New Object() {If(iPriority = 1, sb(i), Cut(sb(i), ua, False, If(bMoved, dFuzzy, 0), bMoved)), f}))
+        If iPriority = 2 Then rows = rows.Concat(a.Select(Function(f, i) New Object() {Cut(sa(i), ub, True, If(bMoved, dFuzzy, 0), bMoved), f}))
         Return GeometryHelper.Emit(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, rows.ToList())
     End Function
     Public Function Advanced_Merge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Object, ByVal vPriority As Object) As IFeatureClass
@@ -159,10 +177,13 @@ Friend Module FeatureMerger
     ''' <summary>
     ''' Clean gaps: every gap between the polygons (a hole of their union) that closes at the width
     ''' dTol (none of it is dTol wide; any gap when dTol is 0 or less) is merged into the polygon it
-    ''' shares the longest border with.
+    ''' shares the longest border with. Each shape is first snapped to the layer's vertices within its XY tolerance
+    ''' (GeometryHelper.Snapped), as the host takes coordinates within it as one.
     ''' </summary>
     Public Function getCleanGapsfClassOnly(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
-        Dim pAll As IGeometry = GeometryHelper.UnionAll(GeometryHelper.FeatureList(pInFC).Select(Function(f) f.ShapeCopy))
+        Dim shapes As List(Of IGeometry) = GeometryHelper.FeatureList(pInFC).Select(Function(f) f.ShapeCopy).ToList()
+        Dim pVertices As IGeometry = FeatureClassBuilder2.Rebuild(shapes.SelectMany(AddressOf FeatureClassBuilder2.Vertices), esriGeometryType.esriGeometryMultipoint, Function(p As IPoint) p.Z), dXY As Double = NativeMethods.XYTolerance(pInFC)
+        Dim pAll As IGeometry = GeometryHelper.UnionAll(shapes.Select(Function(g) GeometryHelper.Snapped(g, GeometryHelper.Near(pVertices, g, 2 * dXY), dXY)))
         If pAll Is Nothing Then Return Nothing
         Dim gaps As New List(Of IGeometry)
         Dim pColl As IGeometryCollection = CType(pAll, IGeometryCollection)

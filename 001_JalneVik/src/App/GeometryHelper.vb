@@ -258,6 +258,48 @@ Friend Module GeometryHelper
                                                                                            End Function)
     End Function
 
+    ''' <summary>
+    ''' g with its coordinates within the cluster tolerance dTol of pOther's taken as one with them, as the
+    ''' host's topological operations do (NetTopologySuite's GeometrySnapper: g's vertices moved to pOther's
+    ''' vertices, pOther's vertices put into g's segments). A shape the moves make invalid is rebuilt valid, a
+    ''' ring or line that collapses dropped (Nothing when nothing is left); g itself when the shape stays the same.
+    ''' </summary>
+    Friend Function Snapped(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal dTol As Double) As IGeometry
+        If dTol <= 0 OrElse g Is Nothing OrElse pOther Is Nothing OrElse g.IsEmpty OrElse pOther.IsEmpty Then Return g
+        Dim n As Nts.Geometry = ToNts(g), s As Nts.Geometry = New NetTopologySuite.Operation.Overlay.Snap.GeometrySnapper(n).SnapTo(ToNts(pOther), dTol)
+        If s.EqualsExact(n) OrElse (s.IsValid AndAlso s.EqualsTopologically(n)) Then Return g
+        Return FromNts(If(s.IsValid, s, NetTopologySuite.Geometries.Utilities.GeometryFixer.Fix(s)), g.GeometryType, g.SpatialReference)
+    End Function
+
+    ''' <summary>
+    ''' The rings or parts (of a multipoint, the points) of pOther that reach within dDist of g's extent: all a cut of g
+    ''' or a snap to it needs; pOther itself when dDist is 0 or less.
+    ''' </summary>
+    Friend Function Near(ByVal pOther As IGeometry, ByVal g As IGeometry, ByVal dDist As Double) As IGeometry
+        If dDist <= 0 OrElse pOther Is Nothing OrElse g Is Nothing Then Return pOther
+        Dim e As IEnvelope = g.Envelope
+        e.Expand(dDist, dDist, False)
+        Dim reach = Function(x As IEnvelope) x.XMin <= e.XMax AndAlso x.XMax >= e.XMin AndAlso x.YMin <= e.YMax AndAlso x.YMax >= e.YMin
+        If Not (TypeOf pOther Is IPolygon OrElse TypeOf pOther Is IPolyline) Then Return FeatureClassBuilder2.Rebuild(FeatureClassBuilder2.Vertices(pOther).Where(Function(p) reach(p.Envelope)), esriGeometryType.esriGeometryMultipoint, Function(p As IPoint) p.Z)
+        Dim pNear As IGeometryCollection = CType(If(TypeOf pOther Is IPolygon, New Polygon, CType(New Polyline, IGeometry)), IGeometryCollection)
+        For i As Integer = 0 To CType(pOther, IGeometryCollection).GeometryCount - 1
+            Dim pPart As IGeometry = CType(pOther, IGeometryCollection).Geometry(i)
+            If reach(pPart.Envelope) Then pNear.AddGeometry(CType(CType(pPart, ESRI.ArcGIS.esriSystem.IClone).Clone(), IGeometry))
+        Next
+        CType(pNear, IGeometry).SpatialReference = pOther.SpatialReference
+        Return CType(pNear, IGeometry)
+    End Function
+
+    ''' <summary>
+    ''' The part of the polygon g inside (bInside) or outside pOther by NetTopologySuite's robust overlay (OverlayNGRobust),
+    ''' which stays valid where snapped shapes meet along nearly the same lines; Nothing when empty.
+    ''' </summary>
+    Friend Function RobustCut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean) As IGeometry
+        Dim r As Nts.Geometry = NetTopologySuite.Operation.OverlayNG.OverlayNGRobust.Overlay(ToNts(g), ToNts(pOther), If(bInside, NetTopologySuite.Operation.Overlay.SpatialFunction.Intersection, NetTopologySuite.Operation.Overlay.SpatialFunction.Difference))
+        r.Normalize()
+        Return FromNts(r, g.GeometryType, g.SpatialReference)
+    End Function
+
     ''' <summary>The output path sPrefix + sName in the folder or geodatabase sWs.</summary>
     Friend Function OutPath(ByVal sWs As String, ByVal sName As String) As String
         Dim s As String = FieldHelper.WithoutSpecialCharacters(sName)
