@@ -100,6 +100,8 @@ Public Class MixedReferenceOverlayTests
         Dim counts = Function(d As Double) {Feats(FeatureMerger.Clip(pIn, pBelow, Out("fz_c" & d), d, ResourceLoader.GetMessage(54199), ResourceLoader.GetMessage(56417), ResourceLoader.GetMessage(56462))).Count, Feats(FeatureMerger.Erase1(pIn, pAbove, Out("fz_e" & d), d)).Count}
         Assert.Equal({2, 2}, counts(0))
         Assert.Equal({0, 0}, counts(0.01))
+        Dim pPt As IFeatureClass = MakeClassIn(Utm33N, Out("fz_pt"), Pt, "NAME:S", False, Row({500050, 4649775.996}, "p"))
+        Assert.Equal({0, 1}, {Feats(FeatureMerger.Clip(pPt, pIn, Out("fz_pc0"), 0)).Count, Feats(FeatureMerger.Clip(pPt, pIn, Out("fz_pc1"), 0.01)).Count})
         Assert.True(FeatureMerger.BatchOverlay({MakeClassIn(Wgs84, Out("fzw"), Pg, "NAME:S", False, rows)}, pBelow, m_Folder, NativeMethods.XYTolerance(pBelow), "_b", "", ResourceLoader.GetString(56322), False, Nothing))
         Assert.Equal(2, Feats(FieldHelper.GetFCFromPath(Out("fzw_b"))).Count)
     End Sub

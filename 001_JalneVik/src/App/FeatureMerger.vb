@@ -12,10 +12,11 @@ Friend Module FeatureMerger
 
 #Region "Clip, erase, symmetrical difference"
     ''' <summary>
-    ''' The part of a shape inside (bInside) or outside the other shape; points are kept or dropped whole. With
-    ''' the fuzzy tolerance dFuzzy the other shape near it is first snapped to the shape and the shape to it
-    ''' (GeometryHelper.Snapped; with bSnapped they were snapped before), as the host takes coordinates within its
-    ''' cluster tolerance as one; polygons that moved are cut by GeometryHelper.RobustCut.
+    ''' The part of a shape inside (bInside) or outside the other shape; points are kept or dropped whole (a point
+    ''' within dFuzzy of it counts as inside). With the fuzzy tolerance dFuzzy the other shape near it is first
+    ''' snapped to the shape and the shape to it (GeometryHelper.Snapped; with bSnapped they were snapped before), as
+    ''' the host takes coordinates within its cluster tolerance as one; polygons that moved are cut by
+    ''' GeometryHelper.RobustCut.
     ''' </summary>
     Private Function Cut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean, Optional ByVal dFuzzy As Double = 0, Optional ByVal bSnapped As Boolean = False) As IGeometry
         Dim pNear As IGeometry = GeometryHelper.Near(pOther, g, 2 * dFuzzy)
@@ -23,7 +24,7 @@ Friend Module FeatureMerger
         If h Is g AndAlso o Is pNear AndAlso Not bSnapped Then o = pOther
         If h Is Nothing Then Return Nothing
         If o Is Nothing Then Return If(bInside, Nothing, h)
-        If TypeOf h Is IPoint Then Return If(CType(h, IRelationalOperator).Disjoint(o) Xor bInside, h, Nothing)
+        If TypeOf h Is IPoint Then Return If(CType(h, IProximityOperator).ReturnDistance(o) > dFuzzy Xor bInside, h, Nothing)
         If TypeOf h Is IPolygon AndAlso o IsNot pOther Then Return GeometryHelper.RobustCut(h, o, bInside)
         If bInside Then Return CType(h, ITopologicalOperator).Intersect(o, h.Dimension)
         Return CType(h, ITopologicalOperator).Difference(o)
