@@ -112,7 +112,7 @@ Public Module Program
         If Not tool.IsLicensed Then Console.WriteLine("ERROR: The tool is not licensed.") : Console.WriteLine("Failed to execute (" & name & ").") : Return 1
         Dim params As IArray = tool.ParameterInfo
         Dim env As New GPEnvironmentManager
-        Dim failed As Boolean = Fill(params, values) Or Print(tool.Validate(params, True, env))
+        Dim failed As Boolean = Fill(params, values) OrElse Print(tool.Validate(params, True, env))
         If Not failed Then
             Dim messages As New GPMessages
             tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, env, messages)

@@ -161,13 +161,17 @@ Namespace ESRI.ArcGIS.Geoprocessing
                 Text = If(v Is Nothing, "", v.Name)
             End Set
         End Property
-        ''' <summary>A .prj file's path as the text: the reference is read from the file as a layer's .prj is; any other text is refused.</summary>
+        ''' <summary>
+        ''' A .prj file's path (found whatever its case) as the text: the reference is read from the file as a layer's
+        ''' .prj is; any other text, or a file that holds no GEOGCS or PROJCS, is refused.
+        ''' </summary>
         Protected Overrides Function Accepts(s As String) As Boolean
-            Return s.EndsWith(".prj", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(s)
+            s = ShapefileFeatureClass.FindPath(s)
+            Return s.EndsWith(".prj", StringComparison.OrdinalIgnoreCase) AndAlso IO.File.Exists(s) AndAlso {"GEOGCS", "PROJCS"}.Any(Function(k) IO.File.ReadAllText(s).TrimStart().StartsWith(k, StringComparison.OrdinalIgnoreCase))
         End Function
         Public Overrides Function SetAsText(s As String) As IGPMessage
             Dim msg = MyBase.SetAsText(s)
-            If Not msg.IsError AndAlso Text <> "" Then _sr = ShapefileFeatureClass.ReadPrj(IO.File.ReadAllText(Text))
+            If Not msg.IsError AndAlso Text <> "" Then _sr = ShapefileFeatureClass.ReadPrj(IO.File.ReadAllText(ShapefileFeatureClass.FindPath(Text)))
             Return msg
         End Function
         Public Overrides Sub Empty()
