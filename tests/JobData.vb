@@ -82,6 +82,11 @@ Friend Module JobData
                                                                                     End Function).ToList(), bZ)
     End Function
 
+    ''' <summary>The corners of the rectangle x1..x2, y1..y2.</summary>
+    Friend Function Rect(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double()
+        Return {x1, y1, x1, y2, x2, y2, x2, y1}
+    End Function
+
     ''' <summary>One row for MakeClass: the vertex list, then the field values.</summary>
     Friend Function Row(ByVal coords As Double(), ParamArray ByVal values As Object()) As Object()
         Return New Object() {coords}.Concat(values).ToArray()

@@ -83,11 +83,6 @@ Public Class MixedReferenceOverlayTests
         Assert.Equal(ResourceLoader.GetString(153277), sMsg)
     End Sub
 
-    ''' <summary>The corners of the rectangle x1..x2, y1..y2 (in UTM 33N).</summary>
-    Private Shared Function Rect(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double()
-        Return {x1, y1, x1, y2, x2, y2, x2, y1}
-    End Function
-
     <Fact>
     Public Sub ClipAndEraseTakeCoordinatesWithinTheFuzzyToleranceAsOne()
         ' As CYVOVOCore's Clip and Erase call them: two squares side by side and a strip whose edge lies 0.005 inside

@@ -18,11 +18,6 @@ Public Class PolygonJobsTests
         Return Path.Combine(m_Folder, sName & ".shp")
     End Function
 
-    ''' <summary>The corners of the rectangle x1..x2, y1..y2.</summary>
-    Private Shared Function Rect(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double()
-        Return {x1, y1, x1, y2, x2, y2, x2, y1}
-    End Function
-
     Private Shared Function Area(ByVal f As IFeature) As Double
         Return Math.Round(Math.Abs(CType(f.Shape, IArea).Area), 6)
     End Function
