@@ -288,11 +288,12 @@ Friend Module FeatureClassFactory
                                                                                       Dim h As Double = If(dSize > 0, dSize * k, w)
                                                                                       Dim a As Double = 0
                                                                                       If bRotated Then
-                                                                                          Dim pRect As IPointCollection = CType(FeatureClassBuilder2.MinimumAreaRectangle(FeatureClassBuilder2.Vertices(CType(f.Shape, ITopologicalOperator).ConvexHull()), Nothing), IPointCollection)
+                                                                                          Dim pRect As IPointCollection = CType(FeatureClassBuilder2.MinimumAreaRectangle(FeatureClassBuilder2.Vertices(CType(g, ITopologicalOperator).ConvexHull()), Nothing), IPointCollection)
                                                                                           Dim p0 As IPoint = pRect.Point(0), p1 As IPoint = pRect.Point(1), p3 As IPoint = pRect.Point(3)
                                                                                           Dim pLong As IPoint = If((p3.X - p0.X) ^ 2 + (p3.Y - p0.Y) ^ 2 >= (p1.X - p0.X) ^ 2 + (p1.Y - p0.Y) ^ 2, p3, p1)
                                                                                           a = Math.Atan2(pLong.Y - p0.Y, pLong.X - p0.X) * 180 / Math.PI
                                                                                       End If
+                                                                                      ' g is f's shape, projected in place, which CellsInPolygon reads.
                                                                                       Return CellsInPolygon(f, Nothing, h, Nothing, a, Nothing, False, False, w, True)
                                                                                   End Function), sIdField)
     End Function

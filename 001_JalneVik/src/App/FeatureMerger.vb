@@ -14,14 +14,13 @@ Friend Module FeatureMerger
     ''' <summary>
     ''' The part of a shape inside (bInside) or outside the other shape; points are kept or dropped whole (a point
     ''' within dFuzzy of it counts as inside). With the fuzzy tolerance dFuzzy the other shape near it is first
-    ''' snapped to the shape and the shape to it (GeometryHelper.Snapped; with bSnapped they were snapped before), as
-    ''' the host takes coordinates within its cluster tolerance as one; polygons that moved are cut by
-    ''' GeometryHelper.RobustCut.
+    ''' snapped to the shape and the shape to it (GeometryHelper.Snapped), as the host takes coordinates within its
+    ''' cluster tolerance as one; polygons that moved are cut by GeometryHelper.RobustCut.
     ''' </summary>
-    Private Function Cut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean, Optional ByVal dFuzzy As Double = 0, Optional ByVal bSnapped As Boolean = False) As IGeometry
+    Private Function Cut(ByVal g As IGeometry, ByVal pOther As IGeometry, ByVal bInside As Boolean, Optional ByVal dFuzzy As Double = 0) As IGeometry
         Dim pNear As IGeometry = GeometryHelper.Near(pOther, g, 2 * dFuzzy)
-        Dim o As IGeometry = If(bSnapped, pNear, GeometryHelper.Snapped(pNear, g, dFuzzy)), h As IGeometry = If(bSnapped, g, GeometryHelper.Snapped(g, o, dFuzzy))
-        If h Is g AndAlso o Is pNear AndAlso Not bSnapped Then o = pOther
+        Dim o As IGeometry = GeometryHelper.Snapped(pNear, g, dFuzzy), h As IGeometry = GeometryHelper.Snapped(g, o, dFuzzy)
+        If h Is g AndAlso o Is pNear Then o = pOther
         If h Is Nothing Then Return Nothing
         If o Is Nothing Then Return If(bInside, Nothing, h)
         If TypeOf h Is IPoint Then Return If(CType(h, IProximityOperator).ReturnDistance(o) > dFuzzy Xor bInside, h, Nothing)
@@ -128,8 +127,10 @@ Friend Module FeatureMerger
         Dim sa As List(Of IGeometry) = ga.Select(Function(g) GeometryHelper.Snapped(g, GeometryHelper.Near(ub, g, 2 * dFuzzy), dFuzzy)).ToList()
         ua = GeometryHelper.UnionAll(sa)
         Dim bMoved As Boolean = sa.Where(Function(g, i) g IsNot ga(i)).Concat(sb.Where(Function(g, i) g IsNot gb(i))).Any()
-        Dim rows = a.Select(Function(f, i) New Object() {If(iPriority = 0, sa(i), Cut(sa(i), ub, False, If(bMoved, dFuzzy, 0), bMoved)), f}).Concat(b.Select(Function(f, i) New Object() {If(iPriority = 1, sb(i), Cut(sb(i), ua, False, If(bMoved, dFuzzy, 0), bMoved)), f}))
-        If iPriority = 2 Then rows = rows.Concat(a.Select(Function(f, i) New Object() {Cut(sa(i), ub, True, If(bMoved, dFuzzy, 0), bMoved), f}))
+        ' Shapes snapped to each other are cut by the robust overlay (against the other's parts near them), else exactly.
+        Dim cutM = Function(g As IGeometry, u As IGeometry, bIn As Boolean) If(bMoved AndAlso g IsNot Nothing AndAlso u IsNot Nothing, GeometryHelper.RobustCut(g, GeometryHelper.Near(u, g, 2 * dFuzzy), bIn), Cut(g, u, bIn))
+        Dim rows = a.Select(Function(f, i) New Object() {If(iPriority = 0, sa(i), cutM(sa(i), ub, False)), f}).Concat(b.Select(Function(f, i) New Object() {If(iPriority = 1, sb(i), cutM(sb(i), ua, False)), f}))
+        If iPriority = 2 Then rows = rows.Concat(a.Select(Function(f, i) New Object() {cutM(sa(i), ub, True), f}))
         Return GeometryHelper.Emit(pInFC, sOutFName, esriGeometryType.esriGeometryPolygon, rows.ToList())
     End Function
     Public Function Advanced_Merge(ByVal pInFC As IFeatureClass, ByVal pMergeFC As IFeatureClass, ByVal sOutFName As String, ByVal dFuzzy As Object, ByVal vPriority As Object) As IFeatureClass
