@@ -14,11 +14,14 @@ Partial Friend Class AngleInputForm
         MyBase.New()
         Me.InitializeComponent()
         Dim i As Integer
-        ' All three lists get the values 0 to 59, so the degrees list offers no value above 59.
+        ' All three lists get the values 0 to 59; the degrees list then continues to 359.
         For i = 0 To 59
             Me.DegreesList.Items.Add(i)
             Me.MinutesList.Items.Add(i)
             Me.SecondsList.Items.Add(i)
+        Next
+        For i = 60 To 359
+            Me.DegreesList.Items.Add(i)
         Next
         ' The starting text comes from the resource table, not from the items just added.
         Me.DegreesList.Text = ResourceLoader.GetString(74199)
