@@ -41,12 +41,12 @@ Friend Class CellGridWizardForm
         ' help text is never set.
         If colSpatialRef Is Nothing Then
             MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
         Else
             If colSpatialRef.Count = 0 Then
                 result = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
 
-                Me.Close()
+                AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
                 Exit Sub
             End If
             ' This fixed entry always sits at combo index 0, so each coordinate system's combo
