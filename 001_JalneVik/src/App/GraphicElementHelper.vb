@@ -485,8 +485,8 @@ Module GraphicElementHelper
         pGraphCont.DeleteElement(pElement)
       Next
       pGraphCont.AddElement(CType(pGroupEl, IElement), 0)
-      ' The geo-selection phase is redrawn over the bounds of the former selection.
-      pActview.PartialRefresh(esriViewDrawPhase.esriViewGeoSelection, Nothing, pEnv)
+      ' The graphics phase is redrawn over the bounds of the former selection.
+      pActview.PartialRefresh(esriViewDrawPhase.esriViewGraphics, Nothing, pEnv)
       ET_GroupSelectedGraphics = True
 
     Catch ex As Exception
@@ -684,14 +684,14 @@ Module GraphicElementHelper
           ' Growing by a ratio keeps the centre fixed. For example, a 100 by 50 box becomes 120 by
           ' 60, so the drawing at the edges of the selection lies inside the refreshed area.
           pEnv.Expand(1.2, 1.2, True)
-          pActview.PartialRefresh(esriViewDrawPhase.esriViewGeoSelection, Nothing, pEnv)
+          pActview.PartialRefresh(esriViewDrawPhase.esriViewGraphicSelection, Nothing, pEnv)
         End If
       Else
         If nAll > 0 Then
           If Not pEnv0.IsEmpty Then
             pEnv = pEnv0
             pEnv.Expand(1.2, 1.2, True)
-            pActview.PartialRefresh(esriViewDrawPhase.esriViewGeoSelection, Nothing, pEnv)
+            pActview.PartialRefresh(esriViewDrawPhase.esriViewGraphicSelection, Nothing, pEnv)
           End If
         End If
       End If

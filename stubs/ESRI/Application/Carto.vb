@@ -10,6 +10,7 @@ Namespace ESRI.ArcGIS.Carto
     Public Enum esriViewDrawPhase
         esriViewGeoSelection = 4
         esriViewGraphics = 8
+        esriViewGraphicSelection = 16
     End Enum
 
     Public Enum esriSelectionResultEnum
