@@ -56,13 +56,10 @@ Partial Module PointConnectionTools
             h = aEnv.Height
             Dim MaxL As Double
             If h > w Then
-                MaxL = w
-            Else
                 MaxL = h
+            Else
+                MaxL = w
             End If
-            ' The gap is capped at the shorter side of the input extent. With an extent of 500 x
-            ' 200 and dMaxGap 300, 200 is used.
-            If dMaxGap > MaxL Then dMaxGap = MaxL
             Dim iFC As Integer = pInFC.FeatureCount(Nothing)
             ' At least two points are needed to form a line.
             If iFC <= 1 Then
@@ -101,6 +98,12 @@ Partial Module PointConnectionTools
                 lenidx = srcFCType.FindField("tonode")
                 FieldHelper.AddField(srcFCType, "length", ResourceLoader.GetString(7861), 10, 5, "", 0)
                 idxfield = srcFCType.FindField("length")
+                ' As on the triangulation path, points farther apart than the gap give a class
+                ' with no line.
+                If pLine.Length > dMaxGap Then
+                    ETC_ConnectLinearPoints = srcFCType
+                    Exit Function
+                End If
                 ' This is a buffered insert cursor. The Release in Finally ends it after the
                 ' single InsertFeature.
                 aCur = srcFCType.Insert(True)
@@ -116,6 +119,9 @@ Partial Module PointConnectionTools
                 Exit Function
             End If
 
+            ' The gap is capped at the longer side of the input extent. With an extent of 500 x
+            ' 200 and dMaxGap 600, 500 is used.
+            If dMaxGap > MaxL Then dMaxGap = MaxL
             Dim hEdges As New List(Of clsHEdge)
             Dim pTin As New JalneVik.Tin
             ' Any return but -1 means the triangulation failed. The function returns Nothing
@@ -160,13 +166,13 @@ Partial Module PointConnectionTools
 
             Dim cnStrs As New List(Of String)
             ' The result is exported to the requested name. If that returns Nothing, the result is
-            ' converted instead, and only on that path is the intermediate class deleted.
+            ' converted instead. The intermediate class is deleted on either path.
             srcFCType = FeatureClassBuilder.ExportLayerToFormat(pCFc, sOutFName, cnStrs, Nothing)
             If srcFCType Is Nothing Then
                 Dim dZst As New Dictionary(Of String, String)
                 srcFCType = FieldHelper.ConvertToFeatureClass(pCFc, sOutFName, "EDGES", sr, dZst, False, False)
-                FieldHelper.DeleteFeatureClass(pCFc)
             End If
+            FieldHelper.DeleteFeatureClass(pCFc)
 
             ETC_ConnectLinearPoints = srcFCType
 
@@ -238,6 +244,12 @@ Partial Module PointConnectionTools
                 lenidx = srcFCType.FindField("tonode")
                 FieldHelper.AddField(srcFCType, "length", ResourceLoader.GetString(7861), 10, 5, "", 0)
                 idxfield = srcFCType.FindField("length")
+                ' As on the triangulation path, points no closer than the cut-off give a class
+                ' with no line.
+                If pLine.Length >= dCutOff Then
+                    ET_ConnectToClosestPoint = srcFCType
+                    Exit Function
+                End If
                 aCur = srcFCType.Insert(True)
                 srcFeatureBuf = srcFCType.CreateFeatureBuffer
                 srcFeatureBuf.Value(SFidx) = 0
@@ -252,6 +264,9 @@ Partial Module PointConnectionTools
                     ' Reversing keeps the geometry direction in step with the swapped fromnode and
                     ' tonode values.
                     pLine.ReverseOrientation()
+                    aCur.Flush()
+                    NativeMethods.Release(aCur)
+                    NativeMethods.Release(srcFeatureBuf)
                     aCur = srcFCType.Insert(True)
                     srcFeatureBuf = srcFCType.CreateFeatureBuffer
                     srcFeatureBuf.Value(SFidx) = 1
