@@ -103,7 +103,7 @@ Module PointExporter
         Dim pStepPr As ESRI.ArcGIS.esriSystem.IStepProgressor = Nothing
         Dim pTrkC As ESRI.ArcGIS.esriSystem.ITrackCancel = Nothing
         Dim bC As Boolean
-        Dim binWriter As BinaryWriter
+        Dim binWriter As BinaryWriter = Nothing
 
         Dim fNum As Integer
         Dim cCnt As Boolean
@@ -114,16 +114,15 @@ Module PointExporter
             ']] write Box-Extent specs
             iCD = 0
             Dim geoDS As IGeoDataset = pInFeatureClass
-            Dim pEnv As IEnvelope = geoDS.Extent
+            Dim pEnv As IEnvelope = CType(CType(geoDS.Extent, ESRI.ArcGIS.esriSystem.IClone).Clone(), IEnvelope)
+            If Not tSpRef Is Nothing Then
+                pEnv.Project(tSpRef)
+            End If
             Dim pEPt1 As IPoint = pEnv.LowerLeft
             Dim pEPt2 As IPoint = pEnv.UpperRight
-            If Not tSpRef Is Nothing Then
-                pEPt1.Project(tSpRef)
-                pEPt2.Project(tSpRef)
-            End If
             ' The header holds minx, miny as Double, minz as Single, then maxx, maxy as Double and
-            ' maxz as Single (40 bytes). It uses the layer extent's corners, projected when tSpRef
-            ' is set.
+            ' maxz as Single (40 bytes). It uses the corners of the layer extent, which is projected
+            ' as a whole when tSpRef is set.
             Dim minx As Double = pEPt1.X
             Dim miny As Double = pEPt1.Y
             Dim minz As Single = pEPt1.Z
@@ -577,7 +576,14 @@ Module PointExporter
 
         Catch ex As Exception
 
-            ' The output file may stay open and partly written here.
+            ' The output file may stay partly written here. Closing flushes it, which can fail again
+            ' after a failed write; the run still ends with -99.
+            If Not binWriter Is Nothing Then
+                Try
+                    binWriter.Close()
+                Catch
+                End Try
+            End If
             DialogHelper.ShowError(Err.Description & NativeMethods.GetNewLine(), ResourceLoader.GetString(131064), False)
             ETM_WritePointCoords = -99
 
