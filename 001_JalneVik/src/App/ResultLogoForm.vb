@@ -2,7 +2,7 @@ Namespace App
 Friend Class ResultLogoForm
 	Inherits System.Windows.Forms.Form
 
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Integer
 
     Private Sub ActionButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ActionButton.Click
         Me.Close()
