@@ -27,7 +27,7 @@ Namespace App
 #End Region
 #Region " Private Declarations "
 
-    Public Declare Ansi Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+    Public Declare Ansi Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Integer
 
 #End Region
     ''' <summary>Shows what the two boxes take.</summary>
