@@ -17,12 +17,12 @@ Module TempPathResolver
             sTemp = Split(sPath, ResourceLoader.ane(66599))
             nBound = UBound(sTemp)
             bFlag = False
-            sTemp2 = sTemp(nBound)
+            sTemp2 = sTemp(0)
             sGDB = sTemp(0)
 
             If UCase$(sTemp2) <> ResourceLoader.ane(80629) Then
                 sGDB = sTemp(0)
-                ' Segment 0 is never tested here. An empty sPath gives nBound 0, so the loop is
+                ' Segment 0 is tested above. An empty sPath gives nBound 0, so the loop is
                 ' skipped.
                 For nCounter = 1 To nBound
                     sGDB = sGDB & ResourceLoader.ane(66599) & sTemp(nCounter)
@@ -33,7 +33,7 @@ Module TempPathResolver
                 Next
             Else
                 bFlag = True
-                sGDB = sPath
+                sGDB = sTemp(0)
             End If
 
             If bFlag Then
