@@ -37,12 +37,12 @@ Partial Friend Class WizardForm2
         ' are skipped.
         If slstFields Is Nothing Then
             MsgBox(My.Resources.str41_1, MsgBoxStyle.OkOnly, "ET GeoWizards")
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         If slstFields.Count = 0 Then
             MsgBox(My.Resources.str41_1, MsgBoxStyle.OkOnly, "ET GeoWizards")
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         Dim indx As Integer
