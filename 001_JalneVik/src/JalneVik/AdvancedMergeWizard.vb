@@ -79,6 +79,7 @@ Public Class AdvancedMergeWizard
         Dim pDoc As IMxDocument = pApp.Document
         Dim pMap As IMap = pDoc.FocusMap
         Dim longMin As Double
+        Dim f As App.ResultLogoForm = Nothing
         Try
             Dim sMsgs As String = CType(Me, System.Windows.Forms.Control).Text
             Dim sLayCible As String = Me.cmbLay.Text '"Source_Layer"
@@ -111,7 +112,7 @@ Public Class AdvancedMergeWizard
             End If
             Dim sErrorMsg As String
             sErrorMsg = String.Empty
-            Dim f As New App.ResultLogoForm
+            f = New App.ResultLogoForm
             f.Text = sMsgs
             Dim pFeatureClass As IFeatureClass = Nothing
             Dim pLayerTarget As IFeatureLayer = App.LayerLookup.gFLayer(sLayCible)
@@ -169,7 +170,9 @@ Public Class AdvancedMergeWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
         Finally
+            If f IsNot Nothing Then f.Dispose()
             ' pDoc and pMap are taken before Try, so they are released on every exit path,
             ' including the early Return and Exit Sub.
             Dim pUnk As Object = pDoc
@@ -206,9 +209,9 @@ Public Class AdvancedMergeWizard
         pFeatCls2 = pLayerOverlay.FeatureClass
 
         dbFuzzySetting = App.NativeMethods.XY_Tolerance(pFeatCls2)
-        ' The tolerance is reset to the target's XY tolerance with two decimals. For example, 1.5
-        ' shows as "1.50" and 0.001 as "0.00".
-        Me._txtFuzzy.Text = dbFuzzySetting.ToString("#######0.00")
+        ' The tolerance is reset to the target's XY tolerance with at least two decimals. For
+        ' example, 1.5 shows as "1.50" and 0.001 as "0.001".
+        Me._txtFuzzy.Text = dbFuzzySetting.ToString("#######0.00##########")
         Dim iGeoDset2 As IGeoDataset
         iGeoDset2 = CType(pFeatCls2, ESRI.ArcGIS.Geodatabase.IGeoDataset)
         ' find Units
@@ -271,14 +274,14 @@ Public Class AdvancedMergeWizard
             iFeatLay2 = App.LayerLookup.gFLayer(Me.cmbLay.Text)
             iFeatCls2 = iFeatLay2.FeatureClass
             longTopTol2 = App.NativeMethods.XY_Tolerance(iFeatCls2)
-            Me._txtFuzzy.Text = longTopTol2.ToString("#######0.00")
+            Me._txtFuzzy.Text = longTopTol2.ToString("#######0.00##########")
         End If
         '---- final change Text Box in Page 02
         finalChangeTextBoxPage2()
     End Sub
     ''' <summary>
-    ''' The tolerance is validated against the target layer. A failure disables Next and returns
-    ''' before the Finish state below is touched.
+    ''' The tolerance is validated against the target layer. A failure disables Next and Finish
+    ''' and returns before the layer check below.
     ''' </summary>
     Private Sub finalChangeTextBoxPage2()
         Dim sError As String = String.Empty
@@ -299,6 +302,7 @@ Public Class AdvancedMergeWizard
                 Me.Wizard1.labDescription.Text = sError
                 Me.Wizard1.labDescription.ForeColor = System.Drawing.Color.Red
                 Me.Wizard1.CurrentPage.NextEnabled = False
+                Me.Wizard1.CurrentPage.FinishEnabled = False
                 Return
             End If
         End If
