@@ -182,6 +182,7 @@ Public Class AggregatePolygonsWizard
             bCloseRes = App.NativeMethods.CloseLogErrors(sOperationName)
 
             App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54127), sOperationName, True)
+            App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
 
             Me.Close()
             Me.Finalize()
