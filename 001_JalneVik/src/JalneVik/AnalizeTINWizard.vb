@@ -107,10 +107,14 @@ Public Class AnalizeTINWizard
             Dim doAspect As Boolean = AspectCheckBox.Checked
             Dim doHill As Boolean = HillCheckBox.Checked
             Dim doArea As Boolean = AreaCheckBox.Checked
-            ' Both angles are parsed even when hillshade is unchecked, using the current culture.
-            ' Text that does not parse throws, and the empty Catch ends the click with no message.
-            Dim azimuth As Double = Convert.ToDouble(AzimuthTextBox.Text)
-            Dim altitude As Double = Convert.ToDouble(AltitudeTextBox.Text)
+            ' Both angles are parsed only when hillshade is checked, using the current culture.
+            ' Text that does not parse throws, and the Catch reports it in a message box.
+            Dim azimuth As Double
+            Dim altitude As Double
+            If doHill Then
+                azimuth = Convert.ToDouble(AzimuthTextBox.Text)
+                altitude = Convert.ToDouble(AltitudeTextBox.Text)
+            End If
             Dim errorMessage As String = String.Empty
 
             Dim resultForm As New App.ResultLogoForm
@@ -199,10 +203,11 @@ Public Class AnalizeTINWizard
                 Finalize()
             End If
 
-        Catch
+        Catch ex As System.Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' This runs on every exit path, including the Exit Sub branches and exceptions
-            ' swallowed by the Catch.
+            ' reported by the Catch.
             App.NativeMethods.hb(mxDoc)
             App.NativeMethods.hb(LcMap)
         End Try
