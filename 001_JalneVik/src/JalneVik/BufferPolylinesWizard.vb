@@ -163,6 +163,7 @@ Public Class BufferPolylinesWizard
             checkForShp.Owner = Owner
             Dim result As DialogResult
             result = checkForShp.ShowDialog
+            checkForShp.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
@@ -179,6 +180,7 @@ Public Class BufferPolylinesWizard
             bo = True
             Dim done As Boolean
             done = DialogHelper.SetText(fl, callerName, bo)
+            checkForShp.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
@@ -218,6 +220,7 @@ Public Class BufferPolylinesWizard
         checkForShp.Top = Me.Top
         checkForShp.Owner = Owner
         checkForShp.ShowDialog()
+        checkForShp.Dispose()
         Me.Close()
 
         ' The map and document COM references are released after the form is closed.
