@@ -133,10 +133,12 @@ Public Class BuildConvexHullWizard
             pInputFC.Top = Me.Top
             pInputFC.Owner = Me.Owner
             Dim j4 As DialogResult = pInputFC.ShowDialog
+            pInputFC.Dispose()
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
             ' The Finally block also runs after the Exit Sub above and after a caught exception,
