@@ -195,7 +195,9 @@ Public Class BuildPolygonZTINWizard
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            Call DialogHelper.ProgressorDialog(ResourceLoader.LocaliseString(54036), "", False)
+            MsgBox("Error: " & ex.Message)
         Finally
             ' This runs on every path, including the early Returns above.
             NativeMethods.ReleaseCOMObject(pMxDocument)
