@@ -162,7 +162,7 @@ Public Class BuildPolygonsWizard
             End If
         End If
 
-        enAutobreak = CDbl(_txtFuzzy.Text)
+        enAutobreak = Convert.ToDouble(_txtFuzzy.Text, copFrm.getRusCult)
 
         ' bAddPoints follows the rebuild checkbox _chkClean, not _chkPoints. The point class is
         ' passed separately as enLQfeatClass.
@@ -200,6 +200,7 @@ Public Class BuildPolygonsWizard
             newFrm.Owner = Me.Owner
             ' открываем сообщение
             Dim res1 As DialogResult = newFrm.ShowDialog
+            newFrm.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
@@ -212,6 +213,7 @@ Public Class BuildPolygonsWizard
             Dim ntStrRecom As Boolean
             ntStrRecom = NativeMethods.WriteUndoBuffer(cStrName)
             DialogHelper.AddToLogMessage(copFrm.AddLogMsg11, cStrName, True)
+            newFrm.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
@@ -245,6 +247,7 @@ Public Class BuildPolygonsWizard
         newFrm.Top = Me.Top
         ' открываем сообщение
         Dim res2 As DialogResult = newFrm.ShowDialog
+        newFrm.Dispose()
         Me.Close()
         ' Release the COM references to the document and map once the result dialog has closed.
         Dim objRelease As Object = pMapDoc
@@ -319,7 +322,9 @@ Public Class BuildPolygonsWizard
     End Sub
 
     Private Sub txtFuzzy_TextChanged(sender As Object, e As EventArgs) Handles _txtFuzzy.TextChanged
-        ShowButton()
+        If MainWizard.CurrentPage Is Me.PointsPage Then
+            ShowButton()
+        End If
     End Sub
 
     ''' <summary>
