@@ -233,6 +233,7 @@ Public Class BuildThiessenWizard
             Me.Finalize()
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, formCaption)
 
         Finally
             ' Finally releases the document and map references on every exit path, including the
