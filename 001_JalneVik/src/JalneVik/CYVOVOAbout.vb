@@ -157,6 +157,7 @@ Public NotInheritable Class CYVOVOAbout
         Dim result As System.Windows.Forms.DialogResult
         ' Modal, so OnClick returns only after the box closes.
         result = pform.ShowDialog
+        pform.Dispose()
 
     End Sub
 
