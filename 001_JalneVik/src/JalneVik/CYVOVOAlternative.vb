@@ -142,12 +142,14 @@ Public NotInheritable Class CYVOVOAlternative
 				Exit Sub 
 			End If
 
-			Dim deletefrm As New WizardForm
+			Using deletefrm As New WizardForm
 
             If Not deletefrm Is Nothing And Not deletefrm.Disposing Then
                 ' Modal, so OnClick waits until the wizard closes.
                 deletefrm.ShowDialog()
             End If
+
+			End Using
 
         Catch ex As Exception
             ' Err.Description carries the exception message, followed by the resource 444 text.
