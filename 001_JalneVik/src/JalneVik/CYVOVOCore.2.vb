@@ -104,6 +104,8 @@ Partial Public Class CYVOVOCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(28466), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -437,11 +439,12 @@ Partial Public Class CYVOVOCore
                 sLengthFromRead = ResourceLoader.GetString(56010)
             End If
 
-            ' The positive-length rule applies only when the caller passed the 56010 mode itself.
+            ' The positive-length rule applies whenever the resolved mode is 56010, fallback included.
             ' Zero or less, including the default dLength, aborts before any output is created.
-            If sLengthFrom = ResourceLoader.GetString(56010) Then
+            If sLengthFromRead = ResourceLoader.GetString(56010) Then
                 If dLength <= 0.0 Then
                     DialogHelper.ShowProgress("Invalid Offset Length", sTitle, True)
+                    DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
                     Return Nothing
                 End If
             End If
@@ -536,6 +539,8 @@ Partial Public Class CYVOVOCore
                 Return bFlag
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(21235), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return False
         End Try
 
