@@ -23,8 +23,8 @@ Partial Public Class CYVOVOCore
 #Region "Generalization Functions"
     ''' <summary>
     ''' Clips pInFC by the polygons of pClipFC into a new class named sOutFName. Returns the new
-    ''' class, or Nothing on any failure. Each failure is logged with a reason, except an exception,
-    ''' which returns Nothing with no log entry.
+    ''' class, or Nothing on any failure. Each failure is logged with a reason, including an
+    ''' exception, which is logged with its message.
     ''' </summary>
     Function ClipSingle( _
                 ByVal pInFC As IFeatureClass, _
@@ -93,8 +93,13 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
-            ' An exception here returns Nothing without a log entry, so callers cannot tell it
-            ' apart from a rejected input except by the missing failure message.
+            ' An exception here is logged with its message and the closing entry, then Nothing is
+            ' returned.
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(50250), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return Nothing
         End Try
     End Function
@@ -276,6 +281,11 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(21414), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return Nothing
         End Try
     End Function
@@ -431,6 +441,11 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(56658), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return False
         End Try
     End Function
