@@ -76,8 +76,10 @@ Partial Public Class CYVOVOCore
 
         Catch e As Exception
 
-            ' Any exception, including one from CheckRegistration, returns Nothing with no message
-            ' logged. Callers cannot tell it apart from a rejected input.
+            ' Any exception, including one from CheckRegistration, logs its message and returns
+            ' Nothing.
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54021) & e.Message, ResourceLoader.GetString(17451), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
 
         End Try
@@ -158,6 +160,8 @@ Partial Public Class CYVOVOCore
 
         Catch e As Exception
 
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54021) & e.Message, ResourceLoader.GetString(51037), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
 
         End Try
@@ -220,6 +224,8 @@ Partial Public Class CYVOVOCore
 
         Catch e As Exception
 
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54021) & e.Message, ResourceLoader.GetString(30678), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
 
         End Try
@@ -302,6 +308,8 @@ Partial Public Class CYVOVOCore
 
         Catch e As Exception
 
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54021) & e.Message, ResourceLoader.GetString(33217), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
 
         End Try
