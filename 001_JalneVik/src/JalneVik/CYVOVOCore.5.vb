@@ -97,8 +97,10 @@ Partial Public Class CYVOVOCore
             DialogHelper.WriteLog("Completed", "", False)
             Return pOutFClass
         Catch ex As Exception
-            ' Any exception is swallowed and nothing is logged for it. Callers get the same
+            ' Any exception is logged and then swallowed. Callers get the same
             ' Nothing as for a rejected input or a failed check.
+            DialogHelper.WriteLog("Failed to create output. " & ex.Message, "CreateTilesOrigin", True)
+            DialogHelper.WriteLog("Completed", "", False)
             Return Nothing
         End Try
 
@@ -166,6 +168,8 @@ Partial Public Class CYVOVOCore
             DialogHelper.WriteLog("Completed", "", False)
             Return pOutFClass
         Catch ex As Exception
+            DialogHelper.WriteLog("Failed to create output. " & ex.Message, "PointGridExtent", True)
+            DialogHelper.WriteLog("Completed", "", False)
             Return Nothing
         End Try
 
