@@ -165,6 +165,8 @@ Partial Public Class CYVOVOCore
 
             Return bSuccess
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(48786), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return False
         End Try
     End Function
@@ -235,6 +237,8 @@ Partial Public Class CYVOVOCore
             End If
             Return pOutFC
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(48447), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return Nothing
         End Try
     End Function
