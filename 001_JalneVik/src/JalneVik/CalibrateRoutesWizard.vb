@@ -215,9 +215,12 @@ Public Class CalibrateRoutesWizard
             fMain.Top = Me.Top
             fMain.Owner = Owner
             fMain.ShowDialog()
+            fMain.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            Call DialogHelper.xo(ResourceLoader.ane(54036), String.Empty, False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Finally runs on every exit, including the early Exit Sub paths and any caught
             ' exception.
