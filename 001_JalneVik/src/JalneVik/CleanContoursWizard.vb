@@ -85,6 +85,7 @@ Public Class CleanContoursWizard
         Dim pApp As IApplication = CType(App.AppContext.MxApplication, IApplication)
         Dim pMxDoc As IMxDocument = CType(pApp.Document, IMxDocument)
         Dim pMap As IMap = pMxDoc.FocusMap
+        Dim Form2 As App.ResultLogoForm = Nothing
         Try
 
             Dim sMsgTitle As String = Me.Text
@@ -109,7 +110,7 @@ Public Class CleanContoursWizard
             Dim sOutputFeatureClassName As String = String.Empty
 
             'Do the analysis
-            Dim Form2 As New App.ResultLogoForm 'Form to come with results from the analysis
+            Form2 = New App.ResultLogoForm 'Form to come with results from the analysis
             Form2.Text = sMsgTitle 'Window Title
 
             Dim pMapFeatureLayer As IFeatureLayer
@@ -188,7 +189,10 @@ Public Class CleanContoursWizard
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.ShowProgress(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
         Finally
+            If Form2 IsNot Nothing Then Form2.Dispose()
             ' The map document and map are COM objects and are released whether or not the run
             ' succeeded.
             App.NativeMethods.ReleaseCOM(pMxDoc)
@@ -284,7 +288,8 @@ Public Class CleanContoursWizard
             Exit Sub
         End If
         ' A zero radius keeps Finish disabled.
-        If CDbl(ToleranceTextBox.Text) = 0 Then
+        Dim dTolerance As Double
+        If Not Double.TryParse(ToleranceTextBox.Text, dTolerance) OrElse dTolerance = 0 Then
             MainWizard.CurrentPage.FinishEnabled = False
 
             Exit Sub
