@@ -118,9 +118,8 @@ Public Class CleanDangleWizard
                 ' tolerance, looked up by name, is used instead.
                 dFuzzyTol = App.NativeMethods.ReturnFuzzyTolerance(Me.cmbLay.Text)
             End If
-            ' A non-numeric dangle tolerance makes CDbl throw here. The empty Catch below then
-            ' ends the routine with no result dialog, and the Finally block still releases the COM
-            ' objects.
+            ' A non-numeric dangle tolerance makes CDbl throw here. The Catch below then shows
+            ' the error message, and the Finally block still releases the COM objects.
             Dim dDanglingTol As Double = CDbl(DanglingToleranceBox.Text)
 
             ' FEATURE CLASS VETTING
@@ -193,7 +192,8 @@ Public Class CleanDangleWizard
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
         Finally
             ' This runs on every Return above as well, so the document and map are released on
             ' each exit path.
