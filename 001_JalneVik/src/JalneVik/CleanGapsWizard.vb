@@ -92,7 +92,7 @@ Public Class CleanGapsWizard
                 End If
             End If
 
-            ' The box holds the layer default formatted as "#,##0.00", so 1234.5 arrives as
+            ' The box holds the layer default formatted as "#,##0.00##########", so 1234.5 arrives as
             ' "1,234.50" and CDbl reads it by the current culture's separators.
             Dim pFuzzyTol As Double = CDbl(FuzzyTextBox.Text)
             Dim bTest As Boolean = CleanCheckBox.Checked
@@ -167,6 +167,9 @@ Public Class CleanGapsWizard
             Me.Finalize()
 
         Catch ex As Exception
+            DialogHelper.setDisplayMessage(ResourceLoader.GetString(54021), Me.Text, True)
+            DialogHelper.setDisplayMessage(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' This Finally also runs after each Exit Sub inside the Try, so the document and map
             ' are released on every path out of Finish.
@@ -190,7 +193,7 @@ Public Class CleanGapsWizard
 
         ' Each layer change replaces any typed tolerance with that layer's default.
         pFuzzy = NativeMethods.getFuzzyFactorForFClass(pFeatClass)
-        Me.FuzzyTextBox.Text = pFuzzy.ToString("#,##0.00")
+        Me.FuzzyTextBox.Text = pFuzzy.ToString("#,##0.00##########")
 
         pGeoDataset = pFeatClass
         pSpatRef = pGeoDataset.SpatialReference
@@ -258,7 +261,7 @@ Public Class CleanGapsWizard
             pFeatClass = pFeatureLayer.FeatureClass
 
             dFuzzy = NativeMethods.getFuzzyFactorForFClass(pFeatClass)
-            Me.FuzzyTextBox.Text = dFuzzy.ToString("#,##0.00")
+            Me.FuzzyTextBox.Text = dFuzzy.ToString("#,##0.00##########")
         End If
 
         FuzzyCheck()
