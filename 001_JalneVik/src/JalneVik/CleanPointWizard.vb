@@ -246,7 +246,10 @@ Namespace JalneVik
                 Me.Close()
                 Me.Finalize()
 
-            Catch
+            Catch ex As Exception
+                Dim txxt As String = ""
+                App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), txxt, False)
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
             Finally
                 ' This runs on every exit, including the early Exit Sub paths.
                 App.NativeMethods.ReleaseObject(pMxDocument)
