@@ -151,7 +151,7 @@ Public Class CleanPolygonWizard
 
             Dim fuzzyTol As Double
             ' CDbl parses using the current culture. Text it cannot parse raises an exception,
-            ' which ends the Try in the empty Catch, so nothing is shown.
+            ' which ends the Try in the Catch, where its message is shown.
             fuzzyTol = CDbl(FuzzyTextBox.Text)
 
             Dim overlaps As Boolean
@@ -202,6 +202,7 @@ Public Class CleanPolygonWizard
                 dlg.Owner = Me.Owner
                 Dim Response As DialogResult
                 Response = dlg.ShowDialog()
+                dlg.Dispose()
 
                 Me.Close()
                 Me.Finalize()
@@ -257,11 +258,13 @@ Public Class CleanPolygonWizard
             dlg.Owner = Me.Owner
             Dim dRes2 As Windows.Forms.DialogResult
             dRes2 = dlg.ShowDialog()
+            dlg.Dispose()
 
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
 
         Finally
             NativeMethods.ReleaseComObject(pMxDoc)
