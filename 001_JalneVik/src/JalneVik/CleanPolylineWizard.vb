@@ -23,7 +23,7 @@ Partial Public Class CleanPolylineWizard
     ''' </summary>
     Dim pOutFeatClass1 As App.AppContext.DatasetNameInfo
     ''' <summary>
-    ''' Same for the overlaps output. FinishClicked checks its replace flag whether or not overlaps
+    ''' Same for the overlaps output. FinishClicked checks its replace flag only when overlaps
     ''' are requested.
     ''' </summary>
     Dim pOutFeatClass2 As App.AppContext.DatasetNameInfo
@@ -140,9 +140,9 @@ Partial Public Class CleanPolylineWizard
                 outputOverlapsShapeFullName = ""
             End If
 
-            ' This check runs even when the overlaps box is unchecked, using whatever BrowseOutput
+            ' This check runs only when the overlaps box is checked, using whatever BrowseOutput
             ' last stored.
-            If pOutFeatClass2.classReplace = True Then
+            If bOutputOveraps = True AndAlso pOutFeatClass2.classReplace = True Then
                 If App.AppContext.DeleteFeatureClass(pOutFeatClass2.locationPath, pOutFeatClass2.baseName, pOutFeatClass2.locationCategory) = False Then
                     Me.Wizard1.labDescription.Text = App.ResourceLoader.GetString(203465) & pOutFeatClass2.fullName & App.ResourceLoader.GetString(203500)
                     Me.Wizard1.labDescription.ForeColor = Color.Red
@@ -170,6 +170,7 @@ Partial Public Class CleanPolylineWizard
                 Wait.Top = Me.Top - 20
                 Wait.Owner = Me.Owner
                 resp = Wait.ShowDialog()
+                Wait.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
@@ -226,10 +227,12 @@ Partial Public Class CleanPolylineWizard
             Wait.Top = Me.Top
             Wait.Owner = Me.Owner
             resp = Wait.ShowDialog()
+            Wait.Dispose()
             Me.Close()
             Me.Finalize()
             Return
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Runs on every exit path, including the early Returns, so the COM references to the
             ' document and map are released.
