@@ -302,7 +302,7 @@ Public Class CleanPseudoWizard
             Me.Finalize()
 
         Catch ex As Exception
-
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Finally also runs on each Exit Sub inside the Try, so both objects are released on
             ' every path.
@@ -668,8 +668,8 @@ Public Class CleanPseudoWizard
         Try
             For i As Integer = 0 To MappingGrid.Rows.Count - 1
 
-                ' The three names are not reset for each row, so a cell holding Nothing keeps the
-                ' value read from the previous row.
+                ' sCName and sPName are not reset for each row, so a cell holding Nothing keeps the
+                ' value read from the previous row. sPoly is empty when the row has no partner.
                 If Not MappingGrid.Item(0, i).Value Is Nothing Then
                     sCName = MappingGrid.Item(0, i).Value.ToString
                 End If
@@ -678,11 +678,18 @@ Public Class CleanPseudoWizard
                     sPName = MappingGrid.Item(1, i).Value.ToString
                 End If
 
+                sPoly = String.Empty
                 If Not MappingGrid.Item(2, i).Value Is Nothing Then
                     sPoly = MappingGrid.Item(2, i).Value.ToString
                 End If
 
                 If sPName = ResourceLoader.ane(186611) Or sPName = ResourceLoader.ane(115611) Then
+                    If Len(sPoly) = 0 Then
+                        MainWizard.labDescription.Text = ResourceLoader.ane(291707) + sCName
+                        MainWizard.labDescription.ForeColor = Color.Red
+                        MainWizard.CurrentPage.FinishEnabled = False
+                        Exit Sub
+                    End If
                     For j As Integer = 0 To MappingGrid.Rows.Count - 1
                         If Not j = i Then
                             Dim sName As String = MappingGrid.Item(0, j).Value.ToString
