@@ -113,6 +113,7 @@ Public Class ClipEraseWizard
         Dim pMxDoc As IMxDocument = pApp.Document
         Dim pMap As IMap = pMxDoc.FocusMap
         Dim sWizardName As String = Me.Text
+        Dim fResult As ResultLogoForm = Nothing
         Try
             Dim sTarget As String
             Dim sTarClipLay As String
@@ -137,7 +138,7 @@ Public Class ClipEraseWizard
             ' Catch below reports it, so nothing runs.
             dist = CDbl(Me.FuzzyTextBox.Text)
             outPath = String.Empty
-            Dim fResult As New ResultLogoForm
+            fResult = New ResultLogoForm
 
             fResult.Text = sWizardName
             Dim pResFeaClass As IFeatureClass = Nothing
@@ -205,6 +206,7 @@ Public Class ClipEraseWizard
             ' This block runs on every exit from the Try, including the early Exit Sub.
             NativeMethods.ReleaseCOMObject(CObj(pMxDoc))
             NativeMethods.ReleaseCOMObject(CObj(pMap))
+            If fResult IsNot Nothing Then fResult.Dispose()
 
         End Try
     End Sub
@@ -311,7 +313,7 @@ Public Class ClipEraseWizard
         Dim LayerMsg As String = String.Empty
         Dim bln As Boolean
         ' A True result with a message is a warning: it is shown in red but the check continues.
-        ' False is an error: Next is disabled and FinishEnabled is left as it was.
+        ' False is an error: Next and Finish are disabled.
         If Not Me.LayerComboBox.SelectedIndex = -1 Then
 
             bln = App.AppContext.BoundaryCheckNumerical(Me.LayerComboBox.Text, Me.FuzzyTextBox.Text, LayerMsg)
@@ -329,6 +331,7 @@ Public Class ClipEraseWizard
                 Me.MainWizard.labDescription.Text = LayerMsg
                 Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                 Me.MainWizard.CurrentPage.NextEnabled = False
+                Me.MainWizard.CurrentPage.FinishEnabled = False
 
                 Exit Sub
             End If
