@@ -73,7 +73,7 @@ Public Class ClosestPointsWizard
                     HelpNative.ShowHelp(Me.Handle.ToInt32, "Connect_Points_to_Lines.htm")
                 End If
         End Select
-        If e.KeyCode = System.Windows.Forms.Keys.F1 Then
+        If e.KeyCode = System.Windows.Forms.Keys.F1 AndAlso Fun <> "Points2Lines" AndAlso Fun <> "Lines2Lines" AndAlso Fun <> "Lines2Points" Then
             HelpNative.ShowHelp(Me.Handle.ToInt32, "Connect_Points_to_Lines.htm")
         End If
     End Sub
@@ -111,8 +111,7 @@ Public Class ClosestPointsWizard
         Dim m_Application As ESRI.ArcGIS.Framework.IApplication = CType(AppContext.MxApplication, ESRI.ArcGIS.Framework.IApplication)
         Dim document As ESRI.ArcGIS.ArcMapUI.IMxDocument = CType(m_Application.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument)
         Dim oMap As ESRI.ArcGIS.Carto.IMap = document.FocusMap
-        ' Any exception in this block is swallowed by the empty Catch, so the user gets no message
-        ' for it.
+        ' Any exception in this block turns the status message off and is shown to the user.
         Try
             Dim aTitel As String = Me.Text
             Dim sLay1 As String = Me.cmbLay.Text
@@ -219,7 +218,9 @@ Public Class ClosestPointsWizard
             Result = Diag1.ShowDialog()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            DialogHelper.ET_FehlerMeldung_ein(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             NativeMethods.ET_ReleaseCOMObject(document)
             NativeMethods.ET_ReleaseCOMObject(oMap)
