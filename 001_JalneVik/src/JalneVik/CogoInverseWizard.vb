@@ -96,8 +96,9 @@ Public Class CogoInverseWizard
         Dim pMxApp As IApplication = AppContext.MxApplication
         Dim pMxDoc As IMxDocument = pMxApp.Document
         Dim pMap As IMap = pMxDoc.FocusMap
-        ' Any exception is caught by the empty Catch, so the wizard stays open with no message.
+        ' Any exception is reported in a message box, and the wizard stays open.
         ' The Finally still releases the document and map.
+        Dim frm As ResultLogoForm = Nothing
         Try
 
 
@@ -159,7 +160,7 @@ Public Class CogoInverseWizard
             Dim angularaccuracy As Integer = CInt(Me.AngularTextBox.Text)
 
             Dim strNewFClocation As String = String.Empty
-            Dim frm As New ResultLogoForm
+            frm = New ResultLogoForm
             frm.Text = sOLDTITLE
 
             ' strNewFClocation is read after this call as the text to show. A False result shows
@@ -187,7 +188,7 @@ Public Class CogoInverseWizard
             'EXIT IF USER SAYS NO 
             If KeyTable.ProgressUpdateInitialize(KeyTable.ProgressInterval(100, pFeatureClass.FeatureCount(Nothing))) = False Then
                 bNObject = NativeMethods.ProgressUpdateCancel(sOLDTITLE)
-                strMsg = DeclarationsIn.InvAdded128583
+                strMsg = DeclarationsIn.InvNotAdded128585
                 DialogHelper.ProgressUpdate(strMsg, sOLDTITLE, True)
                 Me.Close()
                 Me.Finalize()
@@ -229,8 +230,10 @@ Public Class CogoInverseWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
-
+            DialogHelper.ProgressUpdate(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, DeclarationsIn.titleList)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             ' Releases the COM references to the document and map. This runs on every exit path,
             ' including the early Exit Subs.
             Dim pReleaseObj As Object = pMxDoc
