@@ -112,7 +112,7 @@ Public Class ConnectPointsWizard
             Dim iMaxFeaturesToProcess As Integer
             If Not NumPointsTextBox.Text = String.Empty Then
                 ' The count must fit in an Int16, at most 32767. Larger text throws, and the Catch
-                ' below ends the handler with no result shown.
+                ' below ends the handler and reports the error.
                 iMaxFeaturesToProcess = System.Convert.ToInt16(NumPointsTextBox.Text)
             Else
                 iMaxFeaturesToProcess = 1
@@ -143,6 +143,7 @@ Public Class ConnectPointsWizard
                 FeatCleanLyr.Owner = Owner
 
                 Dim t_Results17 As DialogResult = FeatCleanLyr.ShowDialog
+                FeatCleanLyr.Dispose()
 
                 Me.Close()
                 Me.Finalize()
@@ -160,6 +161,7 @@ Public Class ConnectPointsWizard
                 ' passed to ShowStatus.
                 bcancel = App.NativeMethods.CloseWindowByTitle(MyTitleConnectPoints)
                 App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54127), MyTitleConnectPoints, True)
+                FeatCleanLyr.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -191,11 +193,14 @@ Public Class ConnectPointsWizard
             FeatCleanLyr.Owner = Owner
 
             Dim t_Results As DialogResult = FeatCleanLyr.ShowDialog
+            FeatCleanLyr.Dispose()
 
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Runs on success, early exit or exception, releasing the document and map references
             ' taken at the top.
