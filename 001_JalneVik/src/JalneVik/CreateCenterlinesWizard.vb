@@ -106,7 +106,7 @@ Public Class CreateCenterlinesWizard
             End If
 
             ' These conversions run again at click time. Text that does not parse throws, and the
-            ' empty Catch below ends the click without a message box.
+            ' Catch below shows the error in a message box.
             dblMax = Convert.ToDouble(MaxTextBox.Text) 'get the max value
             dblMin = Convert.ToDouble(MinTextBox.Text) 'get the min value
 
@@ -188,8 +188,10 @@ Public Class CreateCenterlinesWizard
             Dim dlgrun_res As DialogResult = Run.ShowDialog 'show progress dialog ******
             Me.Close() 'close dialog
             Me.Finalize()
-        Catch
-
+        Catch ex As Exception
+            App.DialogHelper.addMessage(App.ResourceLoader.GetString(54021), Me.Text, True)
+            App.DialogHelper.addMessage(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' This Finally also runs after every Exit Sub inside the Try. pMap and pMxDoc are read
             ' before the Try, so both are always set when they are released here.
@@ -295,9 +297,9 @@ Public Class CreateCenterlinesWizard
             Me.WizardControl.CurrentPage.FinishEnabled = False
             Exit Sub
         Else
-            ' Or evaluates both sides, so both boxes are converted. A zero in either box keeps
-            ' Finish disabled.
-            If (Convert.ToDouble(MaxTextBox.Text) = 0 Or Convert.ToDouble(MinTextBox.Text) = 0) Then
+            ' Text that does not parse, or a zero in either box, keeps Finish disabled.
+            Dim dblMaxVal As Double, dblMinVal As Double
+            If (Not Double.TryParse(MaxTextBox.Text, dblMaxVal)) OrElse (Not Double.TryParse(MinTextBox.Text, dblMinVal)) OrElse (dblMaxVal = 0 Or dblMinVal = 0) Then
                 Me.WizardControl.CurrentPage.FinishEnabled = False
                 Exit Sub
             Else
