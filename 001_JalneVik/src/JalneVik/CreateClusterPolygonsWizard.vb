@@ -153,6 +153,7 @@ Partial Public Class CreateClusterPolygonsWizard
                 frmWait.Owner = Me.Owner
 
                 frmWait.ShowDialog()
+                frmWait.Dispose()
 
 
                 Me.Close()
@@ -204,12 +205,15 @@ Partial Public Class CreateClusterPolygonsWizard
             frmWait.Top = Me.Top
             frmWait.Owner = Me.Owner
             resultCode = frmWait.ShowDialog
+            frmWait.Dispose()
 
 
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.ShowWaitMessage(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' This runs on success, on an early Return and on a caught exception.
             App.NativeMethods.RELEASE_COM_OBJECT(pMxDoc)
