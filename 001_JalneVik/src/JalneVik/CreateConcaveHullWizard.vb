@@ -75,7 +75,7 @@ Public Class CreateConcaveHullWizard
 
     ''' <summary>
     ''' Any exception here, including CDbl on tolerance text that is not a number, lands in the
-    ''' empty Catch. The wizard then stays open and nothing is reported to the user.
+    ''' Catch. The wizard then stays open and the error message is shown to the user.
     ''' </summary>
     Private Sub Wizard1_FinishClick() Handles MainWizard.FinishClick
 
@@ -87,6 +87,7 @@ Public Class CreateConcaveHullWizard
         Dim AHook As IApplication = App.AppContext.MxApplication
         Dim lMxDocument As IMxDocument = AHook.Document
         Dim lMap As IMap = lMxDocument.FocusMap
+        Dim frm As App.ResultLogoForm = Nothing
         Try
             'define params
             Dim frmTitle As String = Me.Text
@@ -111,7 +112,7 @@ Public Class CreateConcaveHullWizard
             'TOLERANCE
             Dim lTol As Double = CDbl(Me.ToleranceTextBox.Text)
 
-            Dim frm As New App.ResultLogoForm
+            frm = New App.ResultLogoForm
             frm.Text = frmTitle
             Dim lMessage As String = String.Empty
             ' The message filled in by ew is shown, offset 20 pixels up and left of the wizard,
@@ -198,11 +199,15 @@ Public Class CreateConcaveHullWizard
             'end wizard form
             Me.Close()
             Me.Finalize()
-        Catch
-            'just get out
+        Catch ex As Exception
+            'show the error and get out
+            App.DialogHelper.xo(App.ResourceLoader.ane(54021), Me.Text, True)
+            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Finally also runs on every Exit Sub above, so these calls are made on each path out
             ' of this method.
+            If frm IsNot Nothing Then frm.Dispose()
             App.NativeMethods.hb(lMxDocument)
             App.NativeMethods.hb(lMap)
         End Try
