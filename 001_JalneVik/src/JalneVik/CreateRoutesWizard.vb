@@ -209,6 +209,9 @@ Public Class CreateRoutesWizard
       Me.Finalize()
 
     Catch ex As Exception
+      App.DialogHelper.xo(App.ResourceLoader.ane(54021), MyBase.Text, True)
+      App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+      MsgBox(ex.Message, MsgBoxStyle.OkOnly, MyBase.Text)
     Finally
       ' Finally also runs on each Exit Sub inside the Try, so these releases happen on every path.
       App.NativeMethods.hb(pMxDoc)
@@ -325,6 +328,7 @@ Public Class CreateRoutesWizard
       End If
     Else
       pSR = sref
+      SpatialRefLabel.Text = sref.Name
     End If
 
     MethodPage_Activate()
