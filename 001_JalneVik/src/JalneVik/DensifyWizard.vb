@@ -144,7 +144,7 @@ Public Class DensifyWizard
         Dim formReturn As DialogResult
 
         ' Any exception in this block, such as CDbl failing on the text boxes, is caught and
-        ' ignored. The wizard then stays open with no message.
+        ' its message shown. The wizard then stays open.
         Try
             puff = Me.Text
             onlayer = cmbLay.Text
@@ -197,7 +197,10 @@ Public Class DensifyWizard
 
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            DialogHelper.writelogx(ResourceLoader.GetString(54021), Me.Text, True)
+            DialogHelper.writelogx(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, vbOKOnly, err_Head)
         Finally
             ' This runs on every exit from the Try, including the early Exit Sub when the output
             ' check fails, so the map and document references are always released.
@@ -231,7 +234,8 @@ Public Class DensifyWizard
             Me.MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
-        If CDbl(ToleranceBox.Text) = 0 Then
+        Dim tolValue As Double
+        If Not Double.TryParse(ToleranceBox.Text, tolValue) OrElse tolValue = 0 Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
