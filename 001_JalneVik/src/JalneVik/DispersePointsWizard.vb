@@ -108,6 +108,7 @@ Public Class DispersePointsWizard
         Dim RedistDistance As Double
         Dim tmpStr1, tmpStr2 As String, Inserted As Boolean
         Dim pFName As String, strQuester As String
+        Dim prggress As ResultLogoForm = Nothing
         Try
             tmpStr1 = Me.Text
             tmpStr2 = Me.LayerComboBox.Text
@@ -137,7 +138,7 @@ Public Class DispersePointsWizard
             strQuester = String.Empty
 
 
-            Dim prggress As New ResultLogoForm
+            prggress = New ResultLogoForm
             prggress.Text = tmpStr1
             Dim ptDispFClass As IFeatureClass = Nothing
             Dim pFCLSel As ESRI.ArcGIS.Carto.IFeatureLayer
@@ -213,7 +214,12 @@ Public Class DispersePointsWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            DialogHelper.StringWarning("--------------------", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
+            If prggress IsNot Nothing Then
+                prggress.Dispose()
+            End If
             ' Runs on every exit path, including the early Exit Sub returns, so these COM
             ' references are always released.
             NativeMethods.releaseObject(pMxDoc)
