@@ -182,7 +182,10 @@ Public Class DissolveEventsWizard
             apageX.ShowDialog()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            MsgBox(ResourceLoader.GetString(203690), MsgBoxStyle.OkOnly, ResourceLoader.GetString(148))
+            DialogHelper.CommitLog(ResourceLoader.GetString(54021), Me.Text, True)
+            DialogHelper.CommitLog(ResourceLoader.GetString(54036), "", False)
         Finally
             ' Runs on every path, including after an early exit or an exception.
             NativeMethods.ReleaseComObject(CObj(myDoc))
@@ -246,11 +249,12 @@ Public Class DissolveEventsWizard
     End Sub
 
     ''' <summary>
-    ''' With no id field only Next is disabled; Finish keeps whatever state the page already has.
+    ''' With no id field both Next and Finish are disabled.
     ''' </summary>
     Private Sub Wizard_Page3()
         If cmbIdField.SelectedIndex < 0 Then
             MainWizard.CurrentPage.NextEnabled = False
+            FieldPage.FinishEnabled = False
         Else
             MainWizard.CurrentPage.FinishEnabled = True
         End If
