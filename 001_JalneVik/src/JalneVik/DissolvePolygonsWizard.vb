@@ -182,6 +182,7 @@ Public Class DissolvePolygonsWizard
                 frm.Top = Me.Top - 20
                 frm.Owner = Me.Owner
                 frm.ShowDialog()
+                frm.Dispose()
 
 
                 Me.Close()
@@ -200,6 +201,7 @@ Public Class DissolvePolygonsWizard
                 ansr = NativeMethods.Answer(sTitle)
                 sWarnings = ResourceLoader.ane(54127)
                 Call DialogHelper.WriteMsg(sWarnings, sTitle, True)
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -222,6 +224,7 @@ Public Class DissolvePolygonsWizard
                 frm.Top = Me.Top
                 frm.Owner = Me.Owner
                 dlgrslt = frm.ShowDialog
+                frm.Dispose()
                 'End Script
                 Me.Close()
                 Me.Finalize()
@@ -245,6 +248,7 @@ Public Class DissolvePolygonsWizard
                 frm.Top = Me.Top
                 frm.Owner = Me.Owner
                 dlgrslt = frm.ShowDialog
+                frm.Dispose()
                 'End Script
                 Me.Close()
                 Me.Finalize()
