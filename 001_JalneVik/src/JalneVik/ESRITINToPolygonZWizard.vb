@@ -165,9 +165,12 @@ Public Class ESRITINToPolygonZWizard
             LForm5.Owner = Me.Owner
             ' The result form is modal, so the wizard closes only after it is dismissed.
             Dim ret As DialogResult = LForm5.ShowDialog()
+            LForm5.Dispose()
             Close()
             Finalize()
-        Catch
+        Catch ex As Exception
+            DialogHelper.Call_Data_Tools(ResourceLoader.Message(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Runs on every exit path, including the early Exit Sub returns above.
             NativeMethods.ReleaseComObject(pMxDoc)
