@@ -93,8 +93,8 @@ Namespace JalneVik
                 End If
                 If pOutFC Is Nothing Then
                     DialogHelper.AddGenMessage("Failed to execute the tool." & vbNewLine & sErrMsg, sProcName, True)
-                    ' Both outcomes post resource message 54036 after the result line. An
-                    ' exception skips both lines.
+                    ' Both outcomes post resource message 54036 after the result line, as does
+                    ' an exception.
                     DialogHelper.AddGenMessage(ResourceLoader.GetString(54036), "", False)
                     Return Nothing
                 Else
@@ -104,6 +104,8 @@ Namespace JalneVik
                 End If
 
             Catch ex As Exception
+                DialogHelper.AddGenMessage("Failed to execute the tool." & vbNewLine & ex.Message, "Uniform points in polygons (tool)", True)
+                DialogHelper.AddGenMessage(ResourceLoader.GetString(54036), "", False)
                 Return Nothing
             End Try
         End Function
