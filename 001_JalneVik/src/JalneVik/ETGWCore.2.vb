@@ -97,7 +97,9 @@ Partial Public Class ETGWCore
 
         Catch ex As Exception
             ' Any exception, whether from the checks or the conversion, returns Nothing like a
-            ' failed check, with no further report.
+            ' failed check, after its message and the closing message 54036 are reported.
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(12370), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
