@@ -98,8 +98,10 @@ Partial Public Class ETGWCore
                 RotateShapes = pOutFC
             End If
         Catch ex As Exception
-            ' Any exception, from the dialogs or from the work, ends here with Nothing and no
-            ' message. To callers it looks the same as an ordinary failure.
+            ' Any exception, from the dialogs or from the work, is shown to the user and ends here
+            ' with Nothing.
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(49706), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             RotateShapes = Nothing
         End Try
     End Function
@@ -153,6 +155,8 @@ Partial Public Class ETGWCore
                 ScaleShapes = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(49919), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             ScaleShapes = Nothing
         End Try
     End Function
@@ -291,6 +295,8 @@ Partial Public Class ETGWCore
                 Allocate = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(41795), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Allocate = Nothing
         End Try
 
@@ -585,6 +591,8 @@ Partial Public Class ETGWCore
                 CreateClusterPolygons = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(41586), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             CreateClusterPolygons = Nothing
         End Try
     End Function
