@@ -555,7 +555,7 @@ Optional ByVal bSnapToZ As Boolean = False) As IFeatureClass
             Dim pOutFC As IFeatureClass = Nothing
 
             ' A fuzzy tolerance of zero or less falls back to the XY tolerance of the input layer.
-            If dFuzzy <= 0 Then
+            If dFuzzy <= 0 AndAlso pInFC IsNot Nothing Then
                 dFuzzy = NativeMethods.XYTolerance(pInFC)
             End If
 
