@@ -108,6 +108,8 @@ FunctionEnd:
             Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(9186), True)
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -166,6 +168,8 @@ FunctionEnd:
             Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(30011), True)
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -216,7 +220,7 @@ FunctionEnd:
                     For i As Integer = 0 To .FieldCount - 1
                         If .Field(i).Editable Then
                             ' If dissolveFields is Nothing, this line throws and the call ends in
-                            ' the Catch with no message. If the caller supplies updateRules, this
+                            ' the Catch, which shows the failure message. If the caller supplies updateRules, this
                             ' loop is skipped and dissolveFields goes on unchecked.
                             If dissolveFields.Contains(.Field(i).Name) = False Then
                                 updateRules.Add(.Field(i).Name, ResourceLoader.GetString(58231))
@@ -236,6 +240,8 @@ FunctionEnd:
             Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(51181), True)
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -331,6 +337,8 @@ FunctionEnd:
             Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(20196), True)
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -384,6 +392,8 @@ FunctionEnd:
             Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(40029), True)
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -441,6 +451,8 @@ FunctionEnd:
             Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(28979), True)
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -507,6 +519,8 @@ FunctionEnd:
             Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(29786), True)
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -566,6 +580,8 @@ FunctionEnd:
             Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(40693), True)
+            Call DialogHelper.DisplayMsg(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
