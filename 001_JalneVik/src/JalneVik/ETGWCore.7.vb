@@ -88,8 +88,11 @@ Partial Public Class ETGWCore
 
             Return bProcOK
         Catch ex As Exception
-            ' Any exception ends the routine with False, and neither the failure message nor the
-            ' closing message 54036 is shown.
+            ' Any exception ends the routine with False, after the failure message with the
+            ' exception text and the closing message 54036 are shown.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(33718), True)
+            'Failed
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return False
         End Try
     End Function
@@ -499,6 +502,9 @@ Partial Public Class ETGWCore
 
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(42396), True)
+            'Failed
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
