@@ -103,8 +103,10 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
-            ' Any exception is swallowed. Nothing is returned with no log entry, and messages
-            ' already written are not cleared.
+            ' Any exception is logged with its cause, the message text box is cleared, and
+            ' Nothing is returned.
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(11362), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return Nothing
         End Try
     End Function
@@ -388,6 +390,8 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(23480), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return Nothing
         End Try
     End Function
@@ -439,7 +443,9 @@ Partial Public Class ETGWCore
             Return bResult
 
         Catch ex As Exception
-            ' Any exception gives False with no log entry, the same as a failed run.
+            ' Any exception is logged with its cause and gives False.
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(52084), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return False
         End Try
     End Function
