@@ -103,9 +103,11 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' Any exception from the checks or the builder lands here. It returns Nothing with no
-            ' message shown, so by return value alone a caller cannot tell it apart from a
-            ' reported failure.
+            ' Any exception from the checks or the builder lands here. It shows the exception text
+            ' as a failure message and returns Nothing, so by return value alone a caller cannot
+            ' tell it apart from a reported failure.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             CogoInverse = Nothing
             Exit Function
         End Try
@@ -164,7 +166,9 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' As in CogoInverse, an exception returns Nothing without any message.
+            ' As in CogoInverse, an exception shows a failure message and returns Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             DropZM = Nothing
             Exit Function
         End Try
@@ -222,7 +226,9 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' An exception returns Nothing without any message.
+            ' An exception shows a failure message and returns Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             MultipointsToPoints = Nothing
             Exit Function
         End Try
@@ -279,7 +285,9 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' An exception returns Nothing without any message.
+            ' An exception shows a failure message and returns Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             MultipointToPolyline = Nothing
             Exit Function
         End Try
@@ -340,7 +348,9 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' An exception returns Nothing without any message.
+            ' An exception shows a failure message and returns Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             PointsToMultipoints = Nothing
             Exit Function
         End Try
@@ -398,7 +408,9 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' An exception returns Nothing without any message.
+            ' An exception shows a failure message and returns Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             PointToPointZM = Nothing
             Exit Function
         End Try
@@ -458,7 +470,9 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' An exception returns Nothing without any message.
+            ' An exception shows a failure message and returns Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             PointsToPolygons = Nothing
             Exit Function
         End Try
@@ -517,7 +531,9 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' An exception returns Nothing without any message.
+            ' An exception shows a failure message and returns Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             PointsToPolylines = Nothing
             Exit Function
         End Try
@@ -596,7 +612,9 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' An exception returns Nothing without any message.
+            ' An exception shows a failure message and returns Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, sFuncDisplayName, True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             PolygonToPoints = Nothing
             Exit Function
         End Try
