@@ -30,8 +30,8 @@ Public Class ETNCustomer
         _X = xVal
         _Y = yVal
         _Z = zVal
-        _X1 = xVal
-        _Y1 = yVal
+        _X1 = x1Val
+        _Y1 = y1Val
         _OID = OIDVal
         _Center = CenterVal
         _Cost = CostVal
