@@ -251,8 +251,9 @@ Public Class EliminatePolygonsWizard
 
             Me.Close()
             Me.Finalize()
-        Catch
-
+        Catch ex As Exception
+            DialogHelper.UpdateChain("S:[54036]:[]", "", False)
+            MsgBox("Process could not be finished. " & ex.Message, MsgBoxStyle.OkOnly, "Error")
         Finally
             ' Runs on success, on early Exit Sub and on error, so the COM references taken at the
             ' start are always released.
