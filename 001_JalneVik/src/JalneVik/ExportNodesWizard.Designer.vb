@@ -196,7 +196,7 @@ Partial Class ExportNodesWizard
         Me.PseudoCheck.Name = "chkAll"
         Me.PseudoCheck.Size = New System.Drawing.Size(62, 17)
         Me.PseudoCheck.TabIndex = 24
-        Me.PseudoCheck.Text = "All nodes"
+        Me.PseudoCheck.Text = "Pseudo"
         Me.PseudoCheck.UseVisualStyleBackColor = True
         '
         'DanglingCheck
@@ -208,7 +208,7 @@ Partial Class ExportNodesWizard
         Me.DanglingCheck.Name = "chkPseudo"
         Me.DanglingCheck.Size = New System.Drawing.Size(68, 17)
         Me.DanglingCheck.TabIndex = 23
-        Me.DanglingCheck.Text = "Pseudoline"
+        Me.DanglingCheck.Text = "Dangling"
         Me.DanglingCheck.UseVisualStyleBackColor = True
         '
         'AllCheck
