@@ -80,7 +80,7 @@ Public Class ExportNodesWizard
         Dim pApp As ESRI.ArcGIS.Framework.IApplication = AppContext.MxApplication
         Dim pMXDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument = pApp.Document
         Dim pMap As ESRI.ArcGIS.Carto.IMap = pMXDoc.FocusMap
-        ' The Catch is empty, so an error inside the Try shows no message. The Finally still
+        ' An error inside the Try is shown in a message. The Finally still
         ' releases the document and map references.
         Try
             Dim wiz_header As String = Me.Text
@@ -198,8 +198,9 @@ Public Class ExportNodesWizard
             Me.Close()
             Me.Finalize()
 
-        Catch
-
+        Catch ex As System.Exception
+            DialogHelper.WriteToStatus(JalneVik.LangRes119.OK, "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, JalneVik.LangRes119.title_ExportNodes)
         Finally
             NativeMethods.xReleaseComObject(pMXDoc)
             NativeMethods.xReleaseComObject(pMap)
