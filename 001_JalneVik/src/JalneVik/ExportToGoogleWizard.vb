@@ -243,7 +243,7 @@ Public Class ExportToGoogleWizard
             End If
 
             ' Next is enabled only when this box is non-empty. Text that still fails CInt throws,
-            ' and the bare Catch below leaves the wizard open without a message.
+            ' and the Catch below shows a message and leaves the wizard open.
             Dim localVarPrec As Integer = CInt(Me.PrecisionBox.Text)
 
             Dim dlgResults As DialogResult
@@ -276,8 +276,10 @@ Public Class ExportToGoogleWizard
             Me.Close()
             Me.Finalize()
 
-        Catch
-            ' Any failure leaves the wizard open without a message. The Finally block still runs.
+        Catch ex As Exception
+            ' Any failure shows a message and leaves the wizard open. The Finally block still runs.
+            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            DialogHelper.xo(ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl(), Me.Text, False)
             Exit Sub
         Finally
             'Make sure the application releases its lock on the map and document.
@@ -574,6 +576,7 @@ Public Class ExportToGoogleWizard
 
         Dim outputFile As String
         Dim tempFolder As String
+        Dim fWriter As System.Xml.XmlTextWriter = Nothing
 
         Dim t As Double = DateAndTime.Timer
         tempFolder = String.Empty
@@ -630,7 +633,7 @@ Public Class ExportToGoogleWizard
                 .Animation = ESRI.ArcGIS.Framework.esriProgressAnimationTypes.esriProgressSpiral
             End With
 
-            Dim fWriter As System.Xml.XmlTextWriter = New System.Xml.XmlTextWriter(outputFile, System.Text.Encoding.UTF8)
+            fWriter = New System.Xml.XmlTextWriter(outputFile, System.Text.Encoding.UTF8)
             fWriter.Formatting = System.Xml.Formatting.Indented
 
             fWriter.WriteStartDocument()
@@ -893,7 +896,11 @@ Public Class ExportToGoogleWizard
             Me.Name = locName
             Return False
         Finally
-            pProgDialog.HideDialog()
+            If pProgDialog IsNot Nothing Then pProgDialog.HideDialog()
+            If fWriter IsNot Nothing Then fWriter.Close()
+            If tempFolder <> String.Empty AndAlso AppServices.ComputerInstance.FileSystem.DirectoryExists(tempFolder) Then
+                AppServices.ComputerInstance.FileSystem.DeleteDirectory(tempFolder, Microsoft.VisualBasic.FileIO.DeleteDirectoryOption.DeleteAllContents)
+            End If
         End Try
 
     End Function
@@ -1211,7 +1218,7 @@ Public Class ExportToGoogleWizard
                 locName = pLabelField & ResourceLoader.ane(66599) & key
             ElseIf SC2 = ResourceLoader.ane(75393) Then
                 'First test to determine if field has missing values
-                If pFeature.Value(intCount) Is Nothing Then
+                If pFeature.Value(intCount) Is Nothing OrElse IsDBNull(pFeature.Value(intCount)) Then
                     ' A missing value gives no label, so the feature is written without a class
                     ' folder name.
                     Return String.Empty
@@ -1241,7 +1248,7 @@ Public Class ExportToGoogleWizard
                         Dim minimum As Double = CDbl(Split(styleHeader, ResourceLoader.ane(63065), -1, CompareMethod.Binary)(4))
                         Dim maximum As Double = CDbl(Split(styleHeader, ResourceLoader.ane(63065), -1, CompareMethod.Binary)(5))
                         If useNorm Then
-                            If pFeature.Value(normIndex) Is Nothing Then
+                            If pFeature.Value(normIndex) Is Nothing OrElse IsDBNull(pFeature.Value(normIndex)) Then
                                 Return String.Empty
                             End If
                             Dim normValue As Double = CDbl(pFeature.Value(normIndex))
@@ -1255,7 +1262,7 @@ Public Class ExportToGoogleWizard
                             ' division.
                             Dim pVal As Double = dblFieldValue / normValue
 
-                            If cntV = 0 Then
+                            If cntV = 1 Then
                                 If pVal <= maximum Then
                                     key = keyElement
                                     locName = pLabelField & ResourceLoader.ane(66599) & key
@@ -1352,10 +1359,9 @@ Public Class ExportToGoogleWizard
             Dim pTableSort As ESRI.ArcGIS.Geodatabase.ITableSort
             pTableSort = New ESRI.ArcGIS.Geodatabase.TableSort
             With pTableSort
-                ' Only the selected-features option sorts the selection set. Every other option,
-                ' including the visible-features option, sorts the whole table with the query
-                ' filter.
-                If whichFeatures = ResourceLoader.ane(236959) Then
+                ' The selected-features and visible-features options sort the selection set. Every
+                ' other option sorts the whole table with the query filter.
+                If whichFeatures = ResourceLoader.ane(236959) Or whichFeatures = ResourceLoader.ane(236966) Then
                     .SelectionSet = selSet
                 Else
                     .Table = pTable
@@ -1420,7 +1426,7 @@ Public Class ExportToGoogleWizard
                 If Not OptionsGrid.Rows(i).Cells(10).Value Is Nothing Then
                     If Not IsNumeric(OptionsGrid.Rows(i).Cells(10).Value) Then OptionsGrid.Rows(i).Cells(10).Value = 0.8
                 Else
-                    OptionsGrid.Rows(i).Cells(2).Value = 0.8
+                    OptionsGrid.Rows(i).Cells(10).Value = 0.8
                 End If
             Next
 
@@ -1771,7 +1777,7 @@ Public Class ExportToGoogleWizard
 
         ' Writes one folder per layer, named after the layer. For renderers other than the simple
         ' kind, a nested folder is opened for each run of features with the same class label. Any
-        ' exception is swallowed, so a failure ends this layer quietly.
+        ' exception is passed on to exportToGoogle, which ends the export with False.
         Try
             Dim readLbl As String
             Dim labelCount As Integer = 0
@@ -1815,10 +1821,11 @@ Public Class ExportToGoogleWizard
                     calledNote = getLabel(pFeature, pLayerInformation.layerName, pLayerInformation.styleDictionary)
                     ' getLabel returns the layer name and the class key joined by a separator, and
                     ' this takes the part after the first separator. A layer name that itself
-                    ' contains the separator shifts that part. An empty result from getLabel has
-                    ' no second part, so indexing (1) throws and the bare Catch ends this layer's
-                    ' export.
-                    Dim lbl As String = Split(calledNote, ResourceLoader.ane(66599), -1, CompareMethod.Binary)(1)
+                    ' contains the separator shifts that part. An empty result from getLabel (a
+                    ' missing value) has no second part, so the feature is written without a class
+                    ' folder name.
+                    Dim parts() As String = Split(calledNote, ResourceLoader.ane(66599), -1, CompareMethod.Binary)
+                    Dim lbl As String = If(parts.Length > 1, parts(1), String.Empty)
 
                     ' A new nested folder opens only when the class label differs from the
                     ' previous feature's label. This relies on the sorted cursor from
@@ -1868,7 +1875,7 @@ Public Class ExportToGoogleWizard
             pFileStr.WriteEndElement()
 
         Catch
-
+            Throw
         End Try
 
 
