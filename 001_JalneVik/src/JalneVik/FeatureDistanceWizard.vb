@@ -156,7 +156,9 @@ Public Class FeatureDistanceWizard
             Me.Finalize()
 
 
-        Catch
+        Catch ex As Exception
+            DialogHelper.MsgAltFormFieldValues("Remarks", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical)
         Finally
             ' Finally also runs on the Exit Sub after a failed class removal, so both COM
             ' references are released on every path out of the Try.
@@ -276,7 +278,8 @@ Public Class FeatureDistanceWizard
 
         End If
 
-        If Convert.ToDouble(SearchTolBox.Text) = 0 Then
+        Dim dblTol As Double
+        If Not Double.TryParse(SearchTolBox.Text, dblTol) OrElse dblTol = 0 Then
 
             MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
