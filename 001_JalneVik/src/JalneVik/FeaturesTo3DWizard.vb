@@ -144,10 +144,13 @@ Public Class FeaturesTo3DWizard
             f.Top = Me.Top
             f.Owner = Me.Owner
             f.ShowDialog()
+            f.Dispose()
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.WriteStatus(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, App.ResourceLoader.GetString(203980))
         Finally
             ' This runs on every exit, including the early return after a failed delete.
             App.NativeMethods.ReleaseComObject(pMxDoc)
@@ -172,6 +175,10 @@ Public Class FeaturesTo3DWizard
 
         wizTester()
 
+    End Sub
+
+    Private Sub cmbLay1_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbLay1.SelectedIndexChanged
+        wizTester()
     End Sub
 
     Private Sub cmdResultShape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResultShape.Click
