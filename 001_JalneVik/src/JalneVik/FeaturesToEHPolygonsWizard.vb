@@ -197,6 +197,7 @@ Public Class FeaturesToEHPolygonsWizard
                     Me.Wizard.labDescription.Text = ResourceLoader.GetString(203465) & cNewL.fullName & ResourceLoader.GetString(203500)
                     Me.Wizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
+                    enableFinish()
                     Exit Sub
                 End If
             End If
@@ -256,6 +257,7 @@ Public Class FeaturesToEHPolygonsWizard
                 If KeyTable.IsWithinLimit(KeyTable.GetLimit(100, oFClass.FeatureCount(Nothing))) = False Then
                     bExists = NativeMethods.ShowLimitMessage(sTitle)
                     Call DialogHelper.ShowStatus(ResourceLoader.GetString(54127), sTitle, True)
+                    Call DialogHelper.ShowStatus(ResourceLoader.GetString(54036), "", False)
 
                     Me.Close()
                     Me.Finalize()
@@ -304,6 +306,8 @@ Public Class FeaturesToEHPolygonsWizard
             Me.Finalize()
 
         Catch ex As Exception
+            Call DialogHelper.ShowStatus(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
 
