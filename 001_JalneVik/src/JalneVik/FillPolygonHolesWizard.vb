@@ -165,12 +165,11 @@ Public Class FillPolygonHolesWizard
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            DialogHelper.SetMessages(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Finally also runs on every Exit Sub inside the Try, so the document and map
-            ' references are released on each early return.
-            NativeMethods.ReleaseComObject(pMxDoc)
-            NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
