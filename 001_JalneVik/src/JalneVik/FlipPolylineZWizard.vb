@@ -154,6 +154,8 @@ Public Class FlipPolylineZWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Runs on every exit, including the early Exit Sub. pmxDoc and pMap must not be used
             ' after this.
