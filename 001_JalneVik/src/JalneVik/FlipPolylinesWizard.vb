@@ -162,13 +162,15 @@ Public Class FlipPolylinesWizard
             wizProgress.Top = Me.Top
             wizProgress.Owner = Me.Owner
             wizProgress.ShowDialog()
+            wizProgress.Dispose()
 
             Me.Close()
             Me.Finalize()
 
 
-        Catch
-
+        Catch ex As Exception
+            App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
+            App.DialogHelper.WriteLog(ex.Message, Me.Text, False)
         Finally
             ' Runs on every path, including the early exit when the dataset is missing, so both
             ' references are always released.
