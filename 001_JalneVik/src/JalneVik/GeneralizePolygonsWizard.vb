@@ -94,6 +94,7 @@ Public Class GeneralizePolygonsWizard
         Dim pApplication As IApplication = CType(App.AppContext.MxApplication, IApplication)
         Dim pMxDoc As IMxDocument = CType(pApplication.Document, IMxDocument)
         Dim pMap As IMap = pMxDoc.FocusMap
+        Dim dlg As App.ResultLogoForm = Nothing
         Try
             Dim titleString As String = MyBase.Text
             Dim selectedLayer As String = Me.cmbLay.Text
@@ -121,7 +122,7 @@ Public Class GeneralizePolygonsWizard
             Dim msg_para As String = String.Empty
 
 
-            Dim dlg As New App.ResultLogoForm
+            dlg = New App.ResultLogoForm
             dlg.Text = titleString
 
 
@@ -193,8 +194,11 @@ Public Class GeneralizePolygonsWizard
             Dim results As DialogResult = dlg.ShowDialog()
             Me.Close()
             MyBase.Finalize()
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly)
         Finally
+            If dlg IsNot Nothing Then dlg.Dispose()
             App.NativeMethods.hb(pMxDoc)
             App.NativeMethods.hb(pMap)
         End Try
@@ -295,10 +299,11 @@ Public Class GeneralizePolygonsWizard
         End If
 
         ' An empty or zero tolerance disables Finish.
+        Dim tol As Double
         If Me.ToleranceTextBox.Text = String.Empty Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
-        ElseIf Convert.ToDouble(Me.ToleranceTextBox.Text) = 0 Then
+        ElseIf Not Double.TryParse(Me.ToleranceTextBox.Text, tol) OrElse tol = 0 Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         Else
