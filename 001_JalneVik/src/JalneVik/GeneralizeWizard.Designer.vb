@@ -65,7 +65,7 @@ Partial Class GeneralizeWizard
         Me.PageOne.Controls.Add(Me.cmbLay)
         Me.PageOne.Controls.Add(Me.labS1)
         Me.PageOne.Controls.Add(Me.labS0)
-        Me.PageOne.FinishEnabled = True
+        Me.PageOne.FinishEnabled = False
         Me.PageOne.HelpText = "Please fill in the input feature class and output name."
         Me.PageOne.Location = New System.Drawing.Point(0, 50)
         Me.PageOne.Name = "WizardPage1"
@@ -152,7 +152,7 @@ Partial Class GeneralizeWizard
         Me.PageTwo.Controls.Add(Me.UnitsLabelControl)
         Me.PageTwo.Controls.Add(Me.ToleranceBox)
         Me.PageTwo.Controls.Add(Me.Label2)
-        Me.PageTwo.FinishEnabled = True
+        Me.PageTwo.FinishEnabled = False
         Me.PageTwo.HelpText = "Fill in the maximum offset, and also specify the general unit."
         Me.PageTwo.Location = New System.Drawing.Point(0, 50)
         Me.PageTwo.Name = "WizardPage2"
