@@ -161,10 +161,12 @@ Public Class GeneralizeWizard
             FP.Top = Me.Top
             FP.Owner = Owner
             FP.ShowDialog()
+            FP.Dispose()
             Me.Close()
             MyBase.Finalize()
-        Catch
-
+        Catch ex As Exception
+            DialogHelper.getXValue("FPstrResultTxt", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Runs on every path, including the early Exit Sub after a failed delete, so the
             ' document and map references are always released.
@@ -265,11 +267,12 @@ Public Class GeneralizeWizard
 
     Private Sub DoControlsEnabling_WizardPage2()
 
-        ' Finish stays disabled for an empty or zero tolerance, so the CDbl in FinishClick only
+        ' Finish stays disabled for an empty, unreadable or zero tolerance, so the CDbl in FinishClick only
         ' sees a non-zero value.
+        Dim tolValue As Double
         If ToleranceBox.Text = String.Empty Then
             MainWizard.CurrentPage.FinishEnabled = False
-        ElseIf CDbl(ToleranceBox.Text) = 0 Then
+        ElseIf Not Double.TryParse(ToleranceBox.Text, tolValue) OrElse tolValue = 0 Then
             MainWizard.CurrentPage.FinishEnabled = False
         Else
             ' Resetting the description also clears a red delete-failure message once a valid
