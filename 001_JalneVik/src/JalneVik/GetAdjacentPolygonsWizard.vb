@@ -114,6 +114,7 @@ Public Class GetAdjacentPolygonsWizard
                         vtbClass.fullName + " cannot be deleted. Please try other name."
                     Wizard1.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
+                    Me.updateTB()
                     Exit Sub
                 End If
             End If
@@ -192,10 +193,11 @@ Public Class GetAdjacentPolygonsWizard
             Me.Close()
             Me.Finalize()
             Exit Sub
-        Catch
-            'no operation
+        Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Runs on every exit path, including the early Exit Sub returns and swallowed
+            ' Runs on every exit path, including the early Exit Sub returns and caught
             ' exceptions.
             NativeMethods.ReleaseObject(pDocument)
             NativeMethods.ReleaseObject(pMap)
