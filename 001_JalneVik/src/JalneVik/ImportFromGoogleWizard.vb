@@ -230,6 +230,7 @@ Public Class ImportFromGoogleWizard
             Dim pAV As IActiveView
             Dim pPlacemarksFeatureClass As IFeatureClass
             Dim pFLyr As IFeatureLayer
+            Dim traversed As Boolean = True
 
             ' The file type is decided from the last three characters only, compared upper-case.
             strType = UCase(Strings.Right(inFile, 3))
@@ -275,6 +276,7 @@ Public Class ImportFromGoogleWizard
                     End If
                     entryName = files.Next()
                 Loop
+                zip.CloseArchive()
             Else
                 'just load the kml file
                 xmlFilenamesList.Add(inFile)
@@ -306,7 +308,7 @@ Public Class ImportFromGoogleWizard
                 ' Traversal starts at the root's first child. Other children of the root are not
                 ' read.
                 rootNode = root.FirstChild
-                TraverseNodes(rootNode, outputPath, fileType)
+                If Not TraverseNodes(rootNode, outputPath, fileType) Then traversed = False
             Next
 
             If addToMap Then
@@ -314,6 +316,7 @@ Public Class ImportFromGoogleWizard
                 ' including those from earlier files.
                 For Each layerKey In m_Placemarks.Keys
                     pPlacemarksFeatureClass = m_Placemarks(layerKey)
+                    If pPlacemarksFeatureClass Is Nothing Then Continue For
                     'add to the map
                     pAV = currentMap
                     pFLyr = New FeatureLayer
@@ -326,9 +329,9 @@ Public Class ImportFromGoogleWizard
             importEndTime = DateAndTime.Timer
             Debug.Print(ResourceLoader.GetResString(237532))
             Debug.Print(ResourceLoader.GetResString(237561) & (importEndTime - importStartTime).ToString)
-            ' True means the import ran without an exception. Failed placemarks are only logged
-            ' per container.
-            Return True
+            ' True means the import and the traversal of every container ran without an
+            ' exception. Failed placemarks are only logged per container.
+            Return traversed
         Catch ex As Exception
             DialogHelper.WriteLog(ResourceLoader.GetResString(54021) & ex.Message, Me.Name, True)
             Return False
@@ -366,7 +369,7 @@ Public Class ImportFromGoogleWizard
         nsmgr.AddNamespace(ResourceLoader.GetResString(172000), m_defaultNS)
         Dim folderName As String = String.Empty
         Dim featureClass As IFeatureClass = Nothing
-        Dim result As Boolean
+        Dim result As Boolean = True
         Dim childNode As XmlNode
         Dim featureClassKey As String = String.Empty
         Dim styleKey As String = String.Empty
@@ -378,7 +381,7 @@ Public Class ImportFromGoogleWizard
         Dim continueFlag As Boolean
         Dim total As Integer
         Dim placemarks As XmlNodeList
-        Dim progressDlg As IProgressDialog2
+        Dim progressDlg As IProgressDialog2 = Nothing
         Dim dlgFactory As IProgressDialogFactory
         Dim stepProgressor As IStepProgressor
         Dim trackCancel As ITrackCancel
@@ -446,7 +449,10 @@ Public Class ImportFromGoogleWizard
                 If childNode.Name = ResourceLoader.GetResString(75621) Then
                     folderName = Regex.Replace(childNode.InnerText, ResourceLoader.GetResString(246415), ResourceLoader.GetResString(67122))
                 ElseIf childNode.Name = ResourceLoader.GetResString(75608) Then
-                    styleKey = childNode.Attributes(ResourceLoader.GetResString(75621)).Value
+                    styleKey = String.Empty
+                    If childNode.Attributes.GetNamedItem(ResourceLoader.GetResString(75621)) IsNot Nothing Then
+                        styleKey = childNode.Attributes(ResourceLoader.GetResString(75621)).Value
+                    End If
                     styleName = String.Empty
                     If childNode.Attributes.GetNamedItem(ResourceLoader.GetResString(75428)) IsNot Nothing Then
                         styleName = childNode.Attributes(ResourceLoader.GetResString(75428)).Value
@@ -480,7 +486,7 @@ Public Class ImportFromGoogleWizard
                     ' When m_RecordsLimited is False, sub-containers are entered only while
                     ' m_Records is at most 100.
                     If m_RecordsLimited Or m_Records <= 100 Then
-                        TraverseNodes(childNode, outputPath, fileType)
+                        If Not TraverseNodes(childNode, outputPath, fileType) Then result = False
                     End If
                 ElseIf childNode.Name = ResourceLoader.GetResString(75709) Or m_GeometryNames.Contains(childNode.Name) Then
                     stepProgressor.Message = ResourceLoader.GetResString(246447) & folderName & ResourceLoader.GetResString(74656) & placemarkCount.ToString & ResourceLoader.GetResString(64918) & total.ToString & ResourceLoader.GetResString(246464)
@@ -597,6 +603,8 @@ Public Class ImportFromGoogleWizard
                                     If dataNodes.Count > 0 Then
                                         fieldValues = ReadSimpleData(dataNodes)
                                     End If
+                                Else
+                                    styleKey = String.Empty
                                 End If
                             Else
                                 dataNodes = selected.SelectNodes(ResourceLoader.GetResString(246759), nsmgr)
@@ -729,11 +737,14 @@ Public Class ImportFromGoogleWizard
             If unsupportedCount > 0 Then
                 DialogHelper.WriteLog(ResourceLoader.GetResString(247256), ResourceLoader.GetResString(247233), False)
             End If
-            progressDlg.HideDialog()
-            NativeMethods.ReleaseCOMObject(CObj(progressDlg))
-            result = True
         Catch ex As Exception
+            DialogHelper.WriteLog(ResourceLoader.GetResString(62936) & ex.Message, ResourceLoader.GetResString(247233), False)
             result = False
+        Finally
+            If progressDlg IsNot Nothing Then
+                progressDlg.HideDialog()
+                NativeMethods.ReleaseCOMObject(CObj(progressDlg))
+            End If
         End Try
         Return result
     End Function
@@ -1229,6 +1240,7 @@ Public Class ImportFromGoogleWizard
             With newFieldEdit
                 .Editable = True
                 .Precision = dbfLength
+                .Length = dbfLength
                 .IsNullable = True
                 .Name = newField
 
@@ -1392,7 +1404,7 @@ Public Class ImportFromGoogleWizard
                                     ' record.
                                     If field.Type < 4 Then
                                         'validate numeric value
-                                        If Not IsNumeric(Trim(value)) Then
+                                        If Not Double.TryParse(Trim(value), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, Nothing) Then
                                             value = ResourceLoader.GetResString(74199)
                                         End If
                                     End If
@@ -1401,7 +1413,7 @@ Public Class ImportFromGoogleWizard
                                     ElseIf field.Type = esriFieldType.esriFieldTypeSmallInteger Then
                                         pFeature.Value(nameIndex) = CInt(value)
                                     ElseIf field.Type = esriFieldType.esriFieldTypeDouble Or field.Type = esriFieldType.esriFieldTypeSingle Then
-                                        pFeature.Value(nameIndex) = CDbl(value)
+                                        pFeature.Value(nameIndex) = Double.Parse(Trim(value), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture)
                                     Else
                                         ' Text is cut to 50 characters, the length CreateOutputFC
                                         ' gives text attribute fields.
