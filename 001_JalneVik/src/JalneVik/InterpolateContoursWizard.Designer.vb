@@ -210,7 +210,7 @@ Partial Class InterpolateContoursWizard
         Me.Label1.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label1.Size = New System.Drawing.Size(100, 18)
         Me.Label1.TabIndex = 29
-        Me.Label1.Text = "Base Height:"
+        Me.Label1.Text = "Interval:"
         '
         'UnitsLabel
         '
@@ -240,7 +240,7 @@ Partial Class InterpolateContoursWizard
         Me.Label3.RightToLeft = System.Windows.Forms.RightToLeft.No
         Me.Label3.Size = New System.Drawing.Size(100, 18)
         Me.Label3.TabIndex = 22
-        Me.Label3.Text = "Interval:"
+        Me.Label3.Text = "Base Height:"
         '
         'ZCheckBox
         '
