@@ -208,6 +208,8 @@ Public Class InterpolateContoursWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            DialogHelper.xo("", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
         Finally
             ' Runs on every exit from the Try, including the early Exit Sub paths and the Catch.
             NativeMethods.hb(MyMxDoc)
@@ -284,7 +286,11 @@ Public Class InterpolateContoursWizard
             Exit Sub
         End If
 
-        Dim dValue As Double = Convert.ToDouble(IntervalTextBox.Text)
+        Dim dValue As Double
+        If Not Double.TryParse(IntervalTextBox.Text, dValue) Then
+            MainWizard.CurrentPage.FinishEnabled = False
+            Exit Sub
+        End If
         ' With the default interval "0.0" this gives 0, so Finish stays disabled until a non-zero
         ' interval is typed; negative intervals pass.
         If dValue = 0 Then
