@@ -194,6 +194,8 @@ Public Class InterpolateZforPointsWizard
             End If
 
         Catch ex As Exception
+            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
 
@@ -266,6 +268,10 @@ Public Class InterpolateZforPointsWizard
     End Sub
 
 
+    Private Sub TargetLayerComboBox_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles TargetLayerComboBox.SelectedIndexChanged
+        SetStateFinish()
+    End Sub
+
     Private Sub txtResult_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Dim txt As TextBox = CType(sender, TextBox)
         e.Handled = NativeMethods.gu(txt, e.KeyChar, False)
@@ -273,7 +279,7 @@ Public Class InterpolateZforPointsWizard
 
     ''' <summary>
     ''' Finish is enabled only when both combos have a selection and an output path is set. It is
-    ''' re-evaluated only after a source pick or an output choice.
+    ''' re-evaluated after a source pick, a target pick or an output choice.
     ''' </summary>
     Sub SetStateFinish()
 
