@@ -277,10 +277,10 @@ Implements IGPFunction, IGPToolBackground
                         Dim pValueTab As IGPValue = m_gp.UnpackGPValue(pVRPar)
 
                         ' The output schema comes from the input layer's fields, not the
-                        ' destination's. If the input cannot be decoded, validation returns
+                        ' destination's. If the input cannot be decoded, validation moves on
                         ' without describing the output.
                         Dim dendataset As IDETable = m_gp.DecodeDETable(pValueTab)
-                        If dendataset Is Nothing Then Return pMessages
+                        If dendataset Is Nothing Then Continue For
                         Dim FC As IDEFeatureClass = dendataset
                         Dim pFields1 As IFieldsEdit = dendataset.Fields
                         Dim IClone1 As ESRI.ArcGIS.esriSystem.IClone = pFields1
