@@ -311,6 +311,7 @@ Public Class LORBEVANAggregatePolygons
                     m_gpUtilities.Delete(pTempValue)
                 Else
                     message.AddError(2, m_outputLayername & ResourceLoader.gnorlaTroname(153605))
+                    Exit Sub
                 End If
             End If
 
