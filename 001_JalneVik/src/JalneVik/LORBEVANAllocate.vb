@@ -609,6 +609,7 @@ Public Class LORBEVANAllocate
                     m_pGPUtilities.Delete(m_pParamValue)
                 Else
                     message.AddError(2, strOutFC_outJoinedDataset & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -626,6 +627,7 @@ Public Class LORBEVANAllocate
                     m_pGPUtilities.Delete(m_pParamValue)
                 Else
                     message.AddError(2, strOutFC_matchTableDataset & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
