@@ -267,6 +267,7 @@ Public Class LORBEVANAnalyzeTIN
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pSRInputPara, pSurfaceMainParaAngle, pSurfaceExagge As IGPParameter, pISRFC As IFeatureClass = Nothing, pExaggerate As Double, pJnDegree As Double
         Dim pISfOutFC As IFeatureClass, pIZMap As IFeatureClass = Nothing
+        Dim bWaitFormShown As Boolean = False
         Try
             m_Parameters = paramvalues
             pSRInputPara = m_Parameters.Element(0) : m_Value = pSRInputPara.Value
@@ -336,6 +337,7 @@ Public Class LORBEVANAnalyzeTIN
             Dim pBackgroundProcessString As String = String.Empty : Dim pGradTitle As String = ResourceLoader.GetString(13497)
 
             DialogHelper.ShowWaitForm(ResourceLoader.GetString(54010), pGradTitle, True)
+            bWaitFormShown = True
 
             ' A result of Nothing means the analysis failed. Both outcomes end with the same
             ' wait-form call using an empty title and False.
@@ -349,6 +351,7 @@ Public Class LORBEVANAnalyzeTIN
             DialogHelper.ShowWaitForm(ResourceLoader.GetString(54127), pGradTitle, True) : DialogHelper.ShowWaitForm(ResourceLoader.GetString(54036), "", False)
         Catch
             message.AddError(2, ResourceLoader.GetString(191439) & Err.Description)
+            If bWaitFormShown Then DialogHelper.ShowWaitForm(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
