@@ -259,7 +259,7 @@ Namespace JalneVik
 
             Try
                 ' The run values are read by position, in the same order as ParameterInfo.
-                pParameters = paramvalues
+                Dim pParameters As IArray = paramvalues
                 Dim param As IGPParameter = pParameters.Element(0)
                 pValue = param.Value
                 Dim g_pSelFeatures() As IFeatureClass
