@@ -329,6 +329,7 @@ Public Class LORBEVANBufferPolylines
 
 		Dim pGPParam As IGPParameter
 		Dim LyrDistance As IFeatureClass = Nothing
+		Dim bStatusShown As Boolean = False
 
 		Try
 
@@ -356,6 +357,7 @@ Public Class LORBEVANBufferPolylines
 					md_GPUtilities.Delete(md_GPValue)
 				Else
 					message.AddError(2, pOutData & ResourceLoader.GetString(153605))
+					Exit Sub
 				End If
 			End If
 
@@ -436,6 +438,7 @@ Public Class LORBEVANBufferPolylines
 			Dim code_sm As String = ResourceLoader.GetString(155425)
 			Dim str_this_name As String = IGPFunction_DisplayName
 			DialogHelper.ShowStatus(ResourceLoader.GetString(155480), str_this_name, True)
+			bStatusShown = True
 
 			' The argument order must match BufferBuilder: input, output path, unit, side flag,
 			' flat ends, field-driven flag, distance, field name, code.
@@ -455,6 +458,7 @@ Public Class LORBEVANBufferPolylines
 			' Any exception during the run ends up as one error message. The output may already
 			' have been deleted by then.
 			message.AddError(2, ResourceLoader.GetString(186022) & Err.Description)
+			If bStatusShown Then DialogHelper.ShowStatus(ResourceLoader.GetString(54036), "", False)
 		End Try
 	End Sub
 
