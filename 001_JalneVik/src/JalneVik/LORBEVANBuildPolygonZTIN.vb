@@ -168,6 +168,7 @@ Public Class LORBEVANBuildPolygonZTIN
                     pGPUtilities.Delete(piInputCoverage)
                 Else
                     message.AddError(2, sOutTin & My.Resources.ALExistAndNoOver1115)
+                    Exit Sub
                 End If
             End If
             Dim sType As String
