@@ -331,6 +331,7 @@ Public Class LORBEVANBuildThiessen
                     m_Utilities.Delete(pParameter)
                 Else
                     message.AddError(2, in_codefeaclassName + "  文件已存在，且环境设置为不能覆盖文件，请检查！")
+                    Return
                 End If
             End If
 
@@ -348,6 +349,7 @@ Public Class LORBEVANBuildThiessen
                 ' culture, so they accept the same text.
                 If Not IsNumeric(pParameter.GetAsText) Then
                     message.AddError(2, "更新数字的值应为数字，请重新输入")
+                    Return
                 Else
                     double_updatelength = pParameter.GetAsText
                 End If
