@@ -278,8 +278,8 @@ Public Class LORBEVANCalculateArea
                         pCopy = CType(pClone.Clone, IGPValue)
 
                         Dim dataElement As IDETable = gpUtilities.DecodeDETable(pCopy)
-                        Dim loFields As IFieldsEdit = CType(dataElement.Fields, IFieldsEdit)
                         If Not dataElement Is Nothing Then
+                            Dim loFields As IFieldsEdit = CType(dataElement.Fields, IFieldsEdit)
 
                             paramvar = paramvalues.Element(3)
                             Dim pAreaFieldValue As IGPValue = gpUtilities.UnpackGPValue(paramvar)
