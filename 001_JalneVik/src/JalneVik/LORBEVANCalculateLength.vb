@@ -221,9 +221,9 @@ Public Class LORBEVANCalculateLength
                             Dim CloneValue As IClone = ligpVariant
                             Dim ValueInput As IGPValue = CType(CloneValue.Clone, IGPValue)
                             Dim pDETable As IDETable = gGPUtilities.DecodeDETable(ValueInput)
-                            Dim pFieldsEdit As IFieldsEdit = CType(pDETable.Fields, IFieldsEdit)
 
                             If pDETable IsNot Nothing Then
+                                Dim pFieldsEdit As IFieldsEdit = CType(pDETable.Fields, IFieldsEdit)
                                 Dim lpValueParam As IGPParameter = paramvalues.Element(3)
                                 Dim pGPvalue As IGPValue = gGPUtilities.UnpackGPValue(lpValueParam)
 
