@@ -393,6 +393,7 @@ Public Class LORBEVANCleanDangle
                     gpUtil.Delete(gv)
                 Else
                     message.AddError(2, sOutput & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
