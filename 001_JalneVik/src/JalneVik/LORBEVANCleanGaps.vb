@@ -388,6 +388,7 @@ Namespace JalneVik
                         gp.Delete(gpParam)
                     Else
                         message.AddError(2, InlineName & ResourceLoader.GetString(153605))
+                        Exit Sub
                     End If
                 End If
 
@@ -453,6 +454,10 @@ Namespace JalneVik
                 ' Exceptions from either routine or from parameter decoding are reported with
                 ' ex.Message rather than raised.
                 message.AddError(2, ResourceLoader.GetString(182149) & ex.Message)
+                If methodtype IsNot Nothing Then
+                    DialogHelper.SetMethodOption(ResourceLoader.GetString(54021), methodtype, True)
+                    DialogHelper.SetMethodOption(ResourceLoader.GetString(54036), "", False)
+                End If
             End Try
 
         End Sub
