@@ -318,6 +318,7 @@ Public Class LORBEVANCleanPoints
                     m_gpUtilities.Delete(pInValue)
                 Else
                     message.AddError(2, pFullPointPath & " already exists. Geoprocessor has been set not to overwrite existing outputs")
+                    Exit Sub
                 End If
             End If
 
@@ -335,6 +336,7 @@ Public Class LORBEVANCleanPoints
                     m_gpUtilities.Delete(pInValue)
                 Else
                     message.AddError(2, pPrec & " already exists. Geoprocessor has been set not to overwrite existing outputs")
+                    Exit Sub
                 End If
             End If
 
