@@ -311,6 +311,7 @@ Public Class LORBEVANCleanPolygon
         Dim pInFL As IFeatureClass = Nothing
         Dim pGeoProc As IGeoProcessorSettings
         Dim tempParam As IGPParameter
+        Dim bStepOpen As Boolean = False
         Try
             ' From here on, the shared field holds this run's values.
             pParams = paramvalues
@@ -338,6 +339,7 @@ Public Class LORBEVANCleanPolygon
                     pGPUtilities.Delete(pValue)
                 Else
                     message.AddError(2, outFL & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
             'max parts
@@ -363,6 +365,7 @@ Public Class LORBEVANCleanPolygon
                     pGPUtilities.Delete(pValue)
                 Else
                     message.AddError(2, sOutPointLayer & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -390,6 +393,7 @@ Public Class LORBEVANCleanPolygon
             ' This step opens progress for the run. Both outcomes below post a result step and
             ' then the closing step.
             Call DialogHelper.RunEditStep(ResourceLoader.GetString(155480), FieldName, True)
+            bStepOpen = True
 
             Dim returnFeatureClass As IFeatureClass
             returnFeatureClass = PolygonGeneralizer.CleanPolygonsGP(pInFL, outFL, ResourceLoader.GetString(58129), sRange, ResourceLoader.GetString(54199), True, sWv, sOutPointLayer, FCName)
@@ -407,6 +411,7 @@ Public Class LORBEVANCleanPolygon
         Catch
             ' Execute never rethrows. Failures reach the user only as messages.
             message.AddError(2, ResourceLoader.GetString(178796) & Err.Description)
+            If bStepOpen Then Call DialogHelper.RunEditStep(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
