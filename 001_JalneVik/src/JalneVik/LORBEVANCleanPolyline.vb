@@ -385,6 +385,7 @@ Public Class LORBEVANCleanPolyline
                     gpUtil.Delete(m_value)
                 Else
                     message.AddError(2, outputFCview & " exists. Overwrite is not enabled.")
+                    Exit Sub
                 End If
             End If
             'Get tolerance
@@ -413,6 +414,7 @@ Public Class LORBEVANCleanPolyline
                     gpUtil.Delete(m_value)
                 Else
                     message.AddError(2, strOutSpikeName & " exists. Overwrite is not enabled.")
+                    Exit Sub
                 End If
             End If
 
