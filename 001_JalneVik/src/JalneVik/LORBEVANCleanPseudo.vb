@@ -586,6 +586,7 @@ Public Class LORBEVANCleanPseudo
                     dmm.Delete(dmk)
                 Else
                     message.AddError(2, (outParam & ResourceLoader.GetString(153605)))
+                    Exit Sub
                 End If
             End If
 
@@ -669,7 +670,7 @@ Public Class LORBEVANCleanPseudo
                                             ' The partner is recorded in cVs_list and removed from
                                             ' Str_c_V, so it is not written as a separate field
                                             ' with its own rule.
-                                            cVs_list.Add(Str_tc_V_Str, ResourceLoader.GetString(118570))
+                                            cVs_list(Str_tc_V_Str) = ResourceLoader.GetString(118570)
                                             If Str_c_V.ContainsKey(Str_tc_V_Str) Then
                                                 Str_c_V.Remove(Str_tc_V_Str)
                                             End If
