@@ -353,6 +353,7 @@ Public Class LORBEVANClip : Implements IGPFunction, IGPToolBackground
                     m_gpUtilities.Delete(pValue)
                 Else
                     message.AddError(2, pParameterOutput & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
