@@ -315,10 +315,10 @@ Public Class LORBEVANClosestFeatureDistance
 
         Try
             ' Store the paramvalues array
-            m_paramvalues = paramvalues
+            Dim pParamValues As IArray = paramvalues
 
             ' Retrieve the first parameter which is in our case the feature layer.
-            Dim gpParam As IGPParameter = m_paramvalues.Element(0)
+            Dim gpParam As IGPParameter = pParamValues.Element(0)
             ' Get the input value from the parameter.
             m_inputDataset = gpParam.Value
 
@@ -328,7 +328,7 @@ Public Class LORBEVANClosestFeatureDistance
 
             g_pUtilities.DecodeFeatureLayer(m_inputDataset, pInputFeatureClass, pQueryFilter)
 
-            gpParam = m_paramvalues.Element(1)
+            gpParam = pParamValues.Element(1)
             m_inputDataset = gpParam.Value
             If TypeOf m_inputDataset Is IGPVariable Then m_inputDataset = g_pUtilities.UnpackGPValue(m_inputDataset)
             pOutputName = m_inputDataset.GetAsText()
@@ -342,10 +342,11 @@ Public Class LORBEVANClosestFeatureDistance
                     g_pUtilities.Delete(m_inputDataset)
                 Else
                     message.AddError(2, pOutputName & App.ResourceLoader.ETStringArrayList(153605))
+                    Return
                 End If
             End If
 
-            gpParam = m_paramvalues.Element(2)
+            gpParam = pParamValues.Element(2)
             m_inputDataset = gpParam.Value
             If TypeOf m_inputDataset Is IGPVariable Then m_inputDataset = g_pUtilities.UnpackGPValue(m_inputDataset)
 
