@@ -448,6 +448,7 @@ Public Class LORBEVANCogoInverse
                     m_pUtils.Delete(gpValue)
                 Else
                     message.AddError(2, outPath & ResourceLoader.GetString(153605))
+                    Return
                 End If
             End If
 
