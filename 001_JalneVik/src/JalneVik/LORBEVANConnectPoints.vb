@@ -26,8 +26,7 @@ Public Class LORBEVANConnectPoints
     Private pGPParams As IGPValue
     ''' <summary>
     ''' Built from ParameterInfo on the first Validate call and kept. Execute replaces it with the
-    ''' runtime values, so a later Validate on the same instance walks that array instead of the
-    ''' definitions.
+    ''' runtime values and clears it when done, so a later Validate rebuilds the definitions.
     ''' </summary>
     Private gpParameters As IArray
     Private gpUtilities As GPUtilities = New GPUtilities()
@@ -367,6 +366,7 @@ Public Class LORBEVANConnectPoints
 
         ' Starts as Nothing and is filled by DecodeFeatureLayer through its reference argument.
         Dim pFClass As IFeatureClass = Nothing
+        Dim bProgressShown As Boolean = False
 
         Try
 
@@ -469,6 +469,7 @@ Public Class LORBEVANConnectPoints
             ' Opens the progress dialog. Each normal exit after this point shows a closing message
             ' and then calls ShowProgress with False to hide it.
             Dim bShow As Boolean = DialogHelper.ShowProgress(pTitle, pCaption, True)
+            bProgressShown = True
 
             'Connect the points
             Dim pFCout As IFeatureClass
@@ -489,7 +490,12 @@ Public Class LORBEVANConnectPoints
         Catch ex As Exception
             'Unhandled exceptions in your code should be caught handled here
             message.AddError(2, ResourceLoader.GetString(158368) & Err.Description)
+            If bProgressShown Then
+                DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
+            End If
 
+        Finally
+            gpParameters = Nothing
         End Try
 
     End Sub ' Execute
