@@ -250,6 +250,7 @@ Public Class LORBEVANConnectUnstructuredPoints
                     gputilConnUnstructPts.Delete(gpGlobCurrentParam)
                 Else
                     message.AddError(2, strOutFC & ResourceLoader.getTranslation(153605))
+                    Exit Sub
                 End If
             End If
             pParamtoReadfromGui = gpParampv_G.Element(2)
