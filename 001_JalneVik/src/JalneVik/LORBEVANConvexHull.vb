@@ -354,6 +354,7 @@ Namespace JalneVik
                     Else
                         'the layer exists but overwrite is false
                         message.AddError(2, sOutPath + ResourceLoader.GetString(153605))
+                        Exit Sub
                     End If
                 End If
 
