@@ -377,6 +377,7 @@ Public Class LORBEVANCreateCenterlines
         ' DecodeFeatureLayer below fills this with the feature class of the input layer, which is
         ' passed to ETCreateCenterlines.
         Dim pOutFC As IFeatureClass = Nothing
+        Dim bProgressShown As Boolean = False
 
         Try
 
@@ -413,6 +414,7 @@ Public Class LORBEVANCreateCenterlines
                     m_gpUtilities.Delete(pGPValue)
                 Else
                     message.AddError(2, sFLCName & c_sWasnotOverwritten)
+                    Exit Sub
                 End If
 
             End If
@@ -471,6 +473,7 @@ Public Class LORBEVANCreateCenterlines
 
             ' update progress bar
             DialogHelper.ShowStepProgressBar(c_sProgressStart, sTitle, True)
+            bProgressShown = True
 
             ' run the geoprocessing function
             Dim pOutCenterlineFC As IFeatureClass = AppPaths.ETCreateCenterlines(pOutFC, sFLCName, dMaxAngle, dXYTol, sAngleDirection, bAddAngleLayers, sMessage)
@@ -489,8 +492,9 @@ Public Class LORBEVANCreateCenterlines
             End If
 
         Catch
-            ' The progress bar is not updated on this path.
+            ' The progress bar is hidden on this path once it has been shown.
             message.AddError(2, c_sExecuteError & Err.Description)
+            If bProgressShown Then DialogHelper.ShowStepProgressBar(c_sProgressHide, "", False)
             Exit Sub
         End Try
     End Sub
