@@ -279,8 +279,8 @@ Public Class LORBEVANCreateClusterPolygons
 
                             'Set in FC the output shape type
                             Dim pDEFClonewrite As IDEFeatureClass = CType(pGPValueClone, IDEFeatureClass)
-                            'Set only to point, works also for multi-points
-                            pDEFClonewrite.ShapeType = esriGeometryType.esriGeometryPoint
+                            'Set to polygon, the tool writes cluster polygons
+                            pDEFClonewrite.ShapeType = esriGeometryType.esriGeometryPolygon
 
                             'IDEFeatureClass -> IDETable
                             Dim pDETableClonewrite As IDETable = CType(pDEFClonewrite, IDETable)
@@ -348,6 +348,7 @@ Public Class LORBEVANCreateClusterPolygons
                     gpUtils.Delete(gv)
                 Else
                     message.AddError(2, sOutFC & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
