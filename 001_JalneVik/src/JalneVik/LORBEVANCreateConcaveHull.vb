@@ -234,9 +234,9 @@ Public Class LORBEVANCreateConcaveHull
                             ' is packed back into the parameter.
                             Dim pOutGPValue As IGPValue = clone.Clone
                             Dim pOutDEFc As IDEFeatureClass = pOutGPValue
-                            ' The output is always described as point geometry, whatever the input
+                            ' The output is always described as polygon geometry, whatever the input
                             ' geometry type.
-                            pOutDEFc.ShapeType = esriGeometryType.esriGeometryPoint
+                            pOutDEFc.ShapeType = esriGeometryType.esriGeometryPolygon
                             in_fc_det = pOutDEFc
                             in_fc_det.Fields = pFieldsEdit
                             pOutGPValue = in_fc_det
@@ -295,6 +295,7 @@ Public Class LORBEVANCreateConcaveHull
                     gpUtilities.Delete(gpArgsOut)
                 Else
                     message.AddError(2, OutputFC_String & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
