@@ -225,7 +225,7 @@ Public Class LORBEVANCreateFeatureClass
                                 If fieldLocation = -1 Then
                                     Dim pFLD As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
                                     pFLD.Name = "PointID"
-                                    pFLD.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry
+                                    pFLD.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeOID
                                     pFields.AddField(pFLD)
                                 End If
 
@@ -295,6 +295,7 @@ Public Class LORBEVANCreateFeatureClass
     Private Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
 
         Dim pOutCS As ESRI.ArcGIS.Geometry.ISpatialReference = Nothing
+        Dim progressShown As Boolean = False
 
         Try
             'Get the parameters from the dialog and set the script tool input parameters
@@ -339,6 +340,7 @@ Public Class LORBEVANCreateFeatureClass
                     Me.m_gpUtilities.Delete(Me.inputParameter)
                 Else
                     message.AddError(2, outputFC & " already exists so either delete it or enable overwrite.")
+                    Exit Sub
                 End If
             End If
 
@@ -395,6 +397,7 @@ Public Class LORBEVANCreateFeatureClass
             Dim bstartOperationFDS As Boolean = True
 
             DialogHelper.ShowProgress(outputFDS, outputFromFDS, bstartOperationFDS)
+            progressShown = True
 
             Dim pOutFClass As ESRI.ArcGIS.Geodatabase.IFeatureClass
             ' create the new featureclass
@@ -413,6 +416,9 @@ Public Class LORBEVANCreateFeatureClass
             End If
         Catch
             message.AddError(2, "Generic Error: " & Err.Description)
+            If progressShown Then
+                DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
+            End If
         End Try
     End Sub
 
