@@ -366,7 +366,7 @@ Public Class LORBEVANCreateTilesExtent
 
         Try
             ' Get each parameter value
-            pInArgArray = paramvalues
+            Dim pInArgArray As IArray = paramvalues
             Dim gpParam As IGPParameter = pInArgArray.Element(0)
             pInType = gpParam.Value
             Dim pInNewFClassName As String
@@ -377,13 +377,14 @@ Public Class LORBEVANCreateTilesExtent
             pInNewFClassName = pInType.GetAsText
             pGPSettings = envMgr
             ' With overwrite on, the existing output is deleted before creation. With overwrite
-            ' off, only an error is added here.
+            ' off, an error is added and execution stops.
             If pGPUtil.Exists(pInType) Then
                 If pGPSettings.OverwriteOutput Then
                     message.AddWarning(pInNewFClassName & ResourceLoader.GetString(153542))
                     pGPUtil.Delete(pInType)
                 Else
                     message.AddError(2, pInNewFClassName & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
 
 
@@ -446,7 +447,7 @@ Public Class LORBEVANCreateTilesExtent
             pInType = gpParam.Value
             If TypeOf pInType Is IGPVariable Then pInType = pGPUtil.UnpackGPValue(pInType)
             ' IsNumeric and the implicit String to Double conversion both use the current culture.
-            ' If the check fails, outDatasetPath stays 0 and execution continues after the error.
+            ' If the check fails, an error is added and execution stops.
             If IsNumeric(pInType.GetAsText) Then
 
                 outDatasetPath = pInType.GetAsText
@@ -454,6 +455,7 @@ Public Class LORBEVANCreateTilesExtent
 
             Else
                 message.AddError(2, ResourceLoader.GetString(188971))
+                Exit Sub
             End If
 
             gpParam = pInArgArray.Element(7)
