@@ -333,8 +333,8 @@ Public Class LORBEVANCreateTilesOrigin
                             Dim inputPolyTypeVariable As IGPValue = m_gpUtilities.UnpackGPValue(GeometryTypeParam)
                             Dim polyType As String = inputPolyTypeVariable.GetAsText
                             If polyType = ET_RES.strOptionSquare Then
-                                outputPolys.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline
-                            ElseIf polyType = ET_RES.strOptionHexagon Then
+                                outputPolys.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon
+                            ElseIf polyType = ET_RES.strOptionHexagon OrElse polyType = ET_RES.strOptionDiamond Then
                                 outputPolys.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolygon
                             End If
 
@@ -407,6 +407,7 @@ Public Class LORBEVANCreateTilesOrigin
                     m_gpUtilities.Delete(inputGPValue)
                 Else
                     message.AddError(2, strOutputLayer & ET_RES.strInputExists)
+                    Exit Sub
                 End If
             End If
 
@@ -552,7 +553,7 @@ Public Class LORBEVANCreateTilesOrigin
             strSizeFormat = inputGPValue.GetAsText
             'Default Case. If none of the above
             Select Case LCase(strSizeFormat)
-                Case ET_RES.strOptionMapUnits, ET_RES.strOptionDecimalDegrees
+                Case ET_RES.strOptionMapUnits, ET_RES.strOptionDecimalDegrees, ET_RES.strReadingUnitDisplayName
                 Case Else
                     strSizeFormat = ET_RES.strOptionDecimalDegrees
             End Select
