@@ -456,6 +456,7 @@ Public Class LORBEVANDeleteMultipleFields
                         gpUtility.Delete(Output_Table)
                     Else
                         message.AddError(2, outputTempName + NameConste.Geoprocessing_Already_Exists)
+                        Exit Sub
                     End If
                 End If
                 bViewOutputLayer = True
