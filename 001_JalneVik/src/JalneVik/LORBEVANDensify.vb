@@ -326,6 +326,7 @@ Public Class LORBEVANDensify
                     m_gpUtilities.Delete(gp_Value1)
                 Else
                     message.AddError(2, out_name & ResourceLoader.GetString(153605))
+                    Return
                 End If
             End If
 
