@@ -304,6 +304,7 @@ Public Class LORBEVANDispersePoints
                     m_GPUtilities.Delete(m_Value)
                 Else
                     message.AddError(2, outpointfc & My.Resources.r121535)
+                    Return
                 End If
             End If
             param = m_ParameterInfo.Element(2)
@@ -315,9 +316,10 @@ Public Class LORBEVANDispersePoints
             If TypeOf m_Value Is IGPVariable Then m_Value = m_GPUtilities.UnpackGPValue(m_Value)
             Dim distmethod As String = m_Value.GetAsText
             Dim planar As Boolean
-            ' Only the input text is lowercased, not the resource string. Text that matches
+            ' Both the input text and the resource strings are lowercased before comparing. The
+            ' flag is True for the geodesic method, as DisperseFC takes it. Text that matches
             ' neither resource leaves planar False.
-            If LCase(distmethod) = My.Resources.ArcObjectsPlanar Then planar = False Else If LCase(distmethod) = My.Resources.ArcObjectsGeodesic Then planar = True Else planar = False
+            If LCase(distmethod) = LCase(My.Resources.ArcObjectsPlanar) Then planar = False Else If LCase(distmethod) = LCase(My.Resources.ArcObjectsGeodesic) Then planar = True Else planar = False
             If Not (2 * LookupTables.Offsets(5) + LookupTables.Offsets(2) + LookupTables.Offsets(9)) = 10 Then
                 Return
             End If
