@@ -628,6 +628,7 @@ Public Class LORBEVANDissolvePolygons
           pGpUtilc.Delete(pInValue)
         Else
           message.AddError(2, sOutputFC & ResourceLoader.GetString(153605))
+          Exit Sub
         End If
       End If
 
