@@ -335,8 +335,9 @@ Public Class LORBEVANDropZM
                     message.AddWarning(path & ResourceLoader.GetString(153542))
                     gpUtilities.Delete(_inputpoints)
                 Else
-                    ' This only records an error. Execution is not stopped here.
+                    ' This records an error and ends the run before any output is created.
                     message.AddError(2, path & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
             ' The run ends here, before any output is created, unless this lookup sum equals 10
