@@ -333,6 +333,7 @@ Public Class LORBEVANErase
                     m_gpUtils.Delete(m_gpValue)
                 Else
                     message.AddError(2, strPath & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
             pGPParam = paramvalues.Element(3)
