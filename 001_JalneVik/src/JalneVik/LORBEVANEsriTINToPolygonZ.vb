@@ -243,7 +243,7 @@ Public Class LORBEVANEsriTINToPolygonZ
                             If (lFieldIndex = -1) Then
                                 Dim pFieldN1 As IFieldEdit = New Field
                                 pFieldN1.Name = "OBJECTID"
-                                pFieldN1.Type = esriFieldType.esriFieldTypeInteger
+                                pFieldN1.Type = esriFieldType.esriFieldTypeOID
                                 pFieldsEdit.AddField(pFieldN1)
                             End If
 
@@ -413,13 +413,14 @@ Public Class LORBEVANEsriTINToPolygonZ
             Dim psGP As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
 
             ' Existing output is deleted only when the environment allows overwriting, with a
-            ' warning logged first. Otherwise an error is added and execution continues.
+            ' warning logged first. Otherwise an error is added and execution stops.
             If pGPUtilities.Exists(oData) Then ' -> check it's existence
                 If psGP.OverwriteOutput = True Then
                     message.AddWarning(sOutData + "ETGWGPAreaCommon_FmMessage_AlreadyExist")
                     pGPUtilities.Delete(oData)
                 Else
                     message.AddError(2, sOutData + "ETGWGPAreaCommon_FmMessage_HasBeenExists")
+                    Exit Sub
                 End If
             End If
             'Get the AZIMUTH param
