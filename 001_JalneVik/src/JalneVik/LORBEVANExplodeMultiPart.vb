@@ -424,6 +424,7 @@ Public Class LORBEVANExplodeMultiPart
                     dpe.Delete(dpc)
                 Else
                     message.AddError(2, eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite2"))
+                    Exit Sub
                 End If
             End If
 
