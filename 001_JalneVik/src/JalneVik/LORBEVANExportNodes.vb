@@ -319,9 +319,9 @@ Public Class LORBEVANExportNodes
         Try
             ' At run time the array holds the values passed in, and all parameters below are read
             ' from it by position.
-            m_parameters = paramvalues
+            Dim pParamValues As IArray = paramvalues
             'pro gp
-            parameter = DirectCast(m_parameters.Element(0), IGPParameter)
+            parameter = DirectCast(pParamValues.Element(0), IGPParameter)
             m_pValue = parameter.Value
 
             'pro gp
@@ -333,7 +333,7 @@ Public Class LORBEVANExportNodes
             m_gpUtils.DecodeFeatureLayer(m_pValue, pInputFC, Nothing)
 
             'Get Output FClass
-            parameter = DirectCast(m_parameters.Element(1), IGPParameter)
+            parameter = DirectCast(pParamValues.Element(1), IGPParameter)
             m_pValue = parameter.Value
             If TypeOf m_pValue Is IGPVariable Then m_pValue = m_gpUtils.UnpackGPValue(m_pValue)
             strOutFCName = m_pValue.GetAsText()
@@ -352,7 +352,7 @@ Public Class LORBEVANExportNodes
             End If
 
             'Prefix
-            parameter = DirectCast(m_parameters.Element(2), IGPParameter)
+            parameter = DirectCast(pParamValues.Element(2), IGPParameter)
             m_pValue = parameter.Value
             If TypeOf m_pValue Is IGPVariable Then
                 m_pValue = m_gpUtils.UnpackGPValue(m_pValue)
@@ -365,7 +365,7 @@ Public Class LORBEVANExportNodes
             End If
 
             'Export Centroids
-            parameter = DirectCast(m_parameters.Element(3), IGPParameter)
+            parameter = DirectCast(pParamValues.Element(3), IGPParameter)
             m_pValue = parameter.Value
             If TypeOf m_pValue Is IGPVariable Then
                 m_pValue = m_gpUtils.UnpackGPValue(m_pValue)
@@ -376,7 +376,7 @@ Public Class LORBEVANExportNodes
             bExportCentroids = pBoolean.Value
 
             'Export Centroid w.o. Stream Nr
-            parameter = DirectCast(m_parameters.Element(4), IGPParameter)
+            parameter = DirectCast(pParamValues.Element(4), IGPParameter)
             m_pValue = parameter.Value
             If TypeOf m_pValue Is IGPVariable Then
                 m_pValue = m_gpUtils.UnpackGPValue(m_pValue)
@@ -385,7 +385,7 @@ Public Class LORBEVANExportNodes
             bExportCentroidNoStreamNr = pBoolean.Value
 
             'Export All End Nodes
-            parameter = DirectCast(m_parameters.Element(5), IGPParameter)
+            parameter = DirectCast(pParamValues.Element(5), IGPParameter)
             m_pValue = parameter.Value
             If TypeOf m_pValue Is IGPVariable Then
                 m_pValue = m_gpUtils.UnpackGPValue(m_pValue)
