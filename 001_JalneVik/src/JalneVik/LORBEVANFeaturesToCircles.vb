@@ -317,6 +317,7 @@ Namespace JalneVik
                         pGPUtilities.Delete(pInputValue)
                     Else
                         message.AddError(2, sOutFeatureClass & " output exists; cannot overwrite")
+                        Exit Sub
                     End If
                 End If
 
