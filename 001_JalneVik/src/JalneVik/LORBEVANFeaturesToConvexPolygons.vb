@@ -276,6 +276,7 @@ Public Class LORBEVANFeaturesToConvexPolygons
                     m_GPUtilities.Delete(m_GPValue_InputFeatures)
                 Else
                     message.AddError(2, outFCName + m_resourceManager.GetString("GPTools_outfcNoExist"))
+                    Exit Sub
                 End If
             End If
             ' If either of these two checks fails, the tool exits before any output is created.
