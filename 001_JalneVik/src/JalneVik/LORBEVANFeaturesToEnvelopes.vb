@@ -370,6 +370,7 @@ Public Class LORBEVANFeaturesToEnvelopes
                     m_gpUtilities.Delete(m_value)
                 Else
                     message.AddError(2, sFile & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
