@@ -298,6 +298,7 @@ Public Class LORBEVANFeaturesToRectangles
         Dim pComparison As String
         ' The default field list matches the first option.
         Dim fields As String = App.ResourceLoader.ane(55550)
+        Dim statusOpen As Boolean = False
 
         Try
             ' Runtime values replace the cached definitions from Validate.
@@ -329,6 +330,7 @@ Public Class LORBEVANFeaturesToRectangles
                     m_gpUtilities.Delete(pOutputFC)
                 Else
                     message.AddError(2, OutputFC_Str & App.ResourceLoader.ane(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -367,6 +369,7 @@ Public Class LORBEVANFeaturesToRectangles
             Dim dna As String = DisplayName
 
             Dim done As Boolean = App.DialogHelper.xo(App.ResourceLoader.ane(155480), dna, True)
+            statusOpen = True
 
             ' Builds the rectangle output from the input features using the chosen field list.
             ' Nothing means the build failed.
@@ -391,6 +394,7 @@ Public Class LORBEVANFeaturesToRectangles
         Catch
             ' The runtime error text is appended so the cause shows in the tool messages.
             message.AddError(2, App.ResourceLoader.ane(173671) & Err.Description)
+            If statusOpen Then App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
             Exit Sub
         End Try
 
