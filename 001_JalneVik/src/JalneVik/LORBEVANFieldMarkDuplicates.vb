@@ -191,6 +191,9 @@ Private Function IGPFunction_Validate(ByVal paramvalues As ESRI.ArcGIS.esriSyste
         ' match the parameter order.
         errors = m_gpUtilities.InternalValidate(params, paramvalues, updateValues, True, envMgr)
 
+        Dim keepValue As ESRI.ArcGIS.Geodatabase.IGPValue = m_gpUtilities.UnpackGPValue(paramvalues.Element(2))
+        If Not keepValue.IsEmpty Then Keep = keepValue.GetAsText
+
         Dim i As Integer
         For i = 0 To params.Count - 1
 
@@ -239,15 +242,15 @@ Private Function IGPFunction_Validate(ByVal paramvalues As ESRI.ArcGIS.esriSyste
                         FieldsObjfl.AddField(CType(FlInFieldObj, ESRI.ArcGIS.Geodatabase.IField))
                     End If
 
-                    Dim DetGpout As IGPParameter = CType(paramvalues.Element(2), IGPParameter)
+                    Dim DetGpout As IGPParameter = CType(paramvalues.Element(3), IGPParameter)
                     dbltable.Fields = CType(FieldsObjfl, IFields)
                     ' Writes the edited clone back into paramvalues so the framework receives the
                     ' changed schema.
                     m_gpUtilities.PackGPValue(clonedCopy, DetGpout)
                 End If
-            ElseIf i = 2 Then
-
             ElseIf i = 3 Then
+
+            ElseIf i = 2 Then
                 If Not lookup.IsEmpty Then
 
                     Keep = lookup.GetAsText
