@@ -380,6 +380,7 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
                     gpUtilities.Delete(m_value)
                 Else
                     message.AddError(2, outputFile & ResourceLoader.ane(153605))
+                    Exit Sub
                 End If
             End If
 
