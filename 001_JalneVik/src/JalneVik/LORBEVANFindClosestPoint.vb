@@ -352,6 +352,7 @@ Public Class LORBEVANFindClosestPoint
                     gp.Delete(pGPPoint)
                 Else
                     message.AddError(2, OutputFeatureClass + ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
