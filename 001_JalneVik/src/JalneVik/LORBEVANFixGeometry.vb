@@ -46,7 +46,7 @@ Public Class LORBEVANFixGeometry
 
     Private ReadOnly Property HelpFile() As String Implements IGPFunction.HelpFile
         Get
-            HelpFile = My.Application.Info.DirectoryPath & "TorvaRia2119_2final2.chm"
+            HelpFile = System.IO.Path.Combine(My.Application.Info.DirectoryPath, "TorvaRia2119_2final2.chm")
         End Get
     End Property
     Private ReadOnly Property MetadataFile() As String Implements IGPFunction.MetadataFile
@@ -308,6 +308,7 @@ Public Class LORBEVANFixGeometry
                     m_gpUtilities.Delete(m_inputFeatureClass)
                 Else
                     message.AddError(2, outputFeatureClass & " exists but overwrite flag is not set")
+                    Exit Sub
                 End If
             End If
             ' Licence gate: unless this weighted sum of table entries equals 10, the user gets an
