@@ -285,11 +285,11 @@ Public Class LORBEVANFlipPolylineZ
                                 Dim GPOutput As IGPValue = Iclone2.Clone
                                 Dim pOutputDEFClass As IDEFeatureClass = GPOutput
                                 pOutputDEFClass.ShapeType = pDEFClass.ShapeType
-                                ' The derived output schema declares neither Z nor M, whatever the
-                                ' input carries, so tools downstream in a model see a 2D feature
-                                ' class at validation time.
-                                pOutputDEFClass.HasZ = False
-                                pOutputDEFClass.HasM = False
+                                ' The derived output schema takes its Z and M flags from the
+                                ' input, so tools downstream in a model see the same geometry
+                                ' kind at validation time.
+                                pOutputDEFClass.HasZ = pDEFClass.HasZ
+                                pOutputDEFClass.HasM = pDEFClass.HasM
                                 ' From here the variable holds the output definition, so the
                                 ' fields below go onto the output, not the input.
                                 pInputFCDETable = pOutputDEFClass
