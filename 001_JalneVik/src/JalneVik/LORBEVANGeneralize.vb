@@ -295,6 +295,7 @@ Public Class LORBEVANGeneralize
           m_pGPUtilities.Delete(m_inValue)
         Else
           message.AddError(2, sFullInputFeatureName & My.Resources.ResETGeoWizTools_AlreadyExists)
+          Exit Sub
         End If
       End If
 
