@@ -328,6 +328,7 @@ Public Class LORBEVANGeneralizePolygons
                     pGPUtilities.Delete(pValue)
                 Else
                     message.AddError(2, outputFeaturesName & ResourceLoader.PermanentStrings(153605))
+                    Exit Sub
                 End If
             End If
 
