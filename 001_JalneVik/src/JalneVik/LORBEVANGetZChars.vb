@@ -110,6 +110,7 @@ Public Class LORBEVANGetZChars
                     Me.m_pUtils.Delete(m_pWorkspaceLayer)
                 Else
                     message.AddError(2, sOutput & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
