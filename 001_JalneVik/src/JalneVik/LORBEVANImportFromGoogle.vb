@@ -130,9 +130,9 @@ Public Class LORBEVANImportFromGoogle
 
             NativeMethods.Initialize()
 
-            ' The base array is built once and kept. Execute overwrites pBaseArray with the
-            ' runtime values, so a later Validate on this instance compares against those values
-            ' instead.
+            ' The base array is built once and kept. Execute reads the runtime values through its
+            ' own local array, so a later Validate on this instance still compares against the
+            ' parameter definitions.
             If pBaseArray Is Nothing Then
                 pBaseArray = ParameterInfo
             End If
@@ -215,7 +215,7 @@ Public Class LORBEVANImportFromGoogle
         Try
 
             m_ImportFromGoogleWizard = New ImportFromGoogleWizard
-            pBaseArray = paramvalues
+            Dim pBaseArray As IArray = paramvalues
 
             Dim param As IGPParameter
 
