@@ -111,7 +111,7 @@ Public Class LORBEVANInterpolateContours
 
                 paramArr.Add(iParam)
 
-                ' The output schema is filled in by Validate, which sets a polyline shape and adds
+                ' The output schema is filled in by Validate, which sets a point shape and adds
                 ' two fields.
                 iParam = New GPParameter
                 iParam.DataType = New DEFeatureClassType
@@ -292,12 +292,12 @@ Public Class LORBEVANInterpolateContours
                                 outFields.AddField(pFields)
                             End If
 
-                            ' The output value is cloned, given a polyline shape and the new
+                            ' The output value is cloned, given a point shape and the new
                             ' fields, then packed back so the caller sees the updated schema.
                             Dim tClone As IClone = m_value
                             Dim outputValue As IGPValue = CType(tClone.Clone(), IGPValue)
                             Dim outputFClass As IDEFeatureClass = CType(outputValue, IDEFeatureClass)
-                            outputFClass.ShapeType = esriGeometryType.esriGeometryPolyline
+                            outputFClass.ShapeType = esriGeometryType.esriGeometryPoint
                             Dim outputTable As IDETable = CType(outputFClass, IDETable)
                             outputTable.Fields = CType(outFields, IFields)
 
