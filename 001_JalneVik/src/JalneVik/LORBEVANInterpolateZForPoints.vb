@@ -346,6 +346,7 @@ Public Class LORBEVANInterpolateZForPoints
         Dim pSpatRef As ISpatialReference = Nothing
         Dim pFClayerIn As IFeatureClass = Nothing
         Dim pFClayerPol As IFeatureClass = Nothing
+        Dim pDialogShown As Boolean = False
         Try
 
             ' From here on the cached array holds the run-time values, not the definitions built
@@ -382,6 +383,7 @@ Public Class LORBEVANInterpolateZForPoints
                     pUTIL.Delete(pInput)
                 Else
                     message.AddError(2, outputname & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
 
             End If
@@ -402,6 +404,7 @@ Public Class LORBEVANInterpolateZForPoints
             ' The progress dialog is shown before the interpolation. Both the failure path and the
             ' success path below finish it and then close it with an empty title and False.
             Dim pTrackCan As Boolean = DialogHelper.UpdateProgress(ResourceLoader.GetString(155480), sTitle, True)
+            pDialogShown = True
 
 
             Dim outFeatCL As IFeatureClass = Interpolator.InterpolateZ(pFClayerIn, pFClayerPol, outputname)
@@ -421,6 +424,7 @@ Public Class LORBEVANInterpolateZForPoints
             ' Exceptions are reported as tool errors with the error description appended, and they
             ' are not rethrown.
             message.AddError(2, ResourceLoader.GetString(179383) & Err.Description)
+            If pDialogShown Then DialogHelper.UpdateProgress(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
