@@ -390,6 +390,7 @@ Public Class LORBEVANLinesFromPointDirDist
                     m_GPUtilities.Delete(m_ValueTable)
                 Else
                     message.AddError(2, sOutputTableName & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
