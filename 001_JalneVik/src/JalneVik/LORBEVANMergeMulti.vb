@@ -361,6 +361,7 @@ Public Class LORBEVANMergeMulti
 					pGPUtil.Delete(pGPValue)
 				Else
 					message.AddError(2, pOutput & " already existed, overwrite option is turned off !")
+					Exit Sub
 				End If
 			End If
 
