@@ -393,6 +393,7 @@ Public Class LORBEVANMoveShapes
         Dim dVoffsetX As Double = 0
         Dim dVoffsetY As Double = 0
         Dim inputFeatureClass As IFeatureClass = Nothing
+        Dim bDialogShown As Boolean = False
         Try
 
             m_parameterInfo = paramvalues
@@ -416,15 +417,16 @@ Public Class LORBEVANMoveShapes
             End If
 
             Dim pLayerOutput As String = m_inputFeatureLayer.GetAsText
+            Dim pOutputValue As IGPValue = m_inputFeatureLayer
             Dim gpSettings As IGeoProcessorSettings = envMgr
 
-            ' An existing output is deleted here, before the offsets are read and checked, so it
-            ' is removed even when the run later stops for missing offsets.
+            ' An existing output is checked here, before the offsets are read, but it is deleted
+            ' only after the offsets and key have been checked.
+            Dim bDeleteOutput As Boolean = False
             If m_gpUtilities.Exists(m_inputFeatureLayer) = True Then
                 If gpSettings.OverwriteOutput = True Then
 
-                    message.AddWarning(pLayerOutput & " already exists. Deleting...")
-                    m_gpUtilities.Delete(m_inputFeatureLayer)
+                    bDeleteOutput = True
                 Else
                     message.AddError(2, pLayerOutput & " already exists. ")
                     Return
@@ -581,11 +583,17 @@ Public Class LORBEVANMoveShapes
 
             End If
 
+            If bDeleteOutput = True Then
+                message.AddWarning(pLayerOutput & " already exists. Deleting...")
+                m_gpUtilities.Delete(pOutputValue)
+            End If
+
             Dim sClassText As String = " Geodatabase class"
             Dim sDisplayName As String = DisplayName
             ' The progress dialog opens before ShapeMove; both the failure and success paths below
             ' close it with MSG_5.
             DialogHelper.ShowProcessMessage("Processing", sDisplayName, True)
+            bDialogShown = True
 
             'makeLayer
             inputFeatureClass = BufferBuilder.ShapeMove(inputFeatureClass, pLayerOutput, sMoveMethos, dXMoveMethod, dYMoveMethod, dZMoveMethod, dMMoveMethod, minput)
@@ -606,6 +614,7 @@ Public Class LORBEVANMoveShapes
         Catch
             ' Exceptions are reported as a geoprocessing error and not rethrown.
             message.AddError(2, LocalizeStrings.LORBEVANBuffer_Msg3 & Err.Description)
+            If bDialogShown = True Then DialogHelper.ShowProcessMessage(LocalizeStrings.MSG_5, "", False)
         End Try
     End Sub
 
