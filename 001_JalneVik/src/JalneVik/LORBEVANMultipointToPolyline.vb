@@ -256,6 +256,7 @@ Public Class LORBEVANMultipointToPolyline
                     gpUtils.Delete(gpInput)
                 Else
                     message.AddError(2, pOutput + "exists already and overwrite output is not set.")
+                    Exit Sub
                 End If
             End If
             ' Both licence checks exit without adding a geoprocessing message, so the run ends
