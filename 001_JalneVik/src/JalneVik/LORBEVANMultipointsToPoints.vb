@@ -374,6 +374,7 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
                     pLORBEVANUtils.Delete(pvalx)
                 Else
                     message.AddError(2, strOutFC & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
 
             End If
