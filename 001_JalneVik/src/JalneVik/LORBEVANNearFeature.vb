@@ -339,8 +339,8 @@ Public Class LORBEVANNearFeature
         Dim masterFeatures As IFeatureClass = Nothing
         Try
 
-            ' From here on, paramInfo holds the run's values instead of the parameter definitions.
-            paramInfo = paramvalues
+            ' Here a local paramInfo holds the run's values; the field keeps the parameter definitions.
+            Dim paramInfo As IArray = paramvalues
             Dim inputParam As IGPParameter = paramInfo.Element(0)
             gpVal = inputParam.Value
             ' In a model the value may be a variable, so it is unpacked to reach the actual layer
@@ -359,13 +359,14 @@ Public Class LORBEVANNearFeature
             Dim outputName As String = gpVal.GetAsText()
             Dim geoProcessSets As IGeoProcessorSettings = envMgr
             ' With overwrite on, an existing output is deleted with a warning. With it off, an
-            ' error message is added.
+            ' error message is added and the run stops.
             If gpUtil.Exists(gpVal) Then
                 If geoProcessSets.OverwriteOutput Then
                     message.AddWarning(outputName & ResourceLoader.GetString(153542))
                     gpUtil.Delete(gpVal)
                 Else
                     message.AddError(2, outputName & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
