@@ -398,6 +398,7 @@ Namespace JalneVik
 
                     Else
                         message.AddError(2, outName & ResourceLoader.GetString(153605))
+                        Exit Sub
                     End If
                 End If
 
