@@ -302,6 +302,7 @@ Public Class LORBEVANPartitionPolygons
                     m_gpUtilities.Delete(m_GPValue)
                 Else
                     message.AddError(2, outputFC & ResourceLoader.GetString(153605))
+                    Return
                 End If
             End If
 
