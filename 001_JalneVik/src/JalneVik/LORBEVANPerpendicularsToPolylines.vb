@@ -7,8 +7,8 @@ Imports ESRI.ArcGIS.Geometry
 Namespace JalneVik
 ''' <summary>
 ''' Geoprocessing tool that draws perpendicular lines from point features to polyline features. The
-''' gpValue and parameters fields are shared between Validate and Execute, so each method overwrites
-''' them before reading.
+''' gpValue field is shared between Validate and Execute, so each method overwrites it before
+''' reading. The parameters field holds only the definitions built in Validate.
 ''' </summary>
 Public Class LORBEVANPerpendicularsToPolylines
     Implements IGPFunction
@@ -379,8 +379,7 @@ Public Class LORBEVANPerpendicularsToPolylines
         Dim secondClass As IFeatureClass = Nothing
 
         Try
-            parameters = paramvalues
-            parameter = parameters.Element(0)
+            parameter = paramvalues.Element(0)
             gpValue = parameter.Value
 
             ' Values can arrive as variables, for example from a model, and are unpacked before
@@ -418,6 +417,7 @@ Public Class LORBEVANPerpendicularsToPolylines
                     gpUtilities.Delete(gpValue)
                 Else
                     message.AddError(2, outputPath & ResourceLoader.GetString(153605))
+                    Return
                 End If
             End If
 
