@@ -254,8 +254,7 @@ Namespace JalneVik
 
             Try
                 NativeMethods.CheckIsLicensedForValidate()
-                ' The parameter definitions are built once and kept for later calls. Execute also
-                ' assigns this field.
+                ' The parameter definitions are built once and kept for later calls.
                 If (m_pInputParam Is Nothing) Then
                     m_pInputParam = Me.ParameterInfo
                 End If
@@ -492,18 +491,18 @@ Namespace JalneVik
             pSpatialReference = Nothing
             Try
 
-                m_pInputParam = paramvalues
+                Dim pInputValues As IArray = paramvalues
 
                 ' Values are read by index in the same order as ParameterInfo. Each may arrive
                 ' wrapped as an IGPVariable, which must be unpacked before decoding.
-                pToParam = m_pInputParam.Element(0)
+                pToParam = pInputValues.Element(0)
                 m_gpValue = pToParam.Value
                 If TypeOf (m_gpValue) Is IGPVariable Then
                     m_gpValue = m_GPUtils.UnpackGPValue(m_gpValue)
                 End If
                 m_GPUtils.DecodeFeatureLayer(m_gpValue, FeatureClass, Nothing)
 
-                pToParam = m_pInputParam.Element(1)
+                pToParam = pInputValues.Element(1)
 
                 m_gpValue = pToParam.Value
 
@@ -512,7 +511,7 @@ Namespace JalneVik
                 End If
                 m_GPUtils.DecodeFeatureLayer(m_gpValue, boundaryLayer, Nothing)
 
-                pToParam = m_pInputParam.Element(2)
+                pToParam = pInputValues.Element(2)
                 m_gpValue = pToParam.Value
 
                 If TypeOf (m_gpValue) Is IGPVariable Then
@@ -532,11 +531,12 @@ Namespace JalneVik
                         m_GPUtils.Delete(m_gpValue)
                     Else
                         message.AddError(2, OutputFC + ResourceLoader.GetString(153605))
+                        Return
                     End If
 
                 End If
 
-                pToParam = m_pInputParam.Element(3)
+                pToParam = pInputValues.Element(3)
                 m_gpValue = pToParam.Value
                 If TypeOf (m_gpValue) Is IGPVariable Then
                     m_gpValue = m_GPUtils.UnpackGPValue(m_gpValue) 'Unpacks the value of an IGPVariable object based on the data type
