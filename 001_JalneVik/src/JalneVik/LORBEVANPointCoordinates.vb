@@ -243,6 +243,7 @@ Namespace JalneVik
               If Not theResultSet Is Nothing Then
                 Dim pTbl As IDETable = m_gpUtilities.DecodeDETable(theResultSet)
                 Dim sParam As String = m_resultSet.GetAsText ' Method
+                If Len(sParam) = 0 Then sParam = ResourceLoader.GetString(8011)
                 Dim pFields As IFieldsEdit = pTbl.Fields
                 If sParam = ResourceLoader.GetString(8011) Then
                   ' A result of -1 means the field is absent. Existing fields are left alone, so
