@@ -364,6 +364,7 @@ Public Class LORBEVANPointGridExtents
                     gpUtil.Delete(m_value)
                 Else
                     message.AddError(2, fcName & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
