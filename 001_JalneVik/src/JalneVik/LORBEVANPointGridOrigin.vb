@@ -368,6 +368,7 @@ Public Class LORBEVANPointGridOrigin
                     gputilities.Delete(outputFC)
                 Else
                     message.AddError(2, outputFCName & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
