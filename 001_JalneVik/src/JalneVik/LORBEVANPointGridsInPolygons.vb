@@ -358,6 +358,7 @@ fine:
                     pGPUtilities2.Delete(pDTValue)
                 Else
                     message.AddError(2, strLayFolder & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
