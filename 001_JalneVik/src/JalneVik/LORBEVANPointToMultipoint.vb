@@ -383,11 +383,9 @@ Public Class LORBEVANPointToMultipoint
         Dim inputFeatsFC As IFeatureClass = Nothing
         Dim text As String = String.Empty
         Try
-            ' After this line, Validate sees a non-empty m_parameterInfo and reuses this array
-            ' instead of building a new template.
-            m_parameterInfo = paramvalues
-
-            Dim input0 As IGPParameter = m_parameterInfo.Element(0)
+            ' The runtime values are read from paramvalues, so the template held in
+            ' m_parameterInfo stays as Validate built it.
+            Dim input0 As IGPParameter = paramvalues.Element(0)
             in_value = input0.Value
             Dim queryFilter As IQueryFilter
             Dim outputFC As String
@@ -400,7 +398,7 @@ Public Class LORBEVANPointToMultipoint
             queryFilter = Nothing
             gpUtilities.DecodeFeatureLayer(in_value, inputFeatsFC, queryFilter)
 
-            input0 = m_parameterInfo.Element(1)
+            input0 = paramvalues.Element(1)
             in_value = input0.Value
             If TypeOf in_value Is IGPVariable Then
                 in_value = gpUtilities.UnpackGPValue(in_value)
@@ -409,24 +407,25 @@ Public Class LORBEVANPointToMultipoint
 
             Dim pBEditor As IGeoProcessorSettings = envMgr
             ' An existing output is deleted with a warning only when the environment allows
-            ' overwriting. Otherwise an error is added, but execution carries on.
+            ' overwriting. Otherwise an error is added and the run stops.
             If gpUtilities.Exists(in_value) Then
                 If pBEditor.OverwriteOutput = True Then
                     message.AddWarning(outputFC & ResourceLoader.GetString(153542))
                     gpUtilities.Delete(in_value)
                 Else
                     message.AddError(2, outputFC & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
-            input0 = m_parameterInfo.Element(2)
+            input0 = paramvalues.Element(2)
             in_value = input0.Value
             If TypeOf in_value Is IGPVariable Then
                 in_value = gpUtilities.UnpackGPValue(in_value)
             End If
             text = in_value.GetAsText()
 
-            input0 = m_parameterInfo.Element(3)
+            input0 = paramvalues.Element(3)
             in_value = input0.Value
             If TypeOf in_value Is IGPVariable Then
                 in_value = gpUtilities.UnpackGPValue(in_value)
@@ -443,7 +442,7 @@ Public Class LORBEVANPointToMultipoint
                 End If
             End If
 
-            input0 = m_parameterInfo.Element(4)
+            input0 = paramvalues.Element(4)
             in_value = input0.Value
             If TypeOf in_value Is IGPVariable Then
                 in_value = gpUtilities.UnpackGPValue(in_value)
@@ -457,14 +456,14 @@ Public Class LORBEVANPointToMultipoint
                 End If
             End If
 
-            input0 = m_parameterInfo.Element(5)
+            input0 = paramvalues.Element(5)
             in_value = input0.Value
             If TypeOf in_value Is IGPVariable Then
                 in_value = gpUtilities.UnpackGPValue(in_value)
             End If
             Dim ZFN As String = in_value.GetAsText()
 
-            input0 = m_parameterInfo.Element(6)
+            input0 = paramvalues.Element(6)
             in_value = input0.Value
             If TypeOf in_value Is IGPVariable Then
                 in_value = gpUtilities.UnpackGPValue(in_value)
