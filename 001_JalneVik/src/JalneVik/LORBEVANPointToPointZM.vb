@@ -256,7 +256,7 @@ Public Class LORBEVANPointToPointZM
                             End If
 
                             ''Field
-                            NewFieldParam = dua.Element(2)
+                            NewFieldParam = paramvalues.Element(2)
                             gpValue = dub.UnpackGPValue(NewFieldParam)
                             FieldName = gpValue.GetAsText()
                             ' A name that is not in the field set gives -1, which leaves Z support
@@ -264,7 +264,7 @@ Public Class LORBEVANPointToPointZM
                             Dim pos As Integer = inFieldsEdit.FindField(FieldName)
 
                             'Field
-                            NewFieldParam = dua.Element(3)
+                            NewFieldParam = paramvalues.Element(3)
                             gpValue = dub.UnpackGPValue(NewFieldParam)
                             Dim FieldNameConnector As String = gpValue.GetAsText()
                             Dim posConnector As Integer = inFieldsEdit.FindField(FieldNameConnector)
@@ -355,6 +355,7 @@ Public Class LORBEVANPointToPointZM
                     dub.Delete(dtz)
                 Else
                     message.AddError(2, ePath & App.ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
