@@ -504,6 +504,7 @@ ExitSub:
                     Call m_pUtilities.Delete(pValue)
                 Else
                     message.AddError(2, strOutputToleranceFC + " FC already exists - cannot overwrite")
+                    Exit Sub
                 End If
             End If
 
