@@ -477,6 +477,7 @@ Namespace JalneVik
                     Else
 
                         message.AddError(2, OutPointFCName + " exists already, cannot overwrite it!")
+                        Return
 
 
                     End If
