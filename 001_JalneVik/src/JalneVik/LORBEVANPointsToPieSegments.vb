@@ -412,6 +412,7 @@ Public Class LORBEVANPointsToPieSegments
     End Function
     Public Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim lInputFC As IFeatureClass = Nothing
+        Dim lProgressOpen As Boolean = False
 
         Try
 
@@ -441,6 +442,7 @@ Public Class LORBEVANPointsToPieSegments
                     Call m_GPUtilities.Delete(m_DataPrepare)
                 Else
                     message.AddError(2, lOutputFC_Name + " already exists.")
+                    Exit Sub
                 End If
             End If
 
@@ -503,6 +505,7 @@ Public Class LORBEVANPointsToPieSegments
             ' From here on, every exit path must close this dialog. The failure path shows Failed
             ' before Close, and the success path shows Completed before Close.
             DialogHelper.ShowProgress(ProgDlg_Open, lProcessMessageString, True)
+            lProgressOpen = True
 
             ' A Nothing result is the builder's failure signal. It is reported as an error, and no
             ' exception is expected for that case.
@@ -520,6 +523,10 @@ Public Class LORBEVANPointsToPieSegments
 
             ' Exceptions are turned into an error message and are not rethrown to the caller.
             message.AddError(2, GPPointsToPieSegmentsExecute + Err.Description)
+            If lProgressOpen Then
+                DialogHelper.ShowProgress(ProgDlg_Failed, DisplayName, True)
+                DialogHelper.ShowProgress(ProgDlg_Close, "", False)
+            End If
         End Try
 
 
