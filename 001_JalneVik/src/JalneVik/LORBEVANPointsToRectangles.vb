@@ -464,7 +464,12 @@ Public Class LORBEVANPointsToRectangles
 
             ' Each of the three fields is passed with 0 and True. The mapped unit string goes
             ' last.
-            pOutFeatureClass = App.OutputBuilder.CreateRectanglesFromPoints(pInputFeatureClass, strMeasureUnit, 0, True, strImpfield1, 0, True, strPointsSelected, 0, True, pFeatureClassName, strUnit)
+            Try
+                pOutFeatureClass = App.OutputBuilder.CreateRectanglesFromPoints(pInputFeatureClass, strMeasureUnit, 0, True, strImpfield1, 0, True, strPointsSelected, 0, True, pFeatureClassName, strUnit)
+            Catch
+                App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), "", False)
+                Throw
+            End Try
             ' A Nothing result is the builder's failure signal. It is reported as an error naming
             ' the tool.
             If pOutFeatureClass Is Nothing Then
