@@ -409,13 +409,14 @@ Namespace JalneVik
                 Dim pGeoSettings As IGeoProcessorSettings
                 pGeoSettings = envMgr
 
-                ' An existing output is deleted only when the environment allows overwriting.
-                ' Otherwise the tool stops with an error and writes nothing.
+                ' An existing output is deleted only when the environment allows overwriting, and
+                ' only after the checks below have passed. Otherwise the tool stops with an error
+                ' and writes nothing.
+                Dim pOutVal As IGPValue = Nothing
                 If (psGeoProcComUitlies.Exists(pGPVal)) Then
 
                     If (pGeoSettings.OverwriteOutput = True) Then
-                        message.AddWarning(outfc & " existed and will be deleted.")
-                        psGeoProcComUitlies.Delete(pGPVal)
+                        pOutVal = pGPVal
                     Else
                         message.AddError(2, outfc & " exists. Cannot overwrite.")
 
@@ -480,12 +481,6 @@ Namespace JalneVik
                     aName = ""
                 End If
 
-                If (aName = "") And (dAngle = 0) Then
-
-                    message.AddError(2, "Either Area field or Distance has to be defined")
-                    Exit Sub
-                End If
-
                 If (dAngle > 0) Then
                     bDouble = False
 
@@ -505,6 +500,12 @@ Namespace JalneVik
 
                 Else
                     dDistance = 0
+                End If
+
+                If (aName = "") And (dDistance = 0) Then
+
+                    message.AddError(2, "Either Area field or Distance has to be defined")
+                    Exit Sub
                 End If
 
                 ' Both checks stop execution with only a message box. Nothing is added to the
@@ -532,6 +533,11 @@ Namespace JalneVik
                 bShow = True
 
                 DialogHelper.SetProgress(pProgressName, pTitle, bShow)
+
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(outfc & " existed and will be deleted.")
+                    psGeoProcComUitlies.Delete(pOutVal)
+                End If
 
                 Dim pFeatureClass As IFeatureClass
                 ' Returns Nothing on failure, and that is the only failure signal checked here.
