@@ -317,6 +317,7 @@ Public Class LORBEVANPolygonAdjacency
                     gpUtils.Delete(gpValue)
                 Else
                     message.AddError(2, outFC & ResourceLoader.GetHelpString(153605))
+                    Exit Sub
                 End If
             End If
 
