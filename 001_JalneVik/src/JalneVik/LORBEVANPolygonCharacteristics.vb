@@ -224,10 +224,11 @@ Public Class LORBEVANPolygonCharacteristics
                             Dim pinValuec As IGPValue = pclone.Clone
                             ' Add field to table
                             Dim outTable As IDETable = gpUtilities3.DecodeDETable(pinValuec)
-                            Dim pOutFields As IFieldsEdit = outTable.Fields()
+                            Dim pOutFields As IFieldsEdit = Nothing
 
                             ' Add field to table
                             If Not outTable Is Nothing Then
+                                pOutFields = outTable.Fields()
                                 Dim errnoa As Long
                                 Dim pOutField As IFieldEdit
                                 errnoa = pOutFields.FindField(ResourceLoader.GetString(82458))
