@@ -68,4 +68,19 @@ Public Class CoreApiTests
         Assert.DoesNotContain(ResourceLoader.GetMessage(54021), sLog)
     End Sub
 
+    <Fact>
+    Public Sub StationLinesOfAnUnknownModeFallBackToAFixedLengthThatMustBePositive()
+        Dim pInFC = InputClass("streams", ShapeType.PolyLine, "LINESTRING(0 0, 10 0)")
+        Dim sOut = Path.Combine(m_Folder, "stations.shp")
+        Dim pOutFC As IFeatureClass = Nothing
+
+        Dim sLog = LogOf(Sub() pOutFC = New JalneVik.CYVOVOCore().CreateStationLines(pInFC, sOut, 5, ResourceLoader.GetString(55820), "Along"))
+
+        Assert.Null(pOutFC)
+        Assert.False(File.Exists(sOut))
+        Assert.Contains(ResourceLoader.GetString(56061), sLog)
+        Assert.Contains("Invalid Offset Length", sLog)
+        Assert.DoesNotContain(ResourceLoader.GetString(54021), sLog)
+    End Sub
+
 End Class
