@@ -96,8 +96,10 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
-            ' Any exception, including one raised by CheckForLicense, ends here as Nothing, and
-            ' the closing 54127/54021 and 54036 log entries are not written.
+            ' Any exception, including one raised by CheckForLicense, ends here as Nothing, after
+            ' the 54021 entry with its message and the closing 54036 entry are written.
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54021) & ex.Message, ResourceLoader.sFunName(10360), True)
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54036), "", False)
             Return Nothing
         End Try
 
@@ -164,6 +166,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54021) & ex.Message, ResourceLoader.sFunName(10034), True)
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54036), "", False)
             Return Nothing
         End Try
 
@@ -254,6 +258,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54021) & ex.Message, ResourceLoader.sFunName(23054), True)
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -348,6 +354,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54021) & ex.Message, ResourceLoader.sFunName(36007), True)
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54036), "", False)
             Return Nothing
         End Try
 
@@ -434,6 +442,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54021) & ex.Message, ResourceLoader.sFunName(19590), True)
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54036), "", False)
             Return Nothing
         End Try
 
@@ -507,6 +517,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54021) & ex.Message, ResourceLoader.sFunName(46870), True)
+            DialogHelper.WriteToErrorLogS(ResourceLoader.sFunName(54036), "", False)
             Return Nothing
         End Try
 
