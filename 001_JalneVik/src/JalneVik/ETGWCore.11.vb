@@ -79,8 +79,10 @@ Partial Public Class ETGWCore
             Return bResult
 
         Catch ex As Exception
-            ' An exception from any step, including the dialogs, returns False and shows no
-            ' message.
+            ' An exception from any step, including the dialogs, returns False after the failure
+            ' message with its text and the closing message 54036.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(62312), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return False
         End Try
 
