@@ -132,6 +132,7 @@ Public NotInheritable Class ETGWRegister
                 End If
                 ' ShowDialog blocks until the activation form closes.
                 FrmActivate.ShowDialog()
+                FrmActivate.Dispose()
             End If
 
         Catch
