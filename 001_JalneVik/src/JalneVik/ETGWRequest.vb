@@ -118,6 +118,7 @@ Public NotInheritable Class ETGWRequest
 				frm.StartPosition = FormStartPosition.Manual
 
 				frm.ShowDialog()
+				frm.Dispose()
 			Else
 				Dim FormRequestActivator As New MailSaveForm
 
@@ -134,6 +135,7 @@ Public NotInheritable Class ETGWRequest
 					FormRequestActivator.Top = jj
 				End If
 				FormRequestActivator.ShowDialog()
+				FormRequestActivator.Dispose()
 			End If
 		Catch
 
