@@ -107,6 +107,7 @@ Public NotInheritable Class ETGWSettings
 		End If
 		' ShowDialog keeps this click modal until the settings form closes.
 		Call FormNewShub.ShowDialog()
+		FormNewShub.Dispose()
 
 	End Sub
 
