@@ -87,6 +87,7 @@ Public NotInheritable Class ETGWViewlog
             End If
             ' ShowDialog blocks until the log viewer closes, so OnClick returns only afterwards.
             logViewer.ShowDialog()
+            logViewer.Dispose()
         End If
 
     End Sub
