@@ -37,6 +37,7 @@ Public Class frmETGWCommand
         Dim frmETGWMain As New WizardForm
         If Not frmETGWMain Is Nothing And Not frmETGWMain.Disposing Then
             frmETGWMain.ShowDialog()
+            frmETGWMain.Dispose()
         End If
     End Sub
 
@@ -54,6 +55,7 @@ Public Class frmETGWCommand
                 Dim frmETGWMain As New WizardForm
                 If Not frmETGWMain Is Nothing And Not frmETGWMain.Disposing Then
                     frmETGWMain.ShowDialog()
+                    frmETGWMain.Dispose()
                 End If
             End If
         Catch ex As Exception
