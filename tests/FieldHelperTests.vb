@@ -140,6 +140,30 @@ Public Class FieldHelperTests
         Assert.True(Validated(New JalneVik.LORBEVANPointsToRegularPolygons, Out("rp_in"), Out("rp_in"), "4", "Apex").GetMessage(1).IsError)
     End Sub
 
+    ''' <summary>
+    ''' The tool's Execute with overwriting on: a distance alone (no rotation, no area field) passes its
+    ''' check; with neither, the run stops and the output already there is not deleted.
+    ''' </summary>
+    <Fact>
+    Public Sub PointsToRegularPolygonsTakesADistanceAloneAndKeepsTheOldOutputWhenItStops()
+        MakeClass(Out("rx_in"), Pt, "AREA:D", False, Row({1, 1}, 4.0))
+        MakeClass(Out("rx_old"), Pg, "ID:I", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, 1))
+        Dim run = Function(sOut As String, sDistance As String) As IGPMessages
+                      Dim tool As IGPFunction = New JalneVik.LORBEVANPointsToRegularPolygons
+                      Dim params As IArray = tool.ParameterInfo
+                      Dim texts = {Out("rx_in"), sOut, "4", "Apex", "", "", sDistance}
+                      For i As Integer = 0 To texts.Length - 1
+                          CType(params.Element(i), IGPParameter).Value.SetAsText(texts(i))
+                      Next
+                      Dim messages As New GPMessages
+                      tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, New GPEnvironmentManager With {.OverwriteOutput = True}, messages)
+                      Return messages
+                  End Function
+        Assert.True(NoError(run(Out("rx_new"), "5")))
+        Assert.False(NoError(run(Out("rx_old"), "")))
+        Assert.True(File.Exists(Out("rx_old")))
+    End Sub
+
     <Fact>
     Public Sub TransferAttributesValidateTakesAFieldRow()
         MakeClass(Out("ta_in"), Pg, "ID:I", False, Row({0, 0, 0, 2, 2, 2, 0, 0}, 1))
