@@ -56,4 +56,23 @@ Public Class ToolsIZTests
         Assert.NotEqual(-1, output.Fields.FindField(App.ResourceLoader.GetString("LORBEVANTool_ORIG_FID")))
     End Sub
 
+    ''' <summary>
+    ''' The move tool's Execute with overwriting on and an offset missing: the run stops with its error and
+    ''' the output already there is not deleted.
+    ''' </summary>
+    <Fact>
+    Public Sub MoveShapesWithAnOffsetMissingKeepsTheExistingOutput()
+        Dim input = IO.Path.Combine(_dir, "lots.shp"), existing = IO.Path.Combine(_dir, "moved.shp")
+        MakeClass(input, Pg, "ID:I", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, 1))
+        MakeClass(existing, Pg, "ID:I", False, Row({5, 5, 5, 6, 6, 6, 5, 5}, 1))
+        Dim tool As IGPFunction = New JalneVik.LORBEVANMoveShapes()
+        Dim params = Parameters(tool, input, existing, "10")
+        Dim messages As New GPMessages
+
+        tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, New GPEnvironmentManager With {.OverwriteOutput = True}, messages)
+
+        Assert.True(Enumerable.Range(0, messages.Count).Any(Function(i) messages.GetMessage(i).IsError))
+        Assert.True(IO.File.Exists(existing))
+    End Sub
+
 End Class
