@@ -83,6 +83,30 @@ Public Class GeoprocessingTests
         Assert.True(IO.File.Exists(polygons))
     End Sub
 
+    ''' <summary>The length of the run log, 0 while there is none.</summary>
+    Private Shared Function LogLength() As Long
+        Return If(IO.File.Exists(App.DialogHelper.LogPath), New IO.FileInfo(App.DialogHelper.LogPath).Length, 0)
+    End Function
+
+    <Fact>
+    Public Sub ExecuteStopsAtAnExistingOutputWhenOverwriteIsOff()
+        Dim tool = GetTool("Clip")
+        Dim polygons = MakeShapefile("polygons", esriGeometryType.esriGeometryPolygon)
+        Dim output = MakeShapefile("out", esriGeometryType.esriGeometryPolygon)
+        Dim params = Parameters(tool, polygons, polygons, output, "10")
+        Dim messages As IGPMessages = New GPMessages
+        Dim lLog As Long = LogLength()
+
+        tool.Execute(params, Nothing, New GPEnvironmentManager, messages)
+
+        Assert.Equal(1, messages.Count)
+        Assert.True(messages.GetMessage(0).IsError)
+        Assert.True(IO.File.Exists(output))
+        ' The run ends at that error: it goes on to none of the steps that build the output, so it
+        ' writes nothing more to the run log.
+        Assert.Equal(lLog, LogLength())
+    End Sub
+
     ''' <summary>
     ''' Every tool the factory lists, as the toolbox opens it: its parameters are there, and validating them
     ''' empty neither throws nor passes a tool that has a required input.
