@@ -127,9 +127,9 @@ Namespace JalneVik
                     nameOverTemp = ""
                 End If
 
-                ' This check does not look at OverlapsCheckBox, so an overlap target marked for
-                ' replacement is checked even when overlaps are off.
-                If fcResultTempFullName.classReplace Then
+                ' This check runs only when overlaps are on, so an overlap target marked for
+                ' replacement is left alone when overlaps are off.
+                If flagOver = True AndAlso fcResultTempFullName.classReplace Then
                     If Not App.AppContext.CanReplaceClass(fcResultTempFullName.locationPath, fcResultTempFullName.baseName, fcResultTempFullName.locationCategory) Then
                         MainWizard.labDescription.Text = App.ResourceLoader.GetString(203465) & fcResultTempFullName.fullName & App.ResourceLoader.GetString(203500)
                         MainWizard.labDescription.ForeColor = Color.Red
