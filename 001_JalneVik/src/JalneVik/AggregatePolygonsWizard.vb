@@ -166,6 +166,7 @@ Public Class AggregatePolygonsWizard
             dlgConsole.Top = Me.Top - 20
             dlgConsole.Owner = Me.Owner
             dlgConsole.ShowDialog()
+            dlgConsole.Dispose()
 
             Me.Close()
             Me.Finalize()
@@ -218,6 +219,7 @@ Public Class AggregatePolygonsWizard
         dlgConsole.Top = Me.Top
         dlgConsole.Owner = Me.Owner
         dlgConsole.ShowDialog()
+        dlgConsole.Dispose()
 
         Me.Close()
         ' The COM references to the document and map are released only after the modal result
