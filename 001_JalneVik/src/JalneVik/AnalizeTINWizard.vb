@@ -133,6 +133,7 @@ Public Class AnalizeTINWizard
                 resultForm.Owner = Me.Owner
                 Dim dlgResult As System.Windows.Forms.DialogResult
                 dlgResult = resultForm.ShowDialog
+                resultForm.Dispose()
                 Me.Close()
                 Finalize()
                 Exit Sub
@@ -199,6 +200,7 @@ Public Class AnalizeTINWizard
                 resultForm.Owner = Me.Owner
                 Dim dlgResult As System.Windows.Forms.DialogResult
                 dlgResult = resultForm.ShowDialog()
+                resultForm.Dispose()
                 Me.Close()
                 Finalize()
             End If
