@@ -139,6 +139,7 @@ Public Class BuildPolygonZTINWizard
                 cOutXML.Top = Me.Top - 20
                 cOutXML.Owner = Me.Owner
                 cOutXML.ShowDialog()
+                cOutXML.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
@@ -191,6 +192,7 @@ Public Class BuildPolygonZTINWizard
             cOutXML.Top = Me.Top
             cOutXML.Owner = Me.Owner
             Dim dr As DialogResult = cOutXML.ShowDialog
+            cOutXML.Dispose()
 
             Me.Close()
             Me.Finalize()
