@@ -158,6 +158,7 @@ Public Class BuildThiessenWizard
                 oFrm.Owner = Me.Owner
 
                 oFrm.ShowDialog()
+                oFrm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -228,6 +229,7 @@ Public Class BuildThiessenWizard
 
             Dim showDialogResult2 As DialogResult
             showDialogResult2 = oFrm.ShowDialog()
+            oFrm.Dispose()
 
             Me.Close()
             Me.Finalize()
