@@ -143,6 +143,7 @@ Public Class CleanDangleWizard
                 f.Top = Me.Top - 20
                 f.Owner = Me.Owner
                 Dim res As DialogResult = f.ShowDialog()
+                f.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
@@ -188,6 +189,7 @@ Public Class CleanDangleWizard
             f.Top = Me.Top
             f.Owner = Me.Owner
             Dim ress As DialogResult = f.ShowDialog()
+            f.Dispose()
 
             Me.Close()
             Me.Finalize()
