@@ -116,6 +116,7 @@ Public Class CleanGapsWizard
                 myWiz.Top = Me.Top - 20
                 myWiz.Owner = Me.Owner
                 myWiz.ShowDialog()
+                myWiz.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -163,6 +164,7 @@ Public Class CleanGapsWizard
             myWiz.Top = Me.Top
             myWiz.Owner = Me.Owner
             Dim myRes As DialogResult = myWiz.ShowDialog
+            myWiz.Dispose()
             Me.Close()
             Me.Finalize()
 
