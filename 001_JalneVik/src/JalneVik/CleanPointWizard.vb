@@ -159,6 +159,7 @@ Namespace JalneVik
                     formFinish.Top = Me.Top - 20
                     formFinish.Owner = Me.Owner
                     formFinish.ShowDialog()
+                    formFinish.Dispose()
 
                     Me.Close()
                     Me.Finalize()
@@ -243,6 +244,7 @@ Namespace JalneVik
                 formFinish.Top = Me.Top
                 formFinish.Owner = Me.Owner
                 formFinish.ShowDialog()
+                formFinish.Dispose()
                 Me.Close()
                 Me.Finalize()
 
