@@ -240,6 +240,7 @@ Public Class CleanPseudoWizard
                 frm.Owner = Owner
 
                 Dim frmRslt As DialogResult = frm.ShowDialog()
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -298,6 +299,7 @@ Public Class CleanPseudoWizard
             frm.Owner = Owner
 
             Dim frmDlgRslt As DialogResult = frm.ShowDialog()
+            frm.Dispose()
             Me.Close()
             Me.Finalize()
 
