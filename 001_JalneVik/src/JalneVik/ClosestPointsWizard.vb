@@ -154,6 +154,7 @@ Public Class ClosestPointsWizard
                 Diag1.Top = Me.Top - 20
                 Diag1.Owner = Me.Owner
                 Result = Diag1.ShowDialog()
+                Diag1.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -216,6 +217,7 @@ Public Class ClosestPointsWizard
             Diag1.Top = Me.Top
             Diag1.Owner = Me.Owner
             Result = Diag1.ShowDialog()
+            Diag1.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
