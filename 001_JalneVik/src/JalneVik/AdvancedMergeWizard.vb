@@ -140,6 +140,7 @@ Public Class AdvancedMergeWizard
             If Not App.KeyTable.IsAllowed(App.KeyTable.CheckCount(100, pFeatCls1.FeatureCount(Nothing))) Or Not App.KeyTable.IsAllowed(App.KeyTable.CheckCount(100, pFeatCls2.FeatureCount(Nothing))) Then
                 Call App.NativeMethods.ShowLimitMessage(sMsgs)
                 Call App.DialogHelper.AddMessageEn(App.ResourceLoader.GetString(54127), sMsgs, True)
+                Call App.DialogHelper.AddMessageEn(App.ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
