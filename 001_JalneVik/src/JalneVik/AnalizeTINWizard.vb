@@ -150,6 +150,7 @@ Public Class AnalizeTINWizard
                     flagValue = True
                     If App.DialogHelper.xo(statusKey, wizardName, flagValue) Then
                     End If
+                    App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
 
                     Me.Close()
                     Finalize()
