@@ -180,6 +180,7 @@ Public Class BufferPolylinesWizard
             bo = True
             Dim done As Boolean
             done = DialogHelper.SetText(fl, callerName, bo)
+            DialogHelper.SetText("OptVar", "", False)
             checkForShp.Dispose()
             Me.Close()
             Me.Finalize()
