@@ -155,6 +155,7 @@ Public Class BuildPolygonZTINWizard
 
                 sMessage = ResourceLoader.LocaliseString(54127)
                 Call DialogHelper.ProgressorDialog(sMessage, sHead, True)
+                Call DialogHelper.ProgressorDialog(ResourceLoader.LocaliseString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Return
