@@ -213,6 +213,7 @@ Public Class BuildPolygonsWizard
             Dim ntStrRecom As Boolean
             ntStrRecom = NativeMethods.WriteUndoBuffer(cStrName)
             DialogHelper.AddToLogMessage(copFrm.AddLogMsg11, cStrName, True)
+            DialogHelper.AddToLogMessage("", "", False)
             newFrm.Dispose()
             Me.Close()
             Me.Finalize()
