@@ -175,6 +175,7 @@ Public Class BuildThiessenWizard
                 caller = "pmxdoc.FocusMap.ClearSelection"
                 sendMsg = True
                 isValid = App.DialogHelper.ValidateWriteAccess(caller, formCaption, sendMsg)
+                App.DialogHelper.ValidateWriteAccess(App.ResourceLoader.GetString(54036), "", False)
 
                 Me.Close()
                 Me.Finalize()
