@@ -146,6 +146,7 @@ Public Class CleanContoursWizard
                 bLicensed = App.NativeMethods.ShowFeatureLimit(sMsgTitle)
                 sMessage = App.ResourceLoader.GetString(54127)
                 bAnswer = App.DialogHelper.ShowProgress(sMessage, sMsgTitle, True)
+                App.DialogHelper.ShowProgress(App.ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
