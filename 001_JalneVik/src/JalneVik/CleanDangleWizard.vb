@@ -155,6 +155,7 @@ Public Class CleanDangleWizard
                 ' Over the feature limit, the wizard closes without creating any output.
                 Dim bShown As Boolean = App.NativeMethods.ShowFeatureLimitMessage(sWizardName)
                 App.DialogHelper.WriteLogEntry(App.ResourceLoader.GetString(54127), sWizardName, True)
+                App.DialogHelper.WriteLogEntry(App.ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Return
