@@ -128,6 +128,7 @@ Public Class CleanGapsWizard
             If Not KeyTable.isWithinLimit(KeyTable.getFeatureLimit(100, pFClass.FeatureCount(Nothing))) Then
                 Dim bRes As Boolean = NativeMethods.showLimitMessage(myWizText)
                 DialogHelper.setDisplayMessage(ResourceLoader.GetString(54127), myWizText, True)
+                DialogHelper.setDisplayMessage(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
