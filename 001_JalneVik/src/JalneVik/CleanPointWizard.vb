@@ -178,6 +178,7 @@ Namespace JalneVik
                     partScreen = App.ResourceLoader.GetString(54127)
                     showInfoMode = True
                     stepOK = App.DialogHelper.ShowStatus(partScreen, toolName, showInfoMode)
+                    App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), "", False)
 
                     Me.Close()
                     Me.Finalize()
