@@ -216,6 +216,7 @@ Public Class CleanPolygonWizard
             If Not KeyTable.IsWithinLimit(KeyTable.ComputeLimit(100, pFC.FeatureCount(Nothing))) Then
                 blnLimitShown = NativeMethods.ShowLimitNotice(myForm)
                 DialogHelper.WriteLogfile(ResourceLoader.GetString(54127), myForm, True)
+                DialogHelper.WriteLogfile(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Try
