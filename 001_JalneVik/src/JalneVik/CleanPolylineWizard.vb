@@ -188,6 +188,7 @@ Partial Public Class CleanPolylineWizard
                 CloseForm = App.NativeMethods.ShowLimitMessage(sWzName)
                 msgTitle = App.ResourceLoader.GetString(54127)
                 Response = App.DialogHelper.WriteLog(msgTitle, sWzName, True)
+                App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Return
