@@ -259,6 +259,7 @@ Public Class CleanPseudoWizard
                 pNoDeleteError = NativeMethods.ht(pTitle)
                 pMess = ResourceLoader.ane(54127)
                 DialogHelper.xo(pMess, pTitle, True)
+                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
