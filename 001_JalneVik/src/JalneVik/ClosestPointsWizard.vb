@@ -177,6 +177,7 @@ Public Class ClosestPointsWizard
             If Not KeyTable.ET_IsValid(KeyTable.ET_LimitCheck(100, pFClass.FeatureCount(Nothing))) Then
                 bET_IsInEdit = NativeMethods.ET_IsInEdit(aTitel)
                 DialogHelper.ET_FehlerMeldung_ein(ResourceLoader.GetString(54127), aTitel, True)
+                DialogHelper.ET_FehlerMeldung_ein(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
