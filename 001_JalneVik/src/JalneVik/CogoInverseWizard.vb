@@ -190,6 +190,7 @@ Public Class CogoInverseWizard
                 bNObject = NativeMethods.ProgressUpdateCancel(sOLDTITLE)
                 strMsg = DeclarationsIn.InvNotAdded128585
                 DialogHelper.ProgressUpdate(strMsg, sOLDTITLE, True)
+                DialogHelper.ProgressUpdate(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
