@@ -161,6 +161,7 @@ Public Class ConnectPointsWizard
                 ' passed to ShowStatus.
                 bcancel = App.NativeMethods.CloseWindowByTitle(MyTitleConnectPoints)
                 App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54127), MyTitleConnectPoints, True)
+                App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), "", False)
                 FeatCleanLyr.Dispose()
                 Me.Close()
                 Me.Finalize()
