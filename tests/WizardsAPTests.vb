@@ -37,4 +37,122 @@ Public Class WizardsAPTests
         End Using
     End Sub
 
+    ''' <summary>A map as the host hands it over, showing the classes given under their names.</summary>
+    Private Shared Sub ShowInMap(ParamArray ByVal classes As IFeatureClass())
+        Dim app As New AppRef
+        AppContext.MxApplication = app
+        For Each pFC In classes
+            CType(app.Document, IMxDocument).FocusMap.AddLayer(New FeatureLayer With {.Name = pFC.AliasName, .FeatureClass = pFC})
+        Next
+    End Sub
+
+    ''' <summary>The output a browse dialog would fill, set in the wizard's field of that name.</summary>
+    Private Shared Sub SetOutput(ByVal wiz As Form, ByVal sField As String, ByVal sPath As String)
+        Dim info As New AppContext.DatasetNameInfo
+        AppContext.SetDatasetName(sPath, info)
+        wiz.GetType().GetField(sField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
+    End Sub
+
+    ''' <summary>The target's XY tolerance (0.001) is offered, not rounded to 0; a tolerance of 0 turns Finish off on the last page.</summary>
+    <Fact>
+    Public Sub AdvancedMergeOffersTheTargetsToleranceAndFinishesOnlyWithAValidOne()
+        Dim folder As String = JobData.NewFolder("wzam")
+        ShowInMap(JobData.MakeClass(Path.Combine(folder, "a.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(0, 0, 10, 10), "a")),
+                  JobData.MakeClass(Path.Combine(folder, "b.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(5, 5, 15, 15), "b")))
+        Using wiz As New JalneVik.AdvancedMergeWizard
+            wiz.Show()
+            wiz.txtResult.Text = Path.Combine(folder, "merged.shp")
+            wiz.cmbLay.SelectedItem = "a"
+            wiz.Wizard1.cmdNext.PerformClick()
+            wiz._cmbLay2.SelectedItem = "b"
+            Assert.Equal(0.001, CDbl(wiz._txtFuzzy.Text))
+            Assert.True(wiz.Wizard1.cmdFinish.Enabled)
+            wiz._txtFuzzy.Text = "0"
+            Assert.False(wiz.Wizard1.cmdFinish.Enabled)
+        End Using
+    End Sub
+
+    ''' <summary>Picking the line layer on the first page, before any output is chosen, leaves Finish off.</summary>
+    <Fact>
+    Public Sub BuildPolygonsKeepsFinishOffOnTheFirstPage()
+        Dim folder As String = JobData.NewFolder("wzbp")
+        ShowInMap(JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 10.0, 0.0}, "r")))
+        Using wiz As New JalneVik.BuildPolygonsWizard
+            wiz.Show()
+            wiz.cmbLay.SelectedIndex = 0
+            Assert.False(wiz.MainWizard.cmdFinish.Enabled)
+        End Using
+    End Sub
+
+    ''' <summary>A class picked as the overlaps output, then left out by unticking overlaps, is not deleted by Finish.</summary>
+    <Fact>
+    Public Sub CleanPolylineLeavesAnOverlapsClassNoLongerAskedFor()
+        Dim folder As String = JobData.NewFolder("wzcl")
+        ShowInMap(JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 10.0, 0.0}, "r")))
+        JobData.MakeClass(Path.Combine(folder, "over.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 5.0, 10.0, 5.0}, "o"))
+        Using wiz As New JalneVik.CleanPolylineWizard
+            wiz.Show()
+            SetOutput(wiz, "pOutFeatClass1", Path.Combine(folder, "clean.shp"))
+            wiz.txtResult.Text = Path.Combine(folder, "clean.shp")
+            wiz.cmbLay.SelectedIndex = 0
+            wiz.Wizard1.cmdNext.PerformClick()
+            wiz._txtFuzzy.Text = "0.01"
+            wiz.Wizard1.cmdNext.PerformClick()
+            wiz._chkOverlaps.Checked = True
+            SetOutput(wiz, "pOutFeatClass2", Path.Combine(folder, "over.shp"))
+            wiz._txtOverlaps.Text = Path.Combine(folder, "over.shp")
+            wiz._chkOverlaps.Checked = False
+            JobData.WhileModal(Sub(f) f.Close(), Sub() wiz.Wizard1.cmdFinish.PerformClick())
+        End Using
+        Assert.True(File.Exists(Path.Combine(folder, "clean.shp")))
+        Assert.True(File.Exists(Path.Combine(folder, "over.shp")))
+    End Sub
+
+    ''' <summary>As for Clean Polylines: an overlaps class no longer asked for survives Finish.</summary>
+    <Fact>
+    Public Sub CleanPointLeavesAnOverlapsClassNoLongerAskedFor()
+        Dim folder As String = JobData.NewFolder("wzcp")
+        ShowInMap(JobData.MakeClass(Path.Combine(folder, "wells.shp"), JobData.Pt, "NAME:S", False, JobData.Row({1.0, 1.0}, "w"), JobData.Row({1.0, 1.0}, "v")))
+        JobData.MakeClass(Path.Combine(folder, "over.shp"), JobData.Pt, "NAME:S", False, JobData.Row({5.0, 5.0}, "o"))
+        Using wiz As New JalneVik.CleanPointWizard
+            wiz.Show()
+            SetOutput(wiz, "m_outputFeatureClass", Path.Combine(folder, "clean.shp"))
+            wiz.txtResult.Text = Path.Combine(folder, "clean.shp")
+            wiz.LayerComboBox.SelectedIndex = 0
+            wiz.MainWizard.cmdNext.PerformClick()
+            wiz.OverlapsCheckBox.Checked = True
+            SetOutput(wiz, "fcResultTempFullName", Path.Combine(folder, "over.shp"))
+            wiz.OverlapsTextBox.Text = Path.Combine(folder, "over.shp")
+            wiz.OverlapsCheckBox.Checked = False
+            JobData.WhileModal(Sub(f) f.Close(), Sub() wiz.MainWizard.cmdFinish.PerformClick())
+        End Using
+        Assert.True(File.Exists(Path.Combine(folder, "clean.shp")))
+        Assert.True(File.Exists(Path.Combine(folder, "over.shp")))
+    End Sub
+
+    ''' <summary>
+    ''' The layer's default tolerance (0.001) is offered, not rounded to 0: the tolerance page is reached,
+    ''' Finish is on with it, goes off for a tolerance that fails the check and comes on again for a valid one.
+    ''' </summary>
+    <Fact>
+    Public Sub ClipEraseReachesTheTolerancePageAndFinishesOnlyWithAValidTolerance()
+        Dim folder As String = JobData.NewFolder("wzce")
+        ShowInMap(JobData.MakeClass(Path.Combine(folder, "a.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(0, 0, 10, 10), "a")),
+                  JobData.MakeClass(Path.Combine(folder, "b.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(5, 5, 15, 15), "b")))
+        Using wiz As New JalneVik.ClipEraseWizard(JalneVik.msVelriVan4_2)
+            wiz.Show()
+            wiz.txtResult.Text = Path.Combine(folder, "erased.shp")
+            wiz.LayerComboBox.SelectedItem = "a"
+            Assert.True(wiz.MainWizard.cmdNext.Enabled)
+            wiz.MainWizard.cmdNext.PerformClick()
+            wiz.TargetLayerComboBox.SelectedItem = "b"
+            Assert.NotEqual(0.0, CDbl(wiz.FuzzyTextBox.Text))
+            Assert.True(wiz.MainWizard.cmdFinish.Enabled)
+            wiz.FuzzyTextBox.Text = "0"
+            Assert.False(wiz.MainWizard.cmdFinish.Enabled)
+            wiz.FuzzyTextBox.Text = "0.5"
+            Assert.True(wiz.MainWizard.cmdFinish.Enabled)
+        End Using
+    End Sub
+
 End Class
