@@ -965,9 +965,10 @@ Public Class LORBEVANExportToGoogleEarth
     End Sub
 
     Private Function bCreateKml(ByRef pFC As IFeatureClass, ByVal pName As String, ByRef tkml As NativeMethods.LayerSettings, ByVal smooth As Integer) As Boolean
+        Dim filePath As String = String.Empty
+        Dim writer As XmlTextWriter = Nothing
         Try
 
-            Dim filePath As String = String.Empty
             ' The last three characters, upper-cased, choose between KMZ and KML output, so the
             ' test ignores case.
             Dim typeName As String = UCase(Right(pName, 3))
@@ -1024,7 +1025,7 @@ Public Class LORBEVANExportToGoogleEarth
 
             ' The writer creates or replaces the file at outPath; for a KMZ this path is inside
             ' the temporary location.
-            Dim writer As XmlTextWriter = New XmlTextWriter(outPath, System.Text.Encoding.UTF8)
+            writer = New XmlTextWriter(outPath, System.Text.Encoding.UTF8)
             writer.Formatting = System.Xml.Formatting.Indented
             writer.WriteStartDocument()
             'Write the KML
@@ -1121,6 +1122,11 @@ Public Class LORBEVANExportToGoogleEarth
 
         Catch
             Return False
+        Finally
+            If writer IsNot Nothing Then writer.Close()
+            If filePath <> String.Empty AndAlso My.Computer.FileSystem.DirectoryExists(filePath) Then
+                My.Computer.FileSystem.DeleteDirectory(filePath, Microsoft.VisualBasic.FileIO.DeleteDirectoryOption.DeleteAllContents)
+            End If
         End Try
     End Function
 
