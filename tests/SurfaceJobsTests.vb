@@ -142,4 +142,51 @@ Public Class SurfaceJobsTests
         Assert.Equal({"Elm", "Oak"}, names.ToArray())
     End Sub
 
+    ''' <summary>
+    ''' A map that gives its layers for any UID: the feature-layer UID the Google Earth wizard asks
+    ''' with is a hidden text the stand-in's map cannot resolve.
+    ''' </summary>
+    Private Class AnyUidMap
+        Inherits ESRI.ArcGIS.Carto.Map
+        Implements ESRI.ArcGIS.Carto.IMap
+        Public Shadows ReadOnly Property Layers(ByVal uid As UID, ByVal recursive As Boolean) As ESRI.ArcGIS.Carto.IEnumLayer Implements ESRI.ArcGIS.Carto.IMap.Layers
+            Get
+                Return MyBase.Layers(Nothing, recursive)
+            End Get
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' The Google Earth wizard: an export that fails (its layer lost its data) closes its file, and
+    ''' the export run again to the same file writes it.
+    ''' </summary>
+    <Fact>
+    Public Sub GoogleEarthWizardClosesTheFileOfAFailedExport()
+        Dim pGcs As ISpatialReference = New SpatialReferenceEnvironmentClass().CreateGeographicCoordinateSystem(4326)
+        Dim pFC As IFeatureClass = FeatureClassBuilder2.WriteShapes(Out("gw_in"), Pt, pGcs, "NAME:S", {New Object() {FeatureClassBuilder2.NewPoint(10, 50), "Elm"}, New Object() {FeatureClassBuilder2.NewPoint(11, 51), "Oak"}})
+        Dim app As New ESRI.ArcGIS.Framework.AppRef
+        AppContext.MxApplication = app
+        Dim pMap As New AnyUidMap
+        Dim pLayer As New ESRI.ArcGIS.Carto.FeatureLayer With {.Name = "gw_in", .FeatureClass = pFC}
+        pMap.AddLayer(pLayer)
+        CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap = pMap
+        Dim sKml As String = Path.Combine(m_Folder, "gw.kml")
+        Dim export = Sub(bLoseData As Boolean)
+                         Using wiz As New JalneVik.ExportToGoogleWizard
+                             wiz.Show()
+                             wiz.NameBox.Text = "doc" : wiz.DescriptionBox.Text = "desc" : wiz.txtResult.Text = sKml : wiz.PrecisionBox.Text = "6"
+                             wiz.AllOption.Checked = True
+                             wiz.MainWizard.cmdNext.PerformClick()
+                             If bLoseData Then pLayer.FeatureClass = Nothing
+                             wiz.MainWizard.cmdFinish.PerformClick()
+                         End Using
+                         pLayer.FeatureClass = pFC
+                     End Sub
+        JobData.WhileModal(Sub(f) f.Close(), Sub() export(True))
+        ' The failed export closed its file: what it wrote is a whole document, with no placemark.
+        Assert.Equal(0, XDocument.Load(sKml).Descendants().Count(Function(e) e.Name.LocalName = "Placemark"))
+        JobData.WhileModal(Sub(f) f.Close(), Sub() export(False))
+        Assert.Equal(2, XDocument.Load(sKml).Descendants().Count(Function(e) e.Name.LocalName = "Placemark"))
+    End Sub
+
 End Class
