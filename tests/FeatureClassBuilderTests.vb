@@ -128,6 +128,42 @@ Public Class FeatureClassBuilderTests
         Assert.Equal("A,B,C", CStr(regular.Value(regular.Fields.FindField("LINKS"))))
     End Sub
 
+    ''' <summary>
+    ''' The Export Nodes wizard as a user runs it: with only the box captioned for pseudo nodes
+    ''' ticked, the pseudo node alone is exported.
+    ''' </summary>
+    <Fact>
+    Public Sub ExportNodesWizardExportsTheKindOfTheBoxTicked()
+        ' A T: three lines meet at (1, 0); two lines meet end to end at (5, 0).
+        Dim pIn As IFeatureClass = Lines(False, New Object() {"A", 1, 0, 0, 1, 0}, New Object() {"B", 2, 1, 0, 2, 0}, New Object() {"C", 3, 1, 0, 1, 1},
+                                         New Object() {"D", 4, 4, 0, 5, 0}, New Object() {"E", 5, 5, 0, 6, 0})
+        Dim app As New ESRI.ArcGIS.Framework.AppRef
+        AppContext.MxApplication = app
+        CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.AddLayer(New ESRI.ArcGIS.Carto.FeatureLayer With {.Name = "net", .FeatureClass = pIn})
+        Dim info As New AppContext.DatasetNameInfo
+        Assert.True(AppContext.SetDatasetName(OutPath("picked"), info))
+        Dim click = Sub(box As CheckBox) GetType(CheckBox).GetMethod("OnClick", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).Invoke(box, {EventArgs.Empty})
+        JobData.WhileModal(Sub(f) f.Close(),
+                           Sub()
+                               Using wiz As New JalneVik.ExportNodesWizard
+                                   wiz.Show()
+                                   ' The output as the output button's dialog fills it.
+                                   GetType(JalneVik.ExportNodesWizard).GetField("m_outputFC", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
+                                   wiz.txtResult.Text = info.fullName
+                                   wiz.LayerCombo.SelectedItem = "net"
+                                   wiz.MainWizard.cmdNext.PerformClick()
+                                   For Each box In {wiz.AllCheck, wiz.DanglingCheck, wiz.PseudoCheck, wiz.RegularCheck}
+                                       If box.Checked Then click(box)
+                                   Next
+                                   click({wiz.DanglingCheck, wiz.PseudoCheck, wiz.RegularCheck}.Single(Function(b) b.Text.StartsWith("Pseudo")))
+                                   wiz.MainWizard.cmdFinish.PerformClick()
+                               End Using
+                           End Sub)
+        Dim node As IFeature = Shapes(FieldHelper.GetFCFromPath(OutPath("picked"))).Single()
+        Assert.Equal(5.0, CType(node.Shape, IPoint).X)
+        Assert.Equal(2, CInt(node.Value(node.Fields.FindField("DEGREE"))))
+    End Sub
+
     <Fact>
     Public Sub ZCharacteristicsOfA3DLine()
         Dim pIn As IFeatureClass = Lines(True, New Object() {"A", 1, 0, 0, 10, 3, 4, 20, 6, 8, 10})
