@@ -73,4 +73,28 @@ Public Class GeometryTests
         Assert.Equal(11.0, CType(FirstShape(pOut), ICurve).Length, 9)
     End Sub
 
+    ''' <summary>
+    ''' The Densify wizard while the spacing is being typed: a lone decimal separator keeps Finish
+    ''' off without an error, and the finished number turns it on.
+    ''' </summary>
+    <Fact>
+    Public Sub DensifyWizardTakesASpacingBeingTyped()
+        Dim pLine As IPolyline = New Polyline
+        Dim pIn As IFeatureClass = OneShapeClass("typed", "POLYLINE", pLine, {0, 0, 9, 0})
+        Dim app As New ESRI.ArcGIS.Framework.AppRef
+        AppContext.MxApplication = app
+        CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.AddLayer(New ESRI.ArcGIS.Carto.FeatureLayer With {.Name = "typed", .FeatureClass = pIn})
+        Using wiz As New JalneVik.DensifyWizard
+            wiz.Show()
+            wiz.txtResult.Text = Path.Combine(m_Folder, "typed_out.shp")
+            wiz.cmbLay.SelectedItem = "typed"
+            wiz.MainWizard.cmdNext.PerformClick()
+            wiz.DeviationBox.Text = "1"
+            wiz.ToleranceBox.Text = NativeMethods.GetSepSmbl()
+            Assert.False(wiz.MainWizard.CurrentPage.FinishEnabled)
+            wiz.ToleranceBox.Text = NativeMethods.GetSepSmbl() & "5"
+            Assert.True(wiz.MainWizard.CurrentPage.FinishEnabled)
+        End Using
+    End Sub
+
 End Class
