@@ -128,6 +128,7 @@ Public Class AllocateWizard
         Me.Wizard1.labDescription.Text = "OK to replace " & vbCrLf & resultTarget.fullName & ". (WARNING: inside geodatabases, overwriting a feature class is limited to those that are not part of composite relationship. To be safe you should also remove the dataset via ArcCatalog)."
         Me.Wizard1.labDescription.ForeColor = Color.Red
         Me.txtResult.Text = ""
+        Call checkNextbtn2()
         Exit Sub
       End If
     End If
@@ -137,6 +138,7 @@ Public Class AllocateWizard
         Me.Wizard1.labDescription.Text = "OK to replace " & vbCrLf & resultTarget2.fullName & ". (WARNING: inside geodatabases, overwriting a feature class is limited to those that are not part of composite relationship. To be safe you should also remove the dataset via ArcCatalog)."
         Me.Wizard1.labDescription.ForeColor = Color.Red
         Me.txtResult2.Text = ""
+        Call checkNextbtn2()
         Exit Sub
       End If
     End If
@@ -153,6 +155,7 @@ Public Class AllocateWizard
       dlg.Top = Me.Top - 20
       dlg.Owner = Me.Owner
       dlg.ShowDialog()
+      dlg.Dispose()
       Me.Close()
       Me.Finalize()
       Exit Sub
@@ -195,6 +198,7 @@ Public Class AllocateWizard
     dlg.Top = Me.Top
     dlg.Owner = Me.Owner
     dlg.ShowDialog()
+    dlg.Dispose()
     Me.Close()
     ' The document and map references are released only after the result dialog has closed.
     comObj = pMxDoc
