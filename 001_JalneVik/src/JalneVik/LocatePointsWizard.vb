@@ -241,12 +241,15 @@ Public Class LocatePointsWizard
             f1.Owner = Me.Owner
             Dim Result As DialogResult
             Result = f1.ShowDialog()
+            f1.Dispose()
 
 
             Me.Close()
             Finalize()
             Exit Sub
-        Catch
+        Catch ex As Exception
+            DialogHelper.SetWindowPos(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Finally also runs on the early Exit Sub paths above, so the document and map
             ' references are released on every path.
