@@ -149,12 +149,15 @@ Public Class LocatePolygonsWizard
             frmpr.Top = Me.Top
             frmpr.Owner = Me.Owner
             frmpr.ShowDialog()
+            frmpr.Dispose()
 
             Me.Close()
             Me.Finalize()
 
 
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.writeAppxmlDoctask(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
 
         Finally
