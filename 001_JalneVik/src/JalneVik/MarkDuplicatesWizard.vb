@@ -100,6 +100,7 @@ Public Class MarkDuplicatesWizard
                 messform.Top = Me.Top - 20
                 messform.Owner = Me.Owner
                 Dim dlgresult As System.Windows.Forms.DialogResult = messform.ShowDialog
+                messform.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -153,10 +154,13 @@ Public Class MarkDuplicatesWizard
             messform.Top = Me.Top
             messform.Owner = Me.Owner
             messform.ShowDialog()
+            messform.Dispose()
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Finally runs on every exit path, including the early Exit Sub branches and any
             ' exception caught above, so pMxDoc and pMap are released on each of them.
