@@ -105,8 +105,8 @@ Public Class MergeLayersWizard
     ' carry the wizard's caption.
     Dim LsWindowstitle As String = Me.Text
 
-    ' Any exception ends the process with no message, and the wizard stays open; the Finally still
-    ' releases the document and map, also after the Exit Sub below.
+    ' Any exception ends the process with its message shown, and the wizard stays open; the
+    ' Finally still releases the document and map, also after the Exit Sub below.
     Try
       'Launch the process
 
@@ -188,11 +188,14 @@ Public Class MergeLayersWizard
 
       ' ShowDialog blocks until the result form closes; only then does the wizard close.
       Dim LDialogResult As DialogResult = LofMergeForm.ShowDialog()
+      LofMergeForm.Dispose()
 
       Me.Close()
       Me.Finalize()
 
-    Catch
+    Catch ex As Exception
+      Call DialogHelper.addMsg(ResourceLoader.getString(54036), "", False)
+      MsgBox(ex.Message, MsgBoxStyle.OkOnly, LsWindowstitle)
     Finally
       NativeMethods.releaseNetObject(LpMxdocument)
       NativeMethods.releaseNetObject(LpMap)
