@@ -74,6 +74,7 @@ Public Class MultipointToPointWizard
                     WizardControl.labDescription.Text = cmsg0095 + saveShapeFile.fullName + cmsg0107
                     WizardControl.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
+                    setFinishButtonStatus()
                     Exit Sub
                 End If
             End If
@@ -115,7 +116,9 @@ Public Class MultipointToPointWizard
                 Call DialogHelper.ShowStatus("", "", False)
 
 
-            Catch
+            Catch ex As Exception
+                Call DialogHelper.ShowStatus("", "", False)
+                MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
             Finally
 
                 ' This runs whether the conversion succeeded, returned Nothing or threw.
@@ -130,10 +133,12 @@ Public Class MultipointToPointWizard
             frmTimer.Top = Me.Top
             frmTimer.Owner = Me.Owner
             Dim getMsgBoxResult As DialogResult = frmTimer.ShowDialog
+            frmTimer.Dispose()
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
 
