@@ -162,6 +162,7 @@ Public Class NearFeatureWizard
             pProDlg.Owner = Me.Owner
             Dim vbResult As DialogResult
             vbResult = pProDlg.ShowDialog
+            pProDlg.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
@@ -207,6 +208,7 @@ Public Class NearFeatureWizard
 
         Dim dlgres As DialogResult
         dlgres = pProDlg.ShowDialog
+        pProDlg.Dispose()
 
         Me.Close()
 
