@@ -172,10 +172,13 @@ Public Class OverlayEventsWizard
             ' ShowDialog blocks here, so the wizard closes only after the result window is
             ' dismissed.
             Dim formButtonPressed As System.Windows.Forms.DialogResult = progress.ShowDialog() ' Visualizzo la form con la progress bar
+            progress.Dispose()
 
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.CheckFile("StatusReset", "", False)
+            MsgBox(ex.Message, , Me.Text)
 
         Finally
             ' These run on every path, including the Exit Sub above, because Finally runs after
