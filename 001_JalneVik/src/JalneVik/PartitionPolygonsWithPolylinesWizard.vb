@@ -102,6 +102,7 @@ Public Class PartitionPolygonsWithPolylinesWizard
                     Me.MainWizard.labDescription.Text = rm.GetString("PNG_CD_GENERAL_CLASS") & DatasetFullName.fullName & rm.GetString("PNG_CD_GENERAL_NOT_EXIST")
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
+                    CheckFinish()
                     Exit Sub
                 End If
             End If
@@ -138,6 +139,7 @@ Public Class PartitionPolygonsWithPolylinesWizard
                 formError.Top = (Me.Top - 20)
                 formError.Owner = Me.Owner
                 brt = formError.ShowDialog
+                formError.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -191,10 +193,12 @@ Public Class PartitionPolygonsWithPolylinesWizard
             formError.Top = Me.Top
             formError.Owner = Me.Owner
             formError.ShowDialog()
+            formError.Dispose()
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Finally also runs on each Exit Sub above, so the document and map references are
             ' released on every path.
