@@ -146,6 +146,7 @@ Public Class PerpendicularsWizard
                 FormMsg.Top = Me.Top - 20
                 FormMsg.Owner = Me.Owner
                 Dim invalidResult As DialogResult = FormMsg.ShowDialog()
+                FormMsg.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -200,9 +201,12 @@ Public Class PerpendicularsWizard
             FormMsg.Owner = Me.Owner
             Dim Result As DialogResult
             Result = FormMsg.ShowDialog()
+            FormMsg.Dispose()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            DialogHelper.WriteStatusMessage(sSpdcWizMsg2, "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' This is in Finally so the COM references are released on every path, including the
             ' early Exit Sub returns.
