@@ -100,7 +100,7 @@ Public Class PointAngleAndPositionWizard
             batchTitle = Me.Text
             snap_point = LayerComboBox.Text
             snap_point1 = TargetLayerComboBox.Text
-            ' Text that is not a number throws here, and the empty Catch below ends Finish with no
+            ' Text that is not a number throws here, and the Catch below ends Finish with its
             ' message.
             toler = Convert.ToDouble(ToleranceTextBox.Text)
             result_shape = fc_name.fullName
@@ -139,6 +139,7 @@ Public Class PointAngleAndPositionWizard
                 formDMsg.Top = Me.Top - 20
                 formDMsg.Owner = Me.Owner
                 formDMsg.ShowDialog()
+                formDMsg.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -183,9 +184,12 @@ Public Class PointAngleAndPositionWizard
             formDMsg.Top = Me.Top
             formDMsg.Owner = Me.Owner
             formDMsg.ShowDialog()
+            formDMsg.Dispose()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' hb runs in Finally so pMxDoc and pMap reach it on every exit path, including the
             ' Exit Sub branches and a caught exception.
