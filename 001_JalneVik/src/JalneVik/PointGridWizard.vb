@@ -164,9 +164,12 @@ Partial Public Class PointGridWizard
             frmResult.Top = Me.Top
             frmResult.Owner = Me.Owner
             frmResult.ShowDialog()
+            frmResult.Dispose()
             Close()
             Me.Finalize()
         Catch ex As Exception
+            DialogHelper.LogAction(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The Finally block also runs on the early exit after a failed deletion, so these
             ' references are released on every path.
@@ -411,10 +414,11 @@ Partial Public Class PointGridWizard
             Dim dXmax As Double
             Dim dYmin As Double
             Dim dYmax As Double
-            dXmin = CDbl(XMinTextBox.Text)
-            dXmax = CDbl(XMaxTextBox.Text)
-            dYmin = CDbl(YMinTextBox.Text)
-            dYmax = CDbl(YMaxTextBox.Text)
+            If Not Double.TryParse(XMinTextBox.Text, dXmin) OrElse Not Double.TryParse(XMaxTextBox.Text, dXmax) _
+            OrElse Not Double.TryParse(YMinTextBox.Text, dYmin) OrElse Not Double.TryParse(YMaxTextBox.Text, dYmax) Then
+                Me.MainWizard.CurrentPage.FinishEnabled = False
+                Exit Sub
+            End If
             'Validation des éléments
             If dXmin >= dXmax Or dYmin >= dYmax Then
                 Me.MainWizard.labDescription.Text = ResourceLoader.GetString(302158)
@@ -438,7 +442,8 @@ Partial Public Class PointGridWizard
             End If
             'Vérifier que les valeurs de distance entre les point sont valides
             If Me.CellXTextBox.Text = vbNullString Then Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
-            If CDbl(Me.CellXTextBox.Text) <= 0 Then Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
+            Dim dCellX As Double
+            If Not Double.TryParse(Me.CellXTextBox.Text, dCellX) OrElse dCellX <= 0 Then Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
             ' The spacing must be strictly smaller than the extent width. For example, with XMin 0
             ' and XMax 100, a spacing of 100 is rejected and 99.9 passes. For square and triangle
             ' cells this is the only spacing check.
@@ -454,7 +459,8 @@ Partial Public Class PointGridWizard
             ' extent height.
             If Me.RectangleOption.Checked = True Then
                 If Me.CellYTextBox.Text = vbNullString Then Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
-                If CDbl(Me.CellYTextBox.Text) <= 0 Then Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
+                Dim dCellY As Double
+                If Not Double.TryParse(Me.CellYTextBox.Text, dCellY) OrElse dCellY <= 0 Then Me.MainWizard.CurrentPage.FinishEnabled = False : Exit Sub
                 If Math.Abs(dYmin - dYmax) <= CDbl(Me.CellYTextBox.Text) Then
                     Me.MainWizard.labDescription.Text = ResourceLoader.GetString(304549)
                     Me.MainWizard.labDescription.ForeColor = Color.Red
