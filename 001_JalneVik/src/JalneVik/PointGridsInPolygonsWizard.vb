@@ -163,6 +163,7 @@ Public Class PointGridsInPolygonsWizard
                 ErgebnisForm.Top = Me.Top - 20
                 ErgebnisForm.Owner = Me.Owner
                 Dim fa As DialogResult = ErgebnisForm.ShowDialog
+                ErgebnisForm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -204,10 +205,13 @@ Public Class PointGridsInPolygonsWizard
             ErgebnisForm.Top = Me.Top
             ErgebnisForm.Owner = Me.Owner
             ErgebnisForm.ShowDialog()
+            ErgebnisForm.Dispose()
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            DialogHelper.SetStatus(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
             ' Runs on every way out of the Try, including the early Exit Sub calls, so the COM
