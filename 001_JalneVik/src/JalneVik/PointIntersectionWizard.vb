@@ -116,6 +116,7 @@ Public Class PointIntersectionWizard
                     MainWizard.labDescription.Text = "Feature Layer(s) not found in database : " & resultpath.fullName & " , Please create schema for this GEOWIZARD by running Create Schema GeoWizard "
                     MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
+                    Commoncontrol_Condition()
                     Exit Sub
                 End If
             End If
@@ -148,6 +149,7 @@ Public Class PointIntersectionWizard
                 statusForm.Owner = Me.Owner
 
                 statusForm.ShowDialog()
+                statusForm.Dispose()
                 Me.Close()
                 Me.Finalize()
 
@@ -200,9 +202,12 @@ Public Class PointIntersectionWizard
             statusForm.Top = Me.Top
             statusForm.Owner = Me.Owner
             Dim res = statusForm.ShowDialog()
+            statusForm.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, , Me.Text)
 
         Finally
             ' Finally runs on every way out of the Try, including each Exit Sub, so both calls
