@@ -161,6 +161,7 @@ Public Class Points2LinesDirDistWizard
                 frmResShow.Top = mtop
                 frmResShow.Owner = Me.Owner
                 Dim i98 As System.Windows.Forms.DialogResult = frmResShow.ShowDialog
+                frmResShow.Dispose()
                 '///////////////////////////////
                 Me.Close()
                 Me.Finalize()
@@ -214,10 +215,13 @@ Public Class Points2LinesDirDistWizard
             frmResShow.Top = Me.Top
             frmResShow.Owner = Me.Owner
             Dim i97 As System.Windows.Forms.DialogResult = frmResShow.ShowDialog
+            frmResShow.Dispose()
             '///////////////////////////////
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.printstring("", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The Finally block runs on every Exit Sub above as well as on normal completion.
             App.NativeMethods.releaseObject(mxdoc)
