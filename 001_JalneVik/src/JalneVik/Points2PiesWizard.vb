@@ -167,6 +167,7 @@ Public Class Points2PiesWizard
                 frmInLineResults.Top = Me.Top - 20
                 frmInLineResults.Owner = Me.Owner
                 Dim vbAns2 As Windows.Forms.DialogResult = frmInLineResults.ShowDialog()
+                frmInLineResults.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -228,10 +229,13 @@ Public Class Points2PiesWizard
             frmInLineResults.Top = Me.Top
             frmInLineResults.Owner = Me.Owner
             Dim vbAns3 As Windows.Forms.DialogResult = frmInLineResults.ShowDialog()
+            frmInLineResults.Dispose()
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.LogMessage(TorsaTec.Resources.Strings.Msg_Description, "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
             ' pMxDoc and pMap are set before the Try, so both are released on every path,
