@@ -151,6 +151,7 @@ Public Class PointsOnPolylinesWizard
                 frm.Top = (Me.Top - 20)
                 frm.Owner = Me.Owner
                 Dim msgResponse As MsgBoxResult = frm.ShowDialog()
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -196,9 +197,12 @@ Public Class PointsOnPolylinesWizard
             frm.Top = (Me.Top)
             frm.Owner = Me.Owner
             Dim msgRespon As MsgBoxResult = frm.ShowDialog()
+            frm.Dispose()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, , Me.Text)
         Finally
             ' hb runs in Finally for both objects, so it is reached on every exit path, including
             ' the early Exit Sub branches.
@@ -264,7 +268,8 @@ Public Class PointsOnPolylinesWizard
     End Sub
 
     Private Sub UpdateFinishButton()
-        If StationDistanceTextBox.Text = String.Empty Then
+        Dim dStation As Double
+        If StationDistanceTextBox.Text = String.Empty OrElse Not Double.TryParse(StationDistanceTextBox.Text, dStation) Then
             MainWizard.CurrentPage.FinishEnabled = False
         Else
             ' Writing Text here raises TextChanged, which calls this method again. The second pass
