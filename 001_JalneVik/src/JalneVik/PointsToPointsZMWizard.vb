@@ -97,6 +97,7 @@ Public Class PointsToPointsZMWizard
                     Me.MainWizard.labDescription.Text = App.ResourceLoader.GetString(203465) & g_ResultFeatureClass.fullName & App.ResourceLoader.GetString(203500)
                     Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     Me.txtResult.Text = ""
+                    EnableDisableFinishButton()
                     Exit Sub
                 End If
             End If
@@ -149,12 +150,15 @@ Public Class PointsToPointsZMWizard
             frmProgress.Top = Me.Top
             frmProgress.Owner = Me.Owner
             Dim fResult As System.Windows.Forms.DialogResult = frmProgress.ShowDialog
+            frmProgress.Dispose()
             
             Me.Close()
             
             Me.Finalize()
             
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The document and map were obtained before the Try, so they are released here on
             ' success, on early exit and on error.
