@@ -210,11 +210,14 @@ Public Class PointsToPolylinesZMWizard
             resultForm.Top = Me.Top
             resultForm.Owner = Owner
             resultForm.ShowDialog()
+            resultForm.Dispose()
 
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.WriteTextToCatalogInfo(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
 
             ' Only the document and map references taken at the start are released here, on
