@@ -212,6 +212,7 @@ Public Class PointsToRectanglesWizard
                 frm.Top = CInt(Me.Top - 20)
                 frm.Owner = Me.Owner
                 Call frm.ShowDialog()
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
 
@@ -268,11 +269,14 @@ Public Class PointsToRectanglesWizard
             frm.Top = Me.Top
             frm.Owner = Me.Owner
             Call frm.ShowDialog()
+            frm.Dispose()
             Me.Close()
             Me.Finalize()
 
             Exit Sub
-        Catch
+        Catch ex As Exception
+            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
             ' Finally also runs on every Exit Sub inside the Try, so the document and map
