@@ -92,8 +92,8 @@ Public Class PointsToRegularPolygonsWizard
         Dim extraText As String
         Dim comObject As Object
 
-        ' Any exception ends the handler without a message. The wizard then stays open, and the
-        ' Finally still runs.
+        ' Any exception ends the handler with its message shown. The wizard then stays open, and
+        ' the Finally still runs.
         Try
             toolName = Me.Text
             layerNameInput = Me.cmbLay.Text
@@ -179,6 +179,7 @@ Public Class PointsToRegularPolygonsWizard
                 pfrmWaitingDialog.Top = Me.Top - 20
                 pfrmWaitingDialog.Owner = Me.Owner
                 pfrmWaitingDialog.ShowDialog()
+                pfrmWaitingDialog.Dispose()
 
                 Me.Close()
                 Finalize()
@@ -245,11 +246,14 @@ Public Class PointsToRegularPolygonsWizard
             pfrmWaitingDialog.Top = Me.Top
             pfrmWaitingDialog.Owner = Me.Owner
             pfrmWaitingDialog.ShowDialog()
+            pfrmWaitingDialog.Dispose()
 
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Exit Sub inside the Try still runs this Finally, so the document and map references
             ' are released on every path, early exits included.
