@@ -108,6 +108,7 @@ Public Class PolygonCharacteristicsWizard
                         MainWizard.labDescription.Text = GeneralStrLng.GWModuleText(31) & pGWCat.fullName & GeneralStrLng.GWModuleText(32)
                         MainWizard.labDescription.ForeColor = Color.Red
                         txtResult.Text = ""
+                        Call Wizard_EnableNext()
                         Exit Sub
                     End If
                 End If
@@ -133,6 +134,7 @@ Public Class PolygonCharacteristicsWizard
                 statusbarform.Top = Me.Top - 20
                 statusbarform.Owner = Me.Owner
                 statusbarform.ShowDialog()
+                statusbarform.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -200,11 +202,14 @@ Public Class PolygonCharacteristicsWizard
             statusbarform.Top = Me.Top
             statusbarform.Owner = Me.Owner
             statusbarform.ShowDialog()
+            statusbarform.Dispose()
 
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            Call DialogHelper.WriteTextLogFileAppend(GeneralStrLng.GWModuleText(55), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Finally runs on every exit, including the early Exit Sub paths, so the COM
             ' references to the document and map are always released.
