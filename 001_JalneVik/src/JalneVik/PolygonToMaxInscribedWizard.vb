@@ -85,6 +85,7 @@ Public Class PolygonToMaxInscribedWizard
                     PageWizard.labDescription.Text = ermFolderNotExists & paramResult.fullName & erm2FolderNotExists
                     PageWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     Me.txtResult.Text = ""
+                    AggiornaUbicazioneRCT()
                     Exit Sub
                 End If
             End If
@@ -138,9 +139,12 @@ Public Class PolygonToMaxInscribedWizard
             ' The result form opens modally at the wizard's top-left corner under the same owner,
             ' so the wizard closes only after the user dismisses it.
             frmDest.ShowDialog()
+            frmDest.Dispose()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            DialogHelper.setINIFileString("LastExecutionReport", "", False)
+            MsgBox(ex.Message, , Me.Text)
         Finally
             ' This runs on every exit path, including the early Exit Sub, so the document and map
             ' references are always released.
