@@ -177,11 +177,12 @@ Public Class PolygonToPolylineAdvancedWizard
                 sOverlapName = ""
             End If
 
-            If pOverlap.classReplace Then
+            If bOverlaps AndAlso pOverlap.classReplace Then
                 If Not AppContext.DeleteExistingClass(pOverlap.locationPath, pOverlap.baseName, pOverlap.locationCategory) Then
                     MainWizard.labDescription.Text = ResourceLoader.GetString(203465) & pOverlap.fullName & ResourceLoader.GetString(203500)
                     MainWizard.labDescription.ForeColor = Color.Red
                     OverlapTextBox.Text = ""
+                    ValidateOverlapPage()
                     Exit Sub
                 End If
             End If
@@ -202,6 +203,7 @@ Public Class PolygonToPolylineAdvancedWizard
                 frmResult.Top = Me.Top - 20
                 frmResult.Owner = Me.Owner
                 frmResult.ShowDialog()
+                frmResult.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -262,9 +264,12 @@ Public Class PolygonToPolylineAdvancedWizard
             frmResult.Top = Me.Top
             frmResult.Owner = Me.Owner
             frmResult.ShowDialog()
+            frmResult.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The map document and map references are released on every path, including the early
             ' Exit Sub paths and exceptions.
