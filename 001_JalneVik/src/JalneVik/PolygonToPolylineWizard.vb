@@ -135,6 +135,7 @@ Public Class PolygonToPolylineWizard
                 Me.MainWizard.labDescription.Text = ResourceLoader.getLANG(203465) & resClass.fullName & ResourceLoader.getLANG(203500)
                 Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                 Me.txtResult.Text = ""
+                check4Finish()
                 Exit Sub
             End If
         End If
@@ -174,6 +175,7 @@ Public Class PolygonToPolylineWizard
     msgForm.Top = Me.Top
     msgForm.Owner = Me.Owner
         msgForm.ShowDialog()
+        msgForm.Dispose()
         Me.Close()
         ' The COM references are released after Close; pApp is not released here.
         NativeMethods.ReleaseComObject(pMxDoc)
