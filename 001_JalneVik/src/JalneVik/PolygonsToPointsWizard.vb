@@ -156,9 +156,12 @@ Public Class PolygonsToPointsWizard
             msgS.Top = Me.Top
             msgS.Owner = Owner
             Dim msg As DialogResult = msgS.ShowDialog
+            msgS.Dispose()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.etFWA("Elapsed: ", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The Finally block also runs after the early Exit Sub when the output cannot be
             ' written.
