@@ -132,6 +132,7 @@ Public Class PolylineCharacteristicsWizard
                 Me.MainWizard.labDescription.Text = SharedResources.xmlFileUtilities.readString("StringError0") & outFC.fullName & SharedResources.xmlFileUtilities.readString("StringError2")
                 Me.MainWizard.labDescription.ForeColor = Drawing.Color.Red
                 Me.txtResult.Text = ""
+                ETFinishAvailable()
                 Exit Sub
             End If
 
@@ -156,6 +157,7 @@ Public Class PolylineCharacteristicsWizard
                 NewFC.Top = Me.Top - 20
                 NewFC.Owner = Owner
                 Dresult = NewFC.ShowDialog
+                NewFC.Dispose()
 
                 Me.Close()
                 Me.Finalize()
@@ -228,14 +230,17 @@ Public Class PolylineCharacteristicsWizard
             NewFC.Top = Me.Top
             NewFC.Owner = Owner
             Dresult = NewFC.ShowDialog
+            NewFC.Dispose()
 
             'unload form and finish
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            Call App.DialogHelper.ReportStatus(SharedResources.xmlFileUtilities.readString("StatusReady"), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Any exception ends the handler with no message because the Catch is empty. This
+            ' Any exception ends the handler after the Catch shows its message. This
             ' Finally still releases the COM references to the document and map.
             Call App.NativeMethods.ReleaseObject(CObj(pMxDoc))
             Call App.NativeMethods.ReleaseObject(CObj(pMap))
