@@ -183,11 +183,14 @@ Public Class PolylinesToPointsWizard
             form.Owner = Me.Owner
 
             Dim dialogResult As System.Windows.Forms.DialogResult = form.ShowDialog()
+            form.Dispose()
 
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            DialogHelper.writeLog("The operation was completed.", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             NativeMethods.CComRelease(pDoc)
             NativeMethods.CComRelease(pMap)
