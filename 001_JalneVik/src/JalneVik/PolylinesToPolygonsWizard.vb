@@ -184,10 +184,13 @@ Public Class PolylinesToPolygonsWizard
             pWaitFrm.Top = Me.Top
             pWaitFrm.Owner = Me.Owner
             pWaitFrm.ShowDialog()
+            pWaitFrm.Dispose()
             Me.Close()
             Me.Finalize()
 
         Catch lbtnERR As Exception
+            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            MsgBox(lbtnERR.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Finally also runs after the Exit Sub above, so pMxDoc and pMap reach hb on every
             ' path, including when an exception is caught.
