@@ -199,6 +199,7 @@ Public Class RandomPointsInPolygonsWizard
             pFRes.Owner = Me.Owner
             Dim retButt As System.Windows.Forms.DialogResult
             retButt = pFRes.ShowDialog()
+            pFRes.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
@@ -247,6 +248,7 @@ Public Class RandomPointsInPolygonsWizard
         pFRes.Top = Me.Top
         pFRes.Owner = Me.Owner
         pFRes.ShowDialog()
+        pFRes.Dispose()
         Me.Close()
 
         'release data
