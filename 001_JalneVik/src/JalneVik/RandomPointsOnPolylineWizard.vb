@@ -173,6 +173,7 @@ Public Class RandomPointsOnPolylineWizard
                 dlg.Owner = Me.Owner
 
                 Dim i As DialogResult = dlg.ShowDialog()
+                dlg.Dispose()
 
                 Me.Close()
                 Me.Finalize()
@@ -218,6 +219,7 @@ Public Class RandomPointsOnPolylineWizard
             dlg.Left = Me.Left
             dlg.Top = Me.Top
             Dim j As DialogResult = dlg.ShowDialog()
+            dlg.Dispose()
 
             Me.Close()
 
