@@ -88,6 +88,7 @@ Public Class RemoveExactDuplicatesWizard
                     Me.MainWizard.labDescription.Text = ResourceLoader.GetString(203465) & pClsTbxCreateGeodatabase.fullName & ResourceLoader.GetString(203500)
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
+                    Call SetFinish()
                     Exit Sub
                 End If
             End If
@@ -117,6 +118,7 @@ Public Class RemoveExactDuplicatesWizard
                 pFom.Top = Me.Top - 20
                 pFom.Owner = Me.Owner
                 pFom.ShowDialog()
+                pFom.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -156,9 +158,12 @@ Public Class RemoveExactDuplicatesWizard
             pFom.Top = Me.Top
             pFom.Owner = Me.Owner
             pFom.ShowDialog()
+            pFom.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            Call DialogHelper.SetProgressLabel(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Runs on every exit path, including the early Exit Sub returns, and releases the
             ' document and map references.
