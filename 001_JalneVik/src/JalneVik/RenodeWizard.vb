@@ -94,6 +94,7 @@ Public Class RenodeWizard
                     Me.MainWizard.labDescription.Text = Message(326) & buffFConfig.fullName & Message(418)
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
+                    chkResultShape()
                     Exit Sub
                 End If
             End If
@@ -117,6 +118,7 @@ Public Class RenodeWizard
                 frmRpt.Top = Me.Top - 20
                 frmRpt.Owner = Me.Owner
                 Dim dlgRez As DialogResult = frmRpt.ShowDialog()
+                frmRpt.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -172,10 +174,13 @@ Public Class RenodeWizard
             frmRpt.Top = Me.Top
             frmRpt.Owner = Me.Owner
             Dim finRez As DialogResult = frmRpt.ShowDialog()
+            frmRpt.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
-        Catch
+        Catch ex As Exception
+            DialogHelper.updateProgWind(Message(324), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' This Finally block runs on every Exit Sub inside the Try, so both COM references are
             ' released on each path.
