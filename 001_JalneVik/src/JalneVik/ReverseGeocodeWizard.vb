@@ -166,6 +166,7 @@ Public Class ReverseGeocodeWizard
                 frm.Top = Me.Top - 20
                 frm.Owner = Me.Owner
                 frm.ShowDialog()
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -211,9 +212,12 @@ Public Class ReverseGeocodeWizard
             frm.Top = Me.Top
             frm.Owner = Me.Owner
             Dim xRes As DialogResult = frm.ShowDialog()
+            frm.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            DialogHelper.SetConfigValue("ETGeoWizard_Subtask", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             NativeMethods.ReleaseComObject(pMxdoc)
             NativeMethods.ReleaseComObject(pMap)
@@ -356,9 +360,9 @@ Public Class ReverseGeocodeWizard
             MainWizard.CurrentPage.NextEnabled = False
             Exit Sub
         End If
-        ' A zero tolerance keeps Next disabled. Text that CType cannot read as a Double throws
-        ' here.
-        If CType(ToleranceBox.Text, Double) = CType(0.0#, Double) Then
+        ' A zero tolerance, or text that does not read as a Double, keeps Next disabled.
+        Dim dTolerance As Double
+        If Not Double.TryParse(ToleranceBox.Text, dTolerance) OrElse dTolerance = CType(0.0#, Double) Then
             MainWizard.CurrentPage.NextEnabled = False
             Exit Sub
         End If
