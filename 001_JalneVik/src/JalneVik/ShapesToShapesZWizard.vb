@@ -166,6 +166,7 @@ Public Class ShapesToShapesZWizard
                     Me.MainWizard.labDescription.Text = App.ResourceLoader.GetText(203465) & pfeShape2shape0.fullName & App.ResourceLoader.GetText(203500)
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
+                    ValidW()
                     Exit Sub
                 End If
             End If
@@ -211,11 +212,14 @@ Public Class ShapesToShapesZWizard
             notList.Top = Me.Top
             notList.Owner = Me.Owner
             Dim nStr As System.Windows.Forms.DialogResult = notList.ShowDialog()
+            notList.Dispose()
 
             ' The wizard closes only after the result form is dismissed.
             Me.Close()
             Me.Finalize()
         Catch myError As Exception
+            App.DialogHelper.SetGeoProcLog(App.ResourceLoader.GetText(54036), "", False)
+            MsgBox(myError.Message, MsgBoxStyle.Critical, Me.Text)
             Exit Sub
         Finally
             ' Runs on every exit from the Try, including the early Exit Sub, so the document and
