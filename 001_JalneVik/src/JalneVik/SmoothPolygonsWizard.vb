@@ -165,6 +165,7 @@ Public Class SmoothPolygonsWizard
                 rFormPolygons.Top = Me.Top - 20
                 rFormPolygons.Owner = Me.Owner
                 rFormPolygons.ShowDialog()
+                rFormPolygons.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
@@ -219,10 +220,13 @@ Public Class SmoothPolygonsWizard
             ' after the wizard closes.
             rFormPolygons.Owner = Me.Owner
             rFormPolygons.ShowDialog()
+            rFormPolygons.Dispose()
             Me.Close()
             Me.Finalize()
             Return
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             App.NativeMethods.ReleaseComObject(pMxDoc)
             App.NativeMethods.ReleaseComObject(pMap)
