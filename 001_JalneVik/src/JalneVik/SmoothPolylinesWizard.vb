@@ -192,6 +192,7 @@ Public Class SmoothPolylinesWizard
                 dlg1.Top = Me.Top - 20
                 dlg1.Owner = Me.Owner
                 Dim res As DialogResult = dlg1.ShowDialog()
+                dlg1.Dispose()
 
                 Me.Close()
                 MyBase.Finalize()
@@ -251,9 +252,12 @@ Public Class SmoothPolylinesWizard
             dlg1.Top = Me.Top
             dlg1.Owner = Me.Owner
             Dim res1 As DialogResult = dlg1.ShowDialog()
+            dlg1.Dispose()
             Me.Close()
             MyBase.Finalize()
         Catch ex As Exception
+            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Exit Sub inside the Try still runs this Finally block, so pDoc and pMap reach hb on
             ' every path: success, the early exits and a caught exception.
@@ -401,6 +405,7 @@ Public Class SmoothPolylinesWizard
     ''' non-zero. This is why FinishClick can read an unchecked or blank box as 0.
     ''' </summary>
     Private Sub mCheckFinishButton()
+        Dim dTol As Double
         If cmbLay.SelectedIndex < 0 Then
             Me.MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
@@ -410,7 +415,7 @@ Public Class SmoothPolylinesWizard
                 Me.MainWizard.CurrentPage.FinishEnabled = False
                 Exit Sub
             Else
-                If CDbl(DensifyTextBox.Text) = 0 Then
+                If Not Double.TryParse(DensifyTextBox.Text, dTol) OrElse dTol = 0 Then
                     Me.MainWizard.CurrentPage.FinishEnabled = False
                     Exit Sub
                 End If
@@ -422,7 +427,7 @@ Public Class SmoothPolylinesWizard
                 Me.MainWizard.CurrentPage.FinishEnabled = False
                 Exit Sub
             Else
-                If CDbl(GeneralizeTextBox.Text) = 0 Then
+                If Not Double.TryParse(GeneralizeTextBox.Text, dTol) OrElse dTol = 0 Then
                     Me.MainWizard.CurrentPage.FinishEnabled = False
                     Exit Sub
                 End If
