@@ -181,6 +181,7 @@ Public Class SnapPointsWizard
                 DB.Owner = Owner
                 Dim checkResponse As DialogResult
                 checkResponse = DB.ShowDialog
+                DB.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -234,10 +235,13 @@ Public Class SnapPointsWizard
             DB.Owner = Owner
             Dim response As DialogResult
             response = DB.ShowDialog
+            DB.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             'this is the End of Command Process
 
@@ -353,7 +357,8 @@ Public Class SnapPointsWizard
             MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
-        If CDbl(ToleranceBox.Text) = 0 Then
+        Dim dTolerance As Double
+        If Not Double.TryParse(ToleranceBox.Text, dTolerance) OrElse dTolerance = 0 Then
             MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
