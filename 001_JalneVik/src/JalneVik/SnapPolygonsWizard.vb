@@ -212,6 +212,7 @@ Public Class SnapPolygonsWizard
                 frm.Top = Me.Top - 20
                 frm.Owner = Me.Owner
                 Dim rf As DialogResult = frm.ShowDialog
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -268,10 +269,13 @@ Public Class SnapPolygonsWizard
             frm.Top = Me.Top
             frm.Owner = Me.Owner
             Dim result As DialogResult = frm.ShowDialog
+            frm.Dispose()
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            DialogHelper.AddLogMessage(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Runs even after the Catch, so the COM references to the document and map are
             ' released on every exit.
