@@ -171,6 +171,7 @@ Public Class SnapPolylineWizard
                 frm.Top = Me.Top - 20
                 frm.Owner = Owner
                 Dim result As DialogResult = frm.ShowDialog
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -223,10 +224,13 @@ Public Class SnapPolylineWizard
             frm.Top = Me.Top
             frm.Owner = Owner
             frm.ShowDialog()
+            frm.Dispose()
             Me.Close()
             Me.Finalize()
 
-        Catch
+        Catch ex As Exception
+            DialogHelper.WriteLogFile(ReadResString(558), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' This runs on every exit path, including the early Exit Sub returns above.
             NativeMethods.ReleaseComObject(pMxDoc)
@@ -374,8 +378,9 @@ Public Class SnapPolylineWizard
             MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
-        ' A zero tolerance disables Finish, the same as an empty box.
-        If CDbl(ToleranceText.Text) = 0 Then
+        ' A zero tolerance, or text that does not parse, disables Finish, the same as an empty box.
+        Dim dTolerance As Double
+        If Not Double.TryParse(ToleranceText.Text, dTolerance) OrElse dTolerance = 0 Then
             MainWizard.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
