@@ -121,6 +121,7 @@ Public Class SpiderAttributesWizard
                 aStat.Top = Me.Top - 20
                 aStat.Owner = Me.Owner
                 Dim theResult As DialogResult = aStat.ShowDialog
+                aStat.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -161,10 +162,13 @@ Public Class SpiderAttributesWizard
             aStat.Top = Me.Top
             aStat.Owner = Me.Owner
             Dim theResult2 As DialogResult = aStat.ShowDialog
+            aStat.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
-        Catch
+        Catch ex As Exception
+            DialogHelper.StdStatus("RUNNING", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' This runs on every exit, including the early Exit Subs, so the document and map
             ' references are always released.
