@@ -144,6 +144,7 @@ Public Class SpiderDiagramWizard
                 fReportError.Top = Me.Top - 20
                 fReportError.Owner = Me.Owner
                 fReportError.ShowDialog()
+                fReportError.Dispose()
 
                 'Hide this form
                 Me.Close()
@@ -184,6 +185,7 @@ Public Class SpiderDiagramWizard
                 fReportError.Top = Me.Top
                 fReportError.Owner = Me.Owner
                 fReportError.ShowDialog()
+                fReportError.Dispose()
 
                 'Hide this form
                 Me.Close()
@@ -211,6 +213,7 @@ Public Class SpiderDiagramWizard
             fReportError.Top = Me.Top
             fReportError.Owner = Me.Owner
             fReportError.ShowDialog()
+            fReportError.Dispose()
 
             'Hide this form
             Me.Close()
@@ -219,6 +222,8 @@ Public Class SpiderDiagramWizard
             Me.Finalize()
 
         Catch ex As Exception
+            DialogHelper.WriteFeedback(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
 
             ' Runs on every exit from the Try, including the early Exit Sub paths, and releases
