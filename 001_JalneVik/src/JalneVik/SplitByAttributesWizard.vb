@@ -156,6 +156,7 @@ Public Class SplitByAttributesWizard
                 wizForm.Top = Me.Top - 20
                 wizForm.Owner = Me.Owner
                 wizForm.ShowDialog()
+                wizForm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -204,9 +205,12 @@ Public Class SplitByAttributesWizard
             wizForm.Top = Me.Top
             wizForm.Owner = Me.Owner
             wizForm.ShowDialog()
+            wizForm.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            Call DialogHelper.WriteStatusBar(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' pDoc and pMap are released on every path, including early exits and exceptions. pApp
             ' is not released here.
