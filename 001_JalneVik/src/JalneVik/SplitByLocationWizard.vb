@@ -130,8 +130,8 @@ Public Class SplitByLocationWizard
             sDSName = String.Empty
             sLayerName = Me.Text
 
-            ' CDbl raises on empty or non-numeric text. The empty Catch then ends the handler with
-            ' no result window.
+            ' CDbl raises on empty or non-numeric text. The Catch then shows its message and ends
+            ' the handler with no result window.
             dFuzzyTolerance = CDbl(Me._txtFuzzy.Text)
             Dim sUnits As String = String.Empty
             If mDataSetName.wsCategory = pGeodatabaseFile Then
@@ -162,6 +162,7 @@ Public Class SplitByLocationWizard
                 e.Top = Me.Top - 20
                 e.Owner = Me.Owner
                 e.ShowDialog()
+                e.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -199,10 +200,13 @@ Public Class SplitByLocationWizard
             e.Top = Me.Top
             e.Owner = Me.Owner
             Dim vDialog As DialogResult = e.ShowDialog()
+            e.Dispose()
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            DialogHelper.ValidateShowWindow(MSG_BOX_BLANK, "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             '
             NativeMethods.ReleaseObject(pMxDoc)
