@@ -205,6 +205,7 @@ Public Class SplitPolylineBasicWizard
                 resultForm.Top = Me.Top - 20
                 resultForm.Owner = Me.Owner
                 resultForm.ShowDialog()
+                resultForm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -247,12 +248,15 @@ Public Class SplitPolylineBasicWizard
                 resultForm.Top = Me.Top
                 resultForm.Owner = Me.Owner
                 resultForm.ShowDialog()
+                resultForm.Dispose()
 
                 Me.Close()
                 Me.Finalize()
 
             End If
         Catch ex As Exception
+            App.DialogHelper.xo(rm.GetString("progressbar_M_warning_label"), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Runs on every way out of the Try, including the early Exit Sub returns.
             App.NativeMethods.hb(CObj(pMXDoc))
@@ -407,7 +411,8 @@ Public Class SplitPolylineBasicWizard
     ''' <summary>
     ''' The split mode is read from which text box is visible, not from the radio buttons. In the
     ''' all-junctions mode no box is visible, so Next is enabled directly. An empty or zero value
-    ''' keeps Next disabled. CDbl needs the text to parse as a number in the current culture.
+    ''' keeps Next disabled, and so does a length that does not parse as a number in the current
+    ''' culture.
     ''' </summary>
     Private Sub ValidateOptions()
         If VerticesTextBox.Visible = True Then
@@ -449,7 +454,8 @@ Public Class SplitPolylineBasicWizard
             End If
 
 
-            If CDbl(LengthTextBox.Text) = CDbl(0) Then
+            Dim dLength As Double
+            If Not Double.TryParse(LengthTextBox.Text, dLength) OrElse dLength = CDbl(0) Then
                 MainWizard.CurrentPage.NextEnabled = False
                 Exit Sub
             Else
