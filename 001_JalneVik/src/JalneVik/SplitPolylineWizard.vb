@@ -184,6 +184,7 @@ Public Class SplitPolylineWizard
                 pmResult.Top = Me.Top - 20
                 pmResult.Owner = Me.Owner
                 pmResult.ShowDialog()
+                pmResult.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -226,10 +227,13 @@ Public Class SplitPolylineWizard
             pmResult.Owner = Me.Owner
             Dim dr As System.Windows.Forms.DialogResult
             dr = pmResult.ShowDialog
+            pmResult.Dispose()
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            DialogHelper.UpdateMessages(ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' This runs on every path, including the early Exit Sub returns, so the document and
             ' map references are always released.
@@ -666,7 +670,8 @@ resume_up:
                 MainWizard.CurrentPage.NextEnabled = False
                 Exit Sub
             End If
-            If CDbl(Me.ToleranceTextBox.Text) = 0 Then
+            Dim dTolerance As Double
+            If Not Double.TryParse(Me.ToleranceTextBox.Text, dTolerance) OrElse dTolerance = 0 Then
                 MainWizard.CurrentPage.NextEnabled = False
                 Exit Sub
             End If
