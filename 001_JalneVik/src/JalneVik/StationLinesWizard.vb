@@ -156,6 +156,7 @@ Public Class StationLinesWizard
 				v_frm.Top = Me.Top - 20
 				v_frm.Owner = Me.Owner
 				v_frm.ShowDialog()
+				v_frm.Dispose()
 
 				Me.Close()
 				Finalize()
@@ -202,10 +203,13 @@ Public Class StationLinesWizard
 			v_frm.Top = Me.Top
 			v_frm.Owner = Me.Owner
 			v_frm.ShowDialog()
+			v_frm.Dispose()
 
 			Me.Close()
 			Finalize()
 		Catch ex As Exception
+			DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
+			MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
 		Finally
 			' This runs on every exit path, including the early Exit Sub returns above.
 			NativeMethods.cleanMemory(v_doc)
@@ -282,9 +286,10 @@ Public Class StationLinesWizard
 	''' Start and end modes skip the length rule because they ignore that box.
 	''' </summary>
 	Private Sub checkProperties()
+		Dim dValue As Double
 		If StationDistTextBox.Text = String.Empty Then
 			MainWizard.CurrentPage.FinishEnabled = False
-		ElseIf CDbl(StationDistTextBox.Text) <= 0 Then
+		ElseIf Not Double.TryParse(StationDistTextBox.Text, dValue) OrElse dValue <= 0 Then
 			MainWizard.CurrentPage.FinishEnabled = False
 		Else
 			If Me.Length0Option.Checked Then
@@ -292,7 +297,7 @@ Public Class StationLinesWizard
 					MainWizard.CurrentPage.FinishEnabled = False
 					Exit Sub
 				End If
-				If CDbl(LengthTextBox.Text) <= 0 Then
+				If Not Double.TryParse(LengthTextBox.Text, dValue) OrElse dValue <= 0 Then
 					MainWizard.CurrentPage.FinishEnabled = False
 					Exit Sub
 				End If
