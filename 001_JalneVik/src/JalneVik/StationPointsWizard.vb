@@ -122,9 +122,12 @@ Partial Public Class StationPointsWizard
                 .Owner = Owner
                 Dim erg As DialogResult = frmres.ShowDialog
             End With
+            frmres.Dispose()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.RaiseString(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' These releases sit in Finally, so they also run after the early Exit Sub above and
             ' after any exception.
