@@ -158,6 +158,7 @@ Public Class ThinPointsWizard
                 resForm.Top = Me.Top - 20
                 resForm.Owner = Owner
                 resForm.ShowDialog()
+                resForm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -202,12 +203,15 @@ Public Class ThinPointsWizard
             resForm.Top = Me.Top
             resForm.Owner = Me.Owner
             Dim reswait As DialogResult = resForm.ShowDialog()
+            resForm.Dispose()
 
 
             Me.Close()
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.AddLogMessage(My.Resources.SummaryOut, "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Runs on every path, including the early exits, so the document and map references
             ' are always released.
