@@ -247,6 +247,7 @@ Public Class TransferPolygonAttributesWizard
                 pTransferPolygonsWindow.Owner = Me.Owner
                 Dim x As DialogResult
                 x = pTransferPolygonsWindow.ShowDialog()
+                pTransferPolygonsWindow.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -314,12 +315,15 @@ Public Class TransferPolygonAttributesWizard
             pTransferPolygonsWindow.Owner = Me.Owner
             Dim z As DialogResult
             z = pTransferPolygonsWindow.ShowDialog()
+            pTransferPolygonsWindow.Dispose()
 
             Me.Close()
             Me.Finalize()
 
 
-        Catch
+        Catch ex As Exception
+            DialogHelper.writeInWindow(msg(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
 
             ' Every Exit Sub inside the Try still runs this Finally, so pDoc and pMap are released
