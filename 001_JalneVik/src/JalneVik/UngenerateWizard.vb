@@ -139,9 +139,12 @@ Public Class UngenerateWizard
             frm.Top = Me.Top
             frm.Owner = Me.Owner
             Dim iRet As DialogResult = frm.ShowDialog()
+            frm.Dispose()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            DialogHelper.LogToolInit(ResourceLoader.ReturnString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' These run on every path, including when the export throws.
             NativeMethods.cRelease(pMxDoc)
