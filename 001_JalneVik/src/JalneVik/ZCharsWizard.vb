@@ -115,6 +115,7 @@ Public Class ZCharsWizard
                         WizardHost.labDescription.Text = App.ResourceLoader.GetString(203465) & m_saveAs.fullName & App.ResourceLoader.GetString(203500)
                         WizardHost.labDescription.ForeColor = Color.Red
                         txtResult.Text = ""
+                        updateButtons()
                         Exit Sub
                     End If
                 End If
@@ -141,6 +142,7 @@ Public Class ZCharsWizard
                 fStats2.Owner = Me.Owner
 
                 Dim I1 As DialogResult = fStats2.ShowDialog
+                fStats2.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -220,9 +222,12 @@ Public Class ZCharsWizard
             fStats2.Top = Me.Top
             fStats2.Owner = Me.Owner
             fStats2.ShowDialog()
+            fStats2.Dispose()
             Me.Close()
             Me.Finalize()
-        Catch
+        Catch ex As Exception
+            App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
 
             ' Runs on every path, including each Exit Sub, so the document and map references are
@@ -306,6 +311,7 @@ Public Class ZCharsWizard
     ''' chosen.
     ''' </summary>
     Private Sub updateButtons()
+        Dim dNoData As Double
         If LayerComboBox.SelectedIndex < 0 Then
             WizardHost.CurrentPage.FinishEnabled = False
         ElseIf LinearTextBox.Text = String.Empty Then
@@ -318,7 +324,7 @@ Public Class ZCharsWizard
             WizardHost.CurrentPage.FinishEnabled = False
         ElseIf NoDataTextBox.Text = String.Empty Then
             WizardHost.CurrentPage.FinishEnabled = False
-        ElseIf CInt(NoDataTextBox.Text) < 0 Then
+        ElseIf Not Double.TryParse(NoDataTextBox.Text, dNoData) OrElse CInt(dNoData) < 0 Then
             WizardHost.CurrentPage.FinishEnabled = False
         ElseIf NewOptionButton.Checked = True Then
             If txtResult.Text = String.Empty Then
