@@ -130,6 +130,7 @@ Public Class ZMToPlainWizard
                     MainWizard.labDescription.Text = "Cannot replace " & outputDataset.fullName & "."
                     MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     txtResult.Text = ""
+                    checkParams()
                     Exit Sub
                 End If
             End If
@@ -186,17 +187,19 @@ Public Class ZMToPlainWizard
 
             ' Modal: the wizard closes only once the summary is dismissed.
             Dim myResult As System.Windows.Forms.DialogResult = Esp_qry.ShowDialog()
+            Esp_qry.Dispose()
 
             Me.Close()
             Me.Finalize()
 
-        Catch
-            'Fail silently
+        Catch ex As Exception
+            Call DialogHelper.addLabelText("Separator", "", False)
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
 
             'Final cleanup
             NativeMethods.releaseObjectAfterUse(CObj(thisDocument))
-            ' Released in Finally so the references also drop when the Catch swallows an error.
+            ' Released in Finally so the references also drop when the Catch reports an error.
             NativeMethods.releaseObjectAfterUse(CObj(thisMap))
 
         End Try
