@@ -192,13 +192,16 @@ Public Class GenerateWizard
 
             Dim bhelp As DialogResult
             bhelp = wd.ShowDialog
+            wd.Dispose()
 
             Me.Close()
             Me.Finalize()
             Return
-        Catch
+        Catch ex As Exception
+            DialogHelper.gf_PopMessagebox(GetETString(54036), "", False)
+            MsgBox(ex.Message)
         Finally
-            ' Finally also runs after the early Exit Sub, the Return and any swallowed exception,
+            ' Finally also runs after the early Exit Sub, the Return and any reported exception,
             ' so the document and map references are released on every path.
             NativeMethods.ReleaseCOMObject(pDoc)
             NativeMethods.ReleaseCOMObject(pMap)
@@ -410,6 +413,7 @@ Public Class GenerateWizard
         Sourcetext = GetTextTxt(txtSource.Text)
         previewDialog.PreviewTextBox.Text = Sourcetext
         previewDialog.ShowDialog()
+        previewDialog.Dispose()
     End Sub
 
     Private Function GetTextTxt(ByVal filepath As String) As String
