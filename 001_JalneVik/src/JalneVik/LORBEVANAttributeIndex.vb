@@ -290,10 +290,11 @@ Public Class LORBEVANAttributeIndex
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim pFeatureClass As IFeatureClass = Nothing
+        Dim bStatusShown As Boolean = False
 
         Try
             Dim pQueryFilter As IQueryFilter = Nothing     ' No Query filter defined on input
-            m_Parameters = paramvalues
+            Dim m_Parameters As IArray = paramvalues
 
             Dim pParameter As IGPParameter = m_Parameters.Element(0)
             pvRasterLayerValue = pParameter.Value
@@ -356,6 +357,7 @@ Public Class LORBEVANAttributeIndex
             Dim sProcess As String = ResourceLoader.getJust(155480)
 
             Call DialogHelper.setStatus(sProcess, sToolName, -1)
+            bStatusShown = True
 
             ' A False result adds a tool error and ends with the failure status. Exit Sub then
             ' skips the success status below.
@@ -380,8 +382,9 @@ Public Class LORBEVANAttributeIndex
 
         Catch
             ' Exceptions from decoding, casting or indexing end up here as one error with
-            ' Err.Description, and the status messages are not updated.
+            ' Err.Description, and an opened status is closed.
             message.AddError(2, ResourceLoader.getJust(164320) & Err.Description)
+            If bStatusShown Then Call DialogHelper.setStatus(ResourceLoader.getJust(54036), "", 0)
 
         End Try
 
