@@ -220,10 +220,11 @@ Public Class LORBEVANBatchDropZM
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim pfd As IFeatureClass = Nothing
         Dim pfs As IFeatureClass = Nothing
+        Dim bStatusShown As Boolean = False
         Try
-            ' _paramArray is shared with Validate. After this line, a later Validate on the same
-            ' instance will not rebuild it from ParameterInfo.
-            _paramArray = paramvalues
+            ' A local _paramArray holds the run's values; the field shared with Validate keeps the
+            ' parameter definitions.
+            Dim _paramArray As IArray = paramvalues
             Dim pvTmp As IGPParameter
 
 
@@ -296,6 +297,7 @@ Public Class LORBEVANBatchDropZM
             ' The start status is set before the call, so the dialog shows progress while RemoveZm
             ' runs.
             DialogHelper.SetParam(ResourceLoader.GetString(155480), toolName, True)
+            bStatusShown = True
             Dim remove As Boolean = FeatureClassBuilder2.RemoveZm(pFcArray, gdb, suffix, operationName, False, Nothing)
             ' A False result is reported as an error, and the status is reset in the same way as
             ' on success.
@@ -313,6 +315,7 @@ Public Class LORBEVANBatchDropZM
         Catch
             ' Exceptions are reported through the message list and are not rethrown.
             message.AddError(2, ResourceLoader.GetString(160319) + Err.Description)
+            If bStatusShown Then DialogHelper.SetParam(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
