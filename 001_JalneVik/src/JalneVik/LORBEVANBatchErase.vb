@@ -255,10 +255,9 @@ Public Class LORBEVANBatchErase
         Dim pInFeatureLayerLimits As IFeatureClass = Nothing
         Dim pCalculationOutputFeatureClass As IFeatureClass = Nothing
         Try
-            ' Validate builds m_aryParam from ParameterInfo only while the field is Nothing. After
-            ' this assignment, later Validate calls read the run's values here instead of the
-            ' parameter definitions.
-            m_aryParam = paramvalues 'input parameters -  array from dialog class, byref 
+            ' Validate builds m_aryParam from ParameterInfo only while the field is Nothing. A local
+            ' m_aryParam holds the run's values here, so the field keeps the parameter definitions.
+            Dim m_aryParam As IArray = paramvalues 'input parameters -  array from dialog class, byref 
 
             Dim selectGPParam As IGPParameter = m_aryParam.Element(0)
 
