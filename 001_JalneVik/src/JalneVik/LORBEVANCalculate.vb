@@ -21,8 +21,8 @@ Public Class LORBEVANCalculate
     ''' </summary>
     Private input As IGPValue
     ''' <summary>
-    ''' Validate builds this from ParameterInfo only when it is Nothing. Execute replaces it with
-    ''' the runtime values, so any later Validate on the same instance uses those values as its
+    ''' Validate builds this from ParameterInfo only when it is Nothing. Execute reads the runtime
+    ''' values from its own local array, so any later Validate on the same instance still uses the
     ''' parameter definitions.
     ''' </summary>
     Private paramList As IArray
@@ -265,8 +265,8 @@ Public Class LORBEVANCalculate
                                 Dim FirstParamValueClone As IClone = CType(FirstParamValue, IClone)
                                 Dim ValueToPack As IGPValue = CType(FirstParamValueClone.Clone, IGPValue)
                                 Dim qtable As IDETable = gpUtil.DecodeDETable(ValueToPack)
-                                Dim qfields As IFieldsEdit = CType(qtable.Fields, IFieldsEdit)
                                 If qtable IsNot Nothing Then
+                                    Dim qfields As IFieldsEdit = CType(qtable.Fields, IFieldsEdit)
 
                                     ' Each measure adds one or two Double fields, and only when a
                                     ' field of that name is absent. Validation runs repeatedly, so
@@ -440,9 +440,10 @@ Public Class LORBEVANCalculate
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim GetData As Boolean
         Dim prowCurrent As IFeatureClass = Nothing
+        Dim bStatusShown As Boolean = False
         Try
-            ' From here on the field holds runtime values rather than parameter definitions.
-            Me.paramList = paramvalues
+            ' A local paramList holds the runtime values; the field keeps the parameter definitions.
+            Dim paramList As IArray = paramvalues
             Dim param As IGPParameter = CType(paramList.Element(0), IGPParameter)
             input = param.Value
             ' A model variable wraps its value, so it is unpacked before it is decoded or read as
@@ -466,6 +467,7 @@ Public Class LORBEVANCalculate
             Dim Title As String = ResourceLoader.GetString(155425)
             Dim Title1 As String = DisplayName
             DialogHelper.UpdateMessages(ResourceLoader.GetString(155480), Title1, True)
+            bStatusShown = True
             ' The measure text is passed exactly as chosen in the dialog, so it must match the
             ' coded values used in Validate. A False result means the layer could not be prepared.
             ' An error is then added along with the failure messages, and the success messages are
@@ -486,6 +488,7 @@ Crash:
         Catch
             ' Unexpected errors become one geoprocessing error that includes the exception text.
             message.AddError(2, ResourceLoader.GetString(164541) & Err.Description)
+            If bStatusShown Then DialogHelper.UpdateMessages(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
