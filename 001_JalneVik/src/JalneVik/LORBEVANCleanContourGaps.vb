@@ -283,9 +283,10 @@ Public Class LORBEVANCleanContourGaps
         Dim pOutFC As IFeatureClass
         Dim paramvar As IGPParameter
         Dim fldName As String = String.Empty
+        Dim bLogOpen As Boolean = False
         Try
-            ' This replaces the template kept for Validate with the values of this run.
-            m_paramvalues = paramvalues
+            ' A local array holds the values of this run; the template kept for Validate stays.
+            Dim m_paramvalues As IArray = paramvalues
             Dim pVar As IGPParameter = m_paramvalues.Element(0)  'input data layer
             m_pInval = pVar.Value
             ' A parameter may hold a variable rather than a value. It is unpacked so GetAsText and
@@ -306,13 +307,15 @@ Public Class LORBEVANCleanContourGaps
             Dim outFeatureClass As String = m_pInval.GetAsText
             Dim environment As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
 
-            ' When overwrite is on, an existing output is deleted before the run, with a warning.
+            ' When overwrite is on, an existing output is deleted before the run, with a warning,
+            ' once the checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(m_pInval) Then
                 If environment.OverwriteOutput Then
-                    message.AddWarning(outFeatureClass & ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(m_pInval)
+                    pOutVal = m_pInval
                 Else
                     message.AddError(2, outFeatureClass & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -346,11 +349,17 @@ Public Class LORBEVANCleanContourGaps
             End If
 
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outFeatureClass & ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal)
+            End If
+
             Dim strComment As String = ResourceLoader.GetString(155425)
             Dim NameString As String = Me.DisplayName
 
             ' The start entry is written before the run, so it appears even if the run fails.
             DialogHelper.WriteLogEntry(ResourceLoader.GetString(155480), NameString, True)
+            bLogOpen = True
 
             ' A result of Nothing means the cleanup failed. Both paths end the log with the same
             ' closing entry.
@@ -368,6 +377,7 @@ Public Class LORBEVANCleanContourGaps
 
         Catch
             message.AddError(2, ResourceLoader.GetString(186156) & Err.Description)
+            If bLogOpen Then DialogHelper.WriteLogEntry(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
