@@ -310,10 +310,11 @@ Public Class LORBEVANConnectToClosestPoint
         Dim outputFCname As String
         Dim NeighborhoodDist As Double
         Dim bolRestrictClosestToSameLayer As Boolean
+        Dim bLogOpen As Boolean = False
 
         Try
             '' Get the array of parameters
-            [paramArray] = paramvalues
+            Dim [paramArray] As IArray = paramvalues
 
 
             '' Get the input From the function arguments
@@ -345,10 +346,10 @@ Public Class LORBEVANConnectToClosestPoint
             Dim environmentManager As IGeoProcessorSettings = envMgr
 
             'Added check for Overwrite
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(paramvar) = True Then
                 If environmentManager.OverwriteOutput = True Then
-                    message.AddWarning(outputFCname & ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(paramvar)
+                    pOutVal = paramvar
                 Else
                     message.AddError(2, outputFCname & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -392,11 +393,17 @@ Public Class LORBEVANConnectToClosestPoint
             End If
 
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFCname & ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal)
+            End If
+
             '' Do the work
             Dim strWS As String = String.Empty
             ' The display name labels the start, failure and success entries in the log file.
             Dim strFunctionName As String = DisplayName
             Call DialogHelper.WriteToLogFile(ResourceLoader.GetString(54010), strFunctionName, True)
+            bLogOpen = True
 
             Dim pfOutputFC As IFeatureClass = PointConnectionTools.ET_ConnectToClosestPoint(inputFC, outputFCname, NeighborhoodDist, bolRestrictClosestToSameLayer)
 
@@ -418,6 +425,7 @@ Public Class LORBEVANConnectToClosestPoint
             ' Any exception is turned into an error message and not rethrown, so the caller sees a
             ' failed run with the exception text.
             message.AddError(2, ResourceLoader.GetString(154818) & Err.Description)
+            If bLogOpen Then Call DialogHelper.WriteToLogFile(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
