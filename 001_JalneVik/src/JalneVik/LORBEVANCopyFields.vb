@@ -167,8 +167,8 @@ Public Class LORBEVANCopyFields
         Try
             NativeMethods.hu()
             ' ParameterInfo builds a new array on every call, so the template is cached on the
-            ' first Validate. Execute later replaces this field with the run's values, and any
-            ' Validate after that compares against those values.
+            ' first Validate. Execute reads the run's values from its own local array, so any
+            ' Validate after that still compares against the template.
             If m_paramvalues Is Nothing Then m_paramvalues = Me.ParameterInfo
 
             ' InternalValidate returns the messages by parameter index. GetMessage(i) below relies
@@ -216,9 +216,10 @@ Public Class LORBEVANCopyFields
         Dim pInputFClass As IFeatureClass = Nothing
         Dim pInsertFClass As IFeatureClass = Nothing
         Dim pQueryFilter As IQueryFilter
+        Dim bStatusShown As Boolean = False
 
         Try
-            m_paramvalues = paramValues
+            Dim m_paramvalues As IArray = paramValues
             gpParam = m_paramvalues.Element(0)
             gpValue = gpParam.Value
 
@@ -280,6 +281,7 @@ Public Class LORBEVANCopyFields
             Dim messageCaption As String = DisplayName
             Dim successFailed As String = ChrW(32) & ChrW(49440) & ChrW(54805) & ChrW(44284) & ChrW(32) & ChrW(49892) & ChrW(54060) & ChrW(54640)
             DialogHelper.xo(ChrW(51312) & ChrW(51064) & ChrW(32) & ChrW(47586) & ChrW(50612) & ChrW(51012) & ChrW(32) & ChrW(52635) & ChrW(44032) & ChrW(54633) & ChrW(45768) & ChrW(45796) & ChrW(33), messageCaption, True)
+            bStatusShown = True
 
             ' The copy result alone decides the outcome. On False, one error message is added and
             ' the dialogs are shown.
@@ -300,6 +302,7 @@ Public Class LORBEVANCopyFields
             ' table, becomes one error message with Err.Description. The earlier Return and Exit
             ' Sub paths bypass this block.
             message.AddError(2, ChrW(50689) & ChrW(50629) & ChrW(49688) & ChrW(54689) & ChrW(32) & ChrW(49892) & ChrW(54060) & ChrW(40) & ChrW(51089) & ChrW(50630) & ChrW(32) & ChrW(53636) & ChrW(49828) & ChrW(57) & ChrW(41) & ChrW(34) & Err.Description)
+            If bStatusShown Then DialogHelper.xo("Input Feature Class: ", "", False)
         End Try
 
     End Sub
