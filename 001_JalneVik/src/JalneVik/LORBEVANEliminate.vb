@@ -20,8 +20,8 @@ Public Class LORBEVANEliminate
     ''' </summary>
     Private m_Value As IGPValue
     ''' <summary>
-    ''' Validate fills this from ParameterInfo only while it is Nothing. Execute replaces it with
-    ''' the run's parameter values.
+    ''' Validate fills this from ParameterInfo only while it is Nothing. Execute reads the run's
+    ''' parameter values from its own local array.
     ''' </summary>
     Private m_pInArray As IArray = Nothing
     Private m_GPUtil As ESRI.ArcGIS.Geoprocessing.GPUtilities = New GPUtilities()
@@ -406,11 +406,12 @@ getout:
     ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
 
         Dim layer As IFeatureClass = Nothing
+        Dim bProgressShown As Boolean = False
 
         Try
 
             ' From here the index order of the run's values must match ParameterInfo.
-            m_pInArray = paramvalues
+            Dim m_pInArray As IArray = paramvalues
 
             Dim paramvar As ESRI.ArcGIS.Geoprocessing.IGPParameter = m_pInArray.Element(0)
 
@@ -436,12 +437,12 @@ getout:
 
             Dim gpSettings As IGeoProcessorSettings = envMgr
 
-            ' An existing output is deleted only when overwriting is enabled. Otherwise the run
-            ' stops before anything is written.
+            ' An existing output is deleted only when overwriting is enabled, once the checks
+            ' below have passed. Otherwise the run stops before anything is written.
+            Dim pOutVal As IGPValue = Nothing
             If (m_GPUtil.Exists(m_Value)) Then
                 If (gpSettings.OverwriteOutput) Then
-                    message.AddWarning(outShapeName + ResourceLoader.GetString(153542))
-                    m_GPUtil.Delete(m_Value)
+                    pOutVal = m_Value
                 Else
                     message.AddError(2, outShapeName + ResourceLoader.GetString(153605))
                     Return
@@ -532,6 +533,11 @@ getout:
                 Return
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outShapeName + ResourceLoader.GetString(153542))
+                m_GPUtil.Delete(pOutVal)
+            End If
+
             Dim outlayer As IFeatureClass
             Dim gcname As String = ResourceLoader.GetString(155425)
             Dim gwname As String = Me.IGPFunction_DisplayName
@@ -541,6 +547,7 @@ getout:
 
             ' Progress is shown before Eliminate, which does the actual work.
             DialogHelper.UpdateProgress(tstring, gwname, tboo)
+            bProgressShown = True
 
             ' Arguments in order: input layer, output path, method, threshold, merge type,
             ' selection expression text, field name.
@@ -572,6 +579,7 @@ getout:
             ' Exceptions become one error message, so the framework sees a failed run rather than
             ' an exception.
             message.AddError(2, ResourceLoader.GetString(183700) + Err.Description)
+            If bProgressShown Then DialogHelper.UpdateProgress(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
