@@ -156,8 +156,8 @@ Namespace JalneVik
             Try
                 NativeMethods.EnsureInitialized()
 
-                ' The parameter schema is built once and reused. Execute replaces it with the
-                ' values it receives.
+                ' The parameter schema is built once and reused. Execute reads the values it
+                ' receives from its own local array.
                 If [paramArray] Is Nothing Then
                     [paramArray] = ParameterInfo
                 End If
@@ -330,8 +330,9 @@ Namespace JalneVik
         ''' </summary>
         Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
             Dim pFClass1 As IFeatureClass = Nothing, pFClass2 As IFeatureClass = Nothing
+            Dim bProgressShown As Boolean = False
             Try
-                [paramArray] = paramvalues
+                Dim [paramArray] As IArray = paramvalues
 
                 Dim pInParam1 As IGPParameter = [paramArray].Element(0)
                 pInValue9 = pInParam1.Value
@@ -368,10 +369,10 @@ Namespace JalneVik
 
                 ' With the overwrite setting on, the existing output is deleted before the merge.
                 ' With it off, the run ends with an error and nothing is written.
+                Dim pOutVal As IGPValue = Nothing
                 If pGPUtil.Exists(pInValue9) Then
                     If pGPSettings.OverwriteOutput Then
-                        message.AddWarning(pStrPath & " already exists. Overwriting it now.")
-                        pGPUtil.Delete(pInValue9)
+                        pOutVal = pInValue9
                     Else
                         message.AddError(2, CStr(pStrPath & " already exists. Cannot overwrite it"))
                         Exit Sub
@@ -390,6 +391,11 @@ Namespace JalneVik
                     Exit Sub
                 End If
 
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(pStrPath & " already exists. Overwriting it now.")
+                    pGPUtil.Delete(pOutVal)
+                End If
+
                 Dim pMemoryFeatureClass As IFeatureClass
 
                 Dim pSuffix As String = ResourceLoader.GetString(155425)
@@ -402,6 +408,7 @@ Namespace JalneVik
                 pAll = True
 
                 DialogHelper.ShowProgress("GeoTools for ArcGIS", pstrTitle, pAll)
+                bProgressShown = True
 
                 pMemoryFeatureClass = FeatureMerger.Merge(pFClass1, pFClass2, pStrPath, ResourceLoader.GetString(56588), ResourceLoader.GetString(54199), ResourceLoader.GetString(56635))
 
@@ -427,6 +434,7 @@ Namespace JalneVik
 
             Catch
                 message.AddError(2, "Error in Execute method of Merge function: " & Err.Description)
+                If bProgressShown Then DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             End Try
         End Sub
     End Class
