@@ -329,13 +329,13 @@ Namespace JalneVik
             Dim bresult As Boolean
             'Objekte für die Punktdatei
             Dim inPutFeat0 As IFeatureClass = Nothing, inPutFeat1 As IFeatureClass = Nothing
+            Dim bConsoleOpen As Boolean = False
 
             Try
 
-                ' From here on m_ParamInfo holds this run's parameter values rather than the
-                ' definitions. Validate builds the definitions only while this is Nothing, so it
-                ' will reuse whatever is stored here.
-                m_ParamInfo = paramvalues
+                ' A local m_ParamInfo holds this run's parameter values; the field keeps the
+                ' definitions that Validate builds.
+                Dim m_ParamInfo As IArray = paramvalues
                 Dim paramvar As IGPParameter = m_ParamInfo.Element(0)
                 m_inPoint = paramvar.Value
 
@@ -361,12 +361,12 @@ Namespace JalneVik
 
                 ' An existing output is deleted only when the environment allows overwriting.
                 ' Otherwise the run stops with an error before any work is done. The deletion
-                ' happens before the extension checks below, so a run that stops there has already
-                ' removed the previous output.
+                ' happens after the extension checks below, so a run that stops there keeps the
+                ' previous output.
+                Dim pOutVal As IGPValue = Nothing
                 If m_Utilities.Exists(m_inPoint) = True Then
                     If pEnv3.OverwriteOutput = True Then
-                        message.AddWarning(inPutAddPointFC & ": Layer wird neu erstellt!")
-                        m_Utilities.Delete(m_inPoint)
+                        pOutVal = m_inPoint
                     Else
                         message.AddError(2, inPutAddPointFC & ": Layer existiert bereits! Bitte Namen ändern!")
                         Exit Sub
@@ -385,11 +385,17 @@ Namespace JalneVik
                     Exit Sub
                 End If
 
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(inPutAddPointFC & ": Layer wird neu erstellt!")
+                    m_Utilities.Delete(pOutVal)
+                End If
+
                 'test layer
                 '*****************************
                 Dim displayName = Me.IGPFunction_DisplayName
                 Dim outPutFeatName As String = " erzeugen"
                 Dim consoleret = DialogHelper.gbGP_Console_WriteLine(mETBufferString.PointIntersectionOutFeaturesString, displayName, True)
+                bConsoleOpen = True
 
                 'Layerabfrage...
                 outPutFeat = OutputBuilder.gp_aETFeature_Erzeugen(inPutFeat0, inPutFeat1, inPutAddPointFC, 0)
@@ -413,6 +419,7 @@ Namespace JalneVik
                 ' Any exception during the run is reported as an error message instead of being
                 ' rethrown to the caller.
                 message.AddError(2, mETBufferString.ParameterError & " " & Err.Description)
+                If bConsoleOpen Then DialogHelper.gbGP_Console_WriteLine(ResourceLoader.GetString(54036), "", False)
             End Try
         End Sub
 
