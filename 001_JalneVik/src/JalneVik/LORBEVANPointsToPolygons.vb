@@ -278,8 +278,7 @@ Public Class LORBEVANPointsToPolygons
             Dim val, val1, val1c, val3, val4 As String
 
 
-            ' Validate can run before Execute has set this field, so the definitions are built
-            ' here on first use.
+            ' The definitions are built here on first use and kept.
             If (parameters Is Nothing = True) Then parameters = ParameterInfo
 
             Dim pOutputGPMessage As IGPMessage
@@ -460,11 +459,12 @@ Public Class LORBEVANPointsToPolygons
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim pOutputPointFeatures As IFeatureClass = Nothing
         Dim sTemp As String = String.Empty
+        Dim bMarkOpen As Boolean = False
 
         Try
-            ' Execute stores the runtime values in the same field Validate uses. tableView is
-            ' reused as a holder for each parameter in turn.
-            parameters = paramvalues
+            ' Execute keeps the runtime values in a local array, so the field Validate uses keeps
+            ' the definitions. tableView is reused as a holder for each parameter in turn.
+            Dim parameters As IArray = paramvalues
             Dim ptPParameter As IGPParameter
 
             ptPParameter = parameters.Element(0)
@@ -489,10 +489,11 @@ Public Class LORBEVANPointsToPolygons
             pGPSettings = envMgr
             ' An existing output is deleted only when the environment allows overwriting.
             ' Otherwise the run ends with an error before the licence checks or the conversion.
+            ' The deletion waits until the licence checks have passed.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtilities.Exists(tableView) Then
                 If pGPSettings.OverwriteOutput = True Then
-                    message.AddWarning(pOutPolyFCVal + " exists. Overwriting existing output and contents.")
-                    gpUtilities.Delete(tableView)
+                    pOutVal = tableView
                 Else
                     message.AddError(2, pOutPolyFCVal + " already exists.")
                     Exit Sub
@@ -578,6 +579,11 @@ Public Class LORBEVANPointsToPolygons
                 Return
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pOutPolyFCVal + " exists. Overwriting existing output and contents.")
+                gpUtilities.Delete(pOutVal)
+            End If
+
             Dim sMessage As String = "Point To Polygon Conversion"
             Dim tDisplayName As String = DisplayName
             Dim itemName As String = "Point To Polygon"
@@ -585,6 +591,7 @@ Public Class LORBEVANPointsToPolygons
             ' This opens the transaction mark. Each result path below ends with a closing call
             ' that has tipOpen False and an empty item name.
             Dim bret As Boolean = DialogHelper.MarkTransaction(itemName, tDisplayName, tipOpen)
+            bMarkOpen = True
 
             Dim pOutputPolyFeatures As IFeatureClass
 
@@ -615,6 +622,7 @@ Public Class LORBEVANPointsToPolygons
         Catch ex As Exception
             ' Any exception, including one from the conversion, becomes one error message.
             message.AddError(2, "Point To Polygon Conversion Error: " & ex.Message)
+            If bMarkOpen Then DialogHelper.MarkTransaction("Point_to_Polygon", "", False)
         End Try
 
     End Sub
