@@ -214,8 +214,8 @@ Public Class LORBEVANPolygonCoordinates
             Dim CordiFrm As String
 
             ' ParameterInfo builds new objects on every call, so the array is cached to keep
-            ' InternalValidate and the loop on one definition. Execute overwrites this field with
-            ' runtime values, and later Validate calls reuse whatever is stored.
+            ' InternalValidate and the loop on one definition. Execute reads the runtime values
+            ' from its argument, so later Validate calls reuse the definitions.
             If (pArrayParams Is Nothing) Then pArrayParams = IGPFunction_ParameterInfo
             gpMessages = CType(m_gpUtilities, IGPUtilities).InternalValidate(pArrayParams, paramvalues, updateValues, True, envMgr)
 
@@ -354,8 +354,6 @@ Public Class LORBEVANPolygonCoordinates
         Dim bolrspoly As Boolean
         Dim pInputClass As IFeatureClass = Nothing
         Try
-
-            pArrayParams = paramvalues
 
             Dim param As IGPParameter = paramvalues.Element(0)
             Dim msgShown As Boolean
