@@ -249,7 +249,7 @@ Public Class LORBEVANPolygonToMaxInscribedCircles
                             Dim pClone1 As IClone = m_strShowCriticalFacilities
                             pGPValue = CType(pClone1.Clone, IGPValue)
                             pDEFeatureClass = CType(pGPValue, IDEFeatureClass)
-                            pDEFeatureClass.ShapeType = esriGeometryType.esriGeometryPolygon
+                            pDEFeatureClass.ShapeType = esriGeometryType.esriGeometryPoint
                             pFeatureClass = CType(pDEFeatureClass, IDETable)
                             ' Set the Fields on the output value
                             pFeatureClass.Fields = pOutputFieldsEdit
@@ -278,12 +278,12 @@ Public Class LORBEVANPolygonToMaxInscribedCircles
         Dim pFeatureClass As IFeatureClass = Nothing
         Dim pOutFeatureClass As IFeatureClass
         Dim strOutFeatureClass As String
+        Dim bStatusShown As Boolean = False
 
         Try
-            ' From here on, m_parameterInfo holds this run's values. Validate rebuilds it only
-            ' when it is Nothing, so later validation on this instance uses these values as its
-            ' parameter list.
-            m_parameterInfo = paramvalues
+            ' A local m_parameterInfo holds this run's values, so the field keeps the parameter
+            ' list that Validate builds.
+            Dim m_parameterInfo As IArray = paramvalues
 
             Dim inFeatureClassParam As IGPParameter = CType(m_parameterInfo.Element(0), IGPParameter)
             m_strShowCriticalFacilities = inFeatureClassParam.Value
@@ -306,11 +306,11 @@ Public Class LORBEVANPolygonToMaxInscribedCircles
             End If
             strOutFeatureClass = m_strShowCriticalFacilities.GetAsText
             Dim gp As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
+            Dim pOutVal As IGPValue = Nothing
             If m_GPUtilities.Exists(m_strShowCriticalFacilities) Then
                 ' Check for the overwriteoutput setting, and delete the output if we can.
                 If gp.OverwriteOutput = True Then
-                    message.AddWarning(strOutFeatureClass & " exists, deleting.")
-                    m_GPUtilities.Delete(m_strShowCriticalFacilities)
+                    pOutVal = m_strShowCriticalFacilities
                 Else
                     message.AddError(2, strOutFeatureClass & " exists.")
                     Exit Sub
@@ -318,8 +318,8 @@ Public Class LORBEVANPolygonToMaxInscribedCircles
             End If
             ' Unless this sum of LookupTables.Offsets entries equals 10, the run stops after the
             ' out-of-service window. No message is added, so the tool reports no geoprocessing
-            ' error. Both this check and the extension check run after an existing output may
-            ' already have been deleted.
+            ' error. Both this check and the extension check run before an existing output is
+            ' deleted.
             If (2 * LookupTables.Offsets(5) + LookupTables.Offsets(2) + LookupTables.Offsets(9)) <> 10 Then
                 NativeMethods.DisplayOutOfServiceWindows(ResourceLoader.GetString(148))
                 Exit Sub
@@ -328,11 +328,17 @@ Public Class LORBEVANPolygonToMaxInscribedCircles
                 NativeMethods.DisplayOutOfServiceWindows(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strOutFeatureClass & " exists, deleting.")
+                m_GPUtilities.Delete(pOutVal)
+            End If
+
             Dim strErrorSuffix As String = ResourceLoader.GetString(155425)
             Dim strFunctionName As String = IGPFunction_DisplayName
             ' The in-progress string is set first. The failure or success branch below overwrites
             ' it and clears the second string.
             DialogHelper.SetUserReturnString(ResourceLoader.GetString(155480), strFunctionName, True)
+            bStatusShown = True
 
             ' parameters are validated, now call function
             pOutFeatureClass = LineRasterizer.CreateInscribedCirclesPoints(pFeatureClass, strOutFeatureClass, strFunctionName, ResourceLoader.GetString(54481))
@@ -351,6 +357,7 @@ Public Class LORBEVANPolygonToMaxInscribedCircles
         Catch ex As Exception
             ' Handle the error in the standard way
             message.AddError(2, ResourceLoader.GetString(173142) & Err.Description)
+            If bStatusShown Then DialogHelper.SetUserReturnString(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 #End Region
