@@ -400,10 +400,11 @@ Namespace JalneVik
                 ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements IGPFunction.Execute
             Dim FeatClass As IFeatureClass = Nothing
             Dim m_Option As String = String.Empty
+            Dim bLogOpen As Boolean = False
             Try
-                ' From here on m_paramInfo holds the runtime values, not the parameter
+                ' A local m_paramInfo holds the runtime values; the field keeps the parameter
                 ' definitions.
-                m_paramInfo = paramvalues
+                Dim m_paramInfo As IArray = paramvalues
                 Dim gpParam As IGPParameter
                 'Input Layer
                 gpParam = m_paramInfo.Element(0)
@@ -428,13 +429,14 @@ Namespace JalneVik
                 tmpstr = m_inValue.GetAsText
                 Dim gpEnvManager As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
                 ' An existing output is deleted only when the overwrite setting is on, and a
-                ' warning is logged first.
+                ' warning is logged first. The deletion waits until the checks below have passed.
+                Dim pOutVal As IGPValue = Nothing
                 If m_GPUtilities.Exists(m_inValue) Then
                     If gpEnvManager.OverwriteOutput Then
-                        message.AddWarning(tmpstr + ResourceLoader.GetString(153542))
-                        m_GPUtilities.Delete(m_inValue)
+                        pOutVal = m_inValue
                     Else
                         message.AddError(2, tmpstr + ResourceLoader.GetString(153605))
+                        Exit Sub
                     End If
                 End If
 
@@ -486,6 +488,11 @@ Namespace JalneVik
                     Exit Sub
                 End If
 
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(tmpstr + ResourceLoader.GetString(153542))
+                    m_GPUtilities.Delete(pOutVal)
+                End If
+
                 Dim output As IFeatureClass
                 Dim fclassName As String = ResourceLoader.GetString(162882)
                 Dim inoption As String = ResourceLoader.GetString(54444)
@@ -494,6 +501,7 @@ Namespace JalneVik
                 ' A start entry is logged before the work begins. Each outcome below then writes
                 ' its own result entry plus a closing entry.
                 DialogHelper.WriteWizardLog(ResourceLoader.GetString(155480), toolName, True)
+                bLogOpen = True
                 ' The option from resource 54386 uses a separate routine that does not receive the
                 ' Z, M or single-part flags. Every other option goes through PolygonToPoints with
                 ' all three flags.
@@ -517,6 +525,7 @@ Namespace JalneVik
                 ' Errors thrown anywhere in Execute end up here. They are reported through
                 ' message, and nothing is rethrown to the caller.
                 message.AddError(2, ResourceLoader.GetString(162972) + Err.Description)
+                If bLogOpen Then DialogHelper.WriteWizardLog(ResourceLoader.GetString(54036), "", False)
             End Try
         End Sub
 
