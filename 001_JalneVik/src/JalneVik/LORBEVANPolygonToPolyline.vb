@@ -268,8 +268,9 @@ Public Class LORBEVANPolygonToPolyline
 
     Private Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pFext As IFeatureClass = Nothing
+        Dim bStatusShown As Boolean = False
         Try
-            pParamArray = paramvalues
+            Dim pParamArray As IArray = paramvalues
             Dim pParam As IGPParameter
 
             pParam = CType(pParamArray.Element(0), IGPParameter)
@@ -296,13 +297,15 @@ Public Class LORBEVANPolygonToPolyline
 
             Dim pGpsettings As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = CType(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
             ' An existing output is deleted only when OverwriteOutput is set, and a warning is
-            ' added. Otherwise an error is added.
+            ' added; the deletion waits until the checks below have passed. Otherwise an error is
+            ' added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If pGpUtilities.Exists(pGpValue) Then
                 If pGpsettings.OverwriteOutput Then
-                    message.AddWarning(String.Concat(pStr, ResourceLoader.GetString(153542))) 'Output dataset will be overwritten
-                    pGpUtilities.Delete(pGpValue)
+                    pOutVal = pGpValue
                 Else
                     message.AddError(2, String.Concat(pStr, ResourceLoader.GetString(153605)))
+                    Exit Sub
                 End If
             End If
 
@@ -318,6 +321,11 @@ Public Class LORBEVANPolygonToPolyline
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(String.Concat(pStr, ResourceLoader.GetString(153542))) 'Output dataset will be overwritten
+                pGpUtilities.Delete(pOutVal)
+            End If
+
             ' Error suffix built from the tool's display name, appended to the create-failure
             ' message below.
             Dim pTitle As String = ResourceLoader.GetString(155425) & DisplayName '1216 - Geoprocessing Error: 
@@ -326,6 +334,7 @@ Public Class LORBEVANPolygonToPolyline
             Dim str23 As String = DisplayName
             ' Status lines are shown to the user before and after output creation.
             DialogHelper.AppendStatus(ResourceLoader.GetString(155480), str23, True)
+            bStatusShown = True
 
             ' ConvertPolygonToPolyline returning Nothing means the output could not be made. An error is
             ' added and the status is closed before leaving.
@@ -343,6 +352,7 @@ Public Class LORBEVANPolygonToPolyline
         Catch ex As Exception
             ' Any exception is reported as one error message rather than propagating to the host.
             message.AddError(2, ResourceLoader.GetString(161454) & Err.Description)
+            If bStatusShown Then DialogHelper.AppendStatus(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
