@@ -480,10 +480,11 @@ Public Class LORBEVANPolygonToPolylineAdvanced
         Dim bExtraKey As Boolean
         Dim myDistValue As Double
         Dim pFeatureClass As IFeatureClass = Nothing
+        Dim bDialogShown As Boolean = False
 
         Try
             ' Get variables from paramvalues
-            m_pArgArray = paramvalues
+            Dim m_pArgArray As IArray = paramvalues
 
             ' Get the input features for processing
             Dim ETPolygonToPolylineAdvancedOutput As IFeatureClass
@@ -505,14 +506,15 @@ Public Class LORBEVANPolygonToPolylineAdvanced
 
             Dim gpEnvMgr As IGeoProcessorSettings
             gpEnvMgr = envMgr
-            ' An existing output is deleted only under the overwrite setting. Otherwise an error
-            ' is added and the run continues.
+            ' An existing output is deleted only under the overwrite setting, once the checks
+            ' below have passed. Otherwise an error is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(m_pValue) Then
                 If gpEnvMgr.OverwriteOutput = True Then
-                    message.AddWarning(pStrInput & ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(m_pValue)
+                    pOutVal = m_pValue
                 Else
                     message.AddError(2, pStrInput & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -546,12 +548,13 @@ Public Class LORBEVANPolygonToPolylineAdvanced
 
 
             ' Same overwrite handling as the first output, applied to the second output path.
+            Dim pOutVal2 As IGPValue = Nothing
             If m_gpUtilities.Exists(m_pValue) Then
                 If gpEnvMgr.OverwriteOutput = True Then
-                    message.AddWarning(pSFOutput & ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(m_pValue)
+                    pOutVal2 = m_pValue
                 Else
                     message.AddError(2, pSFOutput & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -563,6 +566,15 @@ Public Class LORBEVANPolygonToPolylineAdvanced
             If Not KeyTable.IsToolLicensed(KeyTable.GetLicenseLevel()) Then
                 NativeMethods.ShowLicenseMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pStrInput & ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal)
+            End If
+            If pOutVal2 IsNot Nothing Then
+                message.AddWarning(pSFOutput & ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal2)
             End If
 
             Dim pOTable As IFeatureClass
@@ -578,6 +590,7 @@ Public Class LORBEVANPolygonToPolylineAdvanced
             bIsEnabled = True
 
             bDialogEnabled = DialogHelper.xReturnErrorDialog(strDialogName, myToolName, bIsEnabled)
+            bDialogShown = True
 
             ETPolygonToPolylineAdvancedOutput = PolygonGeneralizer.prProcConvertPolygonToPolylineAdv(pFeatureClass, pStrInput, myDistValue, sFieldSel, bExtraKey, pSFOutput, pOTable)
             ' A Nothing result is the only failure signal from the conversion. It adds an error
@@ -596,6 +609,7 @@ Public Class LORBEVANPolygonToPolylineAdvanced
             ' Exceptions in Execute become a single error message carrying the error description,
             ' so they do not reach the framework.
             message.AddError(2, ResourceLoader.GetString(184938) & Err.Description)
+            If bDialogShown Then DialogHelper.xReturnErrorDialog(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
