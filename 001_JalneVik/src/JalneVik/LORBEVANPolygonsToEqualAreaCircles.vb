@@ -122,8 +122,8 @@ Namespace JalneVik
                 Dim gpParameter As IGPParameter
                 Dim gpMessage As ESRI.ArcGIS.Geodatabase.IGPMessage
                 ' The parameter list is built once and cached, so the message and value indexes
-                ' below line up with the order ParameterInfo adds parameters in. Execute later
-                ' overwrites this field with the runtime values.
+                ' below line up with the order ParameterInfo adds parameters in. Execute reads the
+                ' runtime values from its own local array.
                 If argsArray Is Nothing Then argsArray = Me.ParameterInfo
                 ' The framework's standard checks run first. The loop only replaces or adds
                 ' messages by parameter index, so message i always belongs to parameter i.
@@ -239,8 +239,9 @@ Namespace JalneVik
             Dim infeatureclass As IFeatureClass = Nothing
             Dim gpParam As IGPParameter
             Dim MaxDistance As String
+            Dim bStatusShown As Boolean = False
             Try
-                argsArray = paramvalues
+                Dim argsArray As IArray = paramvalues
 
                 gpParam = CType(argsArray.Element(0), IGPParameter)
                 FeatureclassIn = gpParam.Value
@@ -267,14 +268,15 @@ Namespace JalneVik
                 Dim gpSettings As IGeoProcessorSettings
                 gpSettings = CType(envMgr, IGeoProcessorSettings)
 
-                ' An existing output is deleted only when overwrite is on, with a warning.
-                ' Otherwise an error is added.
+                ' An existing output is deleted only when overwrite is on, with a warning, once
+                ' the checks below have passed. Otherwise an error is added and the run stops.
+                Dim pOutVal As IGPValue = Nothing
                 If gputils.Exists(FeatureclassIn) Then
                     If gpSettings.OverwriteOutput Then
-                        message.AddWarning(MaxDistance & App.ResourceLoader.GetString(153542))
-                        gputils.Delete(FeatureclassIn)
+                        pOutVal = FeatureclassIn
                     Else
                         message.AddError(2, MaxDistance & App.ResourceLoader.GetString(153605))
+                        Exit Sub
                     End If
                 End If
 
@@ -287,9 +289,15 @@ Namespace JalneVik
                     App.NativeMethods.ShowMessage(App.ResourceLoader.GetString(148))
                     Exit Sub
                 End If
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(MaxDistance & App.ResourceLoader.GetString(153542))
+                    gputils.Delete(pOutVal)
+                End If
+
                 Dim errorMessage As String = App.ResourceLoader.GetString(155425)
                 Dim toolName As String = Me.DisplayName
                 App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(155480), toolName, True)
+                bStatusShown = True
 
                 ' A result of Nothing means the circles were not created.
                 Dim FeatureclassOut2 As IFeatureClass = App.FeatureClassBuilder2.CreateEqualAreaCircles(infeatureclass, MaxDistance, App.ResourceLoader.GetString(54199), App.ResourceLoader.GetString(55993), App.ResourceLoader.GetString(55550), 0)
@@ -309,6 +317,7 @@ Namespace JalneVik
                 ' Exceptions are reported as error messages with their description and are not
                 ' rethrown.
                 message.AddError(2, App.ResourceLoader.GetString(173142) & Err.Description)
+                If bStatusShown Then App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
             End Try
         End Sub
 
