@@ -175,8 +175,8 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
         Try
             App.NativeMethods.hu()
 
-            ' argsArray is shared with Execute, which replaces it with that run's values. It is
-            ' rebuilt from ParameterInfo only while it is still Nothing.
+            ' argsArray holds the parameter definitions; Execute reads its run's values from a
+            ' local array. It is built from ParameterInfo only while it is still Nothing.
             If argsArray Is Nothing Then
                 argsArray = IGPFunction_ParameterInfo
             End If
@@ -322,8 +322,9 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
         Dim bRes As Boolean
         Dim Nvertices As Integer
         Dim updateFeatureClass As IFeatureClass = Nothing
+        Dim bStatusShown As Boolean = False
         Try
-            argsArray = paramvalues
+            Dim argsArray As esriSystem.IArray = paramvalues
             Dim param As Geoprocessing.IGPParameter
             param = CType(argsArray.Element(0), Geoprocessing.IGPParameter)
             v = param.Value
@@ -366,6 +367,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
             Dim bShow As Boolean = True
             Dim strDetail As String
             App.DialogHelper.xo(strStatus, strInputParameterName, bShow)
+            bStatusShown = True
 
             ' Returns False when processing fails. That case is reported through message, not as
             ' an exception.
@@ -397,6 +399,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
             ' Exceptions are turned into an error (code 2) carrying Err.Description, so Execute
             ' does not rethrow.
             message.AddError(2, App.ResourceLoader.ane(187730) & Err.Description)
+            If bStatusShown Then App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
             Return
         End Try
     End Sub
