@@ -20,8 +20,8 @@ Public Class LORBEVANPolylineCoordinates
     '###############################################################################################################
     Private m_Value As IGPValue
     ''' <summary>
-    ''' This holds the parameter definitions for Validate. Execute replaces them with the runtime
-    ''' values.
+    ''' This holds the parameter definitions for Validate. Execute reads the runtime values from
+    ''' its own local array.
     ''' </summary>
     Private m_ParamsArray As IArray
     Private m_GPUtilities As GPUtilities = New GPUtilitiesClass
@@ -372,9 +372,9 @@ Public Class LORBEVANPolylineCoordinates
         Dim bZ As Boolean
         Dim pInLinesFC As IFeatureClass = Nothing
         Try
-            ' The runtime values replace the cached definitions. A later Validate on this instance
-            ' reuses them, because m_ParamsArray is no longer Nothing.
-            m_ParamsArray = paramvalues
+            ' A local array holds the runtime values, so the cached definitions stay for a later
+            ' Validate on this instance.
+            Dim m_ParamsArray As IArray = paramvalues
 
             '###############################################################
             'polyline input
