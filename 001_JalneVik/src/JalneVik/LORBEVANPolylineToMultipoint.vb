@@ -260,9 +260,10 @@ Public Class LORBEVANPolylineToMultipoint
 
     Private Sub IGPFunction_Execute(paramvalues As IArray, trackcancel As ITrackCancel, envMgr As IGPEnvironmentManager, message As IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pInputFeatureClass As IFeatureClass = Nothing
+        Dim bStatusShown As Boolean = False
         Try
-            ' From here on, the runtime parameter values replace the cached parameter definitions.
-            pATBX_GP_Array = paramvalues
+            ' A local array holds the runtime parameter values; the cached definitions stay.
+            Dim pATBX_GP_Array As IArray = paramvalues
 
             Dim parameter As IGPParameter = pATBX_GP_Array.Element(0)
             fInputFirstVertex = parameter.Value
@@ -283,14 +284,15 @@ Public Class LORBEVANPolylineToMultipoint
             Dim gpSettings As IGeoProcessorSettings = envMgr
 
             ' An existing output is deleted, with a warning, only when the environment allows
-            ' overwriting.
+            ' overwriting, once the checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If (pGPUtilities.Exists(fInputFirstVertex)) Then
                 Dim bOverwrite As Boolean = gpSettings.OverwriteOutput
                 If (bOverwrite) Then
-                    message.AddWarning(outMultipointFeatures & ": has been overwritten.")
-                    pGPUtilities.Delete(fInputFirstVertex)
+                    pOutVal = fInputFirstVertex
                 Else
                     message.AddError(2, outMultipointFeatures & ": already exists.")
+                    Exit Sub
                 End If
             End If
 
@@ -307,9 +309,15 @@ Public Class LORBEVANPolylineToMultipoint
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outMultipointFeatures & ": has been overwritten.")
+                pGPUtilities.Delete(pOutVal)
+            End If
+
             Dim sMessageEnd As String = ResourceLoader.GetString(155425)
             Dim sToolName As String = IGPFunction_DisplayName
             DialogHelper.UpdateStatus(ResourceLoader.GetString(155480), sToolName, True)
+            bStatusShown = True
 
             ' A Nothing result means the output could not be created; the error is reported and
             ' the status display is reset before leaving.
@@ -327,6 +335,7 @@ Public Class LORBEVANPolylineToMultipoint
         Catch
             ' Failures during execution are reported as tool errors rather than thrown.
             message.AddError(2, "Error in execute: " & Err.Description)
+            If bStatusShown Then DialogHelper.UpdateStatus(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
