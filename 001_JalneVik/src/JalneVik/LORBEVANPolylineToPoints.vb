@@ -22,7 +22,7 @@ Public Class LORBEVANPolylineToPoints
 	Private pInValue As IGPValue
 	''' <summary>
 	''' This is filled by ParameterInfo on the first Validate call and is then reused. Execute
-	''' replaces it with the values it is run with.
+	''' reads its run values through a local array and leaves this one as it is.
 	''' </summary>
 	Private pParamarray As IArray
 	Private pGPUtil As IGPUtilities = New GPUtilities
@@ -384,8 +384,9 @@ Public Class LORBEVANPolylineToPoints
 		Dim pFC As IFeatureClass = Nothing
 		Dim pInFC As IFeatureClass
 		Dim sPointType As String = String.Empty
+		Dim bSettingSet As Boolean = False
 		Try
-			pParamarray = paramvalues
+			Dim pParamarray As IArray = paramvalues
 			Dim pGPParam As IGPParameter = pParamarray.Element(0)
 			pInValue = pGPParam.Value
 			' Values from a model variable must be unpacked before they are read.
@@ -403,13 +404,14 @@ Public Class LORBEVANPolylineToPoints
 			Dim sOutput As String = pInValue.GetAsText
 			Dim pEnvironmentMgr As IGeoProcessorSettings = envMgr
 
-			' Overwrite the output if the flag is set
+			' Overwrite the output if the flag is set, once the checks below have passed
+			Dim pOutVal As IGPValue = Nothing
 			If pGPUtil.Exists(pInValue) = True Then
 				If pEnvironmentMgr.OverwriteOutput = True Then
-					message.AddWarning(sOutput & ResourceLoader.GetString(153542))
-					pGPUtil.Delete(pInValue)
+					pOutVal = pInValue
 				Else
 					message.AddError(2, sOutput & ResourceLoader.GetString(153605))
+					Exit Sub
 				End If
 			End If
 			'>>>>>>>>>>>>>>>>>>
@@ -477,6 +479,11 @@ Public Class LORBEVANPolylineToPoints
 			End If
 
 
+			If pOutVal IsNot Nothing Then
+				message.AddWarning(sOutput & ResourceLoader.GetString(153542))
+				pGPUtil.Delete(pOutVal)
+			End If
+
 			' Set up the old Processing Extent
 			Dim sExtentMessage As String = ResourceLoader.GetString(155425)
 			Dim sNewExtentSetup As String = DisplayName
@@ -484,6 +491,7 @@ Public Class LORBEVANPolylineToPoints
 			' The environment setting is changed before creation, and it is reset on both the
 			' success path and the failure path below.
 			DialogHelper.SetEnvironmentSetting(ResourceLoader.GetString(155480), sNewExtentSetup, True)
+			bSettingSet = True
 
 			pFC = FeatureClassBuilder2.CreatePointFeatureClass(pInFC, sOutput, sPointType, bAddTurning, ExtraFields, bAddStartEnd, bGenerateLabels, bAddLineOrientation)
 
@@ -506,6 +514,7 @@ Public Class LORBEVANPolylineToPoints
 		Catch
 			' Any exception is reported as a single error that includes its description.
 			message.AddError(2, ResourceLoader.GetString(163486) & Err.Description)
+			If bSettingSet Then DialogHelper.SetEnvironmentSetting(ResourceLoader.GetString(54036), "", False)
 		End Try
 	End Sub
 
