@@ -162,8 +162,8 @@ Public Class LORBEVANPolylineToPolygon
             Dim paramVals As IGPParameter
             Dim thisMessage As IGPMessage
 
-            ' Parameter definitions are built once and cached here. Execute overwrites this field
-            ' with the values of the run.
+            ' Parameter definitions are built once and cached here. Execute reads the values of the
+            ' run from its argument.
             If m_paramvalues Is Nothing Then
                 m_paramvalues = ParameterInfo
             End If
@@ -307,6 +307,7 @@ Public Class LORBEVANPolylineToPolygon
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, _
                                     ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
+        Dim bScriptbarOpen As Boolean = False
 
         Try
 
@@ -318,8 +319,6 @@ Public Class LORBEVANPolylineToPolygon
             Dim pMakeFeatherBoolean As IGPBoolean
             Dim makeFeather As Boolean
 
-
-            m_paramvalues = paramvalues
 
             Dim addSB As Boolean
 
@@ -350,15 +349,15 @@ Public Class LORBEVANPolylineToPolygon
             pToFcName = outValue.GetAsText
             gpSettings = CType(envMgr, IGeoProcessorSettings)
 
-            ' An existing output is deleted only when the overwrite setting is on. Otherwise an
-            ' error is added.
+            ' An existing output is deleted only when the overwrite setting is on, once the
+            ' checks below have passed. Otherwise an error is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(outValue) Then
                 If gpSettings.OverwriteOutput Then
-                    message.AddWarning(pToFcName + ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(outValue)
+                    pOutVal = outValue
                 Else
                     message.AddError(2, pToFcName + ResourceLoader.GetString(153605))
-
+                    Exit Sub
                 End If
             End If
 
@@ -402,6 +401,11 @@ Public Class LORBEVANPolylineToPolygon
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pToFcName + ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal)
+            End If
+
             Dim str1, idText, sFailText As String
             sFailText = ResourceLoader.GetString(155425)
             str1 = DisplayName
@@ -410,6 +414,7 @@ Public Class LORBEVANPolylineToPolygon
             ' Script bar entries come in a fixed sequence: a start entry, then a success or
             ' failure entry, then a closing entry with addSB False.
             DialogHelper.AddToScriptbar(idText, str1, addSB)
+            bScriptbarOpen = True
 
             Dim pNewFcell As IFeatureClass = FeatureClassBuilder2.PolylineToPolygon(pFromFCell, pToFcName, True, makeFeather, pRadiusDouble)
 
@@ -438,6 +443,7 @@ Public Class LORBEVANPolylineToPolygon
             ' Any exception during the run is reported as a single error built from
             ' Err.Description.
             message.AddError(2, ResourceLoader.GetString(163824) + Err.Description)
+            If bScriptbarOpen Then DialogHelper.AddToScriptbar(ResourceLoader.GetString(54036), "", False)
 
         End Try
     End Sub
