@@ -180,8 +180,8 @@ Public Class LORBEVANRandomPointsInPolygons
             NativeMethods.CheckLicense()
             'Initialize the output parameters 
             Dim idx As Integer
-            ' paraArray is built once here, but Execute replaces it with the run's parameter
-            ' values, so later validations compare against those.
+            ' paraArray is built once here and kept; Execute reads the run's parameter values
+            ' from its own local array.
             If paraArray Is Nothing Then
                 paraArray = ParameterInfo
             End If
@@ -356,9 +356,9 @@ Public Class LORBEVANRandomPointsInPolygons
         End Try
     End Function
     Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
+        Dim bStatusShown As Boolean = False
         Try
-            'Keep a copy of the parameter values for the Validate event to use 
-            paraArray = paramvalues
+            Dim paraArray As IArray = paramvalues
             Dim param As IGPParameter
             param = paraArray.Element(0)
             thisValue = param.Value
@@ -379,14 +379,15 @@ Public Class LORBEVANRandomPointsInPolygons
             Dim gpSettings As IGeoProcessorSettings
             gpSettings = CType(envMgr, IGeoProcessorSettings)
 
+            Dim pOutVal As IGPValue = Nothing
             If gpUtils.Exists(thisValue) Then
                 If gpSettings.OverwriteOutput Then
-                    message.AddWarning(outPointClass + ResourceLoader.GetString(153542))
                     ' An existing output is deleted before a new class with the same name is
-                    ' created.
-                    gpUtils.Delete(thisValue)
+                    ' created, once the checks below have passed.
+                    pOutVal = thisValue
                 Else
                     message.AddError(2, outPointClass + ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -444,6 +445,10 @@ Public Class LORBEVANRandomPointsInPolygons
                 Call NativeMethods.CheckExtensions(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outPointClass + ResourceLoader.GetString(153542))
+                gpUtils.Delete(pOutVal)
+            End If
             Dim output_label As String
             Dim toolName As String
             Dim status_label As String
@@ -453,6 +458,7 @@ Public Class LORBEVANRandomPointsInPolygons
             status_label = ResourceLoader.GetString(155480)
             inclusion = True
             Call DialogHelper.SetStatusText(status_label, toolName, inclusion)
+            bStatusShown = True
             Dim outPointsData As IFeatureClass
             outPointsData = FeatureClassFactory.CreateRandomPoints(pInFCDataset, outPointClass, "", pNum, pMinDistance, 0, pNum, output_label, sIdField:=pPointIDFeildName, vSeed:=dblSeed)
 
@@ -473,6 +479,7 @@ Public Class LORBEVANRandomPointsInPolygons
 
         Catch
             message.AddError(2, ResourceLoader.GetString(186942) & Err.Description)
+            If bStatusShown Then Call DialogHelper.SetStatusText(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
