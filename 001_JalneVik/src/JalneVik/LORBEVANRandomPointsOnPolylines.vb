@@ -338,9 +338,10 @@ Public Class LORBEVANRandomPointsOnPolylines
     End Function
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
+        Dim bShown As Boolean = False
         Try
-            ' From here on, pGPParams holds the runtime values rather than the cached definitions.
-            pGPParams = paramvalues
+            ' A local pGPParams holds the runtime values; the field keeps the cached definitions.
+            Dim pGPParams As IArray = paramvalues
             Dim pGPParam As IGPParameter = pGPParams.Element(0)
             pEnumVar = pGPParam.Value
             Dim pGpGeoprocessor As IGeoProcessorSettings
@@ -358,13 +359,15 @@ Public Class LORBEVANRandomPointsOnPolylines
             'Not a string. Check for a GPVariable call UnPackGPValue to get the string 
             Dim outputdata As String = pEnumVar.GetAsText()
             pGpGeoprocessor = CType(envMgr, IGeoProcessorSettings)
-            ' An existing output is deleted only when overwrite is enabled in the environment.
+            ' An existing output is deleted only when overwrite is enabled in the environment,
+            ' once the checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If pUtilities.Exists((pEnumVar)) Then
                 If pGpGeoprocessor.OverwriteOutput = True Then
-                    message.AddWarning(outputdata & Resources.LORBEVANRandomPointsOnPolylines__28)
-                    pUtilities.Delete((pEnumVar))
+                    pOutVal = pEnumVar
                 Else
                     message.AddError(2, outputdata & Resources.LORBEVANRandomPointsOnPolylines__29)
+                    Exit Sub
                 End If
             End If
             pGPParam = pGPParams.Element(2)
@@ -386,8 +389,7 @@ Public Class LORBEVANRandomPointsOnPolylines
 
             If uniqueField = "" And pointsNumber = 0 Then
                 ' At least one of a count field or a nonzero count is required. When neither is
-                ' given, the tool stops here, after any existing output may already have been
-                ' deleted above.
+                ' given, the tool stops here, before any existing output is deleted.
                 message.AddError(2, Resources.LORBEVANRandomPointsOnPolylines__30)
                 Exit Sub
             End If
@@ -411,6 +413,11 @@ Public Class LORBEVANRandomPointsOnPolylines
                 Return
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputdata & Resources.LORBEVANRandomPointsOnPolylines__28)
+                pUtilities.Delete(pOutVal)
+            End If
+
             Dim descName As String = Resources.LORBEVANRandomPointsOnPolylines__31
             Dim descDisplay As String = Me.DisplayName
             Dim cmt As String = Resources.LORBEVANRandomPointsOnPolylines__32
@@ -418,6 +425,7 @@ Public Class LORBEVANRandomPointsOnPolylines
             Dim emptyText As String
 
             Dim show As Boolean = DialogHelper.ShowOnce(cmt, descDisplay, sessionSafetysw)
+            bShown = True
 
             ' The factory returns Nothing on failure. That result is the only failure signal
             ' checked here.
@@ -447,6 +455,7 @@ Public Class LORBEVANRandomPointsOnPolylines
             ' Exceptions are reported through message and not rethrown, so the caller sees a
             ' failed run rather than an exception.
             message.AddError(2, Resources.LORBEVANRandomPointsOnPolylines__37 & Err.Description)
+            If bShown Then DialogHelper.ShowOnce(Resources.LORBEVANRandomPointsOnPolylines__39, "", False)
         End Try
     End Sub
 #End Region
