@@ -697,17 +697,16 @@ Namespace JalneVik
             listForbiddenField.Add(ResourceLoader.ane(169051))
             listForbiddenField.Add(ResourceLoader.ane(169062))
             listForbiddenField.Add(ResourceLoader.ane(64580))
+            Dim bStatusShown As Boolean = False
 
             Try
 
-                ' Storing the run's values here means a later Validate on this instance reuses
-                ' them instead of rebuilding the definition.
-                Me.paramvalues = paramvalues
-
+                ' The run's values are read from the argument, so Me.paramvalues keeps the
+                ' definition for a later Validate on this instance.
                 Dim pGPparam As IGPParameter
                 Dim inFC As String
 
-                pGPparam = Me.paramvalues.Element(0)
+                pGPparam = paramvalues.Element(0)
                 v_Value = pGPparam.Value
 
                 Dim query As IQueryFilter = Nothing
@@ -720,7 +719,7 @@ Namespace JalneVik
 
                 m_gpUtilities.DecodeFeatureLayer(v_Value, pFeatureClass, query)
 
-                pGPparam = Me.paramvalues.Element(1)
+                pGPparam = paramvalues.Element(1)
                 v_Value = pGPparam.Value
 
                 If TypeOf v_Value Is IGPVariable Then
@@ -745,13 +744,15 @@ Namespace JalneVik
 
                 ipGeoProcSet = envMgr
 
-                ' Existing output is deleted only when the environment allows overwriting.
+                ' Existing output is deleted only when the environment allows overwriting, once
+                ' the checks below have passed.
+                Dim pOutVal As IGPValue = Nothing
                 If m_gpUtilities.Exists(v_Value) Then
                     If ipGeoProcSet.OverwriteOutput Then
-                        message.AddWarning(inFC + ResourceLoader.ane(153542))
-                        m_gpUtilities.Delete(v_Value)
+                        pOutVal = v_Value
                     Else
                         message.AddError(2, inFC + ResourceLoader.ane(153605))
+                        Exit Sub
                     End If
                 End If
 
@@ -811,7 +812,7 @@ Namespace JalneVik
                     End If
                 Next cntFIlter
 
-                pGPparam = Me.paramvalues.Element(2)
+                pGPparam = paramvalues.Element(2)
                 v_Value = pGPparam.Value
 
                 If TypeOf v_Value Is IGPVariable Then
@@ -917,6 +918,11 @@ Namespace JalneVik
                 End If
 
 
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(inFC + ResourceLoader.ane(153542))
+                    m_gpUtilities.Delete(pOutVal)
+                End If
+
                 'Put information on processing
                 Dim msgStarting, displayName, msg1 As String
                 Dim pOutFeatureClass As IFeatureClass
@@ -928,6 +934,7 @@ Namespace JalneVik
 
                 msg1 = ResourceLoader.ane(155480)
                 DialogHelper.xo(msg1, displayName, True)
+                bStatusShown = True
 
                 ' FieldMapFromName holds one entry per carried field. Renamed fields have their
                 ' new name, length and scale; the others have their original values.
@@ -956,6 +963,7 @@ Namespace JalneVik
             Catch ex As Exception
                 ' Any exception ends the run with a single error message.
                 message.AddError(2, ResourceLoader.ane(169389) + Err.Description)
+                If bStatusShown Then DialogHelper.xo(ResourceLoader.ane(54036), "", False)
 
             End Try
         End Sub
