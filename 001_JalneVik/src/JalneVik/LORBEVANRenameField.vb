@@ -327,10 +327,11 @@ Public Class LORBEVANRenameField
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements IGPFunction.Execute
         Dim pFeatureClass As IFeatureClass = Nothing
+        Dim bInfoShown As Boolean = False
         Try
             ' Indexes 0, 1 and 2 are the layer, the field and the new name, in the order set in
             ' ParameterInfo.
-            m_gpParameters = paramvalues
+            Dim m_gpParameters As IArray = paramvalues
             Dim param As IGPParameter = CType(m_gpParameters.Element(0), IGPParameter)
 
             m_gpInVariable = param.Value
@@ -370,6 +371,7 @@ Public Class LORBEVANRenameField
             Dim sMsg2 As String = Resources.GetString("GPTOOL_ERROR_UNABLE_TO_RENAME_FIELD")
 
             DialogHelper.ShowInfo(ResourceLoader.GetString(155480), y, True)
+            bInfoShown = True
             ' The rename runs on the feature class decoded from the layer, not on a copy. A False
             ' result adds an error and ends after the failure dialogs.
             Dim bSuccess As Boolean = FieldHelper.RenameField(pFeatureClass, inputfieldName, outputFieldName)
@@ -383,9 +385,9 @@ Public Class LORBEVANRenameField
             DialogHelper.ShowInfo(ResourceLoader.GetString(54036), "", False)
 
         Catch ex As Exception
-            ' An exception ends the run with only this error. Any dialog already shown stays as it
-            ' is.
+            ' An exception ends the run with this error, and a dialog already shown is closed.
             message.AddError(2, "Unable to execute. " + Err.Description)
+            If bInfoShown Then DialogHelper.ShowInfo(ResourceLoader.GetString(54036), "", False)
             Return
         End Try
     End Sub
