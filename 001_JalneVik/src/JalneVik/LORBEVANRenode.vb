@@ -136,8 +136,8 @@ Public Class LORBEVANRenode
         Try
             NativeMethods.EnsureLoaded()
 
-            ' Parameter definitions are built once and then kept in paraminfo; Execute also
-            ' assigns paraminfo, from the run's values.
+            ' Parameter definitions are built once and then kept in paraminfo; Execute reads the
+            ' run's values from its own local array.
             If paraminfo Is Nothing Then paraminfo = IGPFunction_ParameterInfo
 
             ' InternalValidate returns one message per parameter, in parameter order, which lets
@@ -274,9 +274,9 @@ Public Class LORBEVANRenode
                             Dim pClone1 As IClone = CType(ptFCLayer, IClone)
                             Dim pobj As IGPValue = CType(pClone1.Clone, IGPValue)
                             Dim pFCClass As IDEFeatureClass = CType(pobj, IDEFeatureClass)
-                            ' The output holds line nodes, so its geometry type is point even
-                            ' though the input is polyline.
-                            pFCClass.ShapeType = esriGeometryType.esriGeometryPoint
+                            ' The output holds the renoded lines, so its geometry type is
+                            ' polyline, as the input is.
+                            pFCClass.ShapeType = esriGeometryType.esriGeometryPolyline
 
                             pDEFC = CType(pFCClass, IDETable)
 
@@ -302,9 +302,10 @@ Public Class LORBEVANRenode
     End Function
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
+        Dim bStatusShown As Boolean = False
         Try
             Dim ptPolylineFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
-            paraminfo = paramvalues
+            Dim paraminfo As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             Dim pPolylineLayer As IGPParameter = paraminfo.Element(0)
 
             ptFCLayer = pPolylineLayer.Value
@@ -331,15 +332,16 @@ Public Class LORBEVANRenode
             Dim UserWorkspace As String = ptFCLayer.GetAsText
 
             Dim pGpProcessor As IGeoProcessorSettings = envMgr
-            ' An existing output is deleted only when the environment allows overwriting;
-            ' otherwise an error is added.
+            ' An existing output is deleted only when the environment allows overwriting, once
+            ' the checks below have passed; otherwise an error is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If m_GpUtilities.Exists(ptFCLayer) Then
                 If pGpProcessor.OverwriteOutput Then
-                    message.AddWarning(UserWorkspace & My.Resources.ProcessorStr.ProcessorStr)
-                    m_GpUtilities.Delete(ptFCLayer)
+                    pOutVal = ptFCLayer
                 Else
 
                     message.AddError(2, UserWorkspace & My.Resources.ProcessorStr.ProcessorStr1)
+                    Exit Sub
 
                 End If
             End If
@@ -357,6 +359,10 @@ Public Class LORBEVANRenode
                 NativeMethods.ShowMessage("This tool requires an ArcGIS Standard or Advanced license to run correctly.")
                 Return
             End If
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(UserWorkspace & My.Resources.ProcessorStr.ProcessorStr)
+                m_GpUtilities.Delete(pOutVal)
+            End If
             Dim strSearchTitle As String = My.Resources.Dialogs.LicenseFileExceptionMessage
 
             Dim strMxdTitle As String = IGPFunction_DisplayName
@@ -367,6 +373,7 @@ Public Class LORBEVANRenode
             ' The status display is opened before the feature class is created, and each exit path
             ' below sends a closing call with bUseMxd set to False.
             DialogHelper.ShowStatus(strToolName, strMxdTitle, bUseMxd)
+            bStatusShown = True
             Dim pFeatClass As IFeatureClass
             pFeatClass = FeatureClassBuilder.CreateFeatureClass(ptPolylineFeatureClass, UserWorkspace)
             ' A Nothing result means creation failed; the error and the status calls below finish
@@ -395,6 +402,7 @@ Public Class LORBEVANRenode
 
         Catch ex As Exception
             message.AddError(2, My.Resources.ErrorMessages.ErrorString158 + Err.Description)
+            If bStatusShown Then DialogHelper.ShowStatus(My.Resources.ErrorMessages.ErrorString156, "", False)
         End Try
 
     End Sub
