@@ -362,11 +362,12 @@ Public Class LORBEVANRotateShapes
         'if your function cannot be cancelled you can ignore the trackcancel parameter.
         'Use the "message" object to send error, warning, or informative messages back to the caller (e.g. to the Output Messages Window in ArcToolBox)
         Dim pInputFeatClass As IFeatureClass = Nothing
+        Dim bProgressShown As Boolean = False
 
         Try
-            ' From here on pParameters holds the run-time values, not the definitions built by
-            ' ParameterInfo.
-            pParameters = paramvalues
+            ' A local pParameters holds the run-time values; the field keeps the definitions
+            ' built by ParameterInfo.
+            Dim pParameters As IArray = paramvalues
 
             ' Initialize variables
 
@@ -393,12 +394,12 @@ Public Class LORBEVANRotateShapes
 
             Dim pGeoProcSettings As IGeoProcessorSettings = envMgr
 
-            ' An existing output is deleted only when overwrite is enabled. Otherwise the run
-            ' stops with an error before any work is done.
+            ' An existing output is deleted only when overwrite is enabled, once the checks below
+            ' have passed. Otherwise the run stops with an error before any work is done.
+            Dim pOutVal As IGPValue = Nothing
             If pGpUtilities.Exists(pFeatClassValue) Then
                 If pGeoProcSettings.OverwriteOutput Then
-                    message.AddWarning(strOutputFieldName & GetResourceManager.GetString("ETGPMSG_OverwriteExistFile"))
-                    pGpUtilities.Delete(pFeatClassValue)
+                    pOutVal = pFeatClassValue
                 Else
                     message.AddError(2, strOutputFieldName & GetResourceManager.GetString("ETGPMSG_OverwriteExistFile_False"))
                     Exit Sub
@@ -493,12 +494,18 @@ Public Class LORBEVANRotateShapes
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strOutputFieldName & GetResourceManager.GetString("ETGPMSG_OverwriteExistFile"))
+                pGpUtilities.Delete(pOutVal)
+            End If
+
             'Call geoprocessing tool to rotation
             Dim strGPTool As String = GetResourceManager.GetString("ETGPMSG_RotateShape")
             Dim pOutputDisplayName As String = IGPFunction_DisplayName
             ' The status dialog is set before the conversion. Both exits below reset it, first for
             ' this tool and then generally.
             App.DialogHelper.ShowProgress(GetResourceManager.GetString("LORBEVANTool_CheckDialog"), pOutputDisplayName, True)
+            bProgressShown = True
             ' pAngleField is the rotation angle from parameter 2. The 0 argument and the affine
             ' method string are fixed for this tool.
             Dim pOutputFeatureClass As IFeatureClass = App.BufferBuilder.TransformShapes(pInputFeatClass, strOutputFieldName, strMoveFeature, pAngleConvert, pAzimuthConvert, pAngleField, 0, strTransMethod, pMoveFeature)
@@ -519,6 +526,7 @@ Public Class LORBEVANRotateShapes
         Catch
             ' Any exception during execution is reported as one error with Err.Description.
             message.AddError(2, GetResourceManager.GetString("LORBEVANTool_ExceptionError") & Err.Description)
+            If bProgressShown Then App.DialogHelper.ShowProgress(GetResourceManager.GetString("LORBEVANTool_UncheckStatus"), "", False)
         End Try
 
     End Sub
