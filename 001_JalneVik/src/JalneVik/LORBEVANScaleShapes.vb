@@ -321,10 +321,11 @@ Public Class LORBEVANScaleShapes
     ' Main Execution 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim indexFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
+        Dim bProgressShown As Boolean = False
         Try
-            ' The run's values replace the cached definitions, so a later Validate on this
-            ' instance loops over this array instead of rebuilding it from ParameterInfo.
-            pparams = paramvalues
+            ' A local array holds the run's values, so the cached definitions stay for a later
+            ' Validate on this instance.
+            Dim pparams As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             Dim param1 As ESRI.ArcGIS.Geoprocessing.IGPParameter = CType(pparams.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
             pval = param1.Value
 
@@ -344,13 +345,14 @@ Public Class LORBEVANScaleShapes
             Dim recFeatClassName As String = pval.GetAsText
 
             Dim gpUtilities2 As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = CType(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
-            ' An existing output is deleted, with a warning, only when OverwriteOutput is on.
-            ' Otherwise the run stops here with an error before the other parameters are read.
+            ' An existing output is deleted, with a warning, only when OverwriteOutput is on, once
+            ' the checks below have passed. Otherwise the run stops here with an error before the
+            ' other parameters are read.
+            Dim pOutVal As ESRI.ArcGIS.Geodatabase.IGPValue = Nothing
             If m_GPUtilities.Exists(pval) = True Then
                 Dim tyme As Boolean = gpUtilities2.OverwriteOutput
                 If tyme Then
-                    message.AddWarning(recFeatClassName & App.ResourceLoader.GetString(153542))
-                    m_GPUtilities.Delete(pval)
+                    pOutVal = pval
                 Else
                     message.AddError(2, recFeatClassName & App.ResourceLoader.GetString(153605))
                     Exit Sub
@@ -442,6 +444,11 @@ Public Class LORBEVANScaleShapes
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(recFeatClassName & App.ResourceLoader.GetString(153542))
+                m_GPUtilities.Delete(pOutVal)
+            End If
+
             Dim strResult As String = App.ResourceLoader.GetString(155425)
             ' The display name doubles as the tool name in the progress and error texts.
             Dim strTool As String = Me.IGPFunction_DisplayName
@@ -451,6 +458,7 @@ Public Class LORBEVANScaleShapes
             ' Progress is shown before scaling. Both outcomes below finish with a ShowProgress
             ' call with False and an empty tool name.
             Dim pIndex As Boolean = App.DialogHelper.ShowProgress(strMess, strTool, True)
+            bProgressShown = True
             ' ScaleShapes takes the reference coordinates before the factors (refX, refY, xVal,
             ' yVal). A Nothing result counts as failure.
             Dim resultFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = App.BufferBuilder.ScaleShapes(indexFC, recFeatClassName, strScaleMassage, refX, refY, xVal, yVal, strMassage, refPointFC)
@@ -470,6 +478,7 @@ Public Class LORBEVANScaleShapes
 
         Catch
             message.AddError(2, App.ResourceLoader.GetString(159895) + Err.Description)
+            If bProgressShown Then App.DialogHelper.ShowProgress(App.ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
