@@ -280,6 +280,7 @@ Public Class LORBEVANSelectAndExport
           ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
 
         Dim FeatureCls As IFeatureClass = Nothing
+        Dim bLogOpen As Boolean = False
 
         Try
 
@@ -287,9 +288,9 @@ Public Class LORBEVANSelectAndExport
             Dim sFoutput As String
             Dim pQFilter As IQueryFilter
 
-            ' Execute reads the runtime values, which follow the same index order as
-            ' ParameterInfo.
-            pParameters = paramvalues
+            ' Execute reads the runtime values from a local array, which follows the same index
+            ' order as ParameterInfo.
+            Dim pParameters As IArray = paramvalues
 
             Dim gpParam As IGPParameter = pParameters.Element(0)
             pInValue = gpParam.Value
@@ -310,13 +311,14 @@ Public Class LORBEVANSelectAndExport
             Dim settings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when the overwrite setting is on. A warning is
             ' logged first.
+            Dim pOutVal As IGPValue = Nothing
             If pUtilities.Exists(pInValue) Then
                 If settings.OverwriteOutput Then
-                    message.AddWarning(sFoutput & ResourceLoader.GetString(153542))
-                    ' Delete the existing outputs
-                    pUtilities.Delete(pInValue)
+                    ' Delete the existing outputs once the checks below have passed
+                    pOutVal = pInValue
                 Else
                     message.AddError(2, sFoutput & ResourceLoader.GetString(153605))
+                    Exit Try
                 End If
             End If
             'get the sql expression
@@ -337,6 +339,11 @@ Public Class LORBEVANSelectAndExport
                 Exit Try
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sFoutput & ResourceLoader.GetString(153542))
+                pUtilities.Delete(pOutVal)
+            End If
+
             Dim sVal As String = ResourceLoader.GetString(155425)
             Dim sCap As String = DisplayName
             Dim sMap As String = ResourceLoader.GetString(155480)
@@ -344,6 +351,7 @@ Public Class LORBEVANSelectAndExport
 
             ' Logs the start message with the tool's display name.
             Call DialogHelper.MSGSave2Map(sMap, sCap, bMsg)
+            bLogOpen = True
 
 
             ' Performs the selection and the export in one call. A result of Nothing means no
@@ -380,6 +388,7 @@ Public Class LORBEVANSelectAndExport
         Catch
             ' Any exception during execution is reported as a tool error rather than thrown.
             message.AddError(2, ResourceLoader.GetString(177532) & Err.Description)
+            If bLogOpen Then Call DialogHelper.MSGSave2Map(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
