@@ -173,7 +173,7 @@ Public Class LORBEVANShapeToShapeZ
 
             Dim gpMessage As IGPMessage
 
-            ' Built once and cached; Execute later overwrites this member with the runtime values.
+            ' Built once and cached; Execute reads the runtime values from its own local array.
             If gpParamArray Is Nothing Then
                 gpParamArray = (CType(Me, IGPFunction)).ParameterInfo
             End If
@@ -289,11 +289,12 @@ Public Class LORBEVANShapeToShapeZ
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim pFClass As IFeatureClass = Nothing
+        Dim bLogOpen As Boolean = False
         Try
             '--------------
             'Get Parameters
             '--------------
-            gpParamArray = paramvalues
+            Dim gpParamArray As IArray = paramvalues
             Dim gpParam As IGPParameter = gpParamArray.Element(0)
             Dim inputValue As IGPValue = gpParam.Value
             Dim inputPath As String
@@ -318,13 +319,15 @@ Public Class LORBEVANShapeToShapeZ
 
             inputPath = inputValue.GetAsText()
             Dim gpEnvMgr As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
-            ' With overwrite on, the existing output is deleted before the new class is built.
+            ' With overwrite on, the existing output is deleted before the new class is built,
+            ' once the checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtilities.Exists(inputValue) Then
                 If (gpEnvMgr.OverwriteOutput) Then
-                    message.AddWarning(inputPath + GetMessageString(153542)) 'Output file already exists - Overwrite active
-                    gpUtilities.Delete(inputValue)
+                    pOutVal = inputValue
                 Else
                     message.AddError(2, (inputPath + GetMessageString(153605))) 'Output file already exists
+                    Exit Sub
                 End If
             End If
 
@@ -361,11 +364,17 @@ Public Class LORBEVANShapeToShapeZ
             End If
 
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(inputPath + GetMessageString(153542)) 'Output file already exists - Overwrite active
+                gpUtilities.Delete(pOutVal)
+            End If
+
             Dim strErrorMsg As String = GetMessageString(155425)
             Dim processName As String = DisplayName
             ' A start entry is logged before the build. Each outcome then logs its own result
             ' entry, followed by a closing entry with an empty process name and False.
             Dim bSuccess As Boolean = DialogHelper.WriteLicenseLog(GetMessageString(155480), processName, True)
+            bLogOpen = True
 
             Dim outputFC As IFeatureClass
             ' Nothing signals failure and is reported as an error below.
@@ -384,6 +393,7 @@ Public Class LORBEVANShapeToShapeZ
         Catch
             ' Unexpected exceptions are reported as tool errors and not rethrown.
             message.AddError(2, (GetMessageString(163950) + Err.Description))
+            If bLogOpen Then DialogHelper.WriteLicenseLog(GetMessageString(54036), String.Empty, False)
         End Try
     End Sub
 End Class
