@@ -20,7 +20,7 @@ Public Class LORBEVANSmoothBSpline
     ''' </summary>
     Private m_inValue As IGPValue
     ''' <summary>
-    ''' Validate fills this template lazily, and Execute replaces it with the passed values.
+    ''' Validate fills this template lazily; Execute reads the passed values from its own local array.
     ''' </summary>
     Private m_parameterInfo As IArray
     Private m_GPUtilities As GPUtilities = New GPUtilitiesClass()
@@ -317,10 +317,11 @@ Public Class LORBEVANSmoothBSpline
         Dim bMinSurfer As Boolean
         Dim nScale As Short, nSmooth As Short
         Dim newFC As IFeatureClass = Nothing
+        Dim bDialogShown As Boolean = False
         Try
             ' Get the Parameters
 
-            m_parameterInfo = paramvalues
+            Dim m_parameterInfo As IArray = paramvalues
             Dim inFeatures As IGPParameter = m_parameterInfo.Element(0)
             m_inValue = inFeatures.Value
             ' Values that come from model variables are unwrapped before use.
@@ -336,12 +337,13 @@ Public Class LORBEVANSmoothBSpline
             End If
             Dim outString As String = m_inValue.GetAsText
             Dim GpSettings As IGeoProcessorSettings = envMgr
-            ' An existing output is deleted, with a warning, only when overwrite is on. Otherwise
-            ' the tool reports an error and stops before doing any work.
+            ' An existing output is deleted, with a warning, only when overwrite is on, once the
+            ' checks below have passed. Otherwise the tool reports an error and stops before doing
+            ' any work.
+            Dim pOutVal As IGPValue = Nothing
             If m_GPUtilities.Exists(m_inValue) Then
                 If GpSettings.OverwriteOutput Then
-                    message.AddWarning(outString & ResourceLoader.GetString(153542))
-                    m_GPUtilities.Delete(m_inValue)
+                    pOutVal = m_inValue
                 Else
                     message.AddError(2, outString & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -388,10 +390,16 @@ Public Class LORBEVANSmoothBSpline
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outString & ResourceLoader.GetString(153542))
+                m_GPUtilities.Delete(pOutVal)
+            End If
+
             Dim sMsg As String = ResourceLoader.GetString(155425)
             Dim sCaption As String = DisplayName
             ' On both outcomes below, the dialog is updated and then closed by a call with False.
             DialogHelper.ShowWaitDialog(ResourceLoader.GetString(155480), sCaption, True)
+            bDialogShown = True
             ' Create output feature class
             Dim newOutFC As IFeatureClass = FeatureClassBuilder.SmoothLines(newFC, outString, ResourceLoader.GetString(59409), nScale, nSmooth, bMinSurfer, 0.0, 0.0)
             ' Nothing means the build failed. The error is reported and the dialog is updated,
@@ -407,6 +415,7 @@ Public Class LORBEVANSmoothBSpline
         Catch ex As Exception
             ' Any exception is reported as a single error carrying Err.Description.
             message.AddError(2, ResourceLoader.GetString(185527) & Err.Description)
+            If bDialogShown Then DialogHelper.ShowWaitDialog(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
