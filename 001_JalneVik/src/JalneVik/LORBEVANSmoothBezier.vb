@@ -187,8 +187,8 @@ Namespace JalneVik
 
                 NativeMethods.GetBackgroundProcess()
 
-                ' Built once and then cached. Execute later replaces it with the actual parameter
-                ' values.
+                ' Built once and then cached. Execute reads the actual parameter values from its
+                ' own local array.
                 If m_parameters Is Nothing Then m_parameters = ParameterInfo
 
                 ' The returned messages are indexed by parameter position, which GetMessage(i) and
@@ -314,10 +314,11 @@ Namespace JalneVik
         Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
 
             Dim mycurrentFCLass As IFeatureClass = Nothing
+            Dim bNoticeShown As Boolean = False
 
             Try
 
-                m_parameters = paramvalues '#### wichtig, einfach übernehmen
+                Dim m_parameters As IArray = paramvalues '#### wichtig, einfach übernehmen
                 Dim pGPParameter As IGPParameter
                 pGPParameter = m_parameters.Element(0)
                 pValue = pGPParameter.Value() 'unpack the value from the variable
@@ -342,15 +343,16 @@ Namespace JalneVik
                 Dim myGivenLayerName As String = pValue.GetAsText
                 Dim pGPEnv As IGeoProcessorSettings = envMgr
 
+                Dim pOutVal As IGPValue = Nothing
                 If gp.Exists(pValue) Then
 
-                    ' With overwrite enabled, the existing output is deleted here, before the
-                    ' version and extension checks below.
+                    ' With overwrite enabled, the existing output is deleted after the version
+                    ' and extension checks below.
                     If pGPEnv.OverwriteOutput = True Then
-                        message.AddWarning(myGivenLayerName & mc_OverwriteData)
-                        gp.Delete(pValue)
+                        pOutVal = pValue
                     Else
                         message.AddError(2, myGivenLayerName + " already exists!")
+                        Exit Sub
                     End If
                 End If
 
@@ -396,6 +398,11 @@ Namespace JalneVik
                 End If
                 '-------------------Version Check eND--------------------------
 
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(myGivenLayerName & mc_OverwriteData)
+                    gp.Delete(pOutVal)
+                End If
+
                 Dim pAppName As String = AppNamespace
                 Dim processIDString As String = DisplayName
                 Dim pMainMessage As String = mc_HelpTextTemporaryFiles
@@ -403,6 +410,7 @@ Namespace JalneVik
                 ' Shown before the feature class is built, so the notice appears before the
                 ' long-running step.
                 Dim BoldOK = DialogHelper.FormatMessagebox(pMainMessage, processIDString, bBold)
+                bNoticeShown = True
 
                 ' nLocations is passed for two separate arguments. bReturnToFC selects
                 ' feature-class or coverage-style output.
@@ -439,6 +447,7 @@ Namespace JalneVik
                 ' Any exception during Execute ends up here as a tool error instead of propagating
                 ' to the geoprocessing framework.
                 message.AddError(2, vbNewLine & "[Error in code  - Execute]  [" & Err.Description)
+                If bNoticeShown Then DialogHelper.FormatMessagebox(" ", " ", False)
 
             End Try
         End Sub
