@@ -195,8 +195,8 @@ Public Class LORBEVANSmoothPolygonsBS
         Try
             NativeMethods.Initialize()
 
-            ' ParameterInfo is built once and cached here, but Execute replaces this field with
-            ' its own parameter values, so a later Validate uses those as the template.
+            ' ParameterInfo is built once and cached here; Execute reads its own parameter values
+            ' from a local array, so a later Validate still uses this template.
             If iarayparam Is Nothing Then iarayparam = ParameterInfo
             Valmessage = igputility.InternalValidate(iarayparam, paramvalues, updateValues, True, envMgr)
 
@@ -312,8 +312,9 @@ Public Class LORBEVANSmoothPolygonsBS
     ''' </summary>
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim inputfeaturelayer As IFeatureClass = Nothing
+        Dim bLogOpen As Boolean = False
         Try
-            iarayparam = paramvalues
+            Dim iarayparam As IArray = paramvalues
             Dim gpvalueenum As IGPParameter = DirectCast(iarayparam.Element(0), IGPParameter)
             igpvalueinput = gpvalueenum.Value
             ' Values from a model can arrive as variables, so each one is unpacked before it is
@@ -328,14 +329,15 @@ Public Class LORBEVANSmoothPolygonsBS
             Dim outfeatureclassdata As String = igpvalueinput.GetAsText
 
             Dim gpenvironment As IGeoProcessorSettings = DirectCast(envMgr, IGeoProcessorSettings)
-            ' An existing output is deleted only when the overwrite setting is on. Otherwise an
-            ' error is added to the messages.
+            ' An existing output is deleted only when the overwrite setting is on, once the checks
+            ' below have passed. Otherwise an error is added to the messages and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If igputility.Exists(igpvalueinput) Then
                 If gpenvironment.OverwriteOutput = True Then
-                    message.AddWarning(outfeatureclassdata & ResourceLoader.GetString(153542))
-                    igputility.Delete(igpvalueinput)
+                    pOutVal = igpvalueinput
                 Else
                     message.AddError(2, outfeatureclassdata & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -387,6 +389,11 @@ Public Class LORBEVANSmoothPolygonsBS
                 Return
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outfeatureclassdata & ResourceLoader.GetString(153542))
+                igputility.Delete(pOutVal)
+            End If
+
             Dim messagetime As String = ResourceLoader.GetString(155425)
             Dim tooldisplayname As String = DisplayName
             Dim strSection As String = ResourceLoader.GetString(155480)
@@ -394,6 +401,7 @@ Public Class LORBEVANSmoothPolygonsBS
             ' The start of the run is logged before smoothing, so the log shows the attempt even
             ' when it fails.
             DialogHelper.WriteToELF(strSection, tooldisplayname, boolwrite)
+            bLogOpen = True
 
             '/////////////////////Smooth polygon feature class//////////////////////////////////
             message.Clear()
@@ -426,8 +434,9 @@ Public Class LORBEVANSmoothPolygonsBS
 
         Catch
             ' Any exception during execution is reported as an error carrying its description. The
-            ' output section is not written then.
+            ' output section is then written empty.
             message.AddError(2, String.Concat(ResourceLoader.GetString(185527), Err.Description))
+            If bLogOpen Then DialogHelper.WriteToELF(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 #End Region
