@@ -350,8 +350,9 @@ Namespace JalneVik
         Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager _
                                 , ByVal message As IGPMessages) Implements IGPFunction.Execute
             Dim pFeatureClass As IFeatureClass = Nothing
+            Dim bFilingOpen As Boolean = False
             Try
-                pArrParameters = paramvalues
+                Dim pArrParameters As IArray = paramvalues
                 Dim pGPParam As IGPParameter = pArrParameters.Element(0)
                 ' A value held in a model variable is unpacked first, because both Exists and the
                 ' decode calls below need the underlying value.
@@ -384,12 +385,14 @@ Namespace JalneVik
                 'If the Output FC already exists, Check the Ovewrite output flag set in the GP environment
                 'if the overwrite out put flag is not set then we need t throwan error and bail out and inform 
                 'the user to set this flag
+                'An existing output is deleted once the checks below have passed
+                Dim pOutVal As IGPValue = Nothing
                 If pGPUtilities.Exists(pGPOutFeatureClassName) Then
                     If m_GPSettings.OverwriteOutput Then
-                        message.AddWarning(strOutFCName & ResourceLoader.GetString(153542))
-                        pGPUtilities.Delete(pGPOutFeatureClassName)
+                        pOutVal = pGPOutFeatureClassName
                     Else
                         message.AddError(2, strOutFCName & ResourceLoader.GetString(153605))
+                        Exit Sub
                     End If
                 End If
 
@@ -438,12 +441,18 @@ Namespace JalneVik
                     End If
                 End If
 
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(strOutFCName & ResourceLoader.GetString(153542))
+                    pGPUtilities.Delete(pOutVal)
+                End If
+
                 Dim strOpName As String = ResourceLoader.GetString(155425)
                 Dim strDisplayName As String = IGPFunction_DisplayName
                 Dim strPurposeStr As String = ResourceLoader.GetString(155480)
                 Dim bShowGP As Boolean = True
                 'do the entry filing for the GP
                 Dim ET As Boolean = DialogHelper.DoFilingForGPOperations(strPurposeStr, strDisplayName, bShowGP)
+                bFilingOpen = True
 
                 ' The two trailing zeros are passed on unchanged. A result of Nothing is the only
                 ' failure signal from the smoothing call.
@@ -461,8 +470,9 @@ Namespace JalneVik
 
             Catch ex As Exception
                 ' Every exception during Execute is reported as an error with Err.Description.
-                ' After an exception, no filing outcome or closing entry is written.
+                ' After an exception, no filing outcome is written, only the closing entry.
                 message.AddError(2, ResourceLoader.GetString(188138) & Err.Description)
+                If bFilingOpen Then DialogHelper.DoFilingForGPOperations(ResourceLoader.GetString(54036), "", False)
             End Try
         End Sub
     End Class
