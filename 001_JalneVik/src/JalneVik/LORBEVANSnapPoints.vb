@@ -309,11 +309,12 @@ Public Class LORBEVANSnapPoints
         Dim m_InputDataset1 As IFeatureClass = Nothing
         Dim m_InputDataset2 As IFeatureClass = Nothing
         Dim outputDataName As String
+        Dim bUsagePosted As Boolean = False
 
         Try
             ' From here on, parameters are read by fixed position 0 to 6. This order must match
             ' the order in ParameterInfo.
-            m_paramvarray = paramvalues
+            Dim m_paramvarray As IArray = paramvalues
             'Open input dataset
             Dim pGPParameter As IGPParameter = m_paramvarray.Element(0)
             m_SnapDistance = pGPParameter.Value
@@ -339,15 +340,16 @@ Public Class LORBEVANSnapPoints
             End If
             outputDataName = m_SnapDistance.GetAsText()
             Dim pEnvironmentSettings As IGeoProcessorSettings = envMgr
-            ' An existing output is deleted only when the overwrite setting is on. Otherwise an
-            ' error is added to the messages.
+            ' An existing output is deleted only when the overwrite setting is on, once the checks
+            ' below have passed. Otherwise an error is added to the messages and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If Me.m_gpUtilities2.Exists(m_SnapDistance) Then
                 Dim overWriteOutput As Boolean = pEnvironmentSettings.OverwriteOutput
                 If overWriteOutput Then
-                    message.AddWarning(CStr(outputDataName & ResourceLoader.GetString(153542)))
-                    Me.m_gpUtilities2.Delete(m_SnapDistance)
+                    pOutVal = m_SnapDistance
                 Else
                     message.AddError(2, CStr(outputDataName & ResourceLoader.GetString(153605)))
+                    Exit Try
                 End If
             End If
             pGPParameter = m_paramvarray.Element(3)
@@ -395,12 +397,18 @@ Public Class LORBEVANSnapPoints
                 Exit Try
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(CStr(outputDataName & ResourceLoader.GetString(153542)))
+                Me.m_gpUtilities2.Delete(pOutVal)
+            End If
+
             Dim failMessage As String = ResourceLoader.GetString(155425)
             Dim OPNAME As String = Me.DisplayName
             Dim SPNAME As String = ResourceLoader.GetString(155480)
             Dim [optional] As Boolean = True
             ' A usage record is posted before the snap runs, whatever its outcome.
             Dim blnSendUsage As Boolean = DialogHelper.PostOperationUsages(SPNAME, OPNAME, [optional])
+            bUsagePosted = True
             Dim strEmpty As String
 
             'Snap Points
@@ -433,6 +441,7 @@ Public Class LORBEVANSnapPoints
         Catch
             ' Any exception during execution is reported as an error that carries Err.Description.
             message.AddError(2, ResourceLoader.GetString(180515) & Err.Description)
+            If bUsagePosted Then DialogHelper.PostOperationUsages(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
