@@ -430,13 +430,13 @@ Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground
         Dim OutFieldOption As String
         Dim bAppendFeatures As Boolean
         Dim bResult As Boolean
+        Dim bProgressShown As Boolean = False
 
         Try
 
-            ' From here the field holds the runtime values rather than the definitions. Validate
-            ' only reloads ParameterInfo when the field is Nothing, so a later Validate on this
-            ' instance compares against these values.
-            pinputParameters = paramvalues
+            ' From here a local array holds the runtime values, so the field keeps the definitions
+            ' that Validate loads from ParameterInfo.
+            Dim pinputParameters As IArray = paramvalues
 
             'Input Feature Class
             pParam = pinputParameters.Element(0)
@@ -476,15 +476,16 @@ Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground
             pGPEnv = envMgr
 
             'Get Name
+            Dim pOutVal As IGPValue = Nothing
             If pGPUtilities.Exists(pSnapInputs) Then
-                ' With overwrite enabled, the existing output is deleted before snapping, and a
-                ' warning is logged.
+                ' With overwrite enabled, the existing output is deleted before snapping, once the
+                ' checks below have passed, and a warning is logged.
                 If pGPEnv.OverwriteOutput = True Then
-                    message.AddWarning(sPath4 & ResourceLoader.GetString(153542))
-                    pGPUtilities.Delete(pSnapInputs)
+                    pOutVal = pSnapInputs
                 Else
 
                     message.AddError(2, String.Concat(sPath4, ResourceLoader.GetString(153605)))
+                    Exit Sub
                 End If
             End If
 
@@ -563,11 +564,17 @@ Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground
 
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sPath4 & ResourceLoader.GetString(153542))
+                pGPUtilities.Delete(pOutVal)
+            End If
+
             Dim sErrorMessage As String = ResourceLoader.GetString(155425)
 
             Dim sProcessString As String = DisplayName
 
             DialogHelper.UpdateProgress(ResourceLoader.GetString(155480), sProcessString, True)
+            bProgressShown = True
 
             ' Append mode uses SnapAppend. Otherwise Snap also receives the raw option text, and
             ' bAppendFeatures is always False on that path.
@@ -593,6 +600,7 @@ Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground
         Catch ex As Exception
             ' Errors are reported through message rather than thrown to the caller.
             message.AddError(2, (String.Concat(ResourceLoader.GetString(158571), Err.Description)))
+            If bProgressShown Then DialogHelper.UpdateProgress(ResourceLoader.GetString(54036), "", False)
             Exit Sub
         End Try
 
