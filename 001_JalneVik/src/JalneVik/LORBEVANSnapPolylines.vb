@@ -358,11 +358,12 @@ Public Class LORBEVANSnapPolylines
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim inputLayer As IFeatureClass = Nothing
         Dim aoi As IFeatureClass = Nothing
+        Dim bSettingSaved As Boolean = False
         Try
             Dim pval As IGPParameter
             Dim pbool As IGPBoolean
             ' Store the global variables for later use
-            paraArray = paramvalues
+            Dim paraArray As IArray = paramvalues
 
             ' Obtain the global variables of the function. GPValue objects that represent the values of the tool parameters
             pval = paraArray.Element(0)
@@ -382,14 +383,15 @@ Public Class LORBEVANSnapPolylines
 
             Dim gpSettings As IGeoProcessorSettings = envMgr
 
-            ' An existing output is deleted when overwrite is enabled. Otherwise an error is added
-            ' for the output name.
+            ' An existing output is deleted when overwrite is enabled, once the checks below have
+            ' passed. Otherwise an error is added for the output name and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If gp.Exists(paraValue) Then
                 If gpSettings.OverwriteOutput Then
-                    message.AddWarning(outputName & ResourceLoader.GetResourcesEnglish(153542))
-                    gp.Delete(paraValue)
+                    pOutVal = paraValue
                 Else
                     message.AddError(2, outputName & ResourceLoader.GetResourcesEnglish(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -455,11 +457,17 @@ Public Class LORBEVANSnapPolylines
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputName & ResourceLoader.GetResourcesEnglish(153542))
+                gp.Delete(pOutVal)
+            End If
+
             Dim mess As String = ResourceLoader.GetResourcesEnglish(155425)
             Dim toolname As String = IGPFunction_DisplayName
             ' The tool name is recorded before snapping starts, so the stored status shows a run
             ' in progress even if snapping throws.
             DialogHelper.SaveSetting(ResourceLoader.GetResourcesEnglish(155480), toolname, True)
+            bSettingSaved = True
             ' Nothing returned means snapping failed. Any other result counts as success.
             Dim CHK As IFeatureClass = PolygonSnapper.SnapPolylines(inputLayer, aoi, outputName, Tolerance, IgnorePseudos, IgnoreJunctions, BuildingCheck, Shape, Snap2Edge)
 
@@ -477,6 +485,7 @@ Public Class LORBEVANSnapPolylines
             ' Exceptions during execution become a single error message rather than escaping to
             ' the framework.
             message.AddError(2, ResourceLoader.GetResourcesEnglish(158571) & Err.Description)
+            If bSettingSaved Then DialogHelper.SaveSetting(ResourceLoader.GetResourcesEnglish(54036), "", False)
         End Try
     End Sub
 
