@@ -21,8 +21,8 @@ Public Class LORBEVANSortShapes
     ''' </summary>
     Private inputValue As ESRI.ArcGIS.Geodatabase.IGPValue
     ''' <summary>
-    ''' Parameter definitions used by Validate; Execute overwrites it with the live values it
-    ''' receives.
+    ''' Parameter definitions used by Validate; Execute reads the live values it receives from
+    ''' its own local array.
     ''' </summary>
     Private pArray As ESRI.ArcGIS.esriSystem.IArray
 
@@ -391,9 +391,10 @@ Public Class LORBEVANSortShapes
                                     ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements IGPFunction.Execute
         ' Filled by DecodeFeatureLayer, which returns the feature class behind the layer.
         Dim inputFeatureClass As IFeatureClass = Nothing
+        Dim bMessageShown As Boolean = False
         Try
 
-            pArray = paramvalues
+            Dim pArray As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             Dim parameter As IGPParameter = pArray.Element(0)
             inputValue = parameter.Value
 
@@ -414,14 +415,15 @@ Public Class LORBEVANSortShapes
             Dim pathname As String
             pathname = inputValue.GetAsText
             Dim gpTools As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = envMgr
-            ' An existing output is deleted only when the overwrite setting is on; otherwise an
-            ' error is added.
+            ' An existing output is deleted only when the overwrite setting is on, once the checks
+            ' below have passed; otherwise an error is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtil.Exists(inputValue) Then
                 If gpTools.OverwriteOutput Then
-                    message.AddWarning(pathname & ResourceLoader.GetString(153542))
-                    gpUtil.Delete(inputValue)
+                    pOutVal = inputValue
                 Else
                     message.AddError(2, pathname & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -479,9 +481,15 @@ Public Class LORBEVANSortShapes
 
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pathname & ResourceLoader.GetString(153542))
+                gpUtil.Delete(pOutVal)
+            End If
+
             messageText = ResourceLoader.GetString(155425)
             exitCode = DisplayName
             inputOrder = DialogHelper.ShowOperationMessage(ResourceLoader.GetString(155480), exitCode, True)
+            bMessageShown = True
 
             ' A Nothing result means the sorted copy was not written, and it is reported as an
             ' error.
@@ -502,6 +510,7 @@ Public Class LORBEVANSortShapes
         Catch
             ' Any exception ends the run as a single error carrying the exception text.
             message.AddError(2, ResourceLoader.GetString(160065) & Err.Description)
+            If bMessageShown Then DialogHelper.ShowOperationMessage(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
