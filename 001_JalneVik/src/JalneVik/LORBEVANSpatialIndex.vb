@@ -218,8 +218,9 @@ Public Class LORBEVANSpatialIndex
 
         Dim ifeatcl As IFeatureClass = Nothing
         Try
-            ' The values supplied for this run replace the template cached by Validate.
-            pParamvalues = paramvalues
+            ' A local array holds the values supplied for this run; the template cached by
+            ' Validate stays.
+            Dim pParamvalues As IArray = paramvalues
             Dim pParam As IGPParameter = pParamvalues.Element(0)
             pInputValue = pParam.Value
             ' A value taken from a model variable is unpacked to its underlying value before
