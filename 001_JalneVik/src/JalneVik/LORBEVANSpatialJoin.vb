@@ -438,7 +438,7 @@ Public Class LORBEVANSpatialJoin
         Try
 
             ' Set parameter array
-            pParameterArray = paramvalues
+            Dim pParameterArray As IArray = paramvalues
 
             Dim v_queryFilter As IQueryFilter
 
@@ -465,13 +465,14 @@ Public Class LORBEVANSpatialJoin
             Dim v_envMgr As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
 
             'check if already exists
+            Dim v_outValue As IGPValue = Nothing
             If v_pGPUtilities.Exists(v_tmpValue) Then
-                'overwrite
+                'overwrite, once the checks below have passed
                 If v_envMgr.OverwriteOutput Then
-                    message.AddWarning(v_Value_Request & ResourceLoader.GetString(153542))
-                    v_pGPUtilities.Delete(v_tmpValue)
+                    v_outValue = v_tmpValue
                 Else
                     message.AddError(2, v_Value_Request & ResourceLoader.GetString(153605))
+                    Return
                 End If
 
             End If
@@ -503,11 +504,16 @@ Public Class LORBEVANSpatialJoin
                 Return
             End If
 
-            ' The key check also returns early with the same message, so no output exists after
-            ' either failure.
+            ' The key check also returns early with the same message, so no output is written
+            ' after either failure.
             If Not KeyTable.CheckKey(KeyTable.GetKey()) Then
                 Dim v_sLicenseEx As Boolean = NativeMethods.ShowLicenseMessage(ResourceLoader.GetString(148))
                 Return
+            End If
+
+            If v_outValue IsNot Nothing Then
+                message.AddWarning(v_Value_Request & ResourceLoader.GetString(153542))
+                v_pGPUtilities.Delete(v_outValue)
             End If
 
             Dim v_stringDescription As String = String.Empty
