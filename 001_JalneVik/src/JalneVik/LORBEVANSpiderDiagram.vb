@@ -360,10 +360,11 @@ Public Class LORBEVANSpiderDiagram
         Dim ipInputFeatureClass As IFeatureClass = Nothing
 
         ipSpatialReference = Nothing
+        Dim bMsgsOpen As Boolean = False
         Try
-            ' From here on, m_pParamInfo holds this run's values. They are read by position 0 to 4
-            ' in the order ParameterInfo declares.
-            m_pParamInfo = paramvalues
+            ' From here on, a local m_pParamInfo holds this run's values. They are read by
+            ' position 0 to 4 in the order ParameterInfo declares.
+            Dim m_pParamInfo As IArray = paramvalues
             Dim gvrParam As IGPParameter = m_pParamInfo.Element(0)
             m_gvrValue = gvrParam.Value
             ' Unpack the input feature layer parameter
@@ -389,13 +390,14 @@ Public Class LORBEVANSpiderDiagram
             Dim moverwriteout As IGeoProcessorSettings = envMgr
             ' If the table already exists and overwrite flag is set to true then delete the table then proceed 
             ' Or else return the error message.
-
+            ' The table is deleted once the checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If (m_gpUtils.Exists(m_gvrValue)) Then
                 If (moverwriteout.OverwriteOutput = True) Then
-                    message.AddWarning((sTableLoc & ResourceLoader.GetResourceString(153542)))
-                    m_gpUtils.Delete(m_gvrValue)
+                    pOutVal = m_gvrValue
                 Else
                     message.AddError(2, (sTableLoc & ResourceLoader.GetResourceString(153605)))
+                    Exit Sub
                 End If
             End If
 
@@ -452,9 +454,14 @@ Public Class LORBEVANSpiderDiagram
                 Dim pblnChkGP As Boolean = NativeMethods.CheckAndIssueExtensionError(ResourceLoader.GetResourceString(148))
                 Exit Sub
             End If
+            If pOutVal IsNot Nothing Then
+                message.AddWarning((sTableLoc & ResourceLoader.GetResourceString(153542)))
+                m_gpUtils.Delete(pOutVal)
+            End If
             Dim strForm As String = ResourceLoader.GetResourceString(155425)
             Dim strTitle As String = DisplayName
             Call DialogHelper.SendETransformerMsgs(ResourceLoader.GetResourceString(155480), strTitle, True)
+            bMsgsOpen = True
             ' The second input parameter is passed before the first, which is the reverse of
             ' parameter order. Keep this argument order when changing either parameter.
             Dim outFeatureClass As IFeatureClass = BufferBuilder.ETSpiderDiagramGP(ipInputFeatureClass, ipFeatureClass, _
@@ -476,6 +483,7 @@ Public Class LORBEVANSpiderDiagram
         Catch ex As Exception
             ' Any exception ends the run with an error that carries Err.Description.
             message.AddError(2, ResourceLoader.GetResourceString(157652) & Err.Description)
+            If bMsgsOpen Then Call DialogHelper.SendETransformerMsgs(ResourceLoader.GetResourceString(54036), "", False)
         End Try
     End Sub
 
