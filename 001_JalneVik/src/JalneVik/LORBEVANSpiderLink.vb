@@ -19,7 +19,7 @@ Public Class LORBEVANSpiderLink
     Private m_value As IGPValue
     ''' <summary>
     ''' Template parameters for Validate. It is filled from ParameterInfo only when empty, and
-    ''' Execute replaces it with the executed parameters.
+    ''' Execute reads the executed parameters from its own local array.
     ''' </summary>
     Private m_paramvalues As IArray
     Private m_gpUtilities2 As GPUtilities
@@ -473,8 +473,9 @@ Public Class LORBEVANSpiderLink
         Dim infeatureclass As IFeatureClass = Nothing
         Dim outputlayer As IFeatureClass
         Dim xy_featureclass As IFeatureClass = Nothing
+        Dim bProgressorShown As Boolean = False
         Try
-            m_paramvalues = paramvalues
+            Dim m_paramvalues As IArray = paramvalues
             Dim param1 As IGPParameter = CType(m_paramvalues.Element(0), IGPParameter)
             m_value = param1.Value
 
@@ -529,15 +530,16 @@ Public Class LORBEVANSpiderLink
             Dim spider_link As String = m_value.GetAsText()
 
             Dim MvEnv As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
-            ' An existing output is deleted only when the OverwriteOutput environment is on.
-            ' Otherwise an error is added.
+            ' An existing output is deleted only when the OverwriteOutput environment is on, once
+            ' the checks below have passed. Otherwise an error is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities2.Exists(m_value) Then
 
                 If MvEnv.OverwriteOutput Then
-                    message.AddWarning(spider_link & ResourceLoader.GetString(153542))
-                    m_gpUtilities2.Delete(m_value)
+                    pOutVal = m_value
                 Else
                     message.AddError(2, spider_link & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
 
             End If
@@ -590,6 +592,11 @@ Public Class LORBEVANSpiderLink
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(spider_link & ResourceLoader.GetString(153542))
+                m_gpUtilities2.Delete(pOutVal)
+            End If
+
             'Performing the process
             Dim msg6 As String = ResourceLoader.GetString(155425)
             Dim PName As String = Me.DisplayName
@@ -597,6 +604,7 @@ Public Class LORBEVANSpiderLink
             Dim statusText As String
             Dim boolvalue As Boolean = True
             DialogHelper.SetProgressor(appName, PName, boolvalue)
+            bProgressorShown = True
 
             ' Returns Nothing on failure. That case is reported below as a tool error.
             outputlayer = BufferBuilder.WriteSpiderDiagram(infeatureclass, uniquefield, xy_featureclass, uniqueid, spider_link, checksplit, splinetype, splinetolerance)
@@ -629,6 +637,7 @@ Public Class LORBEVANSpiderLink
             ' Exceptions from any step, including the parameter casts above, are reported as one
             ' error built from Err.Description.
             message.AddError(2, ResourceLoader.GetString(158204) & Err.Description)
+            If bProgressorShown Then DialogHelper.SetProgressor(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
