@@ -20,8 +20,8 @@ Public Class LORBEVANSplitByAttributes
    ''' </summary>
    Private pValue As IGPValue
    ''' <summary>
-   ''' Validate fills this once with the definitions from ParameterInfo. Execute replaces it with
-   ''' the runtime values, so after Execute it no longer holds those definitions.
+   ''' Validate fills this once with the definitions from ParameterInfo. Execute reads the runtime
+   ''' values from its own local array, so after Execute it still holds those definitions.
    ''' </summary>
    Private pArr As IArray
    Private pGPUtil As IGPUtilities
@@ -249,10 +249,11 @@ Public Class LORBEVANSplitByAttributes
    Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
 
       Dim iFeatClss As IFeatureClass = (Nothing)
+      Dim bStatusShown As Boolean = False
 
       Try
 
-         Me.pArr = paramvalues
+         Dim pArr As IArray = paramvalues
 
          Dim pParam As IGPParameter = pArr.Element(0)
          Me.pValue = pParam.Value
@@ -312,6 +313,7 @@ Public Class LORBEVANSplitByAttributes
          Dim iProcessName As String = IGPFunction_DisplayName
 
          App.DialogHelper.xo(App.ResourceLoader.ane(155480), iProcessName, True)
+         bStatusShown = True
 
          Dim bResults As Boolean = False
 
@@ -328,13 +330,14 @@ Public Class LORBEVANSplitByAttributes
             App.DialogHelper.xo(App.ResourceLoader.ane(54127), iProcessName, True)
          End If
 
-         ' Runs after success or failure, but not when an exception jumps to Catch.
+         ' Runs after success or failure; the Catch makes the same call after an exception.
          App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
 
       Catch
 
          ' Exceptions are reported through the messages instead of being raised to the caller.
          message.AddError(2, App.ResourceLoader.ane(177704) & Err.Description)
+         If bStatusShown Then App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
       End Try
    End Sub
 
