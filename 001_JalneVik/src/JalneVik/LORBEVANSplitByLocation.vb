@@ -316,6 +316,7 @@ Public Class LORBEVANSplitByLocation
     End Function
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
+        Dim bEntryPosted As Boolean = False
 
         Try
             Dim pOutputLayer As IFeatureClass = Nothing
@@ -329,9 +330,9 @@ Public Class LORBEVANSplitByLocation
 
             Dim pPreDefinedValueFieldName As String
 
-            ' From here on, pParams holds the supplied values rather than the definitions built by
-            ' ParameterInfo.
-            pParams = paramvalues
+            ' From here on, a local pParams holds the supplied values; the field keeps the
+            ' definitions built by ParameterInfo.
+            Dim pParams As IArray = paramvalues
 
             Dim pExtentParam As IGPParameter = pParams.Element(0)
             pGPValue = pExtentParam.Value
@@ -411,6 +412,7 @@ Public Class LORBEVANSplitByLocation
             blnFlag = True
             ' A start entry is posted under the tool's display name before the split runs.
             blnOK = DialogHelper.CLSUIToolInfo_AddProcess_set(ResourceLoader.GetString(155480), strName, blnFlag)
+            bEntryPosted = True
 
             Dim blnValue As Boolean
 
@@ -447,6 +449,7 @@ Public Class LORBEVANSplitByLocation
             ' Exceptions are not rethrown; the failure appears only as an error message on the
             ' run.
             message.AddError(2, "An error occured trying to execute the tool. " & Err.Description)
+            If bEntryPosted Then DialogHelper.CLSUIToolInfo_AddProcess_set(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
