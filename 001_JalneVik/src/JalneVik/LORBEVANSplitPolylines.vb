@@ -32,8 +32,8 @@ Public Class LORBEVANSplitPolylines
 #Region "Members of IGPFunction"
 
     ''' <summary>
-    ''' Validate fills this from ParameterInfo only while it is Nothing. Execute overwrites it with
-    ''' the values of the run, so it is shared state between calls.
+    ''' Validate fills this from ParameterInfo only while it is Nothing. Execute reads the values
+    ''' of the run from its own local array.
     ''' </summary>
     Private m_aoInParamValues As IArray 'GP Params at 2.0 get populated automatically
     ''' <summary>
@@ -586,9 +586,10 @@ Public Class LORBEVANSplitPolylines
         Dim threshold As Double
         Dim pFclass As IFeatureClass = Nothing
         Dim pQueryFilter As IQueryFilter = Nothing
+        Dim bLogOpen As Boolean = False
 
         Try
-            m_aoInParamValues = paramvalues
+            Dim m_aoInParamValues As IArray = paramvalues
 
             'Enter Variables.....................................
 
@@ -616,13 +617,15 @@ Public Class LORBEVANSplitPolylines
 
             Dim eGP_Set As IGeoProcessorSettings
             eGP_Set = envMgr
-            ' An existing output is deleted only when the environment allows overwriting.
+            ' An existing output is deleted only when the environment allows overwriting, once the
+            ' checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If gpUnpack.Exists(mpTOCValue) = True Then
                 If eGP_Set.OverwriteOutput Then
-                    message.AddWarning(sName & My.Resources.strWarningExists)
-                    gpUnpack.Delete(mpTOCValue)
+                    pOutVal = mpTOCValue
                 Else
                     message.AddError(2, sName & My.Resources.strErrorExists)
+                    Exit Sub
                 End If
             End If
 
@@ -768,12 +771,18 @@ Public Class LORBEVANSplitPolylines
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sName & My.Resources.strWarningExists)
+                gpUnpack.Delete(pOutVal)
+            End If
+
             Dim toolType As String = My.Resources.strLORBEVANSplitPolylines
             Dim toolname As String
             toolname = DisplayName
             ' The start entry is written before building. Both the failure path and the success
             ' path finish with the same closing entry, ResourceLoader.GetString(54036).
             bVerbose = DialogHelper.WriteLog(ResourceLoader.GetString(155480), toolname, True)
+            bLogOpen = True
 
             ' Receives the output path, the method text, the threshold in the same units the user
             ' typed, and both dictionaries. Nothing means no result was produced.
@@ -791,6 +800,7 @@ Public Class LORBEVANSplitPolylines
         Catch ex As Exception
             ' Any exception ends the run with one error carrying Err.Description.
             message.AddError(2, My.Resources.strGPREExecuteError & Err.Description)
+            If bLogOpen Then DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
             Exit Sub
         End Try
 
