@@ -627,11 +627,13 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 		Dim OutputLayer As IFeatureClass
 		Dim myptelem As IGPParameter
 		Dim cutFeatureClass As IFeatureClass = Nothing
+		Dim bStatusShown As Boolean = False
 
 		Try
 
-			' The values are kept so later calls see the parameters of this run.
-			m_paramvalues = paramvalues
+			' The values of this run are read from a local array, so later calls still see the
+			' parameter definitions.
+			Dim m_paramvalues As IArray = paramvalues
 			'Get the first parameter: the input polylines
 			myptelem = m_paramvalues.Element(0)  'Address paramter by index starting at zero
 			m_BackGroundExec = myptelem.Value
@@ -671,14 +673,15 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 
 			tmpoverride = envMgr
 
-			' With overwrite enabled, an existing output is deleted before the split. Otherwise an
-			' error is added.
+			' With overwrite enabled, an existing output is deleted before the split, once the
+			' checks below have passed. Otherwise an error is added and the run stops.
+			Dim pOutVal As IGPValue = Nothing
 			If m_gputils.Exists(m_BackGroundExec) Then
 				If tmpoverride.OverwriteOutput Then
-					message.AddWarning(typeNameVal & ResourceLoader.GetString(153542))
-					m_gputils.Delete(m_BackGroundExec)
+					pOutVal = m_BackGroundExec
 				Else
 					message.AddError(2, typeNameVal & ResourceLoader.GetString(153605))
+					Exit Sub
 				End If
 
 			End If
@@ -793,12 +796,18 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 				Return
 			End If
 
+			If pOutVal IsNot Nothing Then
+				message.AddWarning(typeNameVal & ResourceLoader.GetString(153542))
+				m_gputils.Delete(pOutVal)
+			End If
+
 			operatorString = ResourceLoader.GetString(155425)
 
 			toOpName = DisplayName
 			domImg = ResourceLoader.GetString(155480)
 			domainUpdate = True
 			DialogHelper.UpdateWaitOperatorStatus(domImg, toOpName, domainUpdate)
+			bStatusShown = True
 			' A Nothing result means the split failed. Both branches below reset the wait status
 			' with the same call afterwards.
 			OutputLayer = FeatureClassBuilder.SplitPolylinesWithFeatures(polyLineFeatureClass, cutFeatureClass, typeNameVal, DistanceValue, specificOutputFields, fldpairs)
@@ -829,6 +838,7 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 		Catch
 			' Any exception during execution is reported as a single error with its description.
 			message.AddError(2, ResourceLoader.GetString(158571) & Err.Description)
+			If bStatusShown Then DialogHelper.UpdateWaitOperatorStatus(ResourceLoader.GetString(54036), "", False)
 		End Try
 
 	End Sub
