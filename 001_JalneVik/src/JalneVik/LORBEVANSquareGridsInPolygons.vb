@@ -18,7 +18,8 @@ Public Class LORBEVANSquareGridsInPolygons
     ''' </summary>
     Private pGPValues As IGPValue
     ''' <summary>
-    ''' Holds the schema array during validation. Execute replaces it with the runtime values.
+    ''' Holds the schema array during validation. Execute reads the runtime values from its own
+    ''' local array.
     ''' </summary>
     Private pGPParameters As IArray
     Private gpUtil As GPUtilities = New GPUtilities
@@ -379,10 +380,11 @@ Public Class LORBEVANSquareGridsInPolygons
 
     Public Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim InputFeatures As IFeatureClass = Nothing
+        Dim bResultSet As Boolean = False
         Try
             ' Set parameter values to object variables
             'set global savevariables
-            pGPParameters = paramvalues
+            Dim pGPParameters As IArray = paramvalues
 
             ' Get the tool parameter information
             Dim pParam As IGPParameter
@@ -410,14 +412,15 @@ Public Class LORBEVANSquareGridsInPolygons
             Dim outFc As String = pGPValues.GetAsText
             Dim gpEnvMgr As IGeoProcessorSettings
             gpEnvMgr = envMgr
-            ' An existing output is deleted with a warning when overwrite is on. Otherwise an
-            ' error is added.
+            ' An existing output is deleted with a warning when overwrite is on, once the checks
+            ' below have passed. Otherwise an error is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtil.Exists(pGPValues) Then
                 If gpEnvMgr.OverwriteOutput Then
-                    message.AddWarning(outFc & ResourceLoader.GetString(153542))
-                    gpUtil.Delete(pGPValues)
+                    pOutVal = pGPValues
                 Else
                     message.AddError(2, outFc & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
 
             End If
@@ -531,6 +534,11 @@ Public Class LORBEVANSquareGridsInPolygons
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outFc & ResourceLoader.GetString(153542))
+                gpUtil.Delete(pOutVal)
+            End If
+
             Dim desc As String
             desc = ResourceLoader.GetString(155425)
             Dim procname As String
@@ -538,6 +546,7 @@ Public Class LORBEVANSquareGridsInPolygons
             ' A status entry is set before the grids are built, so progress is shown during a long
             ' creation.
             DialogHelper.SetResult(ResourceLoader.GetString(155480), procname, True)
+            bResultSet = True
             Dim outFeatureClass As IFeatureClass
 
             ' The grid ID field, size value, units, width value and width field go as read above; only
@@ -565,6 +574,7 @@ Public Class LORBEVANSquareGridsInPolygons
         Catch noExt As System.Exception
             ' Any exception during execution is reported as one error with Err.Description.
             message.AddError(2, ResourceLoader.GetString(190889) & Err.Description)
+            If bResultSet Then DialogHelper.SetResult(ResourceLoader.GetString(54036), "", False)
 
         End Try
 
