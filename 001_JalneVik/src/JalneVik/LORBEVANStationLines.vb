@@ -360,10 +360,11 @@ Public Class LORBEVANStationLines
 
     Private Sub IGPFunction_Execute(ByVal paramValues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim outputPUFDSFC1 As IFeatureClass = Nothing
+        Dim bReportOpen As Boolean = False
         Try
 
-            'Set the parameter values to a module level object
-            parameterInfo = paramValues
+            'Set the parameter values to a local object; the module level definitions stay
+            Dim parameterInfo As ESRI.ArcGIS.esriSystem.IArray = paramValues
 
             'Assign accoring to the "name" of each input parameter according to the idx
             Dim param As IGPParameter = parameterInfo.Element(0)
@@ -385,15 +386,14 @@ Public Class LORBEVANStationLines
             ' output under this name.
             Dim sFCName As String = input.GetAsText
             Dim gpEnvironmentMgr As IGeoProcessorSettings = envMgr
-            ' With overwrite on, an existing output is deleted before any other parameter is read.
+            ' With overwrite on, an existing output is deleted once the other parameters are read
+            ' and the checks below have passed.
             ' With it off, Exit Try skips all remaining work and the Catch, so only the error is
             ' reported.
+            Dim pOutVal As IGPValue = Nothing
             If m_gUtils.Exists(input) = True Then
                 If gpEnvironmentMgr.OverwriteOutput Then
-                    ' A warning is added first, so the log shows the output was replaced before
-                    ' the delete runs.
-                    message.AddWarning(sFCName & ResourceLoader.GetString(153542))
-                    m_gUtils.Delete(input)
+                    pOutVal = input
                 Else
                     message.AddError(2, sFCName & ResourceLoader.GetString(153605))
                     Exit Try
@@ -452,6 +452,13 @@ Public Class LORBEVANStationLines
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                ' A warning is added first, so the log shows the output was replaced before
+                ' the delete runs.
+                message.AddWarning(sFCName & ResourceLoader.GetString(153542))
+                m_gUtils.Delete(pOutVal)
+            End If
+
             Dim completeMessage As String = ResourceLoader.GetString(155425)
             Dim toolCaption As String = IGPFunction_DisplayName
             Dim reportAddingFields As String = ResourceLoader.GetString(155480)
@@ -460,6 +467,7 @@ Public Class LORBEVANStationLines
             Dim bReportAddingFields As Boolean = True
 
             DialogHelper.AddReportAction(reportAddingFields, toolCaption, bReportAddingFields)
+            bReportOpen = True
             ' A Nothing result is treated as failure. Either way a report entry is added, followed
             ' by a closing entry with an empty caption.
             Dim outputPUFDSFC2 As IFeatureClass = BufferBuilder.ETStationLines(outputPUFDSFC1, sFCName, dMeasureDiffRPU, sCartography, sSort, dMeasureInterval)
@@ -479,6 +487,7 @@ Public Class LORBEVANStationLines
             ' Any exception in the steps above ends up here, and Err.Description is appended to
             ' the message.
             message.AddError(2, ResourceLoader.GetString(175634) & Err.Description)
+            If bReportOpen Then DialogHelper.AddReportAction(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
