@@ -14,8 +14,8 @@ Public Class LORBEVANStationPoints
     'Declare class variables
     Private pInDistance As IGPValue
     ''' <summary>
-    ''' Parameter array that Validate reads; ParameterInfo fills it on first use, and Execute
-    ''' replaces it with the run's parameter values.
+    ''' Parameter array that Validate reads; ParameterInfo fills it on first use. Execute reads
+    ''' the run's parameter values through a local array and leaves this one as it is.
     ''' </summary>
     Private pInArrSite As IArray
     Private pGPUtilities As IGPUtilities = New GPUtilitiesClass
@@ -327,10 +327,11 @@ Public Class LORBEVANStationPoints
 
         Dim pInMaxDistance As Double, pOutCoordSys As ESRI.ArcGIS.Geometry.ISpatialReference = Nothing
         Dim pOutInStations As IFeatureClass = Nothing
+        Dim bNotified As Boolean = False
 
         Try
             'Save off GP Array
-            pInArrSite = paramValues
+            Dim pInArrSite As IArray = paramValues
 
             'Unpack each value from the GP values input
             Dim pParamV As IGPParameter, pGPParam As IGPParameter = CType(pInArrSite.Element(0), IGPParameter)
@@ -354,14 +355,16 @@ Public Class LORBEVANStationPoints
             Dim OutPoint As String = pInDistance.GetAsText
             'Unpack each value from the GP values input
             Dim pGPEnv As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = CType(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
-            ' With overwrite on, an existing output is deleted before creation with a warning;
-            ' with overwrite off, an error is recorded instead.
+            ' With overwrite on, an existing output is deleted before creation, once the checks
+            ' below have passed, with a warning; with overwrite off, an error is recorded instead
+            ' and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If pGPUtilities.Exists(pInDistance) Then
                 If (pGPEnv.OverwriteOutput) Then
-                    message.AddWarning(OutPoint & ResourceLoader.GetString(153542))
-                    pGPUtilities.Delete(pInDistance)
+                    pOutVal = pInDistance
                 Else
                     message.AddError(1, OutPoint & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -413,9 +416,15 @@ Public Class LORBEVANStationPoints
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(OutPoint & ResourceLoader.GetString(153542))
+                pGPUtilities.Delete(pOutVal)
+            End If
+
             Dim ProcessName As String = ResourceLoader.GetString(155425)
             Dim sCommand As String = DisplayName
             DialogHelper.NotifyBox(ResourceLoader.GetString(155480), sCommand, True)
+            bNotified = True
             ' CreateStationPoints returns Nothing on failure; both branches close the notification
             ' with the same final message.
             Dim pOutSite As IFeatureClass = OutputBuilder.CreateStationPoints(pOutInStations, _
@@ -432,6 +441,7 @@ Public Class LORBEVANStationPoints
 
         Catch
             message.AddError(2, ResourceLoader.GetString(158571) & Err.Description)
+            If bNotified Then DialogHelper.NotifyBox(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
