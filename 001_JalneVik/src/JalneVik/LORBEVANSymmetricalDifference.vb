@@ -355,11 +355,12 @@ Namespace JalneVik
             Dim pOutFClass As IFeatureClass
             Dim pInFClass As IFeatureClass = Nothing
             Dim pInFClass2 As IFeatureClass = Nothing
+            Dim bProgressorShown As Boolean = False
 
             Try
-                ' The execution values become pInArray, so later reads by index in this class use
-                ' these values.
-                Me.pInArray = paramvalues
+                ' The execution values are read by index from a local pInArray; the field keeps
+                ' the parameter definitions.
+                Dim pInArray As IArray = paramvalues
 
                 'handle the gp input for ArcGIS in-memory feature classes
                 Dim pIGPParam As IGPParameter = DirectCast(pInArray.Element(0), IGPParameter)
@@ -391,13 +392,14 @@ Namespace JalneVik
                 Dim pEnvMgr = DirectCast(envMgr, IGeoProcessorSettings)
 
                 ' The existing output is deleted only when the OverwriteOutput environment setting
-                ' is true.
+                ' is true, once the checks below have passed.
+                Dim pOutVal As IGPValue = Nothing
                 If gp.Exists(paraValue) Then
                     If pEnvMgr.OverwriteOutput Then
-                        message.AddWarning(pOutFC & " exists already, data will be overwritten")
-                        gp.Delete(paraValue)
+                        pOutVal = paraValue
                     Else
                         message.AddError(2, pOutFC & " already exists, please review the outputs and try again")
+                        Exit Sub
                     End If
                 End If
 
@@ -421,9 +423,15 @@ Namespace JalneVik
                     Exit Sub
                 End If
 
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(pOutFC & " exists already, data will be overwritten")
+                    gp.Delete(pOutVal)
+                End If
+
                 Dim strProgressor As String = "Performing Symmetrical difference between two feature layers  ...."
                 Dim strTitle As String = Me.DisplayName
                 Dim b As Boolean = DialogHelper.SetProgressorLabel(ResourceLoader.GetString(155480), strTitle, True)
+                bProgressorShown = True
 
 
                 ' A result of Nothing is the only failure signal from the overlay. In that case
@@ -444,6 +452,7 @@ Namespace JalneVik
                 ' Any exception ends execution with one error. Err.Description carries the message
                 ' of the caught exception.
                 message.AddError(2, "Error executing function: " & Err.Description)
+                If bProgressorShown Then DialogHelper.SetProgressorLabel(ResourceLoader.GetString(54036), "", False)
 
                 Exit Sub
 
