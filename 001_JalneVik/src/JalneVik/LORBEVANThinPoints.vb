@@ -321,6 +321,7 @@ Public Class LORBEVANThinPoints
     ''' to its value before it is used.
     ''' </summary>
     Private Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
+        Dim bStatusShown As Boolean = False
         Try
             Me.paramvalues = paramvalues
 
@@ -343,12 +344,13 @@ Public Class LORBEVANThinPoints
             End If
             Dim OutPutPath As String = gpValue.GetAsText
             Dim tempEnvMgr As IGeoProcessorSettings = envMgr
-            ' An existing output is deleted only when overwrite is enabled, and a warning is
-            ' logged. Otherwise the tool stops with an error before anything is written.
+            ' An existing output is deleted only when overwrite is enabled, once the checks below
+            ' have passed, and a warning is logged. Otherwise the tool stops with an error before
+            ' anything is written.
+            Dim pOutVal As IGPValue = Nothing
             If m_gp.Exists(gpValue) = True Then
                 If tempEnvMgr.OverwriteOutput = True Then
-                    message.AddWarning(OutPutPath & ResourceLoader.ane(153542))
-                    m_gp.Delete(gpValue)
+                    pOutVal = gpValue
                 Else
                     message.AddError(2, OutPutPath & ResourceLoader.ane(153605))
                     Exit Sub
@@ -395,9 +397,15 @@ Public Class LORBEVANThinPoints
                 Exit Sub
             End If
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(OutPutPath & ResourceLoader.ane(153542))
+                m_gp.Delete(pOutVal)
+            End If
+
             Dim funName As String = ResourceLoader.ane(155425)
             Dim toolName As String = Me.DisplayName
             DialogHelper.xo(ResourceLoader.ane(155480), toolName, True)
+            bStatusShown = True
             Dim ResultFeature As IFeatureClass
             ' A Nothing result is the only failure signal from the thinning call. It is reported
             ' as an error, and the progress display is closed on both paths.
@@ -418,6 +426,7 @@ Public Class LORBEVANThinPoints
             ' Any exception is turned into an error message, so Execute never throws to the
             ' caller.
             message.AddError(2, ResourceLoader.ane(181054) & Err.Description)
+            If bStatusShown Then DialogHelper.xo(ResourceLoader.ane(54036), "", False)
             Exit Sub
         End Try
 
