@@ -453,11 +453,11 @@ Public Class LORBEVANTransferAttributes
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim InputPoly As IFeatureClass = Nothing, OutputPoly As IFeatureClass = Nothing
+        Dim bLogOpen As Boolean = False
         Try
-            ' The passed values replace the cached parameter info. Positions 0 to 3 follow
-            ' ParameterInfo.
-            Me.m_pParamInfo = paramvalues
-            Dim pGPParam As IGPParameter = CType(Me.m_pParamInfo.Element(0), IGPParameter)
+            ' The passed values are read directly; the cached parameter info stays. Positions 0
+            ' to 3 follow ParameterInfo.
+            Dim pGPParam As IGPParameter = CType(paramvalues.Element(0), IGPParameter)
             'Input features
             m_dFieldOperator = pGPParam.Value
             ' Model variables are unwrapped so the layer itself is decoded.
@@ -466,7 +466,7 @@ Public Class LORBEVANTransferAttributes
             Me.m_pGPUtil.DecodeFeatureLayer(m_dFieldOperator, InputPoly, Nothing)
 
             'Input area features
-            pGPParam = CType(Me.m_pParamInfo.Element(1), IGPParameter)
+            pGPParam = CType(paramvalues.Element(1), IGPParameter)
             m_dFieldOperator = pGPParam.Value
             If TypeOf m_dFieldOperator Is IGPVariable Then _
                 m_dFieldOperator = Me.m_pGPUtil.UnpackGPValue(m_dFieldOperator)
@@ -475,24 +475,25 @@ Public Class LORBEVANTransferAttributes
             Me.m_pGPUtil.DecodeFeatureLayer(m_dFieldOperator, OutputPoly, Nothing)
 
             'Output feature class
-            pGPParam = CType(Me.m_pParamInfo.Element(2), IGPParameter)
+            pGPParam = CType(paramvalues.Element(2), IGPParameter)
             m_dFieldOperator = pGPParam.Value
             If TypeOf m_dFieldOperator Is IGPVariable Then _
                 m_dFieldOperator = Me.m_pGPUtil.UnpackGPValue(m_dFieldOperator)
 
             Dim OutputLayer As String = m_dFieldOperator.GetAsText
             Dim mygeoprocessor As IGeoProcessorSettings = envMgr
-            'Check Out Feature
+            'Check Out Feature; it is deleted once the checks below have passed
+            Dim pOutVal As IGPValue = Nothing
             If Me.m_pGPUtil.Exists(m_dFieldOperator) = True Then
                 If mygeoprocessor.OverwriteOutput = True Then
-                    message.AddWarning(OutputLayer & App.ResourceLoader.GetString(153542))
-                    Me.m_pGPUtil.Delete(m_dFieldOperator)
+                    pOutVal = m_dFieldOperator
                 Else
                     message.AddError(2, OutputLayer & App.ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
-            pGPParam = CType(Me.m_pParamInfo.Element(3), IGPParameter)
+            pGPParam = CType(paramvalues.Element(3), IGPParameter)
             m_dFieldOperator = pGPParam.Value
             If TypeOf m_dFieldOperator Is IGPVariable Then _
                 m_dFieldOperator = Me.m_pGPUtil.UnpackGPValue(m_dFieldOperator)
@@ -528,12 +529,18 @@ Public Class LORBEVANTransferAttributes
             End If
 
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(OutputLayer & App.ResourceLoader.GetString(153542))
+                Me.m_pGPUtil.Delete(pOutVal)
+            End If
+
             Dim pLogFilePath As String = App.ResourceLoader.GetString(155425)
             Dim gptoolname As String = IGPFunction_DisplayName
             Dim pWriteFileMessage As String = App.ResourceLoader.GetString(155480)
             ' This start entry is written before the transfer, so the failure and success branches
             ' below each close it.
             App.DialogHelper.WriteLog(pWriteFileMessage, gptoolname, True)
+            bLogOpen = True
 
 
             ' A Nothing result counts as failure. The error text names the tool and the log path
@@ -550,8 +557,9 @@ Public Class LORBEVANTransferAttributes
             End If
 
         Catch ex As Exception
-            ' An exception here adds only an error; no closing log entries are written.
+            ' An exception here adds an error and writes the closing log entry.
             message.AddError(2, App.ResourceLoader.GetString(178602) & Err.Description)
+            If bLogOpen Then App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
