@@ -207,7 +207,7 @@ Public Class LORBEVANUngenerate
 		Dim gpboolval As IGPBoolean
 		Dim newInputFC As IFeatureClass = Nothing
 		Try
-			gpParams = paramvalues
+			Dim gpParams As IArray = paramvalues
 			Dim param As IGPParameter = CType(gpParams.Element(0), IGPParameter)
 			gpParamValue = param.Value
 			' A value can arrive as a variable, which is unpacked to its real value before use.
@@ -220,12 +220,10 @@ Public Class LORBEVANUngenerate
 			If TypeOf gpParamValue Is IGPVariable Then gpParamValue = gpUtilities.UnpackGPValue(gpParamValue)
 			Dim infoFile As String = gpParamValue.GetAsText()
 
-			'Remove outinfo file
+			'Remove outinfo file, once the checks below have passed
+			Dim bRemoveInfo As Boolean = False
 			If gpUtilities.Exists(gpParamValue) Then
-				message.AddWarning(infoFile + ResourceLoader.GetString(153542))
-				If Len(Dir$(infoFile)) > 0 Then
-					Kill(infoFile)  ' Remove the .info file.
-				End If
+				bRemoveInfo = True
 
 			End If
 			param = CType(gpParams.Element(2), IGPParameter)
@@ -233,8 +231,8 @@ Public Class LORBEVANUngenerate
 			If TypeOf gpParamValue Is IGPVariable Then gpParamValue = gpUtilities.UnpackGPValue(gpParamValue)
 			Dim generalizationtype As String = gpParamValue.GetAsText()
 			' The input is upper-cased and the resource strings are not, so a match needs them
-			' stored in upper case. An unmatched value ends the run with an error, and by then any
-			' existing output has already been deleted.
+			' stored in upper case. An unmatched value ends the run with an error, and any existing
+			' output is kept.
 			If UCase(generalizationtype) = ResourceLoader.GetString(172901) Then
 				generalizationtype = ResourceLoader.GetString(66455)
 			ElseIf UCase(generalizationtype) = ResourceLoader.GetString(172912) Then
@@ -266,6 +264,13 @@ Public Class LORBEVANUngenerate
 			If Not KeyTable.HasExtension(KeyTable.LicenseLevel()) Then
 				Dim catchC As Boolean = NativeMethods.CheckProduct(ResourceLoader.GetString(148))
 				Exit Sub
+			End If
+
+			If bRemoveInfo Then
+				message.AddWarning(infoFile + ResourceLoader.GetString(153542))
+				If Len(Dir$(infoFile)) > 0 Then
+					Kill(infoFile)  ' Remove the .info file.
+				End If
 			End If
 
 			' Run
