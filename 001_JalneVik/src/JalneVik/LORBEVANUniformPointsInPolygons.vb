@@ -385,10 +385,11 @@ Public Class LORBEVANUniformPointsInPolygons
         Dim gpInFCQFilter As IQueryFilter
         Dim gpOutFC As String
         Dim pInText As String = String.Empty
+        Dim bLogOpen As Boolean = False
         Try
-            ' From here on ipGPParameters holds this run's values rather than the definitions from
-            ' ParameterInfo, and a later Validate reuses whatever it holds.
-            ipGPParameters = paramvalues
+            ' From here on a local ipGPParameters holds this run's values, so the field keeps the
+            ' definitions from ParameterInfo for a later Validate.
+            Dim ipGPParameters As IArray = paramvalues
             gpParam = ipGPParameters.Element(0)
             gpvInputLayer = gpParam.Value
             If TypeOf gpvInputLayer Is IGPVariable Then
@@ -406,13 +407,14 @@ Public Class LORBEVANUniformPointsInPolygons
             Dim pGeoProcessorSettings As IGeoProcessorSettings
             pGeoProcessorSettings = envMgr
             ' With OverwriteOutput on, the existing output is deleted before the new class is
-            ' created.
+            ' created, once the checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If ipGpUtilities.Exists(gpvInputLayer) Then
                 If pGeoProcessorSettings.OverwriteOutput = True Then
-                    message.AddWarning(gpOutFC & " output exists and it will be overwritten")
-                    ipGpUtilities.Delete(gpvInputLayer)
+                    pOutVal = gpvInputLayer
                 Else
                     message.AddError(2, gpOutFC & " output exists uncheck overwrite output or select a new name")
+                    Exit Sub
                 End If
             End If
             gpParam = ipGPParameters.Element(2)
@@ -499,10 +501,15 @@ Public Class LORBEVANUniformPointsInPolygons
                 NativeMethods.ErrorMessages(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(gpOutFC & " output exists and it will be overwritten")
+                ipGpUtilities.Delete(pOutVal)
+            End If
             Dim bWriteLogFile As Boolean
             Dim sFailed As String = " - failed!"
             Dim sToolName As String = DisplayName
             bWriteLogFile = DialogHelper.BeginnigTheLogFiles("Uniform Points in Polygon", sToolName, True)
+            bLogOpen = True
             ' Nothing returned here is the only failure signal from the point builder.
             pTargtement = FeatureClassFactory.CYVOVOUniformPointsinPolygon(gpInFc, gpOutFC, pInText, InitialPT, strdis, nMaxPOI, PoiCNTField, nMinPOI)
 
@@ -520,6 +527,7 @@ Public Class LORBEVANUniformPointsInPolygons
         Catch ex As Exception
             ' Any exception during the run is reported as one error that carries Err.Description.
             message.AddError(2, "Error in Creating Target Standardisation layer - Hiba21 " & Err.Description)
+            If bLogOpen Then DialogHelper.BeginnigTheLogFiles(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
