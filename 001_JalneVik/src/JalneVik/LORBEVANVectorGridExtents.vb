@@ -359,10 +359,11 @@ Public Class LORBEVANVectorGridExtents
         Dim buf As Double
         Dim m_WorkingSR As ISpatialReference = Nothing
         Dim m_ClipBox As IEnvelope = Nothing
+        Dim bStatusShown As Boolean = False
         Try
-            ' From here the passed values serve as the parameter array, so every Element(i) holds
-            ' the user's value.
-            m_ParameterInfo = paramvalues
+            ' From here a local array of the passed values serves as the parameter array, so every
+            ' Element(i) holds the user's value and the field keeps the definitions.
+            Dim m_ParameterInfo As IArray = paramvalues
 
             ' get the output feature class
             Dim gpParameter As IGPParameter3 = m_ParameterInfo.Element(0)
@@ -373,14 +374,15 @@ Public Class LORBEVANVectorGridExtents
             End If
             Dim gpFCToFIX As String = m_Param.GetAsText
             Dim setsub1 As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
-            ' An existing output is deleted only when overwrite is enabled. Otherwise an error is
-            ' added.
+            ' An existing output is deleted only when overwrite is enabled, once the checks below
+            ' have passed. Otherwise an error is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If pGPUtils.Exists(m_Param) Then
                 If setsub1.OverwriteOutput = True Then
-                    message.AddWarning(gpFCToFIX & ResourceLoader.GetString(153542))
-                    pGPUtils.Delete(m_Param)
+                    pOutVal = m_Param
                 Else
                     message.AddError(2, gpFCToFIX & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -465,6 +467,11 @@ Public Class LORBEVANVectorGridExtents
             End If
 
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(gpFCToFIX & ResourceLoader.GetString(153542))
+                pGPUtils.Delete(pOutVal)
+            End If
+
             Dim totalMsg As String = ResourceLoader.GetString(155425)
             Dim toolName As String = DisplayName
             Dim Vector As String = ResourceLoader.GetString(155480)
@@ -472,6 +479,7 @@ Public Class LORBEVANVectorGridExtents
             ' Opens the progress status. Every exit after the grid call closes it again with the
             ' same close-name and blank-text pair.
             Dim statusShown As Boolean = DialogHelper.UpdateStatus(Vector, toolName, mVisible)
+            bStatusShown = True
 
             ' create the grid
             Dim ozout As IFeatureClass = FeatureClassFactory.CreateGrid(gpFCToFIX, m_ClipBox, m_WorkingSR, gptext, cellx, buf)
@@ -503,9 +511,10 @@ Public Class LORBEVANVectorGridExtents
             Dim HandleClosed As Boolean = DialogHelper.UpdateStatus(closeName2, blank2, visible)
 
         Catch
-            ' Any exception in Execute is reported as one error with its description, and the
-            ' status is not closed on this path.
+            ' Any exception in Execute is reported as one error with its description, and an
+            ' opened status is closed on this path too.
             message.AddError(2, ResourceLoader.GetString(189034) & Err.Description)
+            If bStatusShown Then DialogHelper.UpdateStatus(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
