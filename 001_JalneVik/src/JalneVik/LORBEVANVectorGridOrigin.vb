@@ -13,7 +13,7 @@ Public Class LORBEVANVectorGridOrigin
     ''' <summary>
     ''' m_pValue is overwritten by each parameter read in Validate and Execute, so it holds only the
     ''' most recently unpacked value; m_pArray is filled from ParameterInfo on first validation and
-    ''' replaced by the run's values in Execute.
+    ''' kept, while Execute reads the run's values from its own local array.
     ''' </summary>
     Private m_pValue As IGPValue
     Private m_pArray As IArray
@@ -317,8 +317,9 @@ Public Class LORBEVANVectorGridOrigin
     End Function
     Private Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pSR As ISpatialReference = Nothing
+        Dim bSettingWritten As Boolean = False
         Try
-            m_pArray = paramvalues
+            Dim m_pArray As IArray = paramvalues
             Dim pGPParam As IGPParameter
             Dim pGPSR As IGPSpatialReference
 
@@ -329,14 +330,15 @@ Public Class LORBEVANVectorGridOrigin
             If TypeOf m_pValue Is IGPVariable Then m_pValue = m_pGPUtilities.UnpackGPValue(m_pValue)
             Dim sOutFC As String = m_pValue.GetAsText
             Dim pGPSettings2 As IGeoProcessorSettings = envMgr
-            ' With overwrite enabled an existing output is deleted before creation and only a
-            ' warning is issued.
+            ' With overwrite enabled an existing output is deleted before creation, once the
+            ' checks below have passed, and only a warning is issued.
+            Dim pOutVal As IGPValue = Nothing
             If m_pGPUtilities.Exists(m_pValue) Then
                 If pGPSettings2.OverwriteOutput() Then
-                    message.AddWarning(sOutFC & ResourceLoader.GetString(153542))
-                    m_pGPUtilities.Delete(m_pValue)
+                    pOutVal = m_pValue
                 Else
                     message.AddError(2, sOutFC & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
@@ -415,10 +417,16 @@ Public Class LORBEVANVectorGridOrigin
             End If
 
 
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sOutFC & ResourceLoader.GetString(153542))
+                m_pGPUtilities.Delete(pOutVal)
+            End If
+
             Dim str11 As String = ResourceLoader.GetString(155425)
             Dim str12 As String = DisplayName
             Dim str13 As String = ResourceLoader.GetString(155480)
             Dim bSuccess As Boolean = DialogHelper.WriteSetting(str13, str12, True)
+            bSettingWritten = True
 
 
             ' Nothing signals that the grid could not be created; that case is reported as an
@@ -440,6 +448,7 @@ Public Class LORBEVANVectorGridOrigin
             ' Every exception, including conversion failures above, ends as a GP error carrying
             ' Err.Description; nothing is rethrown to the caller.
             message.AddError(2, ResourceLoader.GetString(189034) & Err.Description)
+            If bSettingWritten Then DialogHelper.WriteSetting(ResourceLoader.GetString(54036), "", False)
             Return
         End Try
     End Sub
