@@ -257,6 +257,23 @@ Public Class EtgwCoreJobsTests
     End Sub
 
     <Fact>
+    Public Sub PointsAlongOneAxisChainWithinTheGapAndLeaveNoIntermediateClass()
+        ' The extent is 30 by 0.1, so its short side is far below the gap (15).
+        Dim pIn As IFeatureClass = Make("ax", Pt, "NAME:S", False, Row({10, 10}, "a"), Row({20, 10.1}, "b"), Row({30, 10}, "c"), Row({40, 10.1}, "d"))
+        Dim pChain As List(Of IFeature) = Feats(PointConnectionTools.ETC_ConnectLinearPoints(pIn, Out("ax_chain"), 15, True))
+        Assert.Equal(3 * Math.Sqrt(100.01), pChain.Sum(Function(f) Len(f)), 6)
+        Assert.Equal({"ax.shp", "ax_chain.shp"}, Directory.GetFiles(m_Folder, "*.shp").Select(Function(f) Path.GetFileName(f)).OrderBy(Function(f) f).ToArray())
+    End Sub
+
+    <Fact>
+    Public Sub TwoPointsFartherApartThanTheCutOffAreNotConnected()
+        Dim pIn As IFeatureClass = Make("two", Pt, "NAME:S", False, Row({10, 10}, "a"), Row({110, 60}, "b"))
+        Assert.Empty(Feats(PointConnectionTools.ET_ConnectToClosestPoint(pIn, Out("two_far"), 20, False)))
+        Assert.Empty(Feats(PointConnectionTools.ETC_ConnectLinearPoints(pIn, Out("two_chain"), 20, True)))
+        Assert.Single(Feats(PointConnectionTools.ET_ConnectToClosestPoint(pIn, Out("two_near"), 200, False)))
+    End Sub
+
+    <Fact>
     Public Sub AllocateLinksCustomersToTheBestFacilities()
         Dim pFac As IFeatureClass = Make("fac", Pt, "NAME:S", False, Row({0, 0}, "f0"), Row({10, 0}, "f1"), Row({100, 0}, "f2"))
         Dim pCust As IFeatureClass = Make("cus", Pt, "NAME:S", False, Row({1, 0}, "c0"), Row({9, 0}, "c1"), Row({11, 0}, "c2"))
