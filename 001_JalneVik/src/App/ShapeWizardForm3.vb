@@ -32,12 +32,12 @@ Partial Friend Class ShapeWizardForm3
         ' and help text setup.
         If col Is Nothing Then
             Dim rst = MsgBox(ResourceLoader.SearchRecordString(203921), MsgBoxStyle.OkOnly, ResourceLoader.SearchRecordString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
 
         ElseIf col.Count = 0 Then
             Dim rst = MsgBox(ResourceLoader.SearchRecordString(203921), MsgBoxStyle.OkOnly, ResourceLoader.SearchRecordString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         ' Collection is one-based, so indices run 1 to Count.
