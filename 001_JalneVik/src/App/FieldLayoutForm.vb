@@ -36,12 +36,12 @@ Partial Friend Class FieldLayoutForm
         col = LayerLookup.GetPolygonLayers(layerKind)
         If col Is Nothing Then
             MsgBox("No polygon layer is available in the map", MsgBoxStyle.OkOnly, "Operation stopped")
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         If col.Count = 0 Then
             MsgBox("No polygon layer is available in the map", MsgBoxStyle.OkOnly, "Operation stopped")
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         For i = 1 To col.Count
