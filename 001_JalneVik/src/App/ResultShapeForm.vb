@@ -20,12 +20,12 @@ Partial Friend Class ResultShapeForm
         ' help text is set.
         If cMyLayer Is Nothing Then
             MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         If cMyLayer.Count = 0 Then
             MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         ' The Collection is 1-based, so indexes run from 1 to Count.
