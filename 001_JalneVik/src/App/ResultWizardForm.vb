@@ -39,12 +39,12 @@ Partial Friend Class ResultWizardForm
         ' unfilled.
         If colM Is Nothing Then
             Dim vReturn As MsgBoxResult = MsgBox("You don't have any map layer in active view.", MsgBoxStyle.OkOnly, "Missing requirement")
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         If colM.Count() = 0 Then
             Dim vReturn As MsgBoxResult = MsgBox("You don't have any map layer in active view.", MsgBoxStyle.OkOnly, "Missing requirement")
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
 
