@@ -36,13 +36,13 @@ Partial Friend Class ShapeWizardForm
         ' skips filling the combo box and sizing the grid.
         If objArray Is Nothing Then
             Dim reply = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
 
         If objArray.Count = 0 Then
             Dim reply = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
 
