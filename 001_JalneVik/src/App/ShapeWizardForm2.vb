@@ -34,12 +34,12 @@ Partial Friend Class ShapeWizardForm2
         ' the list unfilled.
         If (cLayers Is Nothing) Then
             MsgBox(fps1, MsgBoxStyle.OkOnly, fps2)
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         If cLayers.Count = 0 Then
             Dim responce As MsgBoxResult = MsgBox(fps1, MsgBoxStyle.OkOnly, fps2)
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
         Dim ee As Integer
