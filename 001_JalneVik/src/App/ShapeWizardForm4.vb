@@ -20,7 +20,7 @@ Partial Class ShapeWizardForm4
         ' A missing list and an empty list both show the same warning and close the form.
         If SMenuList Is Nothing Then
             MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             ' Exiting here skips the handler wiring below, so the closed form reacts to no wizard
             ' or control events.
             Exit Sub
@@ -29,7 +29,7 @@ Partial Class ShapeWizardForm4
         If SMenuList.Count = 0 Then
             Dim iret As MsgBoxResult
             iret = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
-            Me.Close()
+            AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
 
