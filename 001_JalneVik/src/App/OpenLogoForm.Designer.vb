@@ -7,7 +7,7 @@ Partial Class OpenLogoForm
         'This call is required by the Windows Form Designer.
         InitializeComponent()
     End Sub
-    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As Long) As Long
+    Public Declare Function SetForegroundWindow Lib "user32" (ByVal hwnd As IntPtr) As Integer
     'Form overrides dispose to clean up the component list.
     <System.Diagnostics.DebuggerNonUserCode()> Protected Overloads Overrides Sub Dispose(ByVal Disposing As Boolean)
         If Disposing Then
