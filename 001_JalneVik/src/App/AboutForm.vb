@@ -19,7 +19,7 @@ Partial Friend Class AboutForm
 	End Sub
 
     <System.Runtime.InteropServices.DllImport("user32", EntryPoint:="SetForegroundWindow", ExactSpelling:=True, CharSet:=System.Runtime.InteropServices.CharSet.Ansi, SetLastError:=True)> _
-    Public Shared Function SetForegroundWindow(ByVal hwnd As Int64) As Int64
+    Public Shared Function SetForegroundWindow(ByVal hwnd As IntPtr) As Integer
     End Function
 
 End Class
