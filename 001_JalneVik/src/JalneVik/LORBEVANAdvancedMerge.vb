@@ -32,8 +32,8 @@ Implements IGPFunction, IGPToolBackground
     ''' </summary>
     Private m_valueTable As IGPValue
     ''' <summary>
-    ''' Validate fills this with the parameter definitions, and Execute then replaces it with the
-    ''' runtime values.
+    ''' Validate fills this with the parameter definitions. Execute reads the runtime values from a
+    ''' local array and leaves this one as it is.
     ''' </summary>
     Private m_paramvalues_Renamed As IArray
 
@@ -372,9 +372,10 @@ Implements IGPFunction, IGPToolBackground
     End Function
 
     Private Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
+        Dim bProgressOpen As Boolean = False
         Try
             'replace input paramvalues with the one now holding variables
-            m_paramvalues_Renamed = paramvalues
+            Dim m_paramvalues_Renamed As IArray = paramvalues
             Dim pVRPar As IGPParameter = m_paramvalues_Renamed.Element(0)
             m_valueTable = pVRPar.Value
             If TypeOf m_valueTable Is IGPVariable Then   ' If it came from the toolbox, then is an IGPVariable
@@ -464,6 +465,7 @@ Implements IGPFunction, IGPToolBackground
 
             ' Help is shown before the merge runs. The result is overwritten later and never read.
             Dim bIsSuccess As Boolean = DialogHelper.mShowWizardHelp(sWizardLabel, sDialogName, bLoadInDialog)
+            bProgressOpen = True
 
             pNewFC = FeatureMerger.mDoAdvancedMerge(pFC1, pFC2, pNewDEFC, SearchRad, flddata)
             ' Nothing from the merge is the only failure signal. An error is added, the failure
@@ -496,6 +498,7 @@ Implements IGPFunction, IGPToolBackground
         Catch
             ' Any exception during execution is reported as one error carrying its description.
             message.AddError(2, ResourceLoader.GetString(181196) & Err.Description)
+            If bProgressOpen Then DialogHelper.mShowWizardHelp(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
