@@ -277,8 +277,8 @@ Public Class LORBEVANAggregatePolygons
         'Read and validate the input parameters
         Try
 
-            ' Save the parameter array that the dialogue ran with in our global Parameter array for other functions to use
-            m_GPParameters = paramvalues
+            ' Read the parameter array that the dialogue ran with; the global Parameter array keeps the definitions
+            Dim m_GPParameters As IArray = paramvalues
 
             ' Input feature layer
             Dim paramvar As IGPParameter = CType(m_GPParameters.Element(0), IGPParameter)
