@@ -546,10 +546,11 @@ Public Class LORBEVANAllocate
 
         Dim EnvSetting As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
 
+        Dim bProgressOpen As Boolean = False
         Try
-            ' From here on the cached array holds runtime values rather than the definitions from
+            ' A local array holds the runtime values; the field keeps the definitions from
             ' ParameterInfo.
-            pArgArray = paramvalues
+            Dim pArgArray As IArray = paramvalues
 
             Dim _Param As IGPParameter = CType(pArgArray.Element(0), IGPParameter)
             m_pParamValue = _Param.Value
@@ -638,13 +639,13 @@ Public Class LORBEVANAllocate
                 m_pParamValue = m_pGPUtilities.UnpackGPValue(m_pParamValue)
             End If
             Dim searchRadius As Integer
-            ' When the text is not numeric, searchRadius keeps its default of 0 and an error is
-            ' added. Numeric text outside the Integer range throws on assignment and is handled by
-            ' the Catch.
+            ' When the text is not numeric, an error is added and execution stops. Numeric text
+            ' outside the Integer range throws on assignment and is handled by the Catch.
             If IsNumeric(m_pParamValue.GetAsText()) Then
                 searchRadius = m_pParamValue.GetAsText
             Else
                 message.AddError(2, ResourceLoader.GetString(153791))
+                Exit Sub
             End If
 
             '=====================================================================================
@@ -682,6 +683,7 @@ Public Class LORBEVANAllocate
             ' The status sequence is a start update, then an end update with True, then a closing
             ' update with an empty name and False. Both the failure and success paths follow it.
             DialogHelper.UpdateStatus(sCategory, pDSTName, bCategory)
+            bProgressOpen = True
 
             Dim pOutFC As IFeatureClass =
                 FacilityAllocator.Allocate(pFC_setInFeature, pFC_masterInFeature, strOutFC_outJoinedDataset, strOutFC_matchTableDataset,
@@ -717,6 +719,7 @@ Public Class LORBEVANAllocate
         Catch
             ' Any exception during Execute is reported as an error with Err.Description appended.
             message.AddError(2, ResourceLoader.GetString(153871) & Err.Description)
+            If bProgressOpen Then DialogHelper.UpdateStatus(ResourceLoader.GetString(54036), "", False)
             Exit Sub
         End Try
     End Sub
