@@ -139,8 +139,8 @@ Public Class LORBEVANAnalyzeTIN
         Dim pSRandElev As IGPParameter, pSRandElevValue As IGPValue, pBackgroundProcessString As String = String.Empty
         Try
             NativeMethods.InitializeValidation()
-            ' Parameter definitions are built once and cached. Execute replaces m_Parameters with
-            ' the run values, so a later Validate on this instance compares against those.
+            ' Parameter definitions are built once and cached. Execute reads the run values from a
+            ' local array, so a later Validate on this instance still compares against these.
             If m_Parameters Is Nothing Then m_Parameters = IGPFunction_ParameterInfo
             pIgpMessages2 = m_GPUtilities.InternalValidate(m_Parameters, paramvalues, updateValues, True, envMgr)
             ' Parameters are checked by index in the order ParameterInfo builds them: 0 input
@@ -269,7 +269,7 @@ Public Class LORBEVANAnalyzeTIN
         Dim pISfOutFC As IFeatureClass, pIZMap As IFeatureClass = Nothing
         Dim bWaitFormShown As Boolean = False
         Try
-            m_Parameters = paramvalues
+            Dim m_Parameters As IArray = paramvalues
             pSRInputPara = m_Parameters.Element(0) : m_Value = pSRInputPara.Value
             ' Run values may arrive as variables and are unpacked before reading. The same applies
             ' to each parameter below.
