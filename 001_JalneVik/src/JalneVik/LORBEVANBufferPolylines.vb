@@ -333,10 +333,9 @@ Public Class LORBEVANBufferPolylines
 
 		Try
 
-			' From here on, md_Parameters holds the runtime values. A later Validate on this
-			' instance reuses them as definitions, because it rebuilds md_Parameters only when it
-			' is Nothing.
-			md_Parameters = paramvalues
+			' From here on, a local md_Parameters holds the runtime values; the field keeps the
+			' definitions that Validate built.
+			Dim md_Parameters As IArray = paramvalues
 			'Capa de entrada
 			pGPParam = CType(md_Parameters.Element(0), IGPParameter)
 			md_GPValue = pGPParam.Value
