@@ -138,11 +138,11 @@ Public Class LORBEVANBuildPolygonZTIN
         Dim pOutSurface As IFeatureClass
         Dim pEditInParameter As IGPParameter
         Dim pWS As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            ' Execute overwrites the cached parameter array with the run's values, so a later
-            ' Validate on this instance reads display names from these values and not from a fresh
-            ' ParameterInfo.
-            paramvarArray = paramvalues
+            ' A local array holds the run's values; the cached parameter array keeps the
+            ' definitions from ParameterInfo for a later Validate on this instance.
+            Dim paramvarArray As IArray = paramvalues
             pEditInParameter = paramvarArray.Element(0)
             piInputCoverage = pEditInParameter.Value
             ' Values from a model variable have to be unpacked before they can be read or decoded.
@@ -244,6 +244,7 @@ Public Class LORBEVANBuildPolygonZTIN
             ' The Z factor property is set before the build. Both branches below then reset the
             ' input value property to an empty string.
             Dim zSuccess As Boolean = App.DialogHelper.SetEventHandler(My.Resources.EnumPropertyZFactor, sReturnString, True)
+            bProgressOpen = True
             ' sInputZ starts empty and is added to the error text if the build returns nothing.
             pOutSurface = App.AppPaths.MakeTinPolygons(pfcBase, sOutTin, sType, dOrientation, dInputAngle, sInputZ)
             If pOutSurface Is Nothing Then
@@ -262,6 +263,7 @@ TheEndOfTheEndOfTheEnd:
         Catch exception1 As System.Exception
             ' Exceptions during the build are logged as errors and are not rethrown to the caller.
             message.AddError(2, "Error in Executing Function (" + Err.Description)
+            If bProgressOpen Then App.DialogHelper.SetEventHandler(My.Resources.EnumPropertyInputValue, "", False)
         End Try
     End Sub
 
