@@ -19,8 +19,8 @@ Public Class LORBEVANBuildThiessen
     ''' </summary>
     Dim pParameter As IGPValue
     ''' <summary>
-    ''' Set by Validate from ParameterInfo when empty, and replaced by Execute with the values array
-    ''' of the run.
+    ''' Set by Validate from ParameterInfo when empty. Execute reads the values array of the run
+    ''' from a local array.
     ''' </summary>
     Dim paraArray As IArray
     Dim m_Utilities As New GPUtilities
@@ -173,8 +173,7 @@ Public Class LORBEVANBuildThiessen
             'System Integry Check
             App.NativeMethods.CheckResolve()
 
-            ' Once Execute has run, paraArray holds that run's values, and Validate uses them as
-            ' the parameter definitions.
+            ' paraArray keeps the parameter definitions; Execute does not replace it.
             If paraArray Is Nothing Then paraArray = Me.IGPFunction_ParameterInfo
             ' InternalValidate returns one message per parameter, so ret.GetMessage(i) and
             ' ReplaceError(i, ...) use the same indices as the loop.
@@ -298,6 +297,7 @@ Public Class LORBEVANBuildThiessen
     End Function
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
+        Dim bProgressOpen As Boolean = False
         Try
             'Initial Parameter
             Dim in_codefeaclass As IFeatureClass = Nothing
@@ -307,7 +307,7 @@ Public Class LORBEVANBuildThiessen
             Dim double_updatelength As Double
             Dim boolean_addlayer As Boolean
 
-            paraArray = paramvalues
+            Dim paraArray As IArray = paramvalues
 
             'Extract paramvalue 1 in_node
             pParameter = CType(paraArray.Element(0), IGPParameter).Value
@@ -382,6 +382,7 @@ Public Class LORBEVANBuildThiessen
             ' The status bar shows the caption while the build runs. Both outcome branches below
             ' reset it with resource 54036.
             App.DialogHelper.SetGeoprocessStatusBar(App.ResourceLoader.GetString(54010), caption, True)
+            bProgressOpen = True
             Dim blean As Boolean
             ' BuildTheissenPolygons writes its details into StatusString and returns Nothing on
             ' failure; those details are added to the error text.
@@ -399,6 +400,7 @@ Public Class LORBEVANBuildThiessen
             End If
         Catch ex As Exception
             message.AddError(2, "生成Thiessen多边形异常" + Err.Description)
+            If bProgressOpen Then App.DialogHelper.SetGeoprocessStatusBar(App.ResourceLoader.GetString(54036), "", False)
             Return
         End Try
     End Sub
