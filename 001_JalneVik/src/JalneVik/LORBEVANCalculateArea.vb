@@ -66,7 +66,7 @@ Public Class LORBEVANCalculateArea
 
     Private ReadOnly Property IGPFunction_HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
-            IGPFunction_HelpFile = App.AppServices.ApplicationInstance.Info.DirectoryPath & "119.chm"
+            IGPFunction_HelpFile = System.IO.Path.Combine(App.AppServices.ApplicationInstance.Info.DirectoryPath, "119.chm")
         End Get
     End Property
 
@@ -416,7 +416,7 @@ Public Class LORBEVANCalculateArea
             'Note that arguments are 0 based - really convenient for vb developer
             '****************************************************************************
 
-            m_parameterInfo = paramvalues
+            Dim m_parameterInfo As IArray = paramvalues
 
             '0
             ' get feature layer
