@@ -333,7 +333,7 @@ Public Class LORBEVANCalculateLength
 
         Try
             ' Values are read by the same positions as in ParameterInfo.
-            Me.laryParameterInfo = paramvalues
+            Dim laryParameterInfo As IArray = paramvalues
             Dim lpGPParam As IGPParameter
             Dim lpGPOutputSpatRef As IGPSpatialReference
             lpGPParam = laryParameterInfo.Element(0)
