@@ -31,8 +31,8 @@ Public Class LORBEVANCleanDangle
     ''' </summary>
     Private gv As IGPValue
     ''' <summary>
-    ''' In Validate this holds the parameter definitions. Execute replaces it with the runtime
-    ''' values.
+    ''' In Validate this holds the parameter definitions. Execute reads the runtime values from a
+    ''' local array.
     ''' </summary>
     Private gParam As IArray
     Private gpUtil As IGPUtilities = New GPUtilitiesClass
@@ -360,10 +360,11 @@ Public Class LORBEVANCleanDangle
 
     Private Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim in_feature_class As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            ' From here on gParam holds the runtime values, read by the same indexes as the
+            ' From here on a local gParam holds the runtime values, read by the same indexes as the
             ' definitions.
-            gParam = paramvalues
+            Dim gParam As IArray = paramvalues
 
             ''''' read the in_feature parameter '''''
             Dim pGPParam As IGPParameter = gParam.Element(0)
@@ -463,6 +464,7 @@ Public Class LORBEVANCleanDangle
             strMsg = ResourceLoader.GetString(155480)
             bStatusDisp = True
             DialogHelper.SetStatusDisplay(strMsg, strIdentifier, bStatusDisp)
+            bProgressOpen = True
             ' A result of Nothing means the build failed. Both outcomes below finish by resetting
             ' the status display.
             Dim outputFC As IFeatureClass = FeatureClassBuilder.DetectGraphicsFromDangles(in_feature_class, sOutput, Length, bAlternative, bCreatePolGTarLoc, Tolerance)
@@ -492,6 +494,7 @@ Public Class LORBEVANCleanDangle
             ' Any exception in Execute is reported as an error. No exception is passed up to the
             ' caller.
             message.AddError(2, ResourceLoader.GetString(183700) & Err.Description)
+            If bProgressOpen Then DialogHelper.SetStatusDisplay(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
