@@ -26,8 +26,8 @@ Namespace JalneVik
         ''' </summary>
         Private gpParam As IGPValue
         ''' <summary>
-        ''' Filled from ParameterInfo on the first Validate and replaced by the run's values in
-        ''' Execute.
+        ''' Filled from ParameterInfo on the first Validate. Execute reads the run's values from a
+        ''' local array.
         ''' </summary>
         Private paramvalue As IArray
         Private gp As GPUtilities = New GPUtilitiesClass
@@ -364,7 +364,7 @@ Namespace JalneVik
             Dim changeset As Boolean
 
             Try
-                paramvalue = paramvalues
+                Dim paramvalue As IArray = paramvalues
 
                 paramInlineGP = paramvalue.Element(0)
                 gpParam = paramInlineGP.Value
