@@ -145,8 +145,8 @@ Public Class LORBEVANCleanPoints
         Dim pMessage As IGPMessage
         Try
             NativeMethods.InitializeValidation()
-            ' This array is built lazily from ParameterInfo on the first call, but Execute
-            ' replaces it with paramvalues, so later validations loop over that array instead.
+            ' This array is built lazily from ParameterInfo on the first call and kept, since
+            ' Execute reads paramvalues through a local array.
             If pInArray Is Nothing Then pInArray = IGPFunction_ParameterInfo
             pGPMessages = m_gpUtilities.InternalValidate(pInArray, paramvalues, updateValues, True, envMgr)
             '
@@ -288,8 +288,9 @@ Public Class LORBEVANCleanPoints
         Dim pEvalStr As String = String.Empty
         Dim pToolName As String
 
+        Dim bProgressOpen As Boolean = False
         Try
-            pInArray = paramvalues
+            Dim pInArray As IArray = paramvalues
 
             '
             'Extract parameter values
@@ -365,6 +366,7 @@ Public Class LORBEVANCleanPoints
             ' Every run that reaches this point writes a start entry, then either a failure or a
             ' success entry, and each of those is followed by the same closing entry.
             DialogHelper.WriteLog(ResourceLoader.GetString(155480), pToolName, True)
+            bProgressOpen = True
 
 
             'Clean the points
@@ -382,8 +384,9 @@ Public Class LORBEVANCleanPoints
             DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
 
         Catch
-            ' An exception adds one error and writes none of the closing log entries.
+            ' An exception adds one error and, when the start entry was written, the closing entry.
             message.AddError(2, ResourceLoader.GetString(178796) & Err.Description)
+            If bProgressOpen Then DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
         End Try
 
 
