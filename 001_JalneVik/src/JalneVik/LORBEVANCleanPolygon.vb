@@ -313,8 +313,8 @@ Public Class LORBEVANCleanPolygon
         Dim tempParam As IGPParameter
         Dim bStepOpen As Boolean = False
         Try
-            ' From here on, the shared field holds this run's values.
-            pParams = paramvalues
+            ' From here on, a local array holds this run's values; the shared field keeps the definitions.
+            Dim pParams As IArray = paramvalues
             'input layer
             tempParam = pParams.Element(0)
             pValue = tempParam.Value
