@@ -355,10 +355,11 @@ Public Class LORBEVANCleanPolyline
 #End Region
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
+        Dim bProgressOpen As Boolean = False
         Try
             Dim ipFC As IFeatureClass = Nothing
-            ' From here on the cached parameters are the runtime values passed in.
-            _parameters = paramvalues
+            ' From here on a local array holds the runtime values passed in; the cached parameters stay.
+            Dim _parameters As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             Dim para As IGPParameter = CType(_parameters.Element(0), IGPParameter)
             Dim gpDataInput As IFeatureClass
             m_value = para.Value
@@ -442,6 +443,7 @@ Public Class LORBEVANCleanPolyline
             Dim StrPreOpError As String = ResourceLoader.GetString(155425)
             Dim StrPreOpTitle As String = Me.DisplayName
             DialogHelper.SetOperationStatus("Clean Polyline", StrPreOpTitle, True)
+            bProgressOpen = True
 
             ' SpikeClean returns Nothing on failure; only then is the failure status shown and an
             ' error added.
@@ -458,6 +460,7 @@ Public Class LORBEVANCleanPolyline
 
         Catch
             message.AddError(2, "Error Generating spike lines: " & Err.Description)
+            If bProgressOpen Then DialogHelper.SetOperationStatus("O4", "", False)
         End Try
     End Sub
 End Class
