@@ -244,7 +244,7 @@ Public Class LORBEVANCleanPseudo
         Try
             NativeMethods.Verify()
             ' Parameter definitions are built once and reused by later validations. Execute
-            ' replaces them with the run values.
+            ' reads the run values from a local array.
             If dml Is Nothing Then dml = ParameterInfo
             ' Standard checks run first, and the branches below replace messages for specific
             ' parameters.
@@ -558,8 +558,9 @@ Public Class LORBEVANCleanPseudo
         Dim gpParam As IGPParameter
         Dim selType As String = String.Empty
 
+        Dim bProgressOpen As Boolean = False
         Try
-            dml = paramvalues
+            Dim dml As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             gpParam = dml.Element(0)
             dmk = gpParam.Value
 
@@ -708,6 +709,7 @@ Public Class LORBEVANCleanPseudo
             Dim errText As String = ResourceLoader.GetString(155425)
             Dim toolName As String = DisplayName
             DialogHelper.ShowStatus(ResourceLoader.GetString(155480), toolName, True)
+            bProgressOpen = True
             ' Receives the input class, output path, kept field names and the per-field rule map.
             ' Nothing means the output could not be created.
             outFc = FeatureClassBuilder.CreateOutput(fc, outParam, fldItemList, Str_c_V)
@@ -724,6 +726,7 @@ Public Class LORBEVANCleanPseudo
         Catch
             ' Any exception during the run is reported as a tool error.
             message.AddError(2, ResourceLoader.GetString(167315) & Err.Description)
+            If bProgressOpen Then DialogHelper.ShowStatus(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub 'Execute
 End Class
