@@ -158,7 +158,7 @@ Public Class LORBEVANClip : Implements IGPFunction, IGPToolBackground
         Try
             NativeMethods.InitGPMessages()
             ' The parameter definitions are built once and cached in the field. Later calls reuse
-            ' them unless Execute has replaced them.
+            ' them.
             If pParameters Is Nothing Then pParameters = IGPFunction_ParameterInfo
             ' InternalValidate returns one message per parameter, so GetMessage(i) and
             ' ReplaceError(i, ...) line up with the parameter index.
@@ -319,10 +319,11 @@ Public Class LORBEVANClip : Implements IGPFunction, IGPToolBackground
         Dim pFClassOut As IFeatureClass
         Dim ClipSize As Double
 
+        Dim bProgressOpen As Boolean = False
         Try
-            ' The runtime values replace the cached definitions in pParameters. Later Validate
-            ' calls on this instance then use these values.
-            pParameters = paramvalues
+            ' A local pParameters holds the runtime values; the field keeps the cached
+            ' definitions for later Validate calls on this instance.
+            Dim pParameters As IArray = paramvalues
             Dim pParam As IGPParameter
 
             pParam = pParameters.Element(0)
@@ -383,6 +384,7 @@ Public Class LORBEVANClip : Implements IGPFunction, IGPToolBackground
             ' The progressor is shown before the clip. Both result branches below update it and
             ' then reset it with 54036 and an empty alias.
             Call DialogHelper.SetProgressor(ResourceLoader.GetString(155480), toolAlias, True)
+            bProgressOpen = True
 
             pFClassOut = FeatureMerger.DoClip(pFClass1, pFClass2, pParameterOutput, ClipSize, ResourceLoader.GetString(54199), ResourceLoader.GetString(56417), ResourceLoader.GetString(56462))
 
@@ -401,6 +403,7 @@ Public Class LORBEVANClip : Implements IGPFunction, IGPToolBackground
         Catch
             ' Any exception becomes an error message carrying its description.
             message.AddError(2, ResourceLoader.GetString(176812) & Err.Description)
+            If bProgressOpen Then Call DialogHelper.SetProgressor(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
