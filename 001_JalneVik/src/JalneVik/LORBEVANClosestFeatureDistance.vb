@@ -313,6 +313,7 @@ Public Class LORBEVANClosestFeatureDistance
 
         Dim DisTo As Double
 
+        Dim bProgressOpen As Boolean = False
         Try
             ' Store the paramvalues array
             Dim pParamValues As IArray = paramvalues
@@ -373,6 +374,7 @@ Public Class LORBEVANClosestFeatureDistance
             Dim op As String = App.ResourceLoader.ETStringArrayList(155425)
             Dim ltype As String = Me.IGPFunction_DisplayName
             App.DialogHelper.ETSetAddOns(App.ResourceLoader.ETStringArrayList(155480), ltype, True)
+            bProgressOpen = True
 
             Dim pNewFeatureClass As IFeatureClass = App.BufferBuilder.ETClosestFeatureDistanceToFeatureClass(pInputFeatureClass, pOutputName, DisTo)
 
@@ -405,6 +407,7 @@ Public Class LORBEVANClosestFeatureDistance
             ' Errors thrown anywhere above, including in deleting the old output, are reported
             ' here with their description.
             message.AddError(2, App.ResourceLoader.ETStringArrayList(158368) & Err.Description)
+            If bProgressOpen Then App.DialogHelper.ETSetAddOns(App.ResourceLoader.ETStringArrayList(54036), "", False)
         End Try
     End Sub
 
