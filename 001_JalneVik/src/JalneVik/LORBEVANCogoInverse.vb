@@ -423,10 +423,11 @@ Public Class LORBEVANCogoInverse
         Dim outFClass As IFeatureClass = Nothing
         Dim gpBool As IGPBoolean
         Dim gpParam As IGPParameter
+        Dim bProgressOpen As Boolean = False
         Try
-            ' From here on gpSrcArray holds this run's values instead of the parameter
+            ' From here on a local gpSrcArray holds this run's values; the field keeps the parameter
             ' definitions.
-            gpSrcArray = paramvalues
+            Dim gpSrcArray As IArray = paramvalues
             gpParam = gpSrcArray.Element(0)
             gpValue = gpParam.Value
             ' Model variables wrap the real value; every parameter is unpacked the same way before
@@ -515,6 +516,7 @@ Public Class LORBEVANCogoInverse
             ' The run is recorded in the history before the computation, so it is logged even when
             ' Compute_Inverse fails.
             Dim bLogged As Boolean = DialogHelper.AddToHistoryDB(strKeyQuery, strTool, bstrAdded)
+            bProgressOpen = True
 
             outFClass = FeatureClassBuilder2.Compute_Inverse(inFClass, outPath, bApplyDomainF, bApplyDomainS, surveyMeasure, direction, index, length)
             ' A Nothing result is reported as a tool error and recorded under its own history key.
@@ -546,6 +548,7 @@ Public Class LORBEVANCogoInverse
             ' Exceptions from any step, including the parameter conversions, end up here as one
             ' error with the runtime description appended.
             message.AddError(2, ResourceLoader.GetString(160981) & Err.Description)
+            If bProgressOpen Then DialogHelper.AddToHistoryDB(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
