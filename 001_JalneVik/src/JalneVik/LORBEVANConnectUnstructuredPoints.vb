@@ -222,10 +222,11 @@ Public Class LORBEVANConnectUnstructuredPoints
     ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager,
     ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim fClassIn As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            ' The runtime values replace the cached array, so any later Validate call in this
-            ' instance compares against them.
-            gpParampv_G = paramvalues
+            ' A local array holds the runtime values, so any later Validate call in this
+            ' instance still compares against the cached definitions.
+            Dim gpParampv_G As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             Dim outFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass
             Dim pParamtoReadfromGui As ESRI.ArcGIS.Geoprocessing.IGPParameter = gpParampv_G.Element(0)
             gpGlobCurrentParam = pParamtoReadfromGui.Value
@@ -281,6 +282,7 @@ Public Class LORBEVANConnectUnstructuredPoints
             ' add the caption
             Dim captionAlert As String = Me.DisplayName
             Dim boolcontinue As Boolean = DialogHelper.checkInFeatureClass(ResourceLoader.getTranslation(54010), captionAlert, True)
+            bProgressOpen = True
             ' Nothing signals failure, and the error branch below handles it.
             outFeatureClass = PointConnectionTools.ETC_ConnectLinearPoints(fClassIn, strOutFC, tolDistance, addDir)
             If outFeatureClass Is Nothing Then
@@ -296,6 +298,7 @@ Public Class LORBEVANConnectUnstructuredPoints
             DialogHelper.checkInFeatureClass(ResourceLoader.getTranslation(54036), "", False)
         Catch
             message.AddError(2, ResourceLoader.getTranslation(154818) & Err.Description)
+            If bProgressOpen Then DialogHelper.checkInFeatureClass(ResourceLoader.getTranslation(54036), "", False)
         End Try
     End Sub
 
