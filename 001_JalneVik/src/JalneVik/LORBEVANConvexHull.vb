@@ -160,8 +160,8 @@ Namespace JalneVik
             Try
                 NativeMethods.lInitProgArray()
 
-                ' ParameterInfo is built once here and cached for the instance, but Execute
-                ' replaces the cache with the actual parameter values. Both arrays must keep the
+                ' ParameterInfo is built once here and cached for the instance; Execute reads the
+                ' actual parameter values from a local array. Both arrays must keep the
                 ' same order, input at 0 and output at 1, because Validate indexes them in step.
                 If m_ConvexHullParameterInfo Is Nothing Then m_ConvexHullParameterInfo = ParameterInfo
 
@@ -318,10 +318,11 @@ Namespace JalneVik
         message As IGPMessages) Implements IGPFunction.Execute
             Dim pInputFClass As IFeatureClass = Nothing
 
+            Dim bProgressOpen As Boolean = False
             Try
-                ' The actual parameter values replace the cached parameter info. Later calls on
-                ' this instance read from these values.
-                m_ConvexHullParameterInfo = paramvalues
+                ' A local array holds the actual parameter values. Later Validate calls on this
+                ' instance still read the cached parameter info.
+                Dim m_ConvexHullParameterInfo As IArray = paramvalues
 
                 Dim pGPParam As IGPParameter
                 pGPParam = CType(m_ConvexHullParameterInfo.Element(0), IGPParameter)
@@ -381,6 +382,7 @@ Namespace JalneVik
                 sDisplayNameFull = DisplayName
 
                 bAddMessage = DialogHelper.claUMsgsAndStats(ResourceLoader.GetString(155480), sDisplayNameFull, True)
+                bProgressOpen = True
 
                 '+++++Create TempFeatureClass
                 Dim pConvexHullOutputFClass As IFeatureClass = BufferBuilder.sCreateConvexHullTempFClass(pInputFClass, sOutPath, 0)
@@ -405,6 +407,7 @@ Namespace JalneVik
 
             Catch
                 message.AddError(2, ResourceLoader.GetString(155493) + Err.Description)
+                If bProgressOpen Then DialogHelper.claUMsgsAndStats(ResourceLoader.GetString(54036), "", False)
             End Try
         End Sub
 #End Region
