@@ -382,7 +382,7 @@ Public Class LORBEVANCreateCenterlines
         Try
 
             'Create all the parameters for the execute
-            pParameterArray = paramvalues
+            Dim pParameterArray As IArray = paramvalues
 
             'Get the layer to be converted
             Dim pParameter As IGPParameter = pParameterArray.Element(0)
