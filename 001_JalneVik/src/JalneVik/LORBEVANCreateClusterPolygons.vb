@@ -320,9 +320,10 @@ Public Class LORBEVANCreateClusterPolygons
         Dim FC_in1 As IFeatureClass = Nothing
 
 
+        Dim bProgressOpen As Boolean = False
         Try
             'Get Parameter
-            pParams = paramvalues
+            Dim pParams As IArray = paramvalues
             Dim ppParam1 As IGPParameter = CType(pParams.Element(0), IGPParameter)
             gv = ppParam1.Value
             ' A parameter bound to a model variable is unpacked to its underlying value. Otherwise
@@ -384,6 +385,7 @@ Public Class LORBEVANCreateClusterPolygons
             Dim strPref As String = String.Empty
             Dim sToolName As String = IGPFunction_DisplayName
             Call DialogHelper.WriteInfoEntry(ResourceLoader.GetString(54010), sToolName, True)
+            bProgressOpen = True
             Dim Output_fc As IFeatureClass = AppPaths.CreateClusterPolygons(FC_in1, sOutFC, dSearchRadius, bDeleteOverlap, strPref)
 
             ' A Nothing result is the only failure signal checked here. The failure path and the
@@ -402,6 +404,7 @@ Public Class LORBEVANCreateClusterPolygons
             ' Any exception during execution is reported as a single error with its description,
             ' rather than being rethrown to the caller.
             message.AddError(2, "Unexpected Error: Function Execute. Error: " & Err.Description)
+            If bProgressOpen Then Call DialogHelper.WriteInfoEntry(ResourceLoader.GetString(54036), "", False)
         End Try
 
 
