@@ -154,8 +154,8 @@ Public Class LORBEVANCreateConcaveHull
         Try
             NativeMethods.EnsureLoaded()
 
-            ' Parameter info is built once and cached. Execute later replaces this array with the
-            ' values it receives, so later validation walks those instead.
+            ' Parameter info is built once and cached. Execute reads the values it receives from a
+            ' local array, so later validation still walks these definitions.
             If (gpArgsArray Is Nothing) Then gpArgsArray = IGpFunction_ParameterInfo
             gpMessages = gpUtilities.InternalValidate(gpArgsArray, paramvalues, updateValues, True, envMgr)
 
@@ -267,9 +267,10 @@ Public Class LORBEVANCreateConcaveHull
 
         Dim level As Double
         Dim outlayer As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
 
-            gpArgsArray = paramvalues
+            Dim gpArgsArray As IArray = paramvalues
             Dim gpParam As IGPParameter = gpArgsArray.Element(0)
             gpArgsOut = gpParam.Value
             ' Values can arrive as model variables, so they are unpacked to the underlying value
@@ -327,6 +328,7 @@ Public Class LORBEVANCreateConcaveHull
             ' and failure it is then called twice more: once with the tool name, and once with an
             ' empty name and the flag cleared.
             DialogHelper.HandleTempLayer(emptyll, toolname, setpollen)
+            bProgressOpen = True
             Dim out_fc As IFeatureClass = _
             AppPaths.CreateConcaveHull(outlayer, OutputFC_String, level, Out_Put_name)
 
@@ -356,6 +358,7 @@ Public Class LORBEVANCreateConcaveHull
         Catch ex As Exception
             ' Execute failures are reported as a single error that includes Err.Description.
             message.AddError(2, ResourceLoader.GetString(155953) & Err.Description)
+            If bProgressOpen Then DialogHelper.HandleTempLayer(ResourceLoader.GetString(54036), "", False)
 
         End Try
     End Sub
