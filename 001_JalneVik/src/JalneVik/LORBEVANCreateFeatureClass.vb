@@ -299,7 +299,7 @@ Public Class LORBEVANCreateFeatureClass
 
         Try
             'Get the parameters from the dialog and set the script tool input parameters
-            parameters = paramvalues
+            Dim parameters As ESRI.ArcGIS.esriSystem.IArray = paramvalues
 
             Dim pParam As ESRI.ArcGIS.Geoprocessing.IGPParameter
             ' Get first parameter which is a geometry type
@@ -319,6 +319,7 @@ Public Class LORBEVANCreateFeatureClass
             ' preview exactly, including case.
             If Not (geometryType = "POLYGON" Or geometryType = "POLYLINE" Or geometryType = "POINT" Or geometryType = "MULTIPOINT") Then
                 message.AddError(2, "Invalid geometry type.")
+                Exit Sub
             End If
 
             ' Get second parameter which is an output feature class
