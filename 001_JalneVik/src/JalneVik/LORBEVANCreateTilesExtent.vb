@@ -364,6 +364,7 @@ Public Class LORBEVANCreateTilesExtent
         Dim SpaRef As ISpatialReference = Nothing
         Dim RectEnv As IEnvelope = Nothing
 
+        Dim bProgressOpen As Boolean = False
         Try
             ' Get each parameter value
             Dim pInArgArray As IArray = paramvalues
@@ -491,6 +492,7 @@ Public Class LORBEVANCreateTilesExtent
             Dim sTaskFailed As String = ResourceLoader.GetString(155425)
             Dim DialogCaption As String = DisplayName
             DialogHelper.SetLastStatus(ResourceLoader.GetString(155480), DialogCaption, True)
+            bProgressOpen = True
             ' Arguments are passed in the factory's order: name, extent, spatial reference,
             ' layout, units, size, shape.
             OutputCsr = FeatureClassFactory.CreateTilesExtent(pInNewFClassName, RectEnv, SpaRef, svar, UnitsStr, outDatasetPath, sShape)
@@ -512,6 +514,7 @@ Public Class LORBEVANCreateTilesExtent
             ' Any exception after the output was deleted leaves no output; only the error text is
             ' reported.
             message.AddError(2, ResourceLoader.GetString(189034) & Err.Description)
+            If bProgressOpen Then DialogHelper.SetLastStatus(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
