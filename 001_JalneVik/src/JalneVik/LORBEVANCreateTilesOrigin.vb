@@ -31,8 +31,8 @@ Public Class LORBEVANCreateTilesOrigin
     ''' </summary>
     Private inputGPValue As IGPValue
     ''' <summary>
-    ''' Validate fills this with the parameter definitions only when it is Nothing, and Execute
-    ''' replaces it with the runtime values. Validate then loops over whatever array it holds.
+    ''' Validate fills this with the parameter definitions only when it is Nothing. Execute reads
+    ''' the runtime values from a local array, so Validate always loops over the definitions.
     ''' </summary>
     Private args As IArray
     Private m_gpUtilities As GPUtilities = New GPUtilities
@@ -66,9 +66,8 @@ Public Class LORBEVANCreateTilesOrigin
     Private ReadOnly Property HelpFile() As String Implements IGPFunction.HelpFile
         Get
             Dim path As String
-            ' DirectoryPath is joined without a separator, so it must end with one for the help
-            ' file path to resolve.
-            path = App.AppServices.ApplicationInstance.Info.DirectoryPath & "Documentation\ETgeoWizards.chm"
+            ' Path.Combine puts the separator between DirectoryPath and the help file's path.
+            path = System.IO.Path.Combine(App.AppServices.ApplicationInstance.Info.DirectoryPath, "Documentation\ETgeoWizards.chm")
             Return path
         End Get
     End Property
@@ -382,10 +381,11 @@ Public Class LORBEVANCreateTilesOrigin
         Dim strFormNgon As String = ""
         Dim strSizeFormat As String = ""
 
+        Dim bProgressOpen As Boolean = False
         Try
 
             'Need the parameter array
-            args = paramvalues
+            Dim args As IArray = paramvalues
 
             'Get the firstparam
             Dim inputParam As IGPParameter = CType(args.Element(0), IGPParameter)
@@ -576,6 +576,7 @@ Public Class LORBEVANCreateTilesOrigin
             Dim strFailed As String = ET_RES.strInputFailed
             Dim strDisplayName As String = DisplayName
             App.DialogHelper.SetStatus("", strDisplayName, True)
+            bProgressOpen = True
 
             ' The factory signals failure by returning Nothing. Exceptions it throws are reported
             ' through the outer Catch.
@@ -595,6 +596,7 @@ Public Class LORBEVANCreateTilesOrigin
 
         Catch ex As Exception
             message.AddError(2, ET_RES.strFunctionErrors1tip & Err.Description)
+            If bProgressOpen Then App.DialogHelper.SetStatus(ET_RES.strJobSuccess, "", False)
         End Try
 
     End Sub
