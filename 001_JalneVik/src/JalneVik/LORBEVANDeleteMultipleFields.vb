@@ -20,8 +20,8 @@ Public Class LORBEVANDeleteMultipleFields
     ''' </summary>
     Dim Insprut_Table As IGPValue
     ''' <summary>
-    ''' Built once from ParameterInfo on the first Validate. Execute then reassigns it to the array
-    ''' of values passed to the run.
+    ''' Built once from ParameterInfo on the first Validate. Execute reads the array of values
+    ''' passed to the run from a local array.
     ''' </summary>
     Dim paramvars As IArray
     Dim gpUtility As GPUtilities = New GPUtilities
@@ -412,8 +412,9 @@ Public Class LORBEVANDeleteMultipleFields
     Public Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim InputDeleteFeatureClass As IFeatureClass = Nothing
         Dim DeleteFields As String = String.Empty
+        Dim bProgressOpen As Boolean = False
         Try
-            paramvars = paramvalues
+            Dim paramvars As IArray = paramvalues
             Dim Param_Delete As IGPParameter = paramvars.Element(0)
 
             Insprut_Table = Param_Delete.Value
@@ -519,6 +520,7 @@ Public Class LORBEVANDeleteMultipleFields
             ' The start line is written before creation. Both branches below then write an outcome
             ' line and a closing line, so keep these calls together.
             Dim MyERRResult As Boolean = DialogHelper.WriteUpperLine(Action, IAction, WritePermission)
+            bProgressOpen = True
             ' fields lists the names to leave out of the new class. A return of Nothing is treated
             ' as failure.
             Dim OutputLayer As IFeatureClass = FieldHelper.getCreatedSingleNewFeatureClass(InputDeleteFeatureClass, outputTempName, fields, bViewOutputLayer)
@@ -545,6 +547,7 @@ Public Class LORBEVANDeleteMultipleFields
         Catch
             ' Any exception ends the run with an error that carries Err.Description.
             message.AddError(2, NameConste.Geoprocessing_Error_Executing_Delete_Operation + Err.Description)
+            If bProgressOpen Then DialogHelper.WriteUpperLine(NameConste.Geoprocessing_Write_Access_Prop & NameConste.Geoprocessing_Delete_Fields & NameConste.Geoprocessing_Create_Delete_Fields, "", False)
         End Try
     End Sub
 
