@@ -19,8 +19,8 @@ Public Class LORBEVANDensify
     ''' </summary>
     Private gp_Value1 As IGPValue
     ''' <summary>
-    ''' Validate caches ParameterInfo here, but Execute replaces it with the run's values, so a
-    ''' later Validate iterates over those instead.
+    ''' Validate caches ParameterInfo here. Execute reads the run's values from a local array, so a
+    ''' later Validate still iterates over the definitions.
     ''' </summary>
     Private gpParamArr1 As IArray
     Private m_gpUtilities As GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilitiesClass
@@ -299,8 +299,9 @@ Public Class LORBEVANDensify
         Dim pFClass1 As IFeatureClass = Nothing
         Dim Offset1 As Double = 0
         Dim maxdeviation As Double = 0
+        Dim bProgressOpen As Boolean = False
         Try
-            gpParamArr1 = paramvalues
+            Dim gpParamArr1 As IArray = paramvalues
             Dim gp_Param0 As IGPParameter = gpParamArr1.Element(0)
             gp_Value1 = gp_Param0.Value
             ' Values that arrive as variables, as in a model, must be unpacked before they are
@@ -363,6 +364,7 @@ Public Class LORBEVANDensify
             ' Each branch below ends with a SetStatus call whose flag is False, so this call is
             ' always followed by one with the flag cleared.
             DialogHelper.SetStatus(StrdllexecuteMessage, Strdllname, blnF)
+            bProgressOpen = True
             ' Nothing returned means densifying failed; that case is reported as an error, not as
             ' an exception.
             Dim pFC As IFeatureClass = FeatureClassBuilder.Densify(pFClass1, out_name, Offset1, maxdeviation, ResourceLoader.GetString(54199))
@@ -391,6 +393,7 @@ Public Class LORBEVANDensify
             ' Any exception from reading parameters, deleting the output or densifying ends up
             ' here as a single error with its description.
             message.AddError(2, ResourceLoader.GetString(186942) & Err.Description)
+            If bProgressOpen Then DialogHelper.SetStatus(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
