@@ -148,9 +148,9 @@ Public Class LORBEVANDispersePoints
     End Property
 
     ''' <summary>
-    ''' m_ParameterInfo is cached on the first call. Execute later replaces it with runtime values,
-    ''' so Validate calls after that use those as the schema. Index i of paramvalues must match
-    ''' index i of m_ParameterInfo.
+    ''' m_ParameterInfo is cached on the first call. Execute reads runtime values from a local array,
+    ''' so Validate calls after that still use the definitions as the schema. Index i of paramvalues
+    ''' must match index i of m_ParameterInfo.
     ''' </summary>
     Private Function IGPFunction_Validate(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal updateValues As Boolean, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager) As ESRI.ArcGIS.Geodatabase.IGPMessages Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Validate
         Dim returnMessages As IGPMessages = New GPMessages()
@@ -281,9 +281,10 @@ Public Class LORBEVANDispersePoints
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            ' Execute replaces the cached parameter info with the runtime values.
-            m_ParameterInfo = paramvalues
+            ' Execute reads the runtime values from a local array; the cached parameter info stays.
+            Dim m_ParameterInfo As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             Dim param As IGPParameter 'ESRI.ArcGIS.Geoprocessing.IGPParameter
             param = m_ParameterInfo.Element(0)
             m_Value = param.Value
@@ -336,6 +337,7 @@ Public Class LORBEVANDispersePoints
             ' success path.
             Dim bSuppressMsg As Boolean = True 'function will write a message to the process dialog
             DialogHelper.writeToProgressFile(My.Resources.r121639, strMetaDescrption, bSuppressMsg)
+            bProgressOpen = True
             ' A Nothing result from DisperseFC is treated as failure and reported as an error
             ' rather than an exception.
             Dim outFC As IFeatureClass = OutputBuilder.DisperseFC(pFeatureClass, outpointfc, mindist, planar)
@@ -355,6 +357,7 @@ Public Class LORBEVANDispersePoints
             ' Exceptions are reported only as an error message with the description. Nothing is
             ' rethrown, so the caller sees the failure only through the messages.
             message.AddError(2, My.Resources.r121700 & Err.Description)
+            If bProgressOpen Then DialogHelper.writeToProgressFile(My.Resources.r121693, "", False)
         End Try
     End Sub
 End Class
