@@ -597,8 +597,9 @@ Public Class LORBEVANDissolvePolygons
     Dim pOutputFields As IFields
     Dim sCommand As String = String.Empty
 
+    Dim bProgressOpen As Boolean = False
     Try
-      pParamc = paramvalues
+      Dim pParamc As IArray = paramvalues
       '*********************************************************************************
       ' Get Parameter 0 - Input Features
       '*********************************************************************************
@@ -729,6 +730,7 @@ Public Class LORBEVANDissolvePolygons
       sErrorMessage = ResourceLoader.GetString(155425)
       sCaption = DisplayName
       Call DialogHelper.SetStatus(ResourceLoader.GetString(155480), sCaption, True)
+      bProgressOpen = True
 
       ' A Nothing result means the dissolve failed. Both exit paths reset the status bar the same
       ' way.
@@ -746,6 +748,7 @@ Public Class LORBEVANDissolvePolygons
     Catch
       ' Any exception ends the run with one error that carries Err.Description.
       message.AddError(2, ResourceLoader.GetString(167315) & Err.Description)
+      If bProgressOpen Then Call DialogHelper.SetStatus(ResourceLoader.GetString(54036), "", False)
     End Try
   End Sub
 #End Region
