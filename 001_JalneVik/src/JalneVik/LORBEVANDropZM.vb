@@ -131,8 +131,8 @@ Public Class LORBEVANDropZM
         Try
             NativeMethods.HideNoWorkException()
 
-            ' The parameter list is built only once. Execute later replaces it with the run-time
-            ' values, so a Validate after that uses those values and does not rebuild it.
+            ' The parameter list is built only once. Execute reads the run-time values from a
+            ' local array, so a Validate after that still uses this list.
             If _ParameterInfo Is Nothing Then
                 _ParameterInfo = ParameterInfo
             End If
@@ -303,11 +303,12 @@ Public Class LORBEVANDropZM
         Dim path As String
         Dim fieldname As String
         Dim MsgTitle As String
+        Dim bProgressOpen As Boolean = False
         Try
 
-            ' From here on the parameter list holds the run-time values, not the declared
-            ' parameters.
-            _ParameterInfo = paramvalues
+            ' From here on a local parameter list holds the run-time values; the field keeps the
+            ' declared parameters.
+            Dim _ParameterInfo As IArray = paramvalues
 
             parameter = paramvalues.Element(0)
             _inputpoints = parameter.Value
@@ -355,6 +356,7 @@ Public Class LORBEVANDropZM
             MsgTitle = ResourceLoader.GetString(155425)
             fieldname = Me.DisplayName
             DialogHelper.WriteMessageInLogFile(ResourceLoader.GetString(155480), fieldname, True)
+            bProgressOpen = True
             ' A Nothing result means the output could not be created. An error is added and the
             ' failure is logged.
             OutFC = FeatureClassBuilder2.CreateOutputFeatureClass(fc, path, ResourceLoader.GetString(54199))
@@ -373,6 +375,7 @@ Public Class LORBEVANDropZM
 
         Catch ex As Exception
             message.AddError(2, ResourceLoader.GetString(161151) + Err.Description)
+            If bProgressOpen Then DialogHelper.WriteMessageInLogFile(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
