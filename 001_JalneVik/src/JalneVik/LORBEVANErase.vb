@@ -302,8 +302,9 @@ Public Class LORBEVANErase
         Dim sFLYDist As Double, pInFL As IFeatureClass = Nothing, pInPoly As IFeatureClass = Nothing
         Dim pGPParam As IGPParameter
         Dim strPath As String, bIsPath As Boolean
+        Dim bProgressOpen As Boolean = False
         Try
-            m_paramInfos = paramvalues
+            Dim m_paramInfos As IArray = paramvalues
             'Open Layer
             pGPParam = paramvalues.Element(0)
             m_gpValue = pGPParam.Value
@@ -365,6 +366,7 @@ Public Class LORBEVANErase
                 ' branches below end with the same closing call, which passes an empty name and
                 ' False.
                 Call DialogHelper.ExecuteFunctionMessage(shortsName, sName, bISPGDB)
+                bProgressOpen = True
                 Dim EraseResultClass As IFeatureClass = Nothing
                 EraseResultClass = FeatureMerger.EraseFeatures(pInFL, pInPoly, strPath, sFLYDist)
                 ' A Nothing result means the erase produced no feature class. An error is reported
@@ -392,6 +394,7 @@ Public Class LORBEVANErase
         Catch
             ' Any exception is reported as a single error with its description appended.
             message.AddError(2, ResourceLoader.GetString(176812) & Err.Description)
+            If bProgressOpen Then Call DialogHelper.ExecuteFunctionMessage(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
