@@ -22,8 +22,8 @@ Public Class LORBEVANEsriTINToPolygonZ
     ''' </summary>
     Private oData As IGPValue
     ''' <summary>
-    ''' Validate fills this with the parameter definitions on first use. Execute replaces it with
-    ''' the runtime values, so any later Validate call works from those values.
+    ''' Validate fills this with the parameter definitions on first use. Execute reads the runtime
+    ''' values from a local array, so any later Validate call still works from the definitions.
     ''' </summary>
     Private oParams As IArray
     Private pGPUtilities As GPUtilities = New GPUtilitiesClass
@@ -177,8 +177,7 @@ Public Class LORBEVANEsriTINToPolygonZ
             '===============================ESRI License===========================================
             NativeMethods.CheckValidProduct()
 
-            ' Builds the definitions only once. After an Execute, this is skipped because oParams
-            ' already holds the runtime values.
+            ' Builds the definitions only once; oParams keeps them after an Execute.
             If oParams Is Nothing Then oParams = IGPFunction_ParameterInfo
             ' InternalValidate yields one message per parameter, so GetMessage(j) and
             ' ReplaceError(j, ...) point at the same parameter as the loop index.
@@ -371,8 +370,9 @@ Public Class LORBEVANEsriTINToPolygonZ
         pSpatialReference = Nothing
         Dim sTinDataName As String = String.Empty
 
+        Dim bProgressOpen As Boolean = False
         Try
-            oParams = paramvalues
+            Dim oParams As IArray = paramvalues
             ' Get the inputTin
             pGPParam = CType(oParams.Element(0), IGPParameter)
             oData = pGPParam.Value
@@ -474,6 +474,7 @@ Public Class LORBEVANEsriTINToPolygonZ
             ' creation starts.
             Dim bChecked = True
             DialogHelper.ShowStatus(sClassType, sName, bChecked)
+            bProgressOpen = True
 
 
             ' A Nothing result is the only failure signal checked. Any exception goes to the Catch
@@ -500,6 +501,7 @@ Public Class LORBEVANEsriTINToPolygonZ
             ' Any processing exception becomes a severity 2 error carrying Err.Description, rather
             ' than being rethrown to the framework.
             message.AddError(2, "ETGWGPTopoGr_ErrorMessageProcessing" & Err.Description)
+            If bProgressOpen Then DialogHelper.ShowStatus("ETGWTinArcType_ResultsMulti", "", False)
         End Try
     End Sub
 End Class
