@@ -386,8 +386,9 @@ Public Class LORBEVANExplodeMultiPart
 
         ' dft is declared outside the Try and stays Nothing if the input layer cannot be decoded.
         Dim dft As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            dpd = paramvalues
+            Dim dpd As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             Dim dgy As ESRI.ArcGIS.Geoprocessing.IGPParameter
             Dim dez As ESRI.ArcGIS.Geoprocessing.IGPValueTable
 
@@ -483,6 +484,7 @@ Public Class LORBEVANExplodeMultiPart
             Dim fzw As String = DisplayName
             Dim fzx As String = JalneVik.ModuleConstantEnv.ETFNEnv(10)("section")
             App.DialogHelper.ETBeatTheClock(fzx, fzw, True)
+            bProgressOpen = True
 
             ' ezus maps each editable field name to its merge rule. The exporter returns Nothing
             ' on failure, and that case is handled below.
@@ -517,6 +519,7 @@ Public Class LORBEVANExplodeMultiPart
             ' Any exception is reported as a tool error, with Err.Description appended to the
             ' message.
             message.AddError(2, JalneVik.ModuleConstantEnv.ETFNEnv(3)("errExec") & Err.Description)
+            If bProgressOpen Then App.DialogHelper.ETBeatTheClock(App.ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 #End Region
