@@ -316,6 +316,7 @@ Public Class LORBEVANExportNodes
         Dim bExportCentroidNoStreamNr As Boolean
         Dim bExportEndNodes As Boolean
 
+        Dim bProgressOpen As Boolean = False
         Try
             ' At run time the array holds the values passed in, and all parameters below are read
             ' from it by position.
@@ -420,6 +421,7 @@ Public Class LORBEVANExportNodes
             ' name for the tool.
             Dim pAct As String = IGPFunction_DisplayName
             Call DialogHelper.SetProgressorLabel(ResourceLoader.GetString(155480), pAct, True)
+            bProgressOpen = True
             Dim pFC As IFeatureClass = FeatureClassBuilder.ExportNodes(pInputFC, strOutFCName, bExportCentroids, bExportCentroidNoStreamNr, bExportEndNodes, strPrefix)
 
             ' A Nothing result counts as failure. The error names the tool and the function, and
@@ -436,6 +438,7 @@ Public Class LORBEVANExportNodes
 
         Catch
             message.AddError(2, ResourceLoader.GetString(187258) & Err.Description)
+            If bProgressOpen Then Call DialogHelper.SetProgressorLabel(ResourceLoader.GetString(54036), String.Empty, False)
         End Try
     End Sub
 #End Region
