@@ -288,10 +288,11 @@ Namespace JalneVik
 
         Private Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements IGPFunction.Execute
             Dim nameInputFeatureClass As IFeatureClass = Nothing
+            Dim bProgressOpen As Boolean = False
             Try
                 ' From here parameters are read by position: element 0 is the input layer and
                 ' element 1 is the output class.
-                pParameters = paramvalues
+                Dim pParameters As IArray = paramvalues
 
                 Dim pGPParam As IGPParameter
                 pGPParam = pParameters.Element(0)
@@ -340,6 +341,7 @@ Namespace JalneVik
                 Dim sMessage As String
                 ' This modal prompt appears before any features are copied.
                 Dim eBtnBase As Boolean = DialogHelper.ShowMyMessageBox(sButtons, sCaption, sNvp_Buttons)
+                bProgressOpen = True
                 Dim outfc As IFeatureClass = FeatureClassBuilder2.CopyFeatures(nameInputFeatureClass, sOutFeatureClass, ResourceLoader.GetString(54199), ResourceLoader.GetString(55537), ResourceLoader.GetString(55550), 0.0)
 
 
@@ -368,6 +370,7 @@ Namespace JalneVik
             Catch
                 ' Any exception in Execute ends as one error that carries Err.Description.
                 message.AddError(2, ResourceLoader.GetString(173142) & Err.Description)
+                If bProgressOpen Then DialogHelper.ShowMyMessageBox(ResourceLoader.GetString(54036), "", False)
             End Try
         End Sub
 
