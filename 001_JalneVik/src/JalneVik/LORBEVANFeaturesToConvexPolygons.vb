@@ -251,10 +251,11 @@ Public Class LORBEVANFeaturesToConvexPolygons
 
     Private Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pFeatureClass As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
             ' From here on the array holds run-time values, in the order ParameterInfo builds
             ' them: index 0 is the input features and index 1 the output feature class.
-            m_ParameterInfo = paramvalues
+            Dim m_ParameterInfo As IArray = paramvalues
 
             ' Retrieve the first input parameter. 
             Dim gpParamFrom As IGPParameter = m_ParameterInfo.Element(0)
@@ -297,6 +298,7 @@ Public Class LORBEVANFeaturesToConvexPolygons
             Dim strTemp As String
             strTemp = ResourceLoader.GetString(155480)
             bRet = DialogHelper.FlashText(strTemp, pDisplayName1, True)
+            bProgressOpen = True
             ' The output is always created with polygon geometry, whatever the geometry type of
             ' the input.
             pOutputFC = FeatureClassBuilder2.AddFeatureClassWithSpatialIndex(pFeatureClass, outFCName, "POLYGON", "0", "True", 0.0)
@@ -319,6 +321,7 @@ Public Class LORBEVANFeaturesToConvexPolygons
             ' Err.Description is appended so the cause of the failure reaches the geoprocessing
             ' messages.
             message.AddError(2, m_resourceManager.GetString("GPTools_clsGPTool_Execute") + Err.Description)
+            If bProgressOpen Then DialogHelper.FlashText(m_resourceManager.GetString("GPTools_defaultName"), "", False)
 
             'Return from execute with error
             Exit Sub
