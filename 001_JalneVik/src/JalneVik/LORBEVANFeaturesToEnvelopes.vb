@@ -23,8 +23,8 @@ Public Class LORBEVANFeaturesToEnvelopes
     ''' </summary>
     Private m_value As IGPValue
     ''' <summary>
-    ''' Parameter schema. Validate builds it on its first call, and Execute replaces it with the
-    ''' array the caller passes in.
+    ''' Parameter schema. Validate builds it on its first call; Execute reads the array the caller
+    ''' passes in from a local array.
     ''' </summary>
     Private m_paramvalues As IArray
     Private m_gpUtilities As GPUtilities = New GPUtilitiesClass
@@ -331,9 +331,10 @@ Public Class LORBEVANFeaturesToEnvelopes
         Dim dBuffer As Double
         Dim fcInput As IFeatureClass = Nothing
 
+        Dim bProgressOpen As Boolean = False
         Try
-            ' From here on the schema array is the caller's array.
-            m_paramvalues = paramvalues
+            ' From here on a local array is the caller's array; the schema stays.
+            Dim m_paramvalues As IArray = paramvalues
 
 
             'get the input value
@@ -403,6 +404,7 @@ Public Class LORBEVANFeaturesToEnvelopes
             Dim pFCDispName As String = ResourceLoader.GetString(155425)
             Dim pStrDlgTitleResult As String = IGPFunction_DisplayName 'Get from tool properties
             Dim pbDummy As Boolean = DialogHelper.Add2Application(ResourceLoader.GetString(155480), pStrDlgTitleResult, True)
+            bProgressOpen = True
 
             ' A result of Nothing is treated as failure and is reported both as a geoprocessing
             ' error and in the result dialog.
@@ -421,6 +423,7 @@ Public Class LORBEVANFeaturesToEnvelopes
             ' Any exception during execution becomes a single error carrying the exception
             ' description.
             message.AddError(2, (ResourceLoader.GetString(173477) & Err.Description))
+            If bProgressOpen Then DialogHelper.Add2Application(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
