@@ -25,8 +25,8 @@ Public Class LORBEVANFeaturesToRectangles
     ''' </summary>
     Private m_Input_Features As IGPValue
     ''' <summary>
-    ''' Holds the parameter definitions, built on the first Validate call. Execute replaces them
-    ''' with the runtime values.
+    ''' Holds the parameter definitions, built on the first Validate call. Execute reads the
+    ''' runtime values from a local array.
     ''' </summary>
     Private m_paramvalues As IArray
     Private m_gpUtilities As IGPUtilities = New GPUtilities
@@ -301,8 +301,8 @@ Public Class LORBEVANFeaturesToRectangles
         Dim statusOpen As Boolean = False
 
         Try
-            ' Runtime values replace the cached definitions from Validate.
-            m_paramvalues = paramvalues
+            ' A local array holds the runtime values; the cached definitions from Validate stay.
+            Dim m_paramvalues As IArray = paramvalues
 
             ' Get Input FC
             pGPParam = CType(m_paramvalues.Element(0), IGPParameter)
