@@ -285,7 +285,7 @@ Private Overloads Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriS
 	Dim msgShown As Boolean
 
 	Try
-		params = paramvalues
+		Dim params As ESRI.ArcGIS.esriSystem.IArray = paramvalues
 
 		TabField = CType(params.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
 		lookup = TabField.Value
