@@ -54,8 +54,8 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
 
     ''' <summary>
     ''' m_value is reused as scratch for each parameter in both Validate and Execute, so it only
-    ''' holds the last value read. m_paramvalues holds the parameter schema from Validate and is
-    ''' replaced by the actual values in Execute.
+    ''' holds the last value read. m_paramvalues holds the parameter schema from Validate; Execute
+    ''' reads the actual values from a local array.
     ''' </summary>
     Private m_value As IGPValue
     Private m_paramvalues As IArray
@@ -331,9 +331,10 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
         Dim MaxHoleArea As Double
         Dim pInputFC As IFeatureClass = Nothing
 
+        Dim bProgressOpen As Boolean = False
         Try
-            ' From here on, the actual parameter values replace the cached schema.
-            m_paramvalues = paramvalues
+            ' From here on, a local array holds the actual parameter values; the cached schema stays.
+            Dim m_paramvalues As IArray = paramvalues
 
             ' Get the input feature layer/table and its selection set if any.
 
@@ -422,6 +423,7 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
             ' Status text is shown through DialogHelper.xo before the work starts. Both outcomes
             ' below end with a call that passes empty text and False.
             DialogHelper.xo(ResourceLoader.ane(155480), toolName, True)
+            bProgressOpen = True
 
             pOutputFC = PolygonGeneralizer.oc(pInputFC, outputFile, ResourceLoader.ane(54199), MaxHoleArea, _
                                        ResourceLoader.ane(58913), ResourceLoader.ane(58974))
@@ -441,6 +443,7 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
         Catch e As Exception
             ' Any exception during the run is reported with Err.Description.
             message.AddError(2, ResourceLoader.ane(183876) & Err.Description)
+            If bProgressOpen Then DialogHelper.xo(ResourceLoader.ane(54036), "", False)
         End Try
     End Sub
 
