@@ -307,9 +307,10 @@ Public Class LORBEVANFindClosestPoint
 
         Dim pInFeatureClass As IFeatureClass = Nothing
 
+        Dim bProgressOpen As Boolean = False
         Try
             ' Execute receives the live values and stores them in place of the cached definitions.
-            [paramArray] = paramvalues
+            Dim [paramArray] As IArray = paramvalues
 
             'get the Function arguments that were specified in the function dialog box
             Dim paramvar As IGPParameter = CType([paramArray].Element(0), IGPParameter)
@@ -380,6 +381,7 @@ Public Class LORBEVANFindClosestPoint
             Dim strEmpty As String = String.Empty
             Dim strDisplayName As String = DisplayName
             Dim bLabelSet As Boolean = DialogHelper.SetProgressorLabel(ResourceLoader.GetString(54010), strDisplayName, True)
+            bProgressOpen = True
 
             ' A return of Nothing means no output was made. Both branches below end by setting the
             ' progressor label with an empty name and False.
@@ -401,6 +403,7 @@ Public Class LORBEVANFindClosestPoint
             ' Any exception becomes one error with its description appended, so the host reports a
             ' failed run.
             message.AddError(2, ResourceLoader.GetString(154818) + Err.Description)
+            If bProgressOpen Then DialogHelper.SetProgressorLabel(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
