@@ -12,8 +12,8 @@ Public Class LORBEVANFixGeometry
     ''' </summary>
     Private m_inputFeatureClass As IGPValue
     ''' <summary>
-    ''' Validate fills this with the parameter definitions on first use. Execute replaces it with
-    ''' the runtime values.
+    ''' Validate fills this with the parameter definitions on first use. Execute reads the runtime
+    ''' values from a local array.
     ''' </summary>
     Private m_paramvarray As IArray
     Private m_gpUtilities As GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilitiesClass
@@ -262,9 +262,10 @@ Public Class LORBEVANFixGeometry
 
     Private Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim resultFClass As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
 
-            m_paramvarray = paramvalues
+            Dim m_paramvarray As IArray = paramvalues
             Dim param As IGPParameter
             Dim value As IGPValue
             param = m_paramvarray.Element(0)
@@ -335,6 +336,7 @@ Public Class LORBEVANFixGeometry
             Dim ErrorMessageTitle As String = "Fix Broken Features "
             Dim dSuppressInitialMsg As Boolean = True
             DialogHelper.ShowUserMessages(ErrorMessageTitle, descriptionF, dSuppressInitialMsg)
+            bProgressOpen = True
             ' Opens the output from the input's feature class and the output path text.
             Dim srcFClass As IFeatureClass = FeatureClassBuilder2.OpenFeatureClass(resultFClass, outputFeatureClass, "FixBrokenFeatures Feature Class")
             If srcFClass Is Nothing Then
@@ -353,6 +355,7 @@ Public Class LORBEVANFixGeometry
         Catch
             ' Exceptions are reported as a geoprocessing error and are not rethrown.
             message.AddError(2, "Fatal Error in Fix Broken Features : " & Err.Description)
+            If bProgressOpen Then DialogHelper.ShowUserMessages("FromLORBEVANRoutine", "", False)
             Exit Sub
         End Try
 
