@@ -149,8 +149,8 @@ Public Class LORBEVANFlipPolylineZ
         Try
             NativeMethods.EnsureInitialized()
 
-            ' Built once and cached. Execute replaces m_parameters with the run's values array, so
-            ' Validate calls after a run index that array instead.
+            ' Built once and cached. Execute reads the run's values array from a local array, so
+            ' Validate calls after a run still index the definitions.
             If (m_parameters Is Nothing) Then
                 m_parameters = _ParameterInfo
             End If
@@ -311,8 +311,9 @@ Public Class LORBEVANFlipPolylineZ
 
     Private Sub _Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pInputFC As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            m_parameters = paramvalues
+            Dim m_parameters As IArray = paramvalues
             Dim MainInputFC As IGPParameter = m_parameters.Element(0)
             m_DETemplate = MainInputFC.Value
             ' Model variables wrap the real value and must be unpacked before DecodeFeatureLayer
@@ -382,6 +383,7 @@ Public Class LORBEVANFlipPolylineZ
             Dim aliasName As String = ResourceLoader.GetString(155425)
             Dim GPToolName As String = _DisplayName
             Dim YesNo As Boolean = DialogHelper.ShowToolStatus(ResourceLoader.GetString(155480), GPToolName, True)
+            bProgressOpen = True
             Dim pOutput As IFeatureClass
 
             pOutput = FeatureClassBuilder.FlipFuncZ(pInputFC, outFC, IsNotStartPoint)
@@ -401,6 +403,7 @@ Public Class LORBEVANFlipPolylineZ
             ' Exceptions during the run are reported as a tool error rather than thrown to the
             ' geoprocessing framework.
             message.AddError(2, ResourceLoader.GetString(161151) & Err.Description)
+            If bProgressOpen Then DialogHelper.ShowToolStatus(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
