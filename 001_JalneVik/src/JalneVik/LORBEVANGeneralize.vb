@@ -263,10 +263,11 @@ Public Class LORBEVANGeneralize
   Public Sub Execute(paramvalues As IArray, trackcancel As ITrackCancel, envMgr As IGPEnvironmentManager, message As IGPMessages) Implements IGPFunction.Execute
     Dim dMaxDevi As Double
     Dim pFeatureClass As IFeatureClass = Nothing
+    Dim bProgressOpen As Boolean = False
     Try
-      ' From here on m_pParams holds the runtime values, not the definitions built by
-      ' ParameterInfo.
-      m_pParams = paramvalues
+      ' From here on a local m_pParams holds the runtime values; the field keeps the definitions
+      ' built by ParameterInfo.
+      Dim m_pParams As IArray = paramvalues
 
       Dim pInFeatureLayerGPParameter As IGPParameter = CType(m_pParams.Element(0), IGPParameter)
       m_inValue = pInFeatureLayerGPParameter.Value
@@ -323,6 +324,7 @@ Public Class LORBEVANGeneralize
       sInputFeatureName = DisplayName
 
       Call DialogHelper.SetTextToStatusbar(My.Resources.ResETGeoWizTools_PGDisplayname, sInputFeatureName, True)
+      bProgressOpen = True
 
       Dim pOutputContourlayer As IFeatureClass
       ' sFullInputFeatureName here is the output path from parameter 1. A result of Nothing is
@@ -341,6 +343,7 @@ Public Class LORBEVANGeneralize
       Exit Sub
     Catch
       message.AddError(2, My.Resources.ResetGeneral_MacroError & Err.Description)
+      If bProgressOpen Then Call DialogHelper.SetTextToStatusbar(My.Resources.ResETGeoWizTools_ETConvolveDisplayname, "", False)
       Exit Sub
     End Try
   End Sub
