@@ -293,10 +293,11 @@ Public Class LORBEVANGeneralizePolygons
     End Function
     Private Sub Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim inputFeatureClass As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
 
-            ' Put all the parameters into global scope
-            pParameters = paramvalues
+            ' Put all the parameters into a local array
+            Dim pParameters As IArray = paramvalues
 
 
             '^ Let's unpack all the values for all the Parameters first
@@ -373,6 +374,7 @@ Public Class LORBEVANGeneralizePolygons
             Dim errWarn As String = ResourceLoader.PermanentStrings(155480)
             Dim incrementOnMax As Boolean = True
             DialogHelper.ShowMsg(errWarn, retMes, incrementOnMax)
+            bProgressOpen = True
             ' This discards every message added so far, including the overwrite warning above.
             message.Clear()
 
@@ -417,6 +419,7 @@ Public Class LORBEVANGeneralizePolygons
             ' Err.Description holds the text of the exception just caught, so the user sees the
             ' underlying error.
             message.AddError(2, ResourceLoader.PermanentStrings(184152) & Err.Description)
+            If bProgressOpen Then DialogHelper.ShowMsg(ResourceLoader.PermanentStrings(54036), "", False)
         End Try
 
     End Sub
