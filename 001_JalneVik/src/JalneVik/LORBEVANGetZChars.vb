@@ -17,8 +17,8 @@ Public Class LORBEVANGetZChars
     ' Current parameter value.
     Private m_pWorkspaceLayer As IGPValue
     ''' <summary>
-    ''' This holds the ParameterInfo array until Execute replaces it with the values it was given.
-    ''' Validate then reads from whichever array is current.
+    ''' This holds the ParameterInfo array. Execute reads the values it was given from a local
+    ''' array, so Validate always reads the definitions.
     ''' </summary>
     Private m_pArrayParameters As IArray
     ' Utility object.
@@ -82,9 +82,10 @@ Public Class LORBEVANGetZChars
     ' Executes the tool.
     Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements IGPFunction.Execute
         Dim pInPolygons As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
             ' Parameter indices 0 to 4 must match the order that ParameterInfo adds them in.
-            m_pArrayParameters = paramvalues
+            Dim m_pArrayParameters As IArray = paramvalues
             ' variable 1 --> input polygon
             Dim param = CType(m_pArrayParameters.Element(0), IGPParameter)
             m_pWorkspaceLayer = param.Value
@@ -178,6 +179,7 @@ Public Class LORBEVANGetZChars
             ' The status text is updated before the build starts, and again on each exit path
             ' below, so the dialog never keeps a stale state.
             DialogHelper.UpdateLayer(ResourceLoader.GetString(155480), DatasetName, True)
+            bProgressOpen = True
 
             ' Build the Z characteristics.
             Dim pOutPolyLayer As IFeatureClass = Nothing
@@ -200,6 +202,7 @@ Public Class LORBEVANGetZChars
         Catch ex As Exception
             ' Err.Description carries the message of the exception that was caught.
             message.AddError(2, ResourceLoader.GetString(187606) & Err.Description)
+            If bProgressOpen Then DialogHelper.UpdateLayer(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
     ' Returns messages.
@@ -211,8 +214,8 @@ Public Class LORBEVANGetZChars
         Try
             ' This runs before any parameter is read, on every validation pass.
             NativeMethods.Prepare()
-            ' The parameter array is taken from ParameterInfo only the first time. After Execute
-            ' runs, it holds the executed values instead.
+            ' The parameter array is taken from ParameterInfo only the first time and kept after
+            ' Execute runs.
             If Me.m_pArrayParameters Is Nothing Then
                 ' Get the parameter information.
                 Me.m_pArrayParameters = Me.ParameterInfo
