@@ -19,7 +19,7 @@ Public Class LORBEVANInterpolateContours
     ''' </summary>
     Private m_value As IGPValue
     ''' <summary>
-    ''' Validate fills this from ParameterInfo; Execute replaces it with the runtime values array.
+    ''' Validate fills this from ParameterInfo; Execute reads the runtime values from a local array.
     ''' </summary>
     Private m_parameters As IArray
     Private m_gpUtilities As GPUtilities = New GPUtilities
@@ -325,9 +325,10 @@ Public Class LORBEVANInterpolateContours
 
     Public Sub IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
 
+        Dim bProgressOpen As Boolean = False
         Try
             ' Runtime values are read by the same positions as ParameterInfo.
-            m_parameters = paramvalues
+            Dim m_parameters As IArray = paramvalues
             Dim Parameter As IGPParameter = CType(m_parameters.Element(0), IGPParameter)
             m_value = Parameter.Value
 
@@ -410,6 +411,7 @@ Public Class LORBEVANInterpolateContours
             ' Sent before the work starts; every later outcome sends a status message followed by
             ' message 54036 with a blank second argument and False.
             DialogHelper.SendETMessage(sMOn, SLR, sMOff)
+            bProgressOpen = True
 
             ' Returns Nothing on failure; the output is created at DestinationTableName.
             Dim outTable As IFeatureClass = Interpolator.CreatePointsOnContourLines(enumLayer, DestinationTableName, spacingValue, distanceValue, bAngleLength)
@@ -436,9 +438,10 @@ Public Class LORBEVANInterpolateContours
             sMOff = False
             DialogHelper.SendETMessage(sMOn, sBlank, sMOff)
         Catch
-            ' Exceptions are reported as errors, but on this path the closing status messages are
-            ' not sent.
+            ' Exceptions are reported as errors; the closing status message is sent when the start
+            ' message was.
             message.AddError(2, ResourceLoader.LORBEVANString(192424) & Err.Description)
+            If bProgressOpen Then DialogHelper.SendETMessage(ResourceLoader.LORBEVANString(54036), "", False)
 
         End Try
 
