@@ -349,9 +349,9 @@ Public Class LORBEVANInterpolateZForPoints
         Dim pDialogShown As Boolean = False
         Try
 
-            ' From here on the cached array holds the run-time values, not the definitions built
-            ' by ParameterInfo.
-            pParameters = paramvalues
+            ' From here on a local array holds the run-time values; the cached array keeps the
+            ' definitions built by ParameterInfo.
+            Dim pParameters As IArray = paramvalues
 
             Dim pQueryFilter As IQueryFilter = Nothing
             Dim pParam As IGPParameter
