@@ -354,13 +354,14 @@ Public Class LORBEVANLinesFromPointDirDist
         Dim m_ValueTable As IGPValue
         Dim inputFeatureClass As IFeatureClass = Nothing
 
+        Dim bProgressOpen As Boolean = False
         Try
             Dim pyrdo As IGPParameter
             Dim outputFeatureClass As IFeatureClass
 
-            ' From here on, m_Parameters holds the runtime values instead of the definitions that
-            ' Validate cached.
-            m_Parameters = paramvalues
+            ' From here on, a local m_Parameters holds the runtime values; the field keeps the
+            ' definitions that Validate cached.
+            Dim m_Parameters As IArray = paramvalues
             pyrdo = m_Parameters.Element(0)
             m_ValueTable = pyrdo.Value
             ' A value can be a GP variable, for example inside a model. It is unpacked to reach
@@ -438,6 +439,7 @@ Public Class LORBEVANLinesFromPointDirDist
             Dim toolName As String = ResourceLoader.GetString(155480)
             Dim QueryStartTool As Boolean = True
             Dim rtn As Boolean = DialogHelper.WriteToStatusBar(toolName, ETG, QueryStartTool)
+            bProgressOpen = True
             ' Distance is passed before angle here, the reverse of the parameter order (2 is the
             ' angle field, 3 the distance field). Keep the arguments in the order this builder
             ' expects.
@@ -467,6 +469,7 @@ Public Class LORBEVANLinesFromPointDirDist
         Catch
             ' Any exception ends the run with a single error that includes the exception text.
             message.AddError(2, ResourceLoader.GetString(173931) & Err.Description)
+            If bProgressOpen Then DialogHelper.WriteToStatusBar(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
