@@ -306,8 +306,9 @@ Public Class LORBEVANMergeMulti
 		Dim pFrom_FC As IFeatureClass = Nothing
 		Dim pTo_FC As IFeatureClass = Nothing
 
+		Dim bProgressOpen As Boolean = False
 		Try
-			pParamInfo = paramvalues
+			Dim pParamInfo As IArray = paramvalues
 
 			' Individual parameters
 			' 0 input multiple layers
@@ -385,6 +386,7 @@ Public Class LORBEVANMergeMulti
 			' E-2 opens the log for the run. Each outcome then adds W-30 on failure or W-31 on
 			' success, and closes with E-0 with an empty catalog.
 			DialogHelper.WriteETLog(sEvent, sCatalog, bLogSuccess)
+			bProgressOpen = True
 
 			' The first layer is passed separately from the table of layers.
 			Dim pFC As IFeatureClass = FeatureMerger.MergeFeatureClasses_Multi(pMultipleValues, pFrom_FC, pOutput)
@@ -410,6 +412,7 @@ Public Class LORBEVANMergeMulti
 
 		Catch
 			message.AddError(2, "An error occured when executing (" & Err.Description)
+			If bProgressOpen Then DialogHelper.WriteETLog("E-0", "", False)
 		End Try
 	End Sub
 
