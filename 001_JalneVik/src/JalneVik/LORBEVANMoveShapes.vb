@@ -396,7 +396,7 @@ Public Class LORBEVANMoveShapes
         Dim bDialogShown As Boolean = False
         Try
 
-            m_parameterInfo = paramvalues
+            Dim m_parameterInfo As IArray = paramvalues
 
 
             'INPUT FEATURES
