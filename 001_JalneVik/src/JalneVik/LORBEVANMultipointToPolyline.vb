@@ -123,8 +123,8 @@ Public Class LORBEVANMultipointToPolyline
             NativeMethods.CheckLicensing()
             Dim strOutputGDB As String
             ' The parameter definitions are built once and cached, so InternalValidate and the
-            ' loop below compare against the same schema; Execute later replaces this cache with
-            ' the runtime values.
+            ' loop below compare against the same schema; Execute reads the runtime values from
+            ' a local array.
             If gpParams Is Nothing Then gpParams = IGPFunction_ParameterInfo
             ' Use standard Esri validation routine first
             pMessages = gpUtils.InternalValidate(gpParams, paramvalues, updateValues, True, envMgr)
@@ -231,10 +231,11 @@ Public Class LORBEVANMultipointToPolyline
 
     Private Sub IGPFunction_Execute(paramvalues As ESRI.ArcGIS.esriSystem.IArray, trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim inMultiFC As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            ' Execute reads the runtime values, which replace the definitions cached during
-            ' validation.
-            gpParams = paramvalues
+            ' Execute reads the runtime values from a local array; the definitions cached during
+            ' validation stay.
+            Dim gpParams As IArray = paramvalues
             Dim outPolylineFC As IFeatureClass
             Dim gpInputParams As IGPParameter = DirectCast(gpParams.Element(0), IGPParameter)
             gpInput = gpInputParams.Value
@@ -276,6 +277,7 @@ Public Class LORBEVANMultipointToPolyline
             ' The start event is logged before the output is built, so a failed run is also
             ' recorded.
             Call DialogHelper.LogToolEvent(lpszItemName, toolName, bInactive)
+            bProgressOpen = True
             Dim strSuffix As String = "."
 
             outPolylineFC = FeatureClassBuilder2.MultipointToPolyline(inMultiFC, pOutput, "Polyline_Features")
@@ -305,9 +307,10 @@ Public Class LORBEVANMultipointToPolyline
             Call DialogHelper.LogToolEvent(lpszItemName, param, bInactive)
 
         Catch
-            ' An exception here only adds an error, and the closing event is not logged on this
-            ' path.
+            ' An exception here adds an error, and the closing event is logged when the start
+            ' event was.
             message.AddError(2, "An error occured: " + Err.Description)
+            If bProgressOpen Then Call DialogHelper.LogToolEvent(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
