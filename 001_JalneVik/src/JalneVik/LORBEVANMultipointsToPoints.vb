@@ -159,8 +159,8 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
         Try
             NativeMethods.Initialize()
 
-            ' plistx is shared with Execute, which sets it to the runtime values. Validate only
-            ' builds the parameter definitions when the field is still Nothing.
+            ' plistx holds the parameter definitions; Execute reads the runtime values from a local
+            ' array. Validate only builds the definitions when the field is still Nothing.
             If plistx Is Nothing Then
                 plistx = IGPFunction_ParameterInfo
             End If
@@ -340,8 +340,9 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
 
         Dim pFCInput As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
 
+        Dim bProgressOpen As Boolean = False
         Try
-            plistx = paramvalues
+            Dim plistx As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             'Get the input
             Dim pTargetValue As ESRI.ArcGIS.Geoprocessing.IGPParameter = plistx.Element(0)
             pvalx = pTargetValue.Value
@@ -399,6 +400,7 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
             Dim strmsg As String = ResourceLoader.GetString(155480)
             Dim blnRefresh As Boolean = True
             Dim pMSGFrmRet As Boolean = DialogHelper.ShowProgress(strmsg, pHeadingTitle, blnRefresh)
+            bProgressOpen = True
             ' The keep-Z/M flag is passed through, so the created class follows the same rule as
             ' the schema built in Validate.
             Dim pNewFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = FeatureClassBuilder2.CreateFeatureClass(pFCInput, strOutFC, ResourceLoader.GetString(54199), pretain_z_m)
@@ -431,6 +433,7 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
             ' Runtime failures are reported through the message object with the system error
             ' description appended.
             message.AddError(2, ResourceLoader.GetString(161273) & Err.Description)
+            If bProgressOpen Then DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
