@@ -337,6 +337,7 @@ Public Class LORBEVANNearFeature
         Dim minDist As Double
         Dim inputFeatures As IFeatureClass = Nothing
         Dim masterFeatures As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
 
             ' Here a local paramInfo holds the run's values; the field keeps the parameter definitions.
@@ -397,6 +398,7 @@ Public Class LORBEVANNearFeature
             ' The start of the run is logged before any work. The entries below record success or
             ' failure.
             DialogHelper.WriteUsageEvent(ResourceLoader.GetString(155480), dateTool, True)
+            bProgressOpen = True
 
             Dim timeExecuted As String = NativeMethods.GetTimeNow()
             activityString = ResourceLoader.GetString(156216)
@@ -417,6 +419,7 @@ Public Class LORBEVANNearFeature
             End If
         Catch
             message.AddError(2, ResourceLoader.GetString(156277) & Err.Description)
+            If bProgressOpen Then DialogHelper.WriteUsageEvent(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
