@@ -362,10 +362,11 @@ Namespace JalneVik
         Public Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
             Dim fc As IFeatureClass = Nothing
 
+            Dim bProgressOpen As Boolean = False
             Try
 
 
-                m_paramvalues = paramvalues
+                Dim m_paramvalues As IArray = paramvalues
 
                 Dim parameter As IGPParameter
 
@@ -448,6 +449,7 @@ Namespace JalneVik
                 Dim toolCanceled As String = ResourceLoader.GetString(155425)
                 Dim title As String = DisplayName
                 Dim result As Boolean = DialogHelper.ShowMessage(ResourceLoader.GetString(155480), title, True)
+                bProgressOpen = True
 
                 ' OrderFields returns Nothing when it fails, and that case becomes an error plus
                 ' status dialogs.
@@ -469,6 +471,7 @@ Namespace JalneVik
                 ' Any exception while running becomes a single error that carries the exception
                 ' text.
                 message.AddError(2, ResourceLoader.GetString(160065) & Err.Description)
+                If bProgressOpen Then DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             End Try
         End Sub
 
