@@ -261,8 +261,9 @@ Public Class LORBEVANPartitionPolygons
     End Function
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
+        Dim bProgressOpen As Boolean = False
         Try
-            m_paramvalues = paramvalues
+            Dim m_paramvalues As IArray = paramvalues
             Dim in_FC As IFeatureClass = Nothing
             Dim in_CutterFC As IFeatureClass = Nothing
 
@@ -320,6 +321,7 @@ Public Class LORBEVANPartitionPolygons
             Dim CodeReplacementName1 As String = ResourceLoader.GetString(155425)
             Dim LayerName1 As String = IGPFunction_DisplayName
             DialogHelper.AddReplacementByName(ResourceLoader.GetString(155480), LayerName1, True)
+            bProgressOpen = True
 
             'Carry out function
             OutputFClass = PolygonGeneralizer.PartitionPolygons(in_FC, in_CutterFC, outputFC)
@@ -339,6 +341,7 @@ Public Class LORBEVANPartitionPolygons
             DialogHelper.AddReplacementByName(ResourceLoader.GetString(54036), "", False)
         Catch
             message.AddError(2, ResourceLoader.GetString(158571) & Err.Description)
+            If bProgressOpen Then DialogHelper.AddReplacementByName(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
