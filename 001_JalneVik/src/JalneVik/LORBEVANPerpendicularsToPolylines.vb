@@ -378,6 +378,7 @@ Public Class LORBEVANPerpendicularsToPolylines
         Dim parameter As IGPParameter = Nothing
         Dim secondClass As IFeatureClass = Nothing
 
+        Dim bProgressOpen As Boolean = False
         Try
             parameter = paramvalues.Element(0)
             gpValue = parameter.Value
@@ -457,6 +458,7 @@ Public Class LORBEVANPerpendicularsToPolylines
             ' The status calls come in pairs: first a status that carries the tool name with the
             ' flag True, then a key with an empty text and the flag False.
             DialogHelper.ShowStatus(statusKey, toolName, statusFlag)
+            bProgressOpen = True
             ' A return value of Nothing is the only failure signal checked here. Exceptions thrown
             ' inside the call are caught below.
             resultClass = OutputBuilder.CreatePerpendiculars(firstClass, secondClass, outputPath, distance)
@@ -489,8 +491,9 @@ Public Class LORBEVANPerpendicularsToPolylines
             DialogHelper.ShowStatus(statusKey, emptyText, statusFlag)
         Catch
             ' Any exception in Execute becomes one error message with Err.Description. If it
-            ' happens after the status display has opened, that display is not closed.
+            ' happens after the status display has opened, that display is closed.
             message.AddError(2, ResourceLoader.GetString(179222) & Err.Description)
+            If bProgressOpen Then DialogHelper.ShowStatus(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
