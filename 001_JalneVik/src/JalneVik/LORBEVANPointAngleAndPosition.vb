@@ -489,6 +489,7 @@ Namespace JalneVik
             Dim pToParam As IGPParameter
             Dim pSpatialReference As ISpatialReference
             pSpatialReference = Nothing
+            Dim bProgressOpen As Boolean = False
             Try
 
                 Dim pInputValues As IArray = paramvalues
@@ -568,6 +569,7 @@ Namespace JalneVik
                 ' A history entry is opened before the output is built. Both the failure and
                 ' success paths below close it with a note that has an empty name and False.
                 DialogHelper.AddHistoryNote(onlyretnew, pFilterDatasetName, bIsNew)
+                bProgressOpen = True
 
                 Dim pRetOutput As IFeatureClass
                 ' A Nothing result is treated as failure; the output builder returns no other
@@ -592,6 +594,7 @@ Namespace JalneVik
                 ' Any exception during execution is reported as a single error with
                 ' Err.Description.
                 message.AddError(2, ResourceLoader.GetString(179383) + Err.Description)
+                If bProgressOpen Then DialogHelper.AddHistoryNote(ResourceLoader.GetString(54036), "", False)
             End Try
 
 
