@@ -331,7 +331,7 @@ Namespace JalneVik
         Call NativeMethods.CheckLicense()
 
         ' Check argument count      
-        m_inValues = paramvalues
+        Dim m_inValues As IArray = paramvalues
 
         Dim pInputFeatureP As IGPParameter = CType(m_inValues.Element(0), IGPParameter)
         m_resultSet = pInputFeatureP.Value
