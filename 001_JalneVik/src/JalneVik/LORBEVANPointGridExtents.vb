@@ -342,10 +342,11 @@ Public Class LORBEVANPointGridExtents
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim SpatialRef As ISpatialReference = Nothing
         Dim pEnvelope As IEnvelope = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            ' From here on vars holds the runtime values, and Validate keeps using them because it
-            ' rebuilds vars only when it is Nothing.
-            vars = paramvalues
+            ' From here on a local vars holds the runtime values; the field keeps the definitions
+            ' that Validate built.
+            Dim vars As IArray = paramvalues
 
             Dim In_paramvar As IGPParameter = CType(vars.Element(0), IGPParameter)
             m_value = In_paramvar.Value
@@ -455,6 +456,7 @@ Public Class LORBEVANPointGridExtents
             Dim ToolName As String = DisplayName
             'Start Operation
             Call DialogHelper.SetStatusBar(ResourceLoader.GetString(155480), ToolName, True)
+            bProgressOpen = True
             'Run function
             Dim outputFeatureClass As IFeatureClass = FeatureClassFactory.CreateRasterGrid(fcName, pEnvelope, SpatialRef, strTypeLayer, doubleX, doubleY)
             ' A Nothing result means the grid was not created. The status bar is reset in both
@@ -473,6 +475,7 @@ Public Class LORBEVANPointGridExtents
         Catch ex As Exception
             'Message Error
             message.AddError(2, ResourceLoader.GetString(189479) & Err.Description)
+            If bProgressOpen Then Call DialogHelper.SetStatusBar(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
