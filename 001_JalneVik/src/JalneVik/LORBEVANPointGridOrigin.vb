@@ -341,9 +341,10 @@ Public Class LORBEVANPointGridOrigin
 
     Public Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim outputSR As ISpatialReference : outputSR = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
             'Replacing vars to avoid error 000732 when build is var and paths are put in quotes
-            m_paramvalues = paramvalues
+            Dim m_paramvalues As IArray = paramvalues
 
             'Variables
             Dim outputFCparam As IGPParameter
@@ -483,6 +484,7 @@ Public Class LORBEVANPointGridOrigin
             Dim failText As String = ResourceLoader.GetString(155425)
             Dim toolName As String = DisplayName
             Call DialogHelper.WriteOutput(ResourceLoader.GetString(155480), toolName, True)
+            bProgressOpen = True
 
             Dim outputFeatureClass As IFeatureClass : outputFeatureClass = FeatureClassFactory.CreateIndexGrid(outputFCName, outputSR, geometryTypestring, cellwidthnumber, cellheigthnumber, rowsnumber, columnsnumber, originXnumber, originYnumber)
 
@@ -504,6 +506,7 @@ Public Class LORBEVANPointGridOrigin
             ' Any exception in Execute, including failed parses, is reported as a single error
             ' carrying Err.Description.
             message.AddError(2, ResourceLoader.GetString(158571) & Err.Description)
+            If bProgressOpen Then Call DialogHelper.WriteOutput(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
