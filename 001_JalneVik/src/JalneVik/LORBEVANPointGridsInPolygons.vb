@@ -25,8 +25,8 @@ Public Class LORBEVANPointGridsInPolygons
     ''' </summary>
     Dim pDTValue As IGPValue
     ''' <summary>
-    ''' Validate fills this once from ParameterInfo, and Execute replaces it with the runtime
-    ''' parameter values.
+    ''' Validate fills this once from ParameterInfo. Execute reads the runtime parameter values
+    ''' from a local array.
     ''' </summary>
     Dim pArray2 As IArray
     Dim pGPUtilities2 As GPUtilities = New GPUtilitiesClass
@@ -330,9 +330,10 @@ fine:
     End Function
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pFClassinput As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            ' From here on, pArray2 holds the runtime values and no longer the definitions.
-            pArray2 = paramvalues
+            ' From here on, a local pArray2 holds the runtime values; the field keeps the definitions.
+            Dim pArray2 As IArray = paramvalues
 
             '''Get Input Polygon
             Dim pParam01 As IGPParameter = pArray2.Element(0)
@@ -444,6 +445,7 @@ fine:
             Dim bmp As Boolean = True
             ' Progress text is shown before the grid is built.
             DialogHelper.SetTextShow(hidee, SHy, bmp)
+            bProgressOpen = True
 
             ' The arguments keep the parameter order: input class, output path, input ID field,
             ' spacing, layout, extent length, output ID field.
@@ -478,6 +480,7 @@ fine:
         Catch ex As Exception
             ' Any failure during execution is added as an error message, not rethrown.
             message.AddError(2, ResourceLoader.GetString(179791) & Err.Description)
+            If bProgressOpen Then DialogHelper.SetTextShow(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
