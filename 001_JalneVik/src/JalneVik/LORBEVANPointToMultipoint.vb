@@ -382,6 +382,7 @@ Public Class LORBEVANPointToMultipoint
     Private Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim inputFeatsFC As IFeatureClass = Nothing
         Dim text As String = String.Empty
+        Dim bProgressOpen As Boolean = False
         Try
             ' The runtime values are read from paramvalues, so the template held in
             ' m_parameterInfo stays as Validate built it.
@@ -488,6 +489,7 @@ Public Class LORBEVANPointToMultipoint
             Dim strRetName As String = DisplayName
             Dim customMsg As String = ResourceLoader.GetString(155480)
             DialogHelper.UpdateMessage(customMsg, strRetName, True)
+            bProgressOpen = True
 
             ' Argument order differs from parameter order: parameter 2, then parameter 5, a fixed
             ' resource string, then parameters 3, 4 and 6.
@@ -506,9 +508,10 @@ Public Class LORBEVANPointToMultipoint
             DialogHelper.UpdateMessage(ResourceLoader.GetString(54127), strRetName, True)
             DialogHelper.UpdateMessage(ResourceLoader.GetString(54036), "", False)
         Catch
-            ' Any exception is reported as a single error, and no further progress updates are
-            ' sent.
+            ' Any exception is reported as a single error; only the final update is sent when the
+            ' progress was opened.
             message.AddError(2, ResourceLoader.GetString(162212) & Err.Description)
+            If bProgressOpen Then DialogHelper.UpdateMessage(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 
