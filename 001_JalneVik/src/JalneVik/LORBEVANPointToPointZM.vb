@@ -160,8 +160,8 @@ Public Class LORBEVANPointToPointZM
         Dim QName As String
         Try
             App.NativeMethods.Initialize()
-            ' Parameter definitions are built once and cached in dua. Execute later overwrites dua
-            ' with run-time values.
+            ' Parameter definitions are built once and cached in dua. Execute reads the run-time
+            ' values from a local array.
             If dua Is Nothing Then dua = ParameterInfo
             ' Base validation runs first. Message i belongs to parameter i, so ReplaceError below
             ' can target the output by its index.
@@ -318,9 +318,10 @@ Public Class LORBEVANPointToPointZM
 
     Private Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim pognt As IFeatureClass = Nothing
+        Dim bProgressOpen As Boolean = False
         Try
-            ' Run-time values replace the cached parameter definitions.
-            dua = paramvalues
+            ' A local array holds the run-time values; the cached parameter definitions stay.
+            Dim dua As IArray = paramvalues
             Dim Param As IGPParameter = dua.Element(0)
             dtz = Param.Value
 
@@ -416,6 +417,7 @@ Public Class LORBEVANPointToPointZM
             Dim Dname As String = Me.DisplayName
             ' The status dialog is updated before the build starts.
             Dim QErr As String = App.ResourceLoader.GetString(155480) : Dim dsjj As Boolean = App.DialogHelper.ReportStatus(QErr, Dname, True)
+            bProgressOpen = True
             Dim pFClass = App.FeatureClassBuilder2.CreatePointToPointZ(pognt, ePath, Unique_ID_Field_Identifier, Unique_ID_Field_Connector)
             ' Nothing from the builder means failure. An error is added, and two status calls end
             ' this path before leaving.
@@ -436,6 +438,7 @@ Public Class LORBEVANPointToPointZM
         Catch Ex As Exception
             ' Exceptions become a tool error and are not passed to the host.
             message.AddError(2, App.ResourceLoader.GetString(162370) & Err.Description)
+            If bProgressOpen Then App.DialogHelper.ReportStatus(App.ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
