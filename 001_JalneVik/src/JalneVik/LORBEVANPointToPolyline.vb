@@ -273,8 +273,8 @@ Public Class LORBEVANPointToPolyline
 
             Dim strPointToLineField, strPointToLineField2 As String
 
-            ' ParameterInfo is built once and cached for later calls to Validate. After Execute
-            ' runs, this field holds the runtime values instead.
+            ' ParameterInfo is built once and cached for later calls to Validate. Execute reads
+            ' the runtime values from a local array.
             If IsNothing(pParameters) Then pParameters = Me.ParameterInfo
 
             pMessages = m_pUtilities.InternalValidate(pParameters, paramvalues, updateValues, True, envMgr)
@@ -463,8 +463,9 @@ ExitSub:
         Dim strPointToLineField As String = String.Empty
         Dim pSortFld As String
 
+        Dim bProgressOpen As Boolean = False
         Try
-            pParameters = paramvalues
+            Dim pParameters As IArray = paramvalues
 
             Dim strOutputToleranceFC As String
             Dim strPointLineFieldOrder As String
@@ -586,6 +587,7 @@ ExitSub:
             Dim strMsgTitle As String = "Point To Line"
             Dim bShowMessage As Boolean = True
             Call DialogHelper.WriteAppLogMessage(strMsgTitle, sToolName, bShowMessage)
+            bProgressOpen = True
 
             ' Argument order matters: first column, order column, a fixed resource string, then
             ' the second and third grouping columns, then the sort column.
@@ -619,6 +621,7 @@ ExitSub:
         Catch
             ' Any exception in Execute is caught here and reported as a single error.
             message.AddError(2, "Error executing buffer by time or distance: " & Err.Description)
+            If bProgressOpen Then Call DialogHelper.WriteAppLogMessage(ResourceLoader.GetString(54036), "", False)
         End Try
 
     End Sub
