@@ -55,7 +55,7 @@ Namespace JalneVik
 
         Public ReadOnly Property HelpFile() As String Implements IGPFunction.HelpFile
             Get
-                Return AppServices.ApplicationInstance.Info.DirectoryPath & "VelriVan.chm"
+                Return System.IO.Path.Combine(AppServices.ApplicationInstance.Info.DirectoryPath, "VelriVan.chm")
             End Get
         End Property
 
@@ -260,7 +260,8 @@ Namespace JalneVik
             Try
                 NativeMethods.InitializeLicense()
 
-                ' ParameterInfo builds new objects on every call, so it is built once and cached.
+                ' ParameterInfo builds new objects on every call, so it is built once and cached. Execute
+                ' clears the cache when it is done, so the next Validate rebuilds the definitions.
                 If pInputParameterInfoArray Is Nothing Then
                     pInputParameterInfoArray = ParameterInfo
                 End If
@@ -443,6 +444,7 @@ Namespace JalneVik
             Dim pParam As IGPParameter
             Dim DistUnits As String
 
+            Dim bProgressOpen As Boolean = False
             Try
                 'define paramValues
                 Me.pInputParameterInfoArray = paramValues
@@ -560,6 +562,7 @@ Namespace JalneVik
 
                     FeatName = DisplayName
                     Dim GetControl As Boolean = DialogHelper.ChangeControlState(ResourceLoader.GetString(155480), FeatName, True)
+                    bProgressOpen = True
                     ' Distance, unit text and offset go to OutputBuilder as resolved above; a
                     ' Nothing result means no feature class was produced.
                     OutPointsFC = OutputBuilder.GetPointsAlongLinesFC(RouteFC, OutPointFCName, Distance, DistUnits, MinOffset)
@@ -583,7 +586,10 @@ Namespace JalneVik
             Catch
                 ' Any exception ends Execute with one error that carries Err.Description.
                 message.AddError(2, ResourceLoader.GetString(174284) + Err.Description)
+                If bProgressOpen Then DialogHelper.ChangeControlState("OpenElement", "", False)
 
+            Finally
+                pInputParameterInfoArray = Nothing
             End Try
         End Sub
 #End Region
