@@ -271,8 +271,8 @@ Public Class LORBEVANPointsToPieSegments
 
         Try
             NativeMethods.InitializeTool()
-            ' ParameterInfo is built only once here. Execute overwrites m_Parameters with its
-            ' run-time values, so after a run this check holds those values instead.
+            ' ParameterInfo is built only once here. Execute reads its run-time values from a
+            ' local array, so after a run this check still holds the definitions.
             If m_Parameters Is Nothing Then
                 m_Parameters = ParameterInfo
             End If
@@ -416,7 +416,7 @@ Public Class LORBEVANPointsToPieSegments
 
         Try
 
-            m_Parameters = paramvalues
+            Dim m_Parameters As IArray = paramvalues
 
             Dim lInputParam As IGPParameter = m_Parameters.Element(0)
             m_DataPrepare = lInputParam.Value
