@@ -372,7 +372,7 @@ Public Class LORBEVANPointsToRectangles
     Private Sub IGPFunction_Execute(paramvalues As IArray, trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim pInputFeatureClass As IFeatureClass = Nothing
         Try
-            m_paramvalues = paramvalues
+            Dim m_paramvalues As IArray = paramvalues
             Dim pParam As IGPParameter = m_paramvalues.Element(0)
             m_pParamFeatureLayer = pParam.Value
             Dim pQueryFilter As IQueryFilter = Nothing
