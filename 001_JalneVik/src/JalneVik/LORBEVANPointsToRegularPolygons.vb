@@ -17,7 +17,7 @@ Namespace JalneVik
         ''' </summary>
         Private pGPVal As IGPValue
         ''' <summary>
-        ''' Built lazily by Validate. Execute later replaces it with the runtime values array, so
+        ''' Built lazily by Validate. Execute reads the runtime values array from a local array, and
         ''' both methods index the same seven positions.
         ''' </summary>
         Private pParamInfo As IArray
@@ -377,9 +377,10 @@ Namespace JalneVik
         Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
             Dim bDouble As Boolean = False
             Dim pEnumDataMap As IFeatureClass = Nothing
+            Dim bProgressOpen As Boolean = False
             Try
-                ' From here pParamInfo holds the runtime values, not the parameter definitions.
-                pParamInfo = paramvalues
+                ' From here a local pParamInfo holds the runtime values; the field keeps the parameter definitions.
+                Dim pParamInfo As IArray = paramvalues
 
 
                 Dim param1 As IGPParameter
@@ -533,6 +534,7 @@ Namespace JalneVik
                 bShow = True
 
                 DialogHelper.SetProgress(pProgressName, pTitle, bShow)
+                bProgressOpen = True
 
                 If pOutVal IsNot Nothing Then
                     message.AddWarning(outfc & " existed and will be deleted.")
@@ -568,6 +570,7 @@ Namespace JalneVik
 
             Catch ex As Exception
                 message.AddError(2, "Error in Function : [" & Err.Description)
+                If bProgressOpen Then DialogHelper.SetProgress("Ready", "", False)
 
             End Try
 
