@@ -175,8 +175,8 @@ Public Class LORBEVANPolygonAdjacency
         Try
 
             NativeMethods.CheckLicense()
-            ' The parameter list is built once and cached here. Execute later replaces this field
-            ' with its run-time values.
+            ' The parameter list is built once and cached here. Execute reads its run-time values
+            ' from a local array.
             If gpParams Is Nothing Then gpParams = ParameterInfo
             gpMessages = gpUtils.InternalValidate(gpParams, paramvalues, updateValues, True, envMgr)
 
@@ -292,9 +292,10 @@ Public Class LORBEVANPolygonAdjacency
         Dim parameter As ESRI.ArcGIS.Geoprocessing.IGPParameter
         Dim outFC As String
         Dim uniqueA As String = String.Empty
+        Dim bProgressOpen As Boolean = False
         Try
 
-            gpParams = paramvalues
+            Dim gpParams As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             parameter = gpParams.Element(0)
             gpValue = parameter.Value
 
@@ -348,6 +349,7 @@ Public Class LORBEVANPolygonAdjacency
             Dim toolName As String = DisplayName
 
             DialogHelper.SetProgressorLabel(ResourceLoader.GetHelpString(155480), toolName, True)
+            bProgressOpen = True
             ' True calls the adjacency-table builder. False calls the all-lines builder. Both
             ' receive the same layer, output path and ID field.
             If jKeepCommonSegment Then
@@ -369,6 +371,7 @@ Public Class LORBEVANPolygonAdjacency
         Catch
             ' Exceptions are not rethrown. The tool reports them only as an error message.
             message.AddError(2, ResourceLoader.GetHelpString(181054) & Err.Description)
+            If bProgressOpen Then DialogHelper.SetProgressorLabel(ResourceLoader.GetHelpString(54036), "", False)
         End Try
 
     End Sub
@@ -377,8 +380,8 @@ Public Class LORBEVANPolygonAdjacency
 
 #Region "Class Private Variable Declarations"
     ''' <summary>
-    ''' These fields are shared by Validate and Execute. gpValue is scratch space that is
-    ''' overwritten for each parameter.
+    ''' gpValue is shared by Validate and Execute; it is scratch space that is overwritten for each
+    ''' parameter. gpParams holds the parameter definitions that Validate builds.
     ''' </summary>
     Private gpValue As ESRI.ArcGIS.Geodatabase.IGPValue
     Private gpParams As ESRI.ArcGIS.esriSystem.IArray
