@@ -190,7 +190,7 @@ Public Class LORBEVANPolygonCharacteristics
             ' The licensing environment is set before any validation work.
             NativeMethods.SetLicensingEnvironment()
             ' The definition array is built on the first validation only and then reused. Execute
-            ' assigns the run's values to this same field, so a later Validate reuses those.
+            ' reads the run's values from a local array, so a later Validate still reuses the definitions.
             If paramvalue Is Nothing Then paramvalue = ParameterInfo
             ipMsgs = gpUtilities3.InternalValidate(paramvalue, paramvalues, updateValues, True, envMgr)
 
@@ -351,9 +351,10 @@ Public Class LORBEVANPolygonCharacteristics
         Dim BooCentroidTotherFeature As Boolean
         Dim Decimals As Integer
 
+        Dim bProgressOpen As Boolean = False
         Try
             '///////// Get parameter values
-            paramvalue = paramvalues
+            Dim paramvalue As IArray = paramvalues
             inParam = paramvalue.Element(0)
             pInValue = inParam.Value
             ' In a model a value can arrive as a variable, so it is unpacked to the actual value
@@ -404,6 +405,7 @@ Public Class LORBEVANPolygonCharacteristics
             Dim pMsg As String = ResourceLoader.GetString(155425)
             Dim pname As String = DisplayName
             Dim boP As Boolean = DialogHelper.HideToolWindows(ResourceLoader.GetString(155480), pname, True)
+            bProgressOpen = True
 
             ' Only the input feature class and the three options are passed on. A False result is
             ' reported as an error and ends the run.
@@ -424,6 +426,7 @@ Public Class LORBEVANPolygonCharacteristics
             ' Unexpected failures during execution are reported as one error carrying the
             ' exception text.
             message.AddError(2, ResourceLoader.GetString(184724) + Err.Description)
+            If bProgressOpen Then DialogHelper.HideToolWindows(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 #End Region
