@@ -72,7 +72,7 @@ Partial Class AdvancedMergeWizard
         Me.WizardPage1.Controls.Add(Me.cmbLay)
         Me.WizardPage1.Controls.Add(Me.labS1)
         Me.WizardPage1.Controls.Add(Me.labS0)
-        Me.WizardPage1.FinishEnabled = True
+        Me.WizardPage1.FinishEnabled = False
         Me.WizardPage1.HelpText = "Specify one and only one target shape for this operation. A Target shape for a PA" & _
             "NOS operation is the shape with which all selected features from other layers wi" & _
             "ll be merged."
@@ -165,7 +165,7 @@ Partial Class AdvancedMergeWizard
         Me.WizardPage2.Controls.Add(Me._btnFuzzyReset)
         Me.WizardPage2.Controls.Add(Me._txtFuzzy)
         Me.WizardPage2.Controls.Add(Me.Label2)
-        Me.WizardPage2.FinishEnabled = True
+        Me.WizardPage2.FinishEnabled = False
         Me.WizardPage2.HelpText = App.ResourceLoader.GetString(212023)
         Me.WizardPage2.Location = New System.Drawing.Point(0, 50)
         Me.WizardPage2.Name = "WizardPage2"
