@@ -77,7 +77,7 @@ Partial Class BufferPolylinesWizard
         Me.LayerPage.Controls.Add(Me.cmbLay)
         Me.LayerPage.Controls.Add(Me.labS1)
         Me.LayerPage.Controls.Add(Me.labS0)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = App.ResourceLoader.GetString(211843)
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "WizardPage1"
@@ -216,7 +216,7 @@ Partial Class BufferPolylinesWizard
         Me.OptionsPage.Controls.Add(Me.DissolveCheck)
         Me.OptionsPage.Controls.Add(Me.SideOptionsGroup)
         Me.OptionsPage.Controls.Add(Me.CapOptionsGroup)
-        Me.OptionsPage.FinishEnabled = True
+        Me.OptionsPage.FinishEnabled = False
         Me.OptionsPage.HelpText = App.ResourceLoader.GetString(212023)
         Me.OptionsPage.Location = New System.Drawing.Point(0, 50)
         Me.OptionsPage.Name = "WizardPage2"
