@@ -64,7 +64,7 @@ Partial Class ClosestPointsWizard
         Me.MainPage.Controls.Add(Me.cmbLay)
         Me.MainPage.Controls.Add(Me.labS1)
         Me.MainPage.Controls.Add(Me.labS0)
-        Me.MainPage.FinishEnabled = True
+        Me.MainPage.FinishEnabled = False
         Me.MainPage.HelpText = resources.GetString("WizardPage1.HelpText")
         Me.MainPage.Location = New System.Drawing.Point(0, 50)
         Me.MainPage.Name = "WizardPage1"
