@@ -85,7 +85,7 @@ Partial Class CogoInverseWizard
         Me.LayerPage.Controls.Add(Me.labS1)
         Me.LayerPage.Controls.Add(Me.labS0)
         Me.LayerPage.Controls.Add(Me.cmdResultShape)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "SOurce layer can be any type, although Point layers produce fastest results."
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "WizardPage1"
@@ -214,7 +214,7 @@ Partial Class CogoInverseWizard
         Me.DirectionPage.Controls.Add(Me.Type0Radio)
         Me.DirectionPage.Controls.Add(Me.OperationTypeGroup)
         Me.DirectionPage.Controls.Add(Me.Label2)
-        Me.DirectionPage.FinishEnabled = True
+        Me.DirectionPage.FinishEnabled = False
         Me.DirectionPage.HelpText = "Optional Select the weight attribute field."
         Me.DirectionPage.Location = New System.Drawing.Point(0, 50)
         Me.DirectionPage.Name = "WizardPage2"
