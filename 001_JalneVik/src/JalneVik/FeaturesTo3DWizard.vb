@@ -152,9 +152,7 @@ Public Class FeaturesTo3DWizard
             App.DialogHelper.WriteStatus(App.ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, App.ResourceLoader.GetString(203980))
         Finally
-            ' This runs on every exit, including the early return after a failed delete.
-            App.NativeMethods.ReleaseComObject(pMxDoc)
-            App.NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
