@@ -310,12 +310,7 @@ Public Class FeaturesToEHPolygonsWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
-
-            ' Runs on every exit, including the early Exit Sub returns inside the Try, so the COM
-            ' references to the document and map are always released.
-            NativeMethods.ReleaseObject(pMxDoc)
-            NativeMethods.ReleaseObject(pMap)
-
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
