@@ -94,7 +94,6 @@ Public Class FlipPolylineZWizard
         pApp = CType(App.AppContext.MxApplication, IApplication)
         Dim pmxDoc As IMxDocument = CType(pApp.Document, IMxDocument)
         Dim pMap As IMap = pmxDoc.FocusMap
-        Dim comObj As Object
         Try
             Dim bUp As Boolean
             Dim pFclass As IFeatureClass
@@ -157,12 +156,7 @@ Public Class FlipPolylineZWizard
             DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Runs on every exit, including the early Exit Sub. pmxDoc and pMap must not be used
-            ' after this.
-            comObj = pmxDoc
-            NativeMethods.ReleaseComObject(comObj)
-            comObj = pMap
-            NativeMethods.ReleaseComObject(comObj)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     Private Sub cmbLay_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbLay.SelectedIndexChanged
