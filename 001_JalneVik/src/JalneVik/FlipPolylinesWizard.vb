@@ -172,10 +172,7 @@ Public Class FlipPolylinesWizard
             App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
             App.DialogHelper.WriteLog(ex.Message, Me.Text, False)
         Finally
-            ' Runs on every path, including the early exit when the dataset is missing, so both
-            ' references are always released.
-            App.NativeMethods.ReleaseObject(pMxDoc)
-            App.NativeMethods.ReleaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
 
