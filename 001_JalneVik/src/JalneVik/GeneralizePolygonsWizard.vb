@@ -89,8 +89,6 @@ Public Class GeneralizePolygonsWizard
 
 #Region "Finish Button"
     Private Sub ET_FinishClick() Handles MainWizard.FinishClick
-        ' The document and map are fetched before the Try so that the Finally block can pass them
-        ' to hb on every path through it.
         Dim pApplication As IApplication = CType(App.AppContext.MxApplication, IApplication)
         Dim pMxDoc As IMxDocument = CType(pApplication.Document, IMxDocument)
         Dim pMap As IMap = pMxDoc.FocusMap
@@ -199,8 +197,7 @@ Public Class GeneralizePolygonsWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly)
         Finally
             If dlg IsNot Nothing Then dlg.Dispose()
-            App.NativeMethods.hb(pMxDoc)
-            App.NativeMethods.hb(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 #End Region
