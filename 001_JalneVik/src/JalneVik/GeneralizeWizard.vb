@@ -95,7 +95,6 @@ Public Class GeneralizeWizard
         Dim pMxDoc As IMxDocument
         Dim pMap As IMap
         Dim pApp As IApplication
-        Dim obj As Object
 
         pApp = AppContext.MxApplication
         pMxDoc = pApp.Document
@@ -168,12 +167,7 @@ Public Class GeneralizeWizard
             DialogHelper.getXValue("FPstrResultTxt", "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Runs on every path, including the early Exit Sub after a failed delete, so the
-            ' document and map references are always released.
-            obj = pMxDoc
-            NativeMethods.ReleaseObject(obj)
-            obj = pMap
-            NativeMethods.ReleaseObject(obj)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
