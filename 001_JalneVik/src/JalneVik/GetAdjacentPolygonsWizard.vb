@@ -197,10 +197,7 @@ Public Class GetAdjacentPolygonsWizard
             Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Runs on every exit path, including the early Exit Sub returns and caught
-            ' exceptions.
-            NativeMethods.ReleaseObject(pDocument)
-            NativeMethods.ReleaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
