@@ -139,9 +139,7 @@ Public Class ImportFromGoogleWizard
         Catch ex As Exception
 
         Finally
-            ' The document and map references are released even when the import throws.
-            NativeMethods.ReleaseCOMObject(CObj(myDoc))
-            NativeMethods.ReleaseCOMObject(CObj(map))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
