@@ -103,8 +103,7 @@ Public Class InterpolateContoursWizard
             'Feature class replacement.
             If passedValue.classReplace = True Then
                 ' Only reached when classReplace is set. A False result stops Finish with the
-                ' wizard still open so another name can be picked; the Finally below still runs on
-                ' this Exit Sub.
+                ' wizard still open so another name can be picked.
                 If Not AppContext.bau(passedValue.locationPath, passedValue.baseName, passedValue.locationCategory) Then
                     MainWizard.labDescription.Text = "Copying " & passedValue.fullName & " will overwrite an existing feature class." & _
                     " Specify a new feature class."
@@ -211,9 +210,7 @@ Public Class InterpolateContoursWizard
             DialogHelper.xo("", "", False)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
         Finally
-            ' Runs on every exit from the Try, including the early Exit Sub paths and the Catch.
-            NativeMethods.hb(MyMxDoc)
-            NativeMethods.hb(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
