@@ -198,12 +198,7 @@ Public Class InterpolateZforPointsWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
-
-            ' Finally runs on every exit path, including each Exit Sub above and any caught
-            ' exception, so pDoc and pMap1 are always passed to NativeMethods.hb.
-            NativeMethods.hb(CObj(pDoc))
-            NativeMethods.hb(CObj(pMap1))
-
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
