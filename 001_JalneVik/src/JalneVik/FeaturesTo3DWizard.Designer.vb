@@ -60,7 +60,7 @@ Partial Class FeaturesTo3DWizard
         Me.IntroPage.Controls.Add(Me.cmbLay)
         Me.IntroPage.Controls.Add(Me.labS2)
         Me.IntroPage.Controls.Add(Me.labS0)
-        Me.IntroPage.FinishEnabled = True
+        Me.IntroPage.FinishEnabled = False
         Me.IntroPage.HelpText = "Wizard Page Help Text"
         Me.IntroPage.Location = New System.Drawing.Point(0, 50)
         Me.IntroPage.Name = "IntroPage"
