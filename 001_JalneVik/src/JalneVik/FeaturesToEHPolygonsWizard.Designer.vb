@@ -64,7 +64,7 @@ Partial Class FeaturesToEHPolygonsWizard
         Me.MainPage.Controls.Add(Me.cmbLay)
         Me.MainPage.Controls.Add(Me.labS1)
         Me.MainPage.Controls.Add(Me.labS0)
-        Me.MainPage.FinishEnabled = True
+        Me.MainPage.FinishEnabled = False
         Me.MainPage.HelpText = "Clips one polygon feature class by another polygon feature class. Output polygon " & _
             "features will only be those polygons which overlap with the features in the clip" & _
             " polygons layer."
