@@ -64,7 +64,7 @@ Partial Class FillPolygonHolesWizard
         Me.SelectPage.Controls.Add(Me.cmbLay)
         Me.SelectPage.Controls.Add(Me.labS1)
         Me.SelectPage.Controls.Add(Me.labS0)
-        Me.SelectPage.FinishEnabled = True
+        Me.SelectPage.FinishEnabled = False
         Me.SelectPage.HelpText = "Wizard Page 1 Help Text"
         Me.SelectPage.Location = New System.Drawing.Point(0, 50)
         Me.SelectPage.Name = "WizardPage1"
