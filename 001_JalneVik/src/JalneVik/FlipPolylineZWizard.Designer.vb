@@ -61,7 +61,7 @@ Partial Class FlipPolylineZWizard
         Me.DetailPage.Controls.Add(Me.cmbLay)
         Me.DetailPage.Controls.Add(Me.labS1)
         Me.DetailPage.Controls.Add(Me.labS0)
-        Me.DetailPage.FinishEnabled = True
+        Me.DetailPage.FinishEnabled = False
         Me.DetailPage.HelpText = App.ResourceLoader.GetString(20012)
         Me.DetailPage.Location = New System.Drawing.Point(0, 50)
         Me.DetailPage.Name = App.ResourceLoader.GetString(202320)
