@@ -215,6 +215,10 @@ Public Class GetAdjacentPolygonsWizard
         Me.updateTB()
     End Sub
 
+    Private Sub cmbField_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbField.SelectedIndexChanged
+        Me.updateTB()
+    End Sub
+
     Private Sub cmdResultShape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResultShape.Click
 
         Dim labelWz As String
