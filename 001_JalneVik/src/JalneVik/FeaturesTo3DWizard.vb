@@ -107,6 +107,7 @@ Public Class FeaturesTo3DWizard
                     MainWizard.labDescription.Text = App.ResourceLoader.GetString(203465) & xNewShapetimName1.fullName & App.ResourceLoader.GetString(203500)
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
+                    wizTester()
                     Return
                 End If
             End If
