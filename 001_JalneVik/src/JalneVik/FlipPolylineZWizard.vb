@@ -111,7 +111,7 @@ Public Class FlipPolylineZWizard
                 If Not App.AppContext.FileExists(toAdd.locationPath, toAdd.baseName, toAdd.locationCategory) Then
                     Me.MainWizard.labDescription.Text = ResourceLoader.GetString(203465) + toAdd.fullName + ResourceLoader.GetString(203500)
                     Me.MainWizard.labDescription.ForeColor = Color.Red
-                    Me.txtResult.Text = "" : Exit Sub
+                    Me.txtResult.Text = "" : ChangeResult() : Exit Sub
                 End If
             End If
             ' The Down choice, which is the designer default, passes True as bUp.
