@@ -101,6 +101,7 @@ Public Class InterpolateZforPointsWizard
                     Me.MainWizard.labDescription.Text = ResourceLoader.ane(203465) & ResultLayer.fullName & ResourceLoader.ane(203500)
                     Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     txtResult.Text = ""
+                    SetStateFinish()
                     Exit Sub
                 End If
             End If
