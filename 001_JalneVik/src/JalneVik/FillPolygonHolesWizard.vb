@@ -133,6 +133,7 @@ Public Class FillPolygonHolesWizard
                 ' programma onmiddellijk uitschakelen
                 NativeMethods.DestroyDialog(InpFname)
                 DialogHelper.SetMessages(ResourceLoader.GetString(54127), InpFname, True)
+                DialogHelper.SetMessages(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
