@@ -151,6 +151,7 @@ Public Class GeneralizePolygonsWizard
                 Dim relz As Boolean = App.NativeMethods.ht(titleString)
 
                 App.DialogHelper.xo(App.ResourceLoader.ane(54127), titleString, True)
+                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 MyBase.Finalize()
                 Exit Sub
