@@ -155,6 +155,7 @@ Public Class GetAdjacentPolygonsWizard
             If Not KeyTable.Object_Verifica(KeyTable.Layer_Count(100, fc.FeatureCount(Nothing))) Then
                 Dim pRes As Boolean = NativeMethods.Verif_Valid_MemberTable(labelWz)
                 Call DialogHelper.ShowMessage(ResourceLoader.GetString(54127), labelWz, True)
+                Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
