@@ -155,6 +155,7 @@ Public Class InterpolateContoursWizard
                 outtext = "Operation Completed Successfully"
                 Dim tmpIsWriteRTF As Boolean = True
                 Dim tmpWriteRTF As Boolean = DialogHelper.xo(outtext, msgHeading, tmpIsWriteRTF)
+                DialogHelper.xo("", "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
