@@ -147,6 +147,7 @@ Public Class InterpolateZforPointsWizard
             If Not KeyTable.gc(KeyTable.fc(100, fcNormal.FeatureCount(Nothing))) Then
                 res = NativeMethods.ht(sCaption)
                 DialogHelper.xo(ResourceLoader.ane(54127), sCaption, True)
+                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
