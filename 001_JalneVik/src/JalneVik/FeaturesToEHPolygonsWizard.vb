@@ -244,6 +244,7 @@ Public Class FeaturesToEHPolygonsWizard
                     fResults.Top = Me.Top - 20
                     fResults.Owner = Me.Owner
                     fResults.ShowDialog()
+                    fResults.Dispose()
 
                     'Close functionality form:
                     Me.Close()
@@ -301,6 +302,7 @@ Public Class FeaturesToEHPolygonsWizard
 
             Dim oMSGDilog As DialogResult
             oMSGDilog = fResults.ShowDialog()
+            fResults.Dispose()
 
             Me.Close()
             Me.Finalize()
