@@ -120,6 +120,7 @@ Public Class FillPolygonHolesWizard
                 frmResultGeodataset.Top = Me.Top - 20
                 frmResultGeodataset.Owner = Me.Owner
                 frmResultGeodataset.ShowDialog()
+                frmResultGeodataset.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -162,6 +163,7 @@ Public Class FillPolygonHolesWizard
             frmResultGeodataset.Top = Me.Top
             frmResultGeodataset.Owner = Me.Owner
             Dim aRes As System.Windows.Forms.DialogResult = frmResultGeodataset.ShowDialog()
+            frmResultGeodataset.Dispose()
 
             Me.Close()
             Me.Finalize()
