@@ -150,6 +150,7 @@ Public Class FlipPolylineZWizard
             ' dismissed.
             formLoad.Owner = Owner
             Dim DResult As DialogResult = formLoad.ShowDialog
+            formLoad.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
