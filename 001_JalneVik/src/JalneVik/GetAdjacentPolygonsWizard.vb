@@ -142,6 +142,7 @@ Public Class GetAdjacentPolygonsWizard
                 formStrReport.Top = Me.Top - 20
                 formStrReport.Owner = Me.Owner
                 formStrReport.ShowDialog()
+                formStrReport.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -191,6 +192,7 @@ Public Class GetAdjacentPolygonsWizard
             formStrReport.Top = Me.Top
             formStrReport.Owner = Me.Owner
             formStrReport.ShowDialog()
+            formStrReport.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
