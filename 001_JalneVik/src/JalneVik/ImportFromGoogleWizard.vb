@@ -134,6 +134,7 @@ Public Class ImportFromGoogleWizard
             form.Owner = Me.Owner
             Dim result As DialogResult
             result = form.ShowDialog()
+            form.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
