@@ -140,6 +140,7 @@ Public Class InterpolateContoursWizard
                 pResultWindow.Owner = Me.Owner
                 ' and the result dialog appears on top of the main function wizard.
                 Dim result As System.Windows.Forms.DialogResult = pResultWindow.ShowDialog()
+                pResultWindow.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -204,6 +205,7 @@ Public Class InterpolateContoursWizard
             pResultWindow.Owner = Me.Owner
             ' and the result dialog appears on top of the main function wizard.
             Dim result1 As System.Windows.Forms.DialogResult = pResultWindow.ShowDialog()
+            pResultWindow.Dispose()
 
             Me.Close()
             Me.Finalize()
