@@ -137,6 +137,7 @@ Public Class InterpolateZforPointsWizard
                 frmRes.Top = Me.Top - 20
                 frmRes.Owner = Me.Owner
                 frmRes.ShowDialog()
+                frmRes.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -170,6 +171,7 @@ Public Class InterpolateZforPointsWizard
                 frmRes.Top = Me.Top
                 frmRes.Owner = Me.Owner
                 frmRes.ShowDialog()
+                frmRes.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -190,6 +192,7 @@ Public Class InterpolateZforPointsWizard
                 frmRes.Top = Me.Top
                 frmRes.Owner = Me.Owner
                 frmRes.ShowDialog()
+                frmRes.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
