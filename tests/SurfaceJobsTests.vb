@@ -189,4 +189,53 @@ Public Class SurfaceJobsTests
         Assert.Equal(2, XDocument.Load(sKml).Descendants().Count(Function(e) e.Name.LocalName = "Placemark"))
     End Sub
 
+#Region "KML import"
+    ''' <summary>
+    ''' A KML document whose Schema carries only an id (valid KML), then a placemark: the traversal goes
+    ''' on past the schema and reaches the placemark.
+    ''' </summary>
+    <Fact>
+    Public Sub KmlImportGoesOnPastASchemaWithOnlyAnId()
+        ' Element and attribute names, and the coordinate separator, as the import reads them.
+        Dim R = Function(i As Integer) ResourceLoader.GetResString(i)
+        Dim doc As New Xml.XmlDocument
+        doc.LoadXml(String.Format("<kml><{0} {1}=""s1""/><{2}><{3}><{4}>10{5}50</{4}></{3}></{2}></kml>", R(75608), R(75428), R(75709), R(246551), R(247343), R(66455)))
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Using wiz As New JalneVik.ImportFromGoogleWizard
+            ' The name table and namespace as ImportFileAndLayers sets them before the traversal.
+            wiz.GetType().GetField("m_xmlTable", flags).SetValue(wiz, doc.NameTable)
+            wiz.GetType().GetField("m_defaultNS", flags).SetValue(wiz, doc.DocumentElement.NamespaceURI)
+            Assert.True(CBool(wiz.GetType().GetMethod("TraverseNodes", flags).Invoke(wiz, New Object() {doc.DocumentElement, m_Folder, R(127645)})))
+            ' The placemark got its output class, keyed by folder, geometry and style.
+            Assert.Single(CType(wiz.GetType().GetField("m_Placemarks", flags).GetValue(wiz), Dictionary(Of String, IFeatureClass)))
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A placemark's decimal value as KML writes it ("1.5") on a system whose locale has a comma decimal
+    ''' mark: the import writes 1.5 into the double field.
+    ''' </summary>
+    <Fact>
+    Public Sub KmlImportReadsADecimalValueWithItsPointUnderACommaLocale()
+        Dim pOut As IFeatureClass = MakeClass(Out("kml_dec"), Pt, "DVAL:D", False)
+        Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+        Using wiz As New JalneVik.ImportFromGoogleWizard
+            ' The point as the import reads a Point element: a collection of its coordinates.
+            Dim pPoints As IPointCollection = New Multipoint
+            pPoints.AddPoint(FeatureClassBuilder2.NewPoint(10, 50))
+            ' The value, and its field typed double as CreateOutputFC leaves the schema's fields.
+            Dim values As New Dictionary(Of String, String) From {{"depth", "1.5"}}
+            Dim fields As New Dictionary(Of String, String) From {{"depth", ResourceLoader.GetResString(76154) & ResourceLoader.GetResString(63065) & "DVAL"}}
+            Dim previous As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+            Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("fr-FR")
+            Try
+                wiz.GetType().GetMethod("InsertPlacemark", flags).Invoke(wiz, New Object() {pOut, ResourceLoader.GetResString(16459), "p", "", pPoints, values, fields})
+            Finally
+                Threading.Thread.CurrentThread.CurrentCulture = previous
+            End Try
+        End Using
+        Assert.Equal(1.5, CDbl(Val(Feats(pOut).Single(), "DVAL")))
+    End Sub
+#End Region
+
 End Class
