@@ -155,4 +155,61 @@ Public Class WizardsAPTests
         End Using
     End Sub
 
+    ''' <summary>A map of shapefile layers made in a temp folder, handed to the wizards as the host hands it over.</summary>
+    Private Shared Sub MapOf(ParamArray ByVal items As (String, ShapeType, String)())
+        Dim folder As String = Path.Combine(Path.GetTempPath(), "wzap_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(folder)
+        Dim app As New AppRef
+        AppContext.MxApplication = app
+        Dim pMap As IMap = CType(app.Document, IMxDocument).FocusMap
+        For Each item In items
+            Using writer = Shapefile.OpenWrite(Path.Combine(folder, item.Item1 & ".shp"), New Shapefiles.Writers.ShapefileWriterOptions(item.Item2, New Dbf.Fields.DbfField() {New Dbf.Fields.DbfCharacterField("NAME", 10)}))
+                writer.Geometry = New NetTopologySuite.IO.WKTReader().Read(item.Item3)
+                writer.Fields(0).Value = item.Item1
+                writer.Write()
+            End Using
+            Dim pFC As IFeatureClass = CType(New ShapefileWorkspaceFactory().OpenFromFile(folder, 0), IFeatureWorkspace).OpenFeatureClass(item.Item1)
+            pMap.AddLayer(New FeatureLayer With {.Name = item.Item1, .FeatureClass = pFC})
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' The user picks the input layer and the output, then the height layer last: Finish comes on once
+    ''' all three are set.
+    ''' </summary>
+    <Fact>
+    Public Sub FeaturesTo3DWizardEnablesFinishWhenTheHeightLayerIsPickedLast()
+        MapOf(("roads", ShapeType.PolyLine, "LINESTRING(0 0, 10 10)"), ("surface", ShapeType.Polygon, "POLYGON((0 0, 0 10, 10 10, 10 0, 0 0))"))
+        Using wiz As New JalneVik.FeaturesTo3DWizard
+            wiz.Show()
+            ' The output box as the output dialog leaves it, then the input layer: the height is still missing.
+            wiz.txtResult.Text = Path.Combine(Path.GetTempPath(), "roads3d.shp")
+            wiz.cmbLay.SelectedItem = "roads"
+            Assert.False(wiz.MainWizard.cmdFinish.Enabled)
+            wiz.cmbLay1.SelectedItem = "surface"
+            Assert.True(wiz.MainWizard.cmdFinish.Enabled)
+        End Using
+    End Sub
+
+    ''' <summary>
+    ''' A tolerance typed from its first character: a lone minus sign or decimal point keeps Finish off
+    ''' (and the wizard open), a number turns it on.
+    ''' </summary>
+    <Fact>
+    Public Sub GeneralizeWizardKeepsFinishOffWhileTheToleranceIsOnlyASignOrAPoint()
+        MapOf(("roads", ShapeType.PolyLine, "LINESTRING(0 0, 5 1, 10 0)"))
+        Using wiz As New JalneVik.GeneralizeWizard
+            wiz.Show()
+            wiz.txtResult.Text = Path.Combine(Path.GetTempPath(), "roads_gen.shp")
+            wiz.cmbLay.SelectedItem = "roads"
+            wiz.MainWizard.cmdNext.PerformClick()
+            For Each sPartial In {"-", "."}
+                wiz.ToleranceBox.Text = sPartial
+                Assert.False(wiz.MainWizard.cmdFinish.Enabled, sPartial)
+            Next
+            wiz.ToleranceBox.Text = "0.5"
+            Assert.True(wiz.MainWizard.cmdFinish.Enabled)
+        End Using
+    End Sub
+
 End Class
