@@ -58,8 +58,7 @@ Friend Class ResultShapeForm2
         SecondWizardPage.HelpText = FirstWizardPage.HelpText
 
         ' The spatial reference is kept in the field, so it is not released here.
-        NativeMethods.releaseObject(pMxDoc)
-        NativeMethods.releaseObject(pMap)
+        ' The document and map references are shared with the host and are left for it to manage.
 
         ' Handlers are attached only after the combo and grid are filled, so that setup runs no
         ' handler code.
@@ -119,7 +118,7 @@ Friend Class ResultShapeForm2
         End If
         Dim pMxDoc As IMxDocument = CType(CType(AppContext.MxApplication, IApplication).Document, IMxDocument)
         LayerLookup.LoadFeatureClassToMap(pFC, pMxDoc.FocusMap)
-        NativeMethods.releaseObject(pMxDoc)
+        ' The document and map references are shared with the host and are left for it to manage.
         Me.Close()
     End Sub
 
