@@ -203,8 +203,7 @@ Public Class BuildPolygonZTINWizard
             MsgBox("Error: " & ex.Message)
         Finally
             ' This runs on every path, including the early Returns above.
-            NativeMethods.ReleaseCOMObject(pMxDocument)
-            NativeMethods.ReleaseCOMObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
     End Sub
