@@ -239,10 +239,7 @@ Public Class BuildThiessenWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Exclamation, formCaption)
 
         Finally
-            ' Finally releases the document and map references on every exit path, including the
-            ' early Exit Sub returns. It runs after the map has been used to add the result layer.
-            App.NativeMethods.ReleaseComObject(pmxdoc)
-            App.NativeMethods.ReleaseComObject(map)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
 
