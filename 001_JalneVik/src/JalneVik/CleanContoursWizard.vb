@@ -81,7 +81,6 @@ Public Class CleanContoursWizard
 
 #Region "Command Handlers"
     Private Sub MainWizard_FinishClick() Handles MainWizard.FinishClick
-        ' These are fetched before the Try so that the Finally block can always release them.
         Dim pApp As IApplication = CType(App.AppContext.MxApplication, IApplication)
         Dim pMxDoc As IMxDocument = CType(pApp.Document, IMxDocument)
         Dim pMap As IMap = pMxDoc.FocusMap
@@ -194,10 +193,7 @@ Public Class CleanContoursWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
         Finally
             If Form2 IsNot Nothing Then Form2.Dispose()
-            ' The map document and map are COM objects and are released whether or not the run
-            ' succeeded.
-            App.NativeMethods.ReleaseCOM(pMxDoc)
-            App.NativeMethods.ReleaseCOM(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
