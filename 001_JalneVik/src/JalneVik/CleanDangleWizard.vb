@@ -119,7 +119,7 @@ Public Class CleanDangleWizard
                 dFuzzyTol = App.NativeMethods.ReturnFuzzyTolerance(Me.cmbLay.Text)
             End If
             ' A non-numeric dangle tolerance makes CDbl throw here. The Catch below then shows
-            ' the error message, and the Finally block still releases the COM objects.
+            ' the error message.
             Dim dDanglingTol As Double = CDbl(DanglingToleranceBox.Text)
 
             ' FEATURE CLASS VETTING
@@ -198,10 +198,7 @@ Public Class CleanDangleWizard
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' This runs on every Return above as well, so the document and map are released on
-            ' each exit path.
-            App.NativeMethods.ReleaseCOMObject(pMxDocument)
-            App.NativeMethods.ReleaseCOMObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
