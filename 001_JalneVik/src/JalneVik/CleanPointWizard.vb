@@ -255,8 +255,7 @@ Namespace JalneVik
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
             Finally
                 ' This runs on every exit, including the early Exit Sub paths.
-                App.NativeMethods.ReleaseObject(pMxDocument)
-                App.NativeMethods.ReleaseObject(pMap)
+                ' The document and map references are shared with the host and are left for it to manage.
             End Try
 
         End Sub
