@@ -109,8 +109,7 @@ Public Class CleanPolygonWizard
     ''' <summary>
     ''' Runs the clean. If a class marked for replacement no longer exists, it shows a red message
     ''' and leaves the wizard open. After validation fails, the limit is exceeded or the run
-    ''' completes, it closes the wizard. The Finally block always releases the document and map
-    ''' references, including on Exit Try.
+    ''' completes, it closes the wizard.
     ''' </summary>
     Private Sub Wizard_FinishClick() Handles Wizard.FinishClick
 
@@ -268,8 +267,7 @@ Public Class CleanPolygonWizard
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
 
         Finally
-            NativeMethods.ReleaseComObject(pMxDoc)
-            NativeMethods.ReleaseComObject(pmap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
