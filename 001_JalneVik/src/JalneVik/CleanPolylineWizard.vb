@@ -235,10 +235,7 @@ Partial Public Class CleanPolylineWizard
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Runs on every exit path, including the early Returns, so the COM references to the
-            ' document and map are released.
-            App.NativeMethods.ReleaseObject(pMxDoc)
-            App.NativeMethods.ReleaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
