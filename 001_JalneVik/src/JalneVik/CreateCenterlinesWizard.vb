@@ -193,10 +193,7 @@ Public Class CreateCenterlinesWizard
             App.DialogHelper.addMessage(App.ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' This Finally also runs after every Exit Sub inside the Try. pMap and pMxDoc are read
-            ' before the Try, so both are always set when they are released here.
-            App.NativeMethods.releaseObject(pMxDoc)
-            App.NativeMethods.releaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
