@@ -87,8 +87,6 @@ Partial Public Class CreateClusterPolygonsWizard
 
     Private Sub Wizard1_FinishClick() Handles MainWizard.FinishClick
 
-        ' These are fetched before the Try so the Finally block can release pMxDoc and pMap, even
-        ' after an early Return.
         Dim pApp As IApplication = CType(App.AppContext.MxApplication, IApplication)
         Dim pMxDoc As IMxDocument = CType(pApp.Document, IMxDocument)
         Dim pMap As IMap = pMxDoc.FocusMap
@@ -216,8 +214,7 @@ Partial Public Class CreateClusterPolygonsWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' This runs on success, on an early Return and on a caught exception.
-            App.NativeMethods.RELEASE_COM_OBJECT(pMxDoc)
-            App.NativeMethods.RELEASE_COM_OBJECT(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
 
