@@ -220,10 +220,7 @@ Public Class DispersePointsWizard
             If prggress IsNot Nothing Then
                 prggress.Dispose()
             End If
-            ' Runs on every exit path, including the early Exit Sub returns, so these COM
-            ' references are always released.
-            NativeMethods.releaseObject(pMxDoc)
-            NativeMethods.releaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
