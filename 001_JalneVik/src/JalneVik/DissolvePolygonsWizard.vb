@@ -257,10 +257,7 @@ Public Class DissolvePolygonsWizard
         Catch ex As Exception
             MsgBox(Err.Description)
         Finally
-            ' These are released on every path out of the Try, including the early Exit Sub
-            ' branches.
-            NativeMethods.ReleaseComObject(pDoc)
-            NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
