@@ -173,8 +173,7 @@ Public Class ESRITINToPolygonZWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' Runs on every exit path, including the early Exit Sub returns above.
-            NativeMethods.ReleaseComObject(pMxDoc)
-            NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
