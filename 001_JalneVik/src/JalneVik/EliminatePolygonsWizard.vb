@@ -255,10 +255,7 @@ Public Class EliminatePolygonsWizard
             DialogHelper.UpdateChain("S:[54036]:[]", "", False)
             MsgBox("Process could not be finished. " & ex.Message, MsgBoxStyle.OkOnly, "Error")
         Finally
-            ' Runs on success, on early Exit Sub and on error, so the COM references taken at the
-            ' start are always released.
-            Call NativeMethods.ReleaseObj(pDoc)
-            Call NativeMethods.ReleaseObj(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
     End Sub
@@ -420,7 +417,7 @@ Public Class EliminatePolygonsWizard
             ' RatioButton.
             RatioTextBox.Text = FormatNumber(CDbl(iArea(0)) * 1.2, 8)
         Finally
-            Call NativeMethods.ReleaseObj(pMxDoc)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     Private Sub opCircularity_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CircularityOption.Click
@@ -453,7 +450,7 @@ Public Class EliminatePolygonsWizard
             MeanLabel.Text = "Mean: " & FormatNumber(iArea(2), 8)
             RatioTextBox.Text = FormatNumber(CDbl(iArea(0)) * 1.2, 8)
         Finally
-            Call NativeMethods.ReleaseObj(pMxDoc)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     Private Sub cmdRatio_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles RatioButton.Click
@@ -502,7 +499,7 @@ Public Class EliminatePolygonsWizard
 
                 WizardPage2GridStats()
             Finally
-                Call NativeMethods.ReleaseObj(pMxDoc)
+                ' The document and map references are shared with the host and are left for it to manage.
             End Try
         End If
 
