@@ -80,8 +80,7 @@ Public Class ExportNodesWizard
         Dim pApp As ESRI.ArcGIS.Framework.IApplication = AppContext.MxApplication
         Dim pMXDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument = pApp.Document
         Dim pMap As ESRI.ArcGIS.Carto.IMap = pMXDoc.FocusMap
-        ' An error inside the Try is shown in a message. The Finally still
-        ' releases the document and map references.
+        ' An error inside the Try is shown in a message.
         Try
             Dim wiz_header As String = Me.Text
             Dim clsname As String = LayerCombo.Text
@@ -202,8 +201,7 @@ Public Class ExportNodesWizard
             DialogHelper.WriteToStatus(JalneVik.LangRes119.OK, "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, JalneVik.LangRes119.title_ExportNodes)
         Finally
-            NativeMethods.xReleaseComObject(pMXDoc)
-            NativeMethods.xReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
 
