@@ -251,10 +251,7 @@ Public Class LocatePointsWizard
             DialogHelper.SetWindowPos(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Finally also runs on the early Exit Sub paths above, so the document and map
-            ' references are released on every path.
-            NativeMethods.ReleaseObject(pMxDoc)
-            NativeMethods.ReleaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     ''' <summary>
