@@ -142,8 +142,7 @@ Public Class MultipointToPointWizard
 
         Finally
 
-            releaseCOMobject(pMxDoc)
-            releaseCOMobject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
 
