@@ -181,10 +181,7 @@ Public Class OverlayEventsWizard
             MsgBox(ex.Message, , Me.Text)
 
         Finally
-            ' These run on every path, including the Exit Sub above, because Finally runs after
-            ' Exit Sub inside Try.
-            App.NativeMethods.FinalReleaseComObject(pMxDoc1)
-            App.NativeMethods.FinalReleaseComObject(pMap1)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     Private Sub SourceCombo_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SourceCombo.SelectedIndexChanged
