@@ -200,10 +200,7 @@ Public Class PartitionPolygonsWithPolylinesWizard
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Finally also runs on each Exit Sub above, so the document and map references are
-            ' released on every path.
-            NativeMethods.ReleaseObject(pMxDoc)
-            NativeMethods.ReleaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
