@@ -208,10 +208,7 @@ Public Class PerpendicularsWizard
             DialogHelper.WriteStatusMessage(sSpdcWizMsg2, "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' This is in Finally so the COM references are released on every path, including the
-            ' early Exit Sub returns.
-            NativeMethods.releaseObject(pMxDoc)
-            NativeMethods.releaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
