@@ -171,10 +171,7 @@ Partial Public Class PointGridWizard
             DialogHelper.LogAction(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' The Finally block also runs on the early exit after a failed deletion, so these
-            ' references are released on every path.
-            NativeMethods.TinyReleaseComObject(pDoc)
-            NativeMethods.TinyReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 #End Region
@@ -502,7 +499,7 @@ Partial Public Class PointGridWizard
             pSpatialRefOut = pSpatialRef
         Catch ex As Exception
         Finally
-            NativeMethods.TinyReleaseComObject(pDoc)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 #End Region
