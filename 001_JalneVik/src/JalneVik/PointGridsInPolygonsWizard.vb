@@ -214,10 +214,7 @@ Public Class PointGridsInPolygonsWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
-            ' Runs on every way out of the Try, including the early Exit Sub calls, so the COM
-            ' references to the document and map are always released.
-            NativeMethods.ReleaseObject(pMxDoc)
-            NativeMethods.ReleaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
