@@ -160,10 +160,7 @@ Public Class PointsToPointsZMWizard
             App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' The document and map were obtained before the Try, so they are released here on
-            ' success, on early exit and on error.
-            App.NativeMethods.ReleaseComObject(pDocument)
-            App.NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
        
     End Sub
