@@ -146,10 +146,7 @@ Public Class PolygonToMaxInscribedWizard
             DialogHelper.setINIFileString("LastExecutionReport", "", False)
             MsgBox(ex.Message, , Me.Text)
         Finally
-            ' This runs on every exit path, including the early Exit Sub, so the document and map
-            ' references are always released.
-            NativeMethods.ReleaseComObject(pMxDoc)
-            NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
