@@ -177,9 +177,7 @@ Public Class PolygonToPolylineWizard
         msgForm.ShowDialog()
         msgForm.Dispose()
         Me.Close()
-        ' The COM references are released after Close; pApp is not released here.
-        NativeMethods.ReleaseComObject(pMxDoc)
-        NativeMethods.ReleaseComObject(pMap)
+        ' The document and map references are shared with the host and are left for it to manage.
   End Sub
 
   '---------------------------------------------------------------------
