@@ -79,8 +79,6 @@ Public Class PolylinesToPointsWizard
 
     Private Sub MainWizard_FinishClick() Handles MainWizard.FinishClick
 
-        ' The document and map are fetched before the Try, so the Finally releases them on every
-        ' path, including the early Exit Sub below.
         Dim pApp As ESRI.ArcGIS.Framework.IApplication = App.AppContext.MxApplication
         Dim pDoc As IMxDocument = pApp.Document
         Dim pMap = pDoc.FocusMap()
@@ -192,8 +190,7 @@ Public Class PolylinesToPointsWizard
             DialogHelper.writeLog("The operation was completed.", "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            NativeMethods.CComRelease(pDoc)
-            NativeMethods.CComRelease(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
