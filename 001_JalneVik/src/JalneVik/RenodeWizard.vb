@@ -182,10 +182,7 @@ Public Class RenodeWizard
             DialogHelper.updateProgWind(Message(324), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' This Finally block runs on every Exit Sub inside the Try, so both COM references are
-            ' released on each path.
-            NativeMethods.releaseObject(pMxDoc)
-            NativeMethods.releaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
         Exit Sub
     End Sub
