@@ -219,8 +219,7 @@ Public Class ReverseGeocodeWizard
             DialogHelper.SetConfigValue("ETGeoWizard_Subtask", "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            NativeMethods.ReleaseComObject(pMxdoc)
-            NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
