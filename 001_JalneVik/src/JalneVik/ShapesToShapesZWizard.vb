@@ -222,10 +222,7 @@ Public Class ShapesToShapesZWizard
             MsgBox(myError.Message, MsgBoxStyle.Critical, Me.Text)
             Exit Sub
         Finally
-            ' Runs on every exit from the Try, including the early Exit Sub, so the document and
-            ' map references are always released.
-            App.NativeMethods.ReleaseComObject(pMxDoc)
-            App.NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
