@@ -228,8 +228,7 @@ Public Class SmoothPolygonsWizard
             App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            App.NativeMethods.ReleaseComObject(pMxDoc)
-            App.NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 ExitSub:
     End Sub
