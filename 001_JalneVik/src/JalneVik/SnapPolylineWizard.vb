@@ -233,8 +233,7 @@ Public Class SnapPolylineWizard
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' This runs on every exit path, including the early Exit Sub returns above.
-            NativeMethods.ReleaseComObject(pMxDoc)
-            NativeMethods.ReleaseComObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
