@@ -121,7 +121,6 @@ Public Class SplitByLocationWizard
         Dim sResult As Boolean
 
 
-        ' Finally releases pMxDoc and pMap on every path, including the early Exit Sub returns.
         Try
             'code to do processing as per the options selected
             sLayerName = Me.Text
@@ -209,9 +208,7 @@ Public Class SplitByLocationWizard
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             '
-            NativeMethods.ReleaseObject(pMxDoc)
-            '
-            NativeMethods.ReleaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
