@@ -129,10 +129,7 @@ Partial Public Class StationPointsWizard
             App.DialogHelper.RaiseString(App.ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' These releases sit in Finally, so they also run after the early Exit Sub above and
-            ' after any exception.
-            App.NativeMethods.ReleaseObject(pMxDoc)
-            App.NativeMethods.ReleaseObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     Private Sub cmbLay_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LayerComboBox.SelectedIndexChanged
