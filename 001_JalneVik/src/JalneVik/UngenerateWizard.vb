@@ -147,8 +147,7 @@ Public Class UngenerateWizard
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' These run on every path, including when the export throws.
-            NativeMethods.cRelease(pMxDoc)
-            NativeMethods.cRelease(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     Private Sub cmbLay_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbLay.SelectedIndexChanged
