@@ -201,10 +201,7 @@ Public Class GenerateWizard
             DialogHelper.gf_PopMessagebox(GetETString(54036), "", False)
             MsgBox(ex.Message)
         Finally
-            ' Finally also runs after the early Exit Sub, the Return and any reported exception,
-            ' so the document and map references are released on every path.
-            NativeMethods.ReleaseCOMObject(pDoc)
-            NativeMethods.ReleaseCOMObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
@@ -491,8 +488,7 @@ Public Class GenerateWizard
             msg = GetETString(213450)
             MsgBox(msg + ex.Message)
         Finally
-            NativeMethods.ReleaseCOMObject(pDoc)
-            NativeMethods.ReleaseCOMObject(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
