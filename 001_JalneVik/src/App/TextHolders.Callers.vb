@@ -177,7 +177,7 @@ End Module
 ''' <summary>Texts of the clip and erase wizards; each is a placeholder as ResourceLoader gives it, but the tolerance format.</summary>
 Friend Module Localisation
     ''' <summary>The tolerance shown in the wizard is read back as a number, so this is a number format.</summary>
-    Friend ReadOnly msLandXY As String = "#######0.00"
+    Friend ReadOnly msLandXY As String = "#######0.00##########"
     Friend ReadOnly sError6112 As String = ResourceLoader.GetString(NameOf(sError6112))
     Friend ReadOnly sNorlaTros14213 As String = ResourceLoader.GetString(NameOf(sNorlaTros14213))
     Friend ReadOnly msVelriVan15285 As String = ResourceLoader.GetString(NameOf(msVelriVan15285))
