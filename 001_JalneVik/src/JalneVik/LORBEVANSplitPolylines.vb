@@ -725,9 +725,9 @@ Public Class LORBEVANSplitPolylines
                                         sCombChosen = sCombChosen & My.Resources.strGParrowcomb & sFieldChosen
                                         If Dfields2keep.ContainsKey(sFieldOrig) Then
                                             Dfields2keep(sFieldOrig) = sCombChosen
-                                            ' Add throws if two rows pick the same second field.
-                                            ' The Catch below reports that as an execute error.
-                                            Dfields2keep3.Add(sFieldChosen, My.Resources.strFieldIsNew)
+                                            ' Two rows may pick the same second field; it is
+                                            ' recorded once.
+                                            Dfields2keep3(sFieldChosen) = My.Resources.strFieldIsNew
                                             If Dfields2keep.ContainsKey(sFieldChosen) Then
                                                 ' Once removed, that field is no longer kept as an
                                                 ' ordinary field and appears only as the new
