@@ -753,10 +753,9 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 											specificOutputFields(newoutputFld) = strCmpOperator
 											' The source field is recorded in fldpairs and removed
 											' from the output list so it is not carried over as a
-											' field of its own. If two rows name the same source
-											' field, Add throws and the outer Catch reports the
-											' error.
-											fldpairs.Add(joinfieldvalue, ResourceLoader.GetString(118570))
+											' field of its own. Two rows may name the same source
+											' field; it is recorded once.
+											fldpairs(joinfieldvalue) = ResourceLoader.GetString(118570)
 											' remove the pair name from the collection
 											If specificOutputFields.ContainsKey(joinfieldvalue) Then
 												Dim bremove As Boolean = specificOutputFields.Remove(joinfieldvalue)
