@@ -136,6 +136,47 @@ Public Class GeoprocessingTests
         Assert.DoesNotContain(Enumerable.Range(0, messages.Count).Select(Function(k) messages.GetMessage(k)), Function(m) m.IsError)
     End Sub
 
+    ''' <summary>A polyline shapefile with the double fields A, B and W; returns its path.</summary>
+    Private Function MakeLinesWithFieldsABW(name As String) As String
+        Dim path = MakeShapefile(name, esriGeometryType.esriGeometryPolyline)
+        Dim fc = CType(New ShapefileWorkspaceFactory().OpenFromFile(_dir, 0), IFeatureWorkspace).OpenFeatureClass(name)
+        For Each fieldName In {"A", "B", "W"}
+            Dim field As IFieldEdit = New FieldClass
+            field.Name = fieldName : field.Type = esriFieldType.esriFieldTypeDouble
+            fc.AddField(field)
+        Next
+        Return path
+    End Function
+
+    <Fact>
+    Public Sub SplitPolylinesRunsWithTwoFieldRulesThatNameTheSameSecondField()
+        Dim tool = GetTool("SplitPolylines")
+        Dim lines = MakeLinesWithFieldsABW("roads")
+        ' Rows of field, rule, second field: A and B both counted by W.
+        Dim count As String = App.ResourceLoader.GetString("strFichaNewField_StatisticsFunction_Count")
+        Dim params = Parameters(tool, lines, IO.Path.Combine(_dir, "split.shp"), App.ResourceLoader.GetString("strMethodparams1Free"), "", "A " & count & " W;B " & count & " W")
+        Dim messages As IGPMessages = New GPMessages
+
+        tool.Execute(params, Nothing, New GPEnvironmentManager, messages)
+
+        Assert.DoesNotContain(Enumerable.Range(0, messages.Count).Select(Function(k) messages.GetMessage(k)), Function(m) m.IsError)
+    End Sub
+
+    <Fact>
+    Public Sub SplitPolylinesWithFeatureClassRunsWithTwoFieldRulesThatNameTheSameSourceField()
+        Dim tool = GetTool("SplitPolylinesWithFCl")
+        Dim lines = MakeLinesWithFieldsABW("roads")
+        Dim cutters = MakeShapefile("cutters", esriGeometryType.esriGeometryPolyline)
+        ' Rows of field, rule, source field: A and B both weighted by W.
+        Dim weighted As String = App.ResourceLoader.GetString(186611)
+        Dim params = Parameters(tool, lines, cutters, IO.Path.Combine(_dir, "split.shp"), "", "A " & weighted & " W;B " & weighted & " W")
+        Dim messages As IGPMessages = New GPMessages
+
+        tool.Execute(params, Nothing, New GPEnvironmentManager, messages)
+
+        Assert.DoesNotContain(Enumerable.Range(0, messages.Count).Select(Function(k) messages.GetMessage(k)), Function(m) m.IsError)
+    End Sub
+
     ''' <summary>
     ''' Every tool the factory lists, as the toolbox opens it: its parameters are there, and validating them
     ''' empty neither throws nor passes a tool that has a required input.
