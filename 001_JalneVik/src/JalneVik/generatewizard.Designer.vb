@@ -92,7 +92,7 @@ Partial Class GenerateWizard
         Me.SourcePage.Controls.Add(Me.txtResult)
         Me.SourcePage.Controls.Add(Me.ResultLabel)
         Me.SourcePage.Controls.Add(Me.IntroLabel)
-        Me.SourcePage.FinishEnabled = True
+        Me.SourcePage.FinishEnabled = False
         Me.SourcePage.HelpText = GetETString(210451)
         Me.SourcePage.Location = New System.Drawing.Point(0, 50)
         Me.SourcePage.Name = GetETString(202320)
