@@ -66,7 +66,7 @@ Partial Class ThinPointsWizard
         Me.LayerPage.Controls.Add(Me.cmbLay)
         Me.LayerPage.Controls.Add(Me.labS1)
         Me.LayerPage.Controls.Add(Me.labS0)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "Specify the Input data layer and a new Result data layer."
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "WizardPage1"
