@@ -85,7 +85,7 @@ Partial Class TransferPolygonAttributesWizard
         Me.LayerPage.Controls.Add(Me.FirstLayerCombo)
         Me.LayerPage.Controls.Add(Me.SecondLayerLabel)
         Me.LayerPage.Controls.Add(Me.FirstLayerLabel)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "HelpPage1"
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "WizardPage1"
