@@ -71,7 +71,7 @@ Partial Class SpiderDiagramWizard
         Me.LayerPage.Controls.Add(Me.cmbLay)
         Me.LayerPage.Controls.Add(Me.labS1)
         Me.LayerPage.Controls.Add(Me.labS0)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "Please, press the blue buttons to choose layers from the current project."
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "LayerPage"
