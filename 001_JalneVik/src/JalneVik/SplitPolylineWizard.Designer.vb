@@ -82,7 +82,7 @@ Partial Class SplitPolylineWizard
         Me.LayerPage.Controls.Add(Me.LayerComboBox)
         Me.LayerPage.Controls.Add(Me.LayerPromptLabel)
         Me.LayerPage.Controls.Add(Me.LayerHeadingLabel)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = ResourceLoader.GetString(210451)
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = ResourceLoader.GetString(202320)
