@@ -161,6 +161,7 @@ Public Class ZCharsWizard
                 Dim errStr As String = App.ResourceLoader.GetString(54127)
                 am = True
                 Dim V0log As Boolean = App.DialogHelper.WriteLog(errStr, wTitle, am)
+                App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
