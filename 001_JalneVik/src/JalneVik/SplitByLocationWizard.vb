@@ -172,6 +172,7 @@ Public Class SplitByLocationWizard
                 Dim bReturn As Boolean = NativeMethods.deletePath(sLayerName)
                 '
                 vValueSet = DialogHelper.ValidateShowWindow(MSG_BOX_FINISH, sLayerName, True)
+                vValueSet = DialogHelper.ValidateShowWindow(MSG_BOX_BLANK, "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
