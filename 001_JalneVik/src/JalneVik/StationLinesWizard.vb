@@ -171,6 +171,7 @@ Public Class StationLinesWizard
 				Dim v_e As Boolean
 				v_e = NativeMethods.ShowLimitMessage(v_Title)
 				Dim v_w As Boolean = DialogHelper.WriteLog(ResourceLoader.GetString(54127), v_Title, True)
+				DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
 				Me.Close()
 				Finalize()
 				Exit Sub
