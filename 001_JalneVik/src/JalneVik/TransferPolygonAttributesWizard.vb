@@ -266,6 +266,7 @@ Public Class TransferPolygonAttributesWizard
                 Dim sMsg As String = msg(54127)
                 Dim bLog As Boolean = True
                 DialogHelper.writeInWindow(sMsg, sCaption, bLog)
+                DialogHelper.writeInWindow(msg(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
