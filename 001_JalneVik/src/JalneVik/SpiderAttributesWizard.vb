@@ -133,6 +133,7 @@ Public Class SpiderAttributesWizard
                 Dim limitShown As Boolean = NativeMethods.ShowLimitMessage(theWizTitle)
                 Const statusMessage As String = "THERE ARE FEATURES WITH NULL SHAPES"
                 DialogHelper.StdStatus(statusMessage, theWizTitle, True)
+                DialogHelper.StdStatus("RUNNING", "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
