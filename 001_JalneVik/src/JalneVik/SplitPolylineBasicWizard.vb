@@ -219,6 +219,7 @@ Public Class SplitPolylineBasicWizard
             If Not App.KeyTable.gc(App.KeyTable.fc(100, inputClass.FeatureCount(Nothing))) = True Then
                 stepReleased = App.NativeMethods.ht(formTitle)
                 App.DialogHelper.xo(App.ResourceLoader.ane(54127), formTitle, True)
+                App.DialogHelper.xo(rm.GetString("progressbar_M_warning_label"), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
