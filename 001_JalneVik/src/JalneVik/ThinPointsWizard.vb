@@ -172,6 +172,7 @@ Public Class ThinPointsWizard
                 Dim deletedIn As Boolean = App.NativeMethods.DeleteGPFeatureClass(resTxt)
                 resNam = My.Resources.WarnEmptyInput
                 Dim blTemp As Boolean = App.DialogHelper.AddLogMessage(resNam, resTxt, True)
+                App.DialogHelper.AddLogMessage(My.Resources.SummaryOut, "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
