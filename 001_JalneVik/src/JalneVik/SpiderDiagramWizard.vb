@@ -162,6 +162,7 @@ Public Class SpiderDiagramWizard
             If Not KeyTable.IsWithinLimit(KeyTable.FeatureLimit(100, in_featureClass1.FeatureCount(Nothing))) Or Not KeyTable.IsWithinLimit(KeyTable.FeatureLimit(100, in_featureClass.FeatureCount(Nothing))) Then
                 Dim limitShown As Boolean = NativeMethods.ShowLimitMessage(msgTitle)
                 DialogHelper.WriteFeedback(ResourceLoader.GetString(54127), msgTitle, True)
+                DialogHelper.WriteFeedback(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
