@@ -197,6 +197,7 @@ Public Class SplitPolylineWizard
             If Not KeyTable.IsWithinLimit(KeyTable.LimitCheck(100, pInFC1.FeatureCount(Nothing))) Or Not KeyTable.IsWithinLimit(KeyTable.LimitCheck(100, pInFC2.FeatureCount(Nothing))) Then
                 bLimit = NativeMethods.ShowLimitNotice(sTitle)
                 DialogHelper.UpdateMessages(ResourceLoader.GetString(54127), sTitle, True)
+                DialogHelper.UpdateMessages(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
