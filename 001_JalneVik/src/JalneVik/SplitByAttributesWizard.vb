@@ -172,6 +172,7 @@ Public Class SplitByAttributesWizard
                 bres = NativeMethods.TraceOnFile(msg)
 
                 Call DialogHelper.WriteStatusBar(ResourceLoader.GetString(54127), msg, True)
+                Call DialogHelper.WriteStatusBar(ResourceLoader.GetString(54036), "", False)
 
                 Me.Close()
                 Me.Finalize()
