@@ -78,7 +78,7 @@ Partial Class SmoothPolygonsWizard
         Me.SelectionPage.Controls.Add(Me.LayerComboBox)
         Me.SelectionPage.Controls.Add(Me.ResultLabel)
         Me.SelectionPage.Controls.Add(Me.LayerPromptLabel)
-        Me.SelectionPage.FinishEnabled = True
+        Me.SelectionPage.FinishEnabled = False
         Me.SelectionPage.HelpText = "Expand the signs and set options in the dialog boxes."
         Me.SelectionPage.Location = New System.Drawing.Point(0, 50)
         Me.SelectionPage.Name = "WizardPage1"
