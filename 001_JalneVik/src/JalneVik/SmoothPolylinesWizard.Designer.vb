@@ -82,7 +82,7 @@ Partial Class SmoothPolylinesWizard
         Me.LayerPage.Controls.Add(Me.cmbLay)
         Me.LayerPage.Controls.Add(Me.labS1)
         Me.LayerPage.Controls.Add(Me.labS0)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = App.ResourceLoader.ane(295981)
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = App.ResourceLoader.ane(202320)
