@@ -56,7 +56,7 @@ Partial Class RenodeWizard
         Me.ResultPage.Controls.Add(Me.cmbLay)
         Me.ResultPage.Controls.Add(Me.labS1)
         Me.ResultPage.Controls.Add(Me.labS0)
-        Me.ResultPage.FinishEnabled = True
+        Me.ResultPage.FinishEnabled = False
         Me.ResultPage.HelpText = "<P>This command coverts a regular line shape into a geometric network edge-featu" & _
             "re layer. T" & _
             "he geometric network data set must be in the same feature dataset as the line sh" & _
