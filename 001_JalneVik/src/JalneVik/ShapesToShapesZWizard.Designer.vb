@@ -62,7 +62,7 @@ Partial Class ShapesToShapesZWizard
         Me.DetailsPage.Controls.Add(Me.cmbLay)
         Me.DetailsPage.Controls.Add(Me.labS1)
         Me.DetailsPage.Controls.Add(Me.labS0)
-        Me.DetailsPage.FinishEnabled = True
+        Me.DetailsPage.FinishEnabled = False
         Me.DetailsPage.HelpText = App.ResourceLoader.GetText(211843)
         Me.DetailsPage.Location = New System.Drawing.Point(0, 50)
         Me.DetailsPage.Name = App.ResourceLoader.GetText(202320)
