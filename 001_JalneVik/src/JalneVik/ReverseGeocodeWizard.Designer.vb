@@ -87,7 +87,7 @@ Partial Class ReverseGeocodeWizard
         Me.LayerPage.Controls.Add(Me.cmbLay)
         Me.LayerPage.Controls.Add(Me.labS2)
         Me.LayerPage.Controls.Add(Me.labS0)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "Read before using this tool"
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "LayerPage"
