@@ -62,7 +62,7 @@ Partial Class RemoveExactDuplicatesWizard
         Me.ResultPage.Controls.Add(Me.cmbLay)
         Me.ResultPage.Controls.Add(Me.labS2)
         Me.ResultPage.Controls.Add(Me.labS0)
-        Me.ResultPage.FinishEnabled = True
+        Me.ResultPage.FinishEnabled = False
         Me.ResultPage.HelpText = ResourceLoader.GetString(29853)
         Me.ResultPage.Location = New System.Drawing.Point(0, 50)
         Me.ResultPage.Name = ResourceLoader.GetString(202320)
