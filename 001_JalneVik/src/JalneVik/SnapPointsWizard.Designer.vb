@@ -73,7 +73,7 @@ Partial Class SnapPointsWizard
         Me.FirstPage.Controls.Add(Me.LayerList)
         Me.FirstPage.Controls.Add(Me.Step2Label)
         Me.FirstPage.Controls.Add(Me.Step0Label)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "For more detail : see the help file."
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
         Me.FirstPage.Name = "WizardPage1"
