@@ -77,7 +77,7 @@ Partial Class SnapPolygonsWizard
         Me.FirstPage.Controls.Add(Me.cmbLay)
         Me.FirstPage.Controls.Add(Me.StepTwoLabel)
         Me.FirstPage.Controls.Add(Me.StepZeroLabel)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "Select a feature." & Global.Microsoft.VisualBasic.ChrW(13) & Global.Microsoft.VisualBasic.ChrW(10)
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
         Me.FirstPage.Name = "WizardPage1"
