@@ -134,6 +134,7 @@ Public Class RenodeWizard
                 msaccessYY = Message(334)
                 addmAccess = True
                 Dim confuz As Boolean = DialogHelper.updateProgWind(msaccessYY, savTit, addmAccess)
+                DialogHelper.updateProgWind(Message(324), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
