@@ -180,6 +180,7 @@ Public Class SmoothPolygonsWizard
                 Dim sttt As System.Boolean
                 sttt = App.NativeMethods.ShowLimitMessage(sWizardName)
                 App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54127), sWizardName, True)
+                App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
 
                 Me.Close()
                 Me.Finalize()
