@@ -197,6 +197,7 @@ Public Class SnapPointsWizard
                 pcMsgInfo = App.NativeMethods.ht(DataTitle)
                 sExecute = App.ResourceLoader.ane(54127)
                 App.DialogHelper.xo(sExecute, DataTitle, True)
+                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
