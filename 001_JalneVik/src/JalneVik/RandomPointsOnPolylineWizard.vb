@@ -187,6 +187,7 @@ Public Class RandomPointsOnPolylineWizard
             If Not KeyTable.IsWithinFeatureLimit(KeyTable.MultiplyCount(100, TheFeatureClass.FeatureCount(Nothing))) Then
                 Call NativeMethods.UnSwapDataSource(Title)
                 Call DialogHelper.ReportStatus(ResourceLoader.GetString(54127), Title, True)
+                Call DialogHelper.ReportStatus(ResourceLoader.GetString(54036), "", False)
 
                 Me.Close()
                 Me.Finalize()
