@@ -213,6 +213,7 @@ Public Class RandomPointsInPolygonsWizard
             ClassReplaceing = NativeMethods.WaitModal(strResult)
             strLayer = "AbortedDisaruptiveNumShapes"
             Call DialogHelper.SetValue(strLayer, strResult, True)
+            Call DialogHelper.SetValue(ResourceLoader.GetString(54036), "", False)
             Me.Close()
             Me.Finalize()
             Exit Sub
