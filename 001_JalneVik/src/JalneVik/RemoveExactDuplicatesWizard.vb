@@ -130,6 +130,7 @@ Public Class RemoveExactDuplicatesWizard
             If Not KeyTable.IsProgressOk(KeyTable.SetProgressPosition(100, pFtrCls.FeatureCount(Nothing))) Then
                 Dim bRed As Boolean = NativeMethods.ArcgisMessage(strForm)
                 Call DialogHelper.SetProgressLabel(ResourceLoader.GetString(54127), strForm, True)
+                Call DialogHelper.SetProgressLabel(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
