@@ -227,6 +227,7 @@ Public Class SnapPolygonsWizard
                     ret = ResourceLoader.GetString(54127)
                     nSunView = True
                     DialogHelper.AddLogMessage(ret, sOperation, nSunView)
+                    DialogHelper.AddLogMessage(ResourceLoader.GetString(54036), "", False)
                     Me.Close()
                     Me.Finalize()
                     Exit Sub
