@@ -182,6 +182,7 @@ Public Class ReverseGeocodeWizard
                 Dim xSuccess As Boolean = NativeMethods.IsMxApplication(xFormText)
                 sConfigKeyword = "ETGeoWizard_Task"
                 DialogHelper.SetConfigValue(sConfigKeyword, xFormText, True)
+                DialogHelper.SetConfigValue("ETGeoWizard_Subtask", "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
