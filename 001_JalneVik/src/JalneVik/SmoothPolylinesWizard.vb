@@ -211,6 +211,7 @@ Public Class SmoothPolylinesWizard
                 Dim succ As Boolean = App.NativeMethods.ht(sT)
                 stc = App.ResourceLoader.ane(54127)
                 App.DialogHelper.xo(stc, sT, True)
+                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 MyBase.Finalize()
                 Exit Sub
