@@ -188,6 +188,7 @@ Public Class SnapPolylineWizard
                 NativeMethods.ShowLimitMessage(strTitle)
                 txt = ReadResString(6024)
                 DialogHelper.WriteLogFile(txt, strTitle, True)
+                DialogHelper.WriteLogFile(ReadResString(558), "", False)
                 Close()
                 Me.Finalize()
                 Exit Sub
