@@ -99,7 +99,7 @@ Partial Class CalibrateRoutesWizard
         Me.SourcePage.Controls.Add(Me.LayerCombo)
         Me.SourcePage.Controls.Add(Me.LayerLabel)
         Me.SourcePage.Controls.Add(Me.SourceLabel)
-        Me.SourcePage.FinishEnabled = True
+        Me.SourcePage.FinishEnabled = False
         Me.SourcePage.HelpText = ResourceLoader.ane(22599)
         Me.SourcePage.Location = New System.Drawing.Point(0, 50)
         Me.SourcePage.Name = ResourceLoader.ane(202320)
