@@ -67,7 +67,7 @@ Namespace JalneVik
             Me.FirstPage.Controls.Add(Me.LayerComboBox)
             Me.FirstPage.Controls.Add(Me.Status1Label)
             Me.FirstPage.Controls.Add(Me.Status0Label)
-            Me.FirstPage.FinishEnabled = True
+            Me.FirstPage.FinishEnabled = False
             Me.FirstPage.HelpText = App.ResourceLoader.GetString(51062)
             Me.FirstPage.Location = New System.Drawing.Point(0, 50)
             Me.FirstPage.Name = App.ResourceLoader.GetString(202320)
