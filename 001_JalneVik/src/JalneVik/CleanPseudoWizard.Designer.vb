@@ -129,7 +129,7 @@ Partial Class CleanPseudoWizard
         Me.LayerPage.Controls.Add(Me.cmbLay)
         Me.LayerPage.Controls.Add(Me.labS1)
         Me.LayerPage.Controls.Add(Me.labS0)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "Select layer with mixed pseudo objects"
         Me.LayerPage.Location = New System.Drawing.Point(0, 40)
         Me.LayerPage.Name = "LayerPage"
