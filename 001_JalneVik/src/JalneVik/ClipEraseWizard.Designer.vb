@@ -66,7 +66,7 @@ Partial Class ClipEraseWizard
         Me.LayerPage.Controls.Add(Me.LayerComboBox)
         Me.LayerPage.Controls.Add(Me.ResultPromptLabel)
         Me.LayerPage.Controls.Add(Me.LayerPromptLabel)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "Select Polygon Layer for Erase/Clip."
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "LayerPage"
