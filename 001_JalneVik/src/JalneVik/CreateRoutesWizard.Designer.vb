@@ -91,7 +91,7 @@ Partial Class CreateRoutesWizard
     Me.LayerPage.Controls.Add(Me.cmbLay)
     Me.LayerPage.Controls.Add(Me.labS1)
     Me.LayerPage.Controls.Add(Me.labS0)
-    Me.LayerPage.FinishEnabled = True
+    Me.LayerPage.FinishEnabled = False
     Me.LayerPage.HelpText = App.ResourceLoader.ane(22599)
     Me.LayerPage.Location = New System.Drawing.Point(0, 50)
     Me.LayerPage.Name = App.ResourceLoader.ane(202320)
