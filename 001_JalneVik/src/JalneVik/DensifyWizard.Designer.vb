@@ -68,7 +68,7 @@ Partial Class DensifyWizard
         Me.LayerPage.Controls.Add(Me.cmbLay)
         Me.LayerPage.Controls.Add(Me.ResultLabel)
         Me.LayerPage.Controls.Add(Me.LayerLabel)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "Densify selected feature class"
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "WizardPage1"
