@@ -68,7 +68,7 @@ Partial Class DispersePointsWizard
         Me.IntroPage.Controls.Add(Me.LayerComboBox)
         Me.IntroPage.Controls.Add(Me.SelectLayerLabel)
         Me.IntroPage.Controls.Add(Me.ClassLabel)
-        Me.IntroPage.FinishEnabled = True
+        Me.IntroPage.FinishEnabled = False
         Me.IntroPage.HelpText = resources.GetString("WizardPage1.HelpText")
         Me.IntroPage.Location = New System.Drawing.Point(0, 50)
         Me.IntroPage.Name = "IntroPage"
