@@ -69,7 +69,7 @@ Partial Class DissolveEventsWizard
         Me.ResultPage.Controls.Add(Me.LayerComboBox)
         Me.ResultPage.Controls.Add(Me.Status1Label)
         Me.ResultPage.Controls.Add(Me.Status0Label)
-        Me.ResultPage.FinishEnabled = True
+        Me.ResultPage.FinishEnabled = False
         Me.ResultPage.HelpText = ResourceLoader.GetString(22599)
         Me.ResultPage.Location = New System.Drawing.Point(0, 50)
         Me.ResultPage.Name = ResourceLoader.GetString(202320)
