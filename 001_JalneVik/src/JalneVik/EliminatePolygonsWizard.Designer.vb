@@ -85,7 +85,7 @@ Partial Class EliminatePolygonsWizard
         Me.FirstPage.Controls.Add(Me.cmbLay)
         Me.FirstPage.Controls.Add(Me.labS1)
         Me.FirstPage.Controls.Add(Me.labS0)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "The GeoWizard is trying to eliminate ( erase ) small polygons. The layer must be " & _
             "editable ( in edit mode )."
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
