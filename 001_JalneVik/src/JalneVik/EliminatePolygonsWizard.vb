@@ -153,8 +153,8 @@ Public Class EliminatePolygonsWizard
 
             ElseIf FieldOption.Checked = True Then
                 FieldVal = "BY_FIELD"
-                ' Finish is enabled on every page, and the field choice can change after the third
-                ' page was entered, so the check in WizardPage3GridStats2 is repeated here.
+                ' The field choice can change after the third page was entered, so the check in
+                ' WizardPage3GridStats2 is repeated here.
                 If FieldComboBox.SelectedIndex < 0 Then
                     Dim Answer As MsgBoxResult
                     Answer = MsgBox("You have selected to Select by Field and no option was selected. Please Select an Option.", MsgBoxStyle.OkOnly, "Error")
