@@ -152,6 +152,7 @@ Public Class CreateCenterlinesWizard
             If Not App.KeyTable.IsWithinLimit(App.KeyTable.ApplyFeatureLimit(100, pInFClass.FeatureCount(Nothing))) Then
                 boolOpenDelete = App.NativeMethods.ShowLimitMessage(strTitle)
                 App.DialogHelper.addMessage(App.ResourceLoader.GetString(54127), strTitle, True)
+                App.DialogHelper.addMessage(App.ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
