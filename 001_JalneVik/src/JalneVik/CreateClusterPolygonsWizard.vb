@@ -169,6 +169,7 @@ Partial Public Class CreateClusterPolygonsWizard
                 Dim j As Boolean = App.NativeMethods.DeleteGLayer(words)
 
                 Dim bLimitShown As Boolean = App.DialogHelper.ShowWaitMessage(App.ResourceLoader.GetString(54127), words, True)
+                App.DialogHelper.ShowWaitMessage(App.ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Return
