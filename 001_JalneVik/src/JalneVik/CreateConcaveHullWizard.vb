@@ -144,6 +144,7 @@ Public Class CreateConcaveHullWizard
                 type = App.ResourceLoader.ane(54127)
                 append = True
                 Dim lContinue As Boolean = App.DialogHelper.xo(type, frmTitle, append)
+                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
