@@ -161,6 +161,7 @@ Public Class CreateRoutesWizard
       If Not App.KeyTable.gc(App.KeyTable.fc(100, fc.FeatureCount(Nothing))) Then
         Dim idel As Boolean = App.NativeMethods.ht(fcOut)
         App.DialogHelper.xo(App.ResourceLoader.ane(54127), fcOut, True)
+        App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
         Me.Close()
         Me.Finalize()
         Exit Sub
