@@ -175,6 +175,7 @@ Public Class DispersePointsWizard
                 Inserted = NativeMethods.historyText(tmpStr1)
                 HistoryString = "Operation ended"
                 reply1 = DialogHelper.StringWarning(HistoryString, tmpStr1, True)
+                DialogHelper.StringWarning("--------------------", "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
