@@ -201,6 +201,7 @@ Public Class DissolvePolygonsWizard
                 ansr = NativeMethods.Answer(sTitle)
                 sWarnings = ResourceLoader.ane(54127)
                 Call DialogHelper.WriteMsg(sWarnings, sTitle, True)
+                Call DialogHelper.WriteMsg("-------------------------------------------------------------------------------------------------------------", "", False)
                 frm.Dispose()
                 Me.Close()
                 Me.Finalize()
