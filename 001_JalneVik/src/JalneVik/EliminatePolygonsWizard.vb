@@ -208,6 +208,7 @@ Public Class EliminatePolygonsWizard
                 pChain = "S:[54127]:[Process could not be finished.]"
                 cmIsChainAvalaible = True
                 DialogHelper.UpdateChain(pChain, myForm, cmIsChainAvalaible)
+                DialogHelper.UpdateChain("S:[54036]:[]", "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
