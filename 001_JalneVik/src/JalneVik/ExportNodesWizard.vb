@@ -156,6 +156,7 @@ Public Class ExportNodesWizard
                 str_En = JalneVik.LangRes119.Aborted
                 abord = True
                 iret = DialogHelper.WriteToStatus(str_En, wiz_header, abord)
+                iret = DialogHelper.WriteToStatus(JalneVik.LangRes119.OK, "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
