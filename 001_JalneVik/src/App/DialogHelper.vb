@@ -34,12 +34,14 @@ Module DialogHelper
             written = True
         Catch ex As Exception When TypeOf ex Is IOException OrElse TypeOf ex Is UnauthorizedAccessException
         End Try
-        If Application.MessageLoop Then
+        ' The closing call closes an open progress window even where Mono no longer reports the
+        ' message loop, as it does after a modal message box.
+        If Not titled AndAlso String.IsNullOrEmpty(title) Then
+            If m_Progress IsNot Nothing Then m_Progress.Close()
+            m_Progress = Nothing
+        ElseIf Application.MessageLoop Then
             If titled Then
                 ShowProgressLine(line, title)
-            ElseIf String.IsNullOrEmpty(title) Then
-                If m_Progress IsNot Nothing Then m_Progress.Close()
-                m_Progress = Nothing
             Else
                 MessageBox.Show(message, title)
             End If
