@@ -75,7 +75,7 @@ Partial Class LocatePointsWizard
         Me.WizardPageOne.Controls.Add(Me.cmbLay)
         Me.WizardPageOne.Controls.Add(Me.labS1)
         Me.WizardPageOne.Controls.Add(Me.labS0)
-        Me.WizardPageOne.FinishEnabled = True
+        Me.WizardPageOne.FinishEnabled = False
         Me.WizardPageOne.HelpText = "Exit Cancel"
         Me.WizardPageOne.Location = New System.Drawing.Point(0, 50)
         Me.WizardPageOne.Name = "WizardPageOne"
