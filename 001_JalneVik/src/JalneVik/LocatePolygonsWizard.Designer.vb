@@ -71,7 +71,7 @@ Partial Class LocatePolygonsWizard
         Me.SelectLayerPage.Controls.Add(Me.FirstLayerComboBox)
         Me.SelectLayerPage.Controls.Add(Me.StepOneLabel)
         Me.SelectLayerPage.Controls.Add(Me.StepZeroLabel)
-        Me.SelectLayerPage.FinishEnabled = True
+        Me.SelectLayerPage.FinishEnabled = False
         Me.SelectLayerPage.HelpText = App.ResourceLoader.GetString(22599)
         Me.SelectLayerPage.Location = New System.Drawing.Point(0, 50)
         Me.SelectLayerPage.Name = App.ResourceLoader.GetString(202320)
