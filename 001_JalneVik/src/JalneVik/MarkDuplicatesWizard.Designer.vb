@@ -59,7 +59,7 @@ Partial Class MarkDuplicatesWizard
         Me.OptionsPage.Controls.Add(Me.LayerCombo)
         Me.OptionsPage.Controls.Add(Me.FieldHintLabel)
         Me.OptionsPage.Controls.Add(Me.LayerHintLabel)
-        Me.OptionsPage.FinishEnabled = True
+        Me.OptionsPage.FinishEnabled = False
         Me.OptionsPage.HelpText = ResourceLoader.ane(223458)
         Me.OptionsPage.Location = New System.Drawing.Point(0, 50)
         Me.OptionsPage.Name = ResourceLoader.ane(202320)
