@@ -58,7 +58,7 @@ Partial Class MultipointToPointWizard
         Me.MainPage.Controls.Add(Me.cmbLay)
         Me.MainPage.Controls.Add(Me.StatusLabelOne)
         Me.MainPage.Controls.Add(Me.StatusLabelZero)
-        Me.MainPage.FinishEnabled = True
+        Me.MainPage.FinishEnabled = False
         Me.MainPage.HelpText = ""
         Me.MainPage.Location = New System.Drawing.Point(0, 50)
         Me.MainPage.Name = "WizardPage1"
