@@ -65,7 +65,7 @@ Partial Class NearFeatureWizard
         Me.SourcePage.Controls.Add(Me.SourceLayerCombo)
         Me.SourcePage.Controls.Add(Me.SourceLayerLabel)
         Me.SourcePage.Controls.Add(Me.SourceHeadingLabel)
-        Me.SourcePage.FinishEnabled = True
+        Me.SourcePage.FinishEnabled = False
         Me.SourcePage.HelpText = "Select the Feature Class to update and the Feature Class from which the reference" & _
             " features came."
         Me.SourcePage.Location = New System.Drawing.Point(0, 50)
