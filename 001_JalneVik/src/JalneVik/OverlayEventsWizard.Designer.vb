@@ -67,7 +67,7 @@ Partial Class OverlayEventsWizard
         Me.SelectionPage.Controls.Add(Me.SourceCombo)
         Me.SelectionPage.Controls.Add(Me.SecondLabel)
         Me.SelectionPage.Controls.Add(Me.FirstLabel)
-        Me.SelectionPage.FinishEnabled = True
+        Me.SelectionPage.FinishEnabled = False
         Me.SelectionPage.HelpText = "?"
         Me.SelectionPage.Location = New System.Drawing.Point(0, 50)
         Me.SelectionPage.Name = "WizardPage1"
@@ -154,7 +154,7 @@ Partial Class OverlayEventsWizard
         Me.OptionsPage.Controls.Add(Me.TargetCombo)
         Me.OptionsPage.Controls.Add(Me.ThirdLabel)
         Me.OptionsPage.Controls.Add(Me.OptionsGroup)
-        Me.OptionsPage.FinishEnabled = True
+        Me.OptionsPage.FinishEnabled = False
         Me.OptionsPage.HelpText = "?"
         Me.OptionsPage.Location = New System.Drawing.Point(0, 50)
         Me.OptionsPage.Name = "WizardPage2"
