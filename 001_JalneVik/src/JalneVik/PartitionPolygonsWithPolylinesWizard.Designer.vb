@@ -60,7 +60,7 @@ Partial Class PartitionPolygonsWithPolylinesWizard
         Me.MainPage.Controls.Add(Me.SourceLayerBox)
         Me.MainPage.Controls.Add(Me.ResultLabel)
         Me.MainPage.Controls.Add(Me.SourceLabel)
-        Me.MainPage.FinishEnabled = True
+        Me.MainPage.FinishEnabled = False
         Me.MainPage.HelpText = "WizardPage1"
         Me.MainPage.Location = New System.Drawing.Point(0, 50)
         Me.MainPage.Name = "WizardPage1"
