@@ -65,7 +65,7 @@ Partial Class PointAngleAndPositionWizard
         Me.PageOne.Controls.Add(Me.LayerComboBox)
         Me.PageOne.Controls.Add(Me.Source1Label)
         Me.PageOne.Controls.Add(Me.Source0Label)
-        Me.PageOne.FinishEnabled = True
+        Me.PageOne.FinishEnabled = False
         Me.PageOne.HelpText = "This wizard positions points at angles and distances relative to input points"
         Me.PageOne.Location = New System.Drawing.Point(0, 50)
         Me.PageOne.Name = "WizardPage1"
