@@ -139,7 +139,7 @@ Namespace JalneVik
         Me.IntroPage.Controls.Add(Me.cmbLay)
         Me.IntroPage.Controls.Add(Me.labS1)
         Me.IntroPage.Controls.Add(Me.labS0)
-        Me.IntroPage.FinishEnabled = True
+        Me.IntroPage.FinishEnabled = False
         Me.IntroPage.HelpText = ResourceLoader.GetString(301007)
         Me.IntroPage.Location = New System.Drawing.Point(0, 50)
         Me.IntroPage.Name = ResourceLoader.GetString(202320)
