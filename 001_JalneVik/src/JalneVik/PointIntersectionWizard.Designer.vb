@@ -66,7 +66,7 @@ Partial Class PointIntersectionWizard
         Me.WizardPage.Controls.Add(Me.cmbLay)
         Me.WizardPage.Controls.Add(Me.labS2)
         Me.WizardPage.Controls.Add(Me.labS0)
-        Me.WizardPage.FinishEnabled = True
+        Me.WizardPage.FinishEnabled = False
         Me.WizardPage.HelpText = "To start the Point Intersection process add First Layer, Second Layer, Search Dis" & _
             "tance, Specify the Result shape path with this Wizard."
         Me.WizardPage.Location = New System.Drawing.Point(0, 50)
