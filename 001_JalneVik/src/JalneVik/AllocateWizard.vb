@@ -166,6 +166,7 @@ Public Class AllocateWizard
     If Not KeyTable.TestRowLimits(KeyTable.ScaleCount(100, pFeatCls.FeatureCount(Nothing))) Or Not KeyTable.TestRowLimits(KeyTable.ScaleCount(100, pFeatCls1.FeatureCount(Nothing))) Then
       Call NativeMethods.ReportRowLimit(msg)
       Call DialogHelper.ShowTip(ResourceLoader.GetString(54127), msg, True)
+      Call DialogHelper.ShowTip(ResourceLoader.GetString(54036), "", False)
       Me.Close()
       Me.Finalize()
       Exit Sub
