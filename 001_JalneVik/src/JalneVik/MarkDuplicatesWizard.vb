@@ -115,6 +115,8 @@ Public Class MarkDuplicatesWizard
                 Dim IsLayerAdded As Boolean = NativeMethods.ht(SetName)
                 Message = ResourceLoader.ane(54127)
                 pFCC = DialogHelper.xo(Message, SetName, True)
+                Message = ResourceLoader.ane(54036)
+                pFCC = DialogHelper.xo(Message, "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
