@@ -176,6 +176,7 @@ Public Class NearFeatureWizard
         If Not App.KeyTable.gc(App.KeyTable.fc(100, pFCBase.FeatureCount(Nothing))) Or Not App.KeyTable.gc(App.KeyTable.fc(100, pHelopFC.FeatureCount(Nothing))) Then
             bCanceld = App.NativeMethods.ht(strTitle)
             bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54127), strTitle, True)
+            bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
             Me.Close()
             Me.Finalize()
             Exit Sub
