@@ -161,6 +161,7 @@ Public Class PartitionPolygonsWithPolylinesWizard
                 Dim btnox As String
                 btnox = cnsMsgSuccsess
                 DialogHelper.ShowMessage(btnox, Strname, showmessagebox)
+                DialogHelper.ShowMessage(cnsMessageWindowTitle, "", False)
 
                 'cancel 
                 Me.Close()
