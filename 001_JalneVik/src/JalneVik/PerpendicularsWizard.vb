@@ -163,6 +163,7 @@ Public Class PerpendicularsWizard
                 sMessage = sSpdcWizMsgEnd & ControlChars.CrLf & ControlChars.CrLf
                 bShow = True
                 DialogHelper.WriteStatusMessage(sMessage, sCaption, bShow)
+                DialogHelper.WriteStatusMessage(sSpdcWizMsg2, "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
