@@ -155,6 +155,7 @@ Public Class PointAngleAndPositionWizard
                 Or KeyTable.gc(KeyTable.fc(100, pFeatureClass1.FeatureCount(Nothing))) = False Then
                 bStopEdit = NativeMethods.ht(batchTitle)
                 DialogHelper.xo(ResourceLoader.ane(54127), batchTitle, True)
+                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
