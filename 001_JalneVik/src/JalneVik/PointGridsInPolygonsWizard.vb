@@ -175,6 +175,7 @@ Public Class PointGridsInPolygonsWizard
             If Not KeyTable.IsWithinLimit(KeyTable.GetLimit(100, pFC.FeatureCount(Nothing))) = True Then
                 Dim Ein As Boolean = NativeMethods.ShowLimitMessage(Titel)
                 DialogHelper.SetStatus(ResourceLoader.GetString(54127), Titel, True)
+                DialogHelper.SetStatus(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
