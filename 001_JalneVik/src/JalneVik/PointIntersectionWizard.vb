@@ -166,6 +166,7 @@ Public Class PointIntersectionWizard
                 Dim errMsg As String = ResourceLoader.ane(54127)
                 systemErrMsg = True
                 DialogHelper.xo(errMsg, FirstInFuncText, systemErrMsg)
+                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
