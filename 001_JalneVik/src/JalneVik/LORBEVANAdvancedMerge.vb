@@ -402,10 +402,10 @@ Implements IGPFunction, IGPToolBackground
             Dim pMag As String
             ' An existing output is deleted only when overwriting is enabled. Otherwise execution
             ' stops with an error before any work is done.
+            Dim pOutVal As IGPValue = Nothing
             If m_gp.Exists(m_valueTable) Then
                 If pGEO.OverwriteOutput = True Then
-                    message.AddWarning(pNewDEFC & ResourceLoader.GetString(153542))
-                    m_gp.Delete(m_valueTable)
+                    pOutVal = m_valueTable
 
                 Else
                     message.AddError(2, pNewDEFC & ResourceLoader.GetString(153605))
@@ -447,11 +447,15 @@ Implements IGPFunction, IGPToolBackground
                 Exit Sub
             End If
 
-            ' The licence is checked out only after the existing output may already have been
-            ' deleted.
+            ' The licence is checked out before the existing output is deleted.
             If KeyTable.CheckOutLicense(KeyTable.GetProductCode()) = False Then
                 NativeMethods.ShowErrorMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pNewDEFC & ResourceLoader.GetString(153542))
+                m_gp.Delete(pOutVal)
             End If
 
             Dim pNewFC As IFeatureClass
