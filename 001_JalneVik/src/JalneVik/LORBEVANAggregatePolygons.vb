@@ -304,11 +304,11 @@ Public Class LORBEVANAggregatePolygons
 
             ' An existing output is deleted only when the overwrite setting is on. Otherwise an
             ' error is added.
+            Dim pOutVal As IGPValue = Nothing
             If (m_gpUtilities.Exists(pTempValue)) Then
                 Dim OverWriteOK As Boolean = gpSettings.OverwriteOutput
                 If OverWriteOK = True Then
-                    message.AddWarning(m_outputLayername & ResourceLoader.gnorlaTroname(153542))
-                    m_gpUtilities.Delete(pTempValue)
+                    pOutVal = pTempValue
                 Else
                     message.AddError(2, m_outputLayername & ResourceLoader.gnorlaTroname(153605))
                     Exit Sub
@@ -353,6 +353,11 @@ Public Class LORBEVANAggregatePolygons
             If KeyTable.checkInAct(KeyTable.getAvTrue()) = False Then
                 Dim msg As Boolean = NativeMethods.printMessageWithObjectLoads(ResourceLoader.gnorlaTroname(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(m_outputLayername & ResourceLoader.gnorlaTroname(153542))
+                m_gpUtilities.Delete(pOutVal)
             End If
 
             Dim errormsg As String = String.Empty
