@@ -604,10 +604,10 @@ Public Class LORBEVANAllocate
             Dim strOutFC_outJoinedDataset As String = m_pParamValue.GetAsText
             ' An existing output is deleted with a warning only when the environment allows
             ' overwriting. Otherwise an error is added to the messages.
+            Dim pOutVal As IGPValue = Nothing
             If m_pGPUtilities.Exists(m_pParamValue) Then
                 If EnvSetting.OverwriteOutput Then
-                    message.AddWarning(strOutFC_outJoinedDataset & ResourceLoader.GetString(153542))
-                    m_pGPUtilities.Delete(m_pParamValue)
+                    pOutVal = m_pParamValue
                 Else
                     message.AddError(2, strOutFC_outJoinedDataset & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -622,10 +622,10 @@ Public Class LORBEVANAllocate
             End If
             Dim strOutFC_matchTableDataset As String = m_pParamValue.GetAsText
             ' Same overwrite rule as the joined dataset output.
+            Dim pOutVal2 As IGPValue = Nothing
             If m_pGPUtilities.Exists(m_pParamValue) Then
                 If EnvSetting.OverwriteOutput Then
-                    message.AddWarning(strOutFC_matchTableDataset & ResourceLoader.GetString(153542))
-                    m_pGPUtilities.Delete(m_pParamValue)
+                    pOutVal2 = m_pParamValue
                 Else
                     message.AddError(2, strOutFC_matchTableDataset & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -673,6 +673,16 @@ Public Class LORBEVANAllocate
                 Dim _EvtMsg As Boolean = NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strOutFC_outJoinedDataset & ResourceLoader.GetString(153542))
+                m_pGPUtilities.Delete(pOutVal)
+            End If
+            If pOutVal2 IsNot Nothing Then
+                message.AddWarning(strOutFC_matchTableDataset & ResourceLoader.GetString(153542))
+                m_pGPUtilities.Delete(pOutVal2)
+            End If
+
             '===================================================================================
 
             Dim strLayerName As String = String.Empty
