@@ -282,11 +282,12 @@ Public Class LORBEVANAnalyzeTIN
             If TypeOf m_Value Is IGPVariable Then m_Value = m_GPUtilities.UnpackGPValue(m_Value)
             Dim SzOutputFC As String = m_Value.GetAsText
             Dim pGPEnvironmentSettings As IGeoProcessorSettings = envMgr
-            ' When overwrite is on, the existing output is deleted with a warning. Otherwise the
-            ' run stops with an error before any work.
+            ' When overwrite is on, the existing output is deleted with a warning once the checks
+            ' below have passed. Otherwise the run stops with an error before any work.
+            Dim pOutVal As IGPValue = Nothing
             If m_GPUtilities.Exists(m_Value) Then
                 If pGPEnvironmentSettings.OverwriteOutput Then
-                    message.AddWarning(SzOutputFC & ResourceLoader.GetString(153542)) : m_GPUtilities.Delete(m_Value)
+                    pOutVal = m_Value
                 Else
                     message.AddError(2, SzOutputFC & ResourceLoader.GetString(153605)) : Exit Sub
                 End If
@@ -322,14 +323,18 @@ Public Class LORBEVANAnalyzeTIN
             End If
 
             ' Both checks must pass before any analysis runs. A failure only shows a message box
-            ' and leaves, so no geoprocessing error is added. An existing output has already been
-            ' deleted at this point if overwrite was on.
+            ' and leaves, so no geoprocessing error is added. An existing output is deleted only
+            ' after both have passed.
             If 2 * LookupTables.Offsets(5) + LookupTables.Offsets(2) + LookupTables.Offsets(9) <> 10 Then
                 NativeMethods.ShowMessage(ResourceLoader.GetString(148)) : Exit Sub
             Else
                 If KeyTable.ValidateKey(KeyTable.GetKey()) = False Then
                     NativeMethods.ShowMessage(ResourceLoader.GetString(148)) : Exit Sub
                 End If
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(SzOutputFC & ResourceLoader.GetString(153542)) : m_GPUtilities.Delete(pOutVal)
             End If
 
             ' pBackgroundProcessString stays empty here, so the failure message adds nothing after
