@@ -349,11 +349,11 @@ Public Class LORBEVANBufferPolylines
 			If TypeOf md_GPValue Is IGPVariable Then md_GPValue = md_GPUtilities.UnpackGPValue(md_GPValue)
 			Dim pOutData As String = md_GPValue.GetAsText
 			Dim pGPSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
+			Dim pOutVal As IGPValue = Nothing
 			If md_GPUtilities.Exists(md_GPValue) Then
 				' An existing output is deleted only when the environment allows overwriting.
 				If (pGPSettings.OverwriteOutput) Then
-					message.AddWarning(pOutData & ResourceLoader.GetString(153542))
-					md_GPUtilities.Delete(md_GPValue)
+					pOutVal = md_GPValue
 				Else
 					message.AddError(2, pOutData & ResourceLoader.GetString(153605))
 					Exit Sub
@@ -433,6 +433,11 @@ Public Class LORBEVANBufferPolylines
 			End If
 			' The key is checked on every run, not only when the tool is loaded.
 			If Not KeyTable.IsValidKey(KeyTable.GetKey()) Then NativeMethods.ShowError(ResourceLoader.GetString(148)) : Exit Sub
+
+			If pOutVal IsNot Nothing Then
+				message.AddWarning(pOutData & ResourceLoader.GetString(153542))
+				md_GPUtilities.Delete(pOutVal)
+			End If
 
 			Dim code_sm As String = ResourceLoader.GetString(155425)
 			Dim str_this_name As String = IGPFunction_DisplayName
