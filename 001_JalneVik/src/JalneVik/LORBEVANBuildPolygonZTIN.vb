@@ -162,10 +162,10 @@ Public Class LORBEVANBuildPolygonZTIN
 
             ' With overwrite on, the existing output is deleted before building and a warning is
             ' logged. Otherwise an error is logged.
+            Dim pOutVal As IGPValue = Nothing
             If (pGPUtilities.Exists(piInputCoverage)) Then
                 If (pEnv.OverwriteOutput) Then
-                    message.AddWarning(sOutTin & My.Resources.ALOKToOverWrite1116)
-                    pGPUtilities.Delete(piInputCoverage)
+                    pOutVal = piInputCoverage
                 Else
                     message.AddError(2, sOutTin & My.Resources.ALExistAndNoOver1115)
                     Exit Sub
@@ -236,6 +236,11 @@ Public Class LORBEVANBuildPolygonZTIN
                     Dim bSuccess As Boolean = App.NativeMethods.ShowMessage("1")
                     Exit Sub
                 End If
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sOutTin & My.Resources.ALOKToOverWrite1116)
+                pGPUtilities.Delete(pOutVal)
             End If
 
             Dim sInputZ, sReturnString As String
