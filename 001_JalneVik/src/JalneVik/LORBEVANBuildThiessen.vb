@@ -324,11 +324,11 @@ Public Class LORBEVANBuildThiessen
             Dim GPEnvmt As IGeoProcessorSettings = envMgr
             ' An existing output is deleted only when the environment allows overwriting;
             ' otherwise an error is added.
+            Dim pOutVal As IGPValue = Nothing
             If m_Utilities.Exists(pParameter) Then
 
                 If GPEnvmt.OverwriteOutput = True Then
-                    message.AddWarning(in_codefeaclassName + "  文件已存在，将覆盖该文件")
-                    m_Utilities.Delete(pParameter)
+                    pOutVal = pParameter
                 Else
                     message.AddError(2, in_codefeaclassName + "  文件已存在，且环境设置为不能覆盖文件，请检查！")
                     Return
@@ -374,6 +374,11 @@ Public Class LORBEVANBuildThiessen
                     Dim tSet As Boolean = App.NativeMethods.ShowLicenseMessage(App.ResourceLoader.GetString(148))
                     Return
                 End If
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(in_codefeaclassName + "  文件已存在，将覆盖该文件")
+                m_Utilities.Delete(pOutVal)
             End If
 
             Dim StatusString As String = String.Empty
