@@ -388,10 +388,10 @@ Public Class LORBEVANCleanDangle
             pEnvMgr = envMgr
 
             ' With overwrite on, an existing output is deleted before anything new is built.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtil.Exists(gv) Then
                 If pEnvMgr.OverwriteOutput = True Then
-                    message.AddWarning(sOutput & ResourceLoader.GetString(153542))
-                    gpUtil.Delete(gv)
+                    pOutVal = gv
                 Else
                     message.AddError(2, sOutput & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -456,6 +456,12 @@ Public Class LORBEVANCleanDangle
                 Dim BadOK As Boolean = NativeMethods.LicenseError(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sOutput & ResourceLoader.GetString(153542))
+                gpUtil.Delete(pOutVal)
+            End If
+
             Dim StartIdent As String = ResourceLoader.GetString(155425)
             Dim strIdentifier As String = Me.DisplayName
             Dim strMsg, strStatusDisp As String
