@@ -382,10 +382,10 @@ Namespace JalneVik
 
                 ' An existing output is deleted only when the environment allows overwriting;
                 ' otherwise an error is recorded.
+                Dim pOutVal As IGPValue = Nothing
                 If gp.Exists(gpParam) Then
                     If gpGeoSettings.OverwriteOutput Then
-                        message.AddWarning(InlineName & ResourceLoader.GetString(153542))
-                        gp.Delete(gpParam)
+                        pOutVal = gpParam
                     Else
                         message.AddError(2, InlineName & ResourceLoader.GetString(153605))
                         Exit Sub
@@ -421,6 +421,11 @@ Namespace JalneVik
                 If KeyTable.GetStatus(KeyTable.GetVersionCode()) = False Then
                     NativeMethods.ShowLicenseMessage(ResourceLoader.GetString(148))
                     Exit Sub
+                End If
+
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(InlineName & ResourceLoader.GetString(153542))
+                    gp.Delete(pOutVal)
                 End If
 
                 soutlineName = ResourceLoader.GetString(155425)
