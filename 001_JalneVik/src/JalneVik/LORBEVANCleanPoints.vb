@@ -311,12 +311,12 @@ Public Class LORBEVANCleanPoints
 
             'Check for output workspace overwrite option.
             Dim pGeoprocessor As IGeoProcessorSettings = envMgr
-            ' When OverwriteOutput is set, an existing output is deleted before the licence checks
+            ' When OverwriteOutput is set, an existing output is deleted after the licence checks
             ' and before the points are cleaned.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(pInValue) Then
                 If pGeoprocessor.OverwriteOutput Then
-                    message.AddWarning(pFullPointPath & " already exists. It will be overwritten by geoprocessor")
-                    m_gpUtilities.Delete(pInValue)
+                    pOutVal = pInValue
                 Else
                     message.AddError(2, pFullPointPath & " already exists. Geoprocessor has been set not to overwrite existing outputs")
                     Exit Sub
@@ -331,10 +331,10 @@ Public Class LORBEVANCleanPoints
 
 
             'Check for output overwrite option
+            Dim pOutVal2 As IGPValue = Nothing
             If m_gpUtilities.Exists(pInValue) Then
                 If pGeoprocessor.OverwriteOutput Then
-                    message.AddWarning(pPrec & " already exists. It will be overwritten by geoprocessor")
-                    m_gpUtilities.Delete(pInValue)
+                    pOutVal2 = pInValue
                 Else
                     message.AddError(2, pPrec & " already exists. Geoprocessor has been set not to overwrite existing outputs")
                     Exit Sub
@@ -358,6 +358,15 @@ Public Class LORBEVANCleanPoints
             If Not KeyTable.IsValidKey(KeyTable.GetKey()) Then
                 NativeMethods.ShowLicenseMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pFullPointPath & " already exists. It will be overwritten by geoprocessor")
+                m_gpUtilities.Delete(pOutVal)
+            End If
+            If pOutVal2 IsNot Nothing Then
+                message.AddWarning(pPrec & " already exists. It will be overwritten by geoprocessor")
+                m_gpUtilities.Delete(pOutVal2)
             End If
 
             Dim pOutputFC As IFeatureClass = Nothing
