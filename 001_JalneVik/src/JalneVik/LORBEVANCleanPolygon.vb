@@ -333,10 +333,10 @@ Public Class LORBEVANCleanPolygon
             Dim outFL As String = pValue.GetAsText
             pGeoProc = envMgr
             'check if the output or temp output fc exist
+            Dim pOutVal As IGPValue = Nothing
             If pGPUtilities.Exists(pValue) Then
                 If pGeoProc.OverwriteOutput Then
-                    message.AddWarning(outFL & ResourceLoader.GetString(153542))
-                    pGPUtilities.Delete(pValue)
+                    pOutVal = pValue
                 Else
                     message.AddError(2, outFL & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -359,10 +359,10 @@ Public Class LORBEVANCleanPolygon
                 pValue = pGPUtilities.UnpackGPValue(pValue)
             End If
             Dim sOutPointLayer As String = pValue.GetAsText
+            Dim pOutVal2 As IGPValue = Nothing
             If pGPUtilities.Exists(pValue) Then
                 If pGeoProc.OverwriteOutput Then
-                    message.AddWarning(sOutPointLayer & ResourceLoader.GetString(153542))
-                    pGPUtilities.Delete(pValue)
+                    pOutVal2 = pValue
                 Else
                     message.AddError(2, sOutPointLayer & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -385,6 +385,16 @@ Public Class LORBEVANCleanPolygon
                 Call NativeMethods.ReportMessage(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outFL & ResourceLoader.GetString(153542))
+                pGPUtilities.Delete(pOutVal)
+            End If
+            If pOutVal2 IsNot Nothing Then
+                message.AddWarning(sOutPointLayer & ResourceLoader.GetString(153542))
+                pGPUtilities.Delete(pOutVal2)
+            End If
+
             Dim FCName As IFeatureClass = Nothing
             Dim mondelcode, FieldName As String
             mondelcode = ResourceLoader.GetString(155425)
