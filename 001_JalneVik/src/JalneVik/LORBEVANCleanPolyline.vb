@@ -380,10 +380,10 @@ Public Class LORBEVANCleanPolyline
             Dim ppgeos As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = CType(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
             ' An existing output is deleted only when overwrite is enabled; otherwise an error is
             ' added to the messages.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtil.Exists(m_value) = True Then
                 If ppgeos.OverwriteOutput = True Then
-                    message.AddWarning(outputFCview & " already exists. It will be overwritten.")
-                    gpUtil.Delete(m_value)
+                    pOutVal = m_value
                 Else
                     message.AddError(2, outputFCview & " exists. Overwrite is not enabled.")
                     Exit Sub
@@ -409,10 +409,10 @@ Public Class LORBEVANCleanPolyline
             End If
             strOutSpikeName = m_value.GetAsText
             'check overwrite and environment
+            Dim pOutVal2 As IGPValue = Nothing
             If gpUtil.Exists(m_value) = True Then
                 If ppgeos.OverwriteOutput = True Then
-                    message.AddWarning(strOutSpikeName & " already exists. It will be overwritten.")
-                    gpUtil.Delete(m_value)
+                    pOutVal2 = m_value
                 Else
                     message.AddError(2, strOutSpikeName & " exists. Overwrite is not enabled.")
                     Exit Sub
@@ -438,6 +438,16 @@ Public Class LORBEVANCleanPolyline
                     Exit Sub
                 End If
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFCview & " already exists. It will be overwritten.")
+                gpUtil.Delete(pOutVal)
+            End If
+            If pOutVal2 IsNot Nothing Then
+                message.AddWarning(strOutSpikeName & " already exists. It will be overwritten.")
+                gpUtil.Delete(pOutVal2)
+            End If
+
             'clean spike
             Dim DataObjec As IFeatureClass = Nothing
             Dim StrPreOpError As String = ResourceLoader.GetString(155425)
