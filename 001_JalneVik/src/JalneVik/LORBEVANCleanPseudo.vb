@@ -581,10 +581,10 @@ Public Class LORBEVANCleanPseudo
 
             Dim SelearySet As IGeoProcessorSettings = envMgr
             ' An existing output is deleted only when the geoprocessing overwrite setting is on.
+            Dim pOutVal As IGPValue = Nothing
             If dmm.Exists(dmk) Then
                 If SelearySet.OverwriteOutput = True Then
-                    message.AddWarning(outParam & ResourceLoader.GetString(153542))
-                    dmm.Delete(dmk)
+                    pOutVal = dmk
                 Else
                     message.AddError(2, (outParam & ResourceLoader.GetString(153605)))
                     Exit Sub
@@ -704,6 +704,11 @@ Public Class LORBEVANCleanPseudo
             If Not KeyTable.IsValid(KeyTable.GetKey()) Then
                 NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outParam & ResourceLoader.GetString(153542))
+                dmm.Delete(pOutVal)
             End If
 
             Dim errText As String = ResourceLoader.GetString(155425)
