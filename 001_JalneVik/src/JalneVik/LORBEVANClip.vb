@@ -346,12 +346,11 @@ Public Class LORBEVANClip : Implements IGPFunction, IGPToolBackground
             Dim pGPSettings As IGeoProcessorSettings = envMgr
 
             ' An existing output is deleted with a warning only when overwrite is on. Otherwise an
-            ' error is added. The delete happens before the key checks below, so it takes place
-            ' even when execution stops there.
+            ' error is added. The delete happens only after the key checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(pValue) Then
                 If pGPSettings.OverwriteOutput = True Then
-                    message.AddWarning(pParameterOutput & ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(pValue)
+                    pOutVal = pValue
                 Else
                     message.AddError(2, pParameterOutput & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -374,6 +373,12 @@ Public Class LORBEVANClip : Implements IGPFunction, IGPToolBackground
                 Call NativeMethods.GPSendMessageError(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pParameterOutput & ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal)
+            End If
+
             '******************************************************************************
             'Defining the toolpath for catalogioning in XML
             Dim pToolPath As String
