@@ -337,10 +337,10 @@ Public Class LORBEVANClosestFeatureDistance
 
             ' With overwrite on, an existing output is deleted with a warning before the new class
             ' is created.
+            Dim pOutVal As IGPValue = Nothing
             If g_pUtilities.Exists(m_inputDataset) = True Then
                 If geoProcessorSet.OverwriteOutput = True Then
-                    message.AddWarning(pOutputName & App.ResourceLoader.ETStringArrayList(153542))
-                    g_pUtilities.Delete(m_inputDataset)
+                    pOutVal = m_inputDataset
                 Else
                     message.AddError(2, pOutputName & App.ResourceLoader.ETStringArrayList(153605))
                     Return
@@ -369,6 +369,11 @@ Public Class LORBEVANClosestFeatureDistance
             If App.KeyTable.CheckAnalysisLicence(App.KeyTable.GetLicenceCode()) = False Then
                 App.NativeMethods.ShowMessage(App.ResourceLoader.ETStringArrayList(148))
                 Return
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pOutputName & App.ResourceLoader.ETStringArrayList(153542))
+                g_pUtilities.Delete(pOutVal)
             End If
 
             Dim op As String = App.ResourceLoader.ETStringArrayList(155425)
