@@ -443,10 +443,10 @@ Public Class LORBEVANCogoInverse
             pGPSettings = envMgr
             ' An existing output is deleted only when the environment allows overwriting, and a
             ' warning records the replacement.
+            Dim pOutVal As IGPValue = Nothing
             If m_pUtils.Exists(gpValue) Then
                 If pGPSettings.OverwriteOutput = True Then
-                    message.AddWarning(outPath & ResourceLoader.GetString(153542))
-                    m_pUtils.Delete(gpValue)
+                    pOutVal = gpValue
                 Else
                     message.AddError(2, outPath & ResourceLoader.GetString(153605))
                     Return
@@ -507,6 +507,11 @@ Public Class LORBEVANCogoInverse
             If Not KeyTable.ExtensionEnabled(KeyTable.GetExtension()) Then
                 Dim bGo As Boolean = NativeMethods.StartMessage(ResourceLoader.GetString(148))
                 Return
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outPath & ResourceLoader.GetString(153542))
+                m_pUtils.Delete(pOutVal)
             End If
 
             Dim strCalledBy = ResourceLoader.GetString(155425)
