@@ -398,10 +398,10 @@ Public Class LORBEVANConnectPoints
             Dim geoprocessorSettings As IGeoProcessorSettings = envMgr
             ' When the output exists, overwrite deletes it with a warning. Otherwise the tool
             ' stops with an error before doing any work.
+            Dim pOutVal As IGPValue = Nothing
             If DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).Exists(pGPParams) Then
                 If geoprocessorSettings.OverwriteOutput = True Then
-                    message.AddWarning(OutputName & ResourceLoader.GetString(153542))
-                    DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).Delete(pGPParams)
+                    pOutVal = pGPParams
                 Else
                     message.AddError(2, OutputName & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -459,6 +459,11 @@ Public Class LORBEVANConnectPoints
                 'Message to say that function cannot be completed
                 Dim bSuccess As Boolean = NativeMethods.LicenseError(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(OutputName & ResourceLoader.GetString(153542))
+                DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).Delete(pOutVal)
             End If
 
             Dim pTitle, pMessage, pCaption As String
