@@ -243,12 +243,12 @@ Public Class LORBEVANConnectUnstructuredPoints
             ' connect step as text.
             Dim strOutFC As String = gpGlobCurrentParam.GetAsText
             Dim gpEnvMgr_G As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = envMgr
+            Dim pOutVal As ESRI.ArcGIS.Geodatabase.IGPValue = Nothing
             If gputilConnUnstructPts.Exists(gpGlobCurrentParam) Then
                 ' With overwrite enabled, the existing output is deleted and a warning is logged
                 ' before the new output is written.
                 If gpEnvMgr_G.OverwriteOutput Then
-                    message.AddWarning(strOutFC & ResourceLoader.getTranslation(153542))
-                    gputilConnUnstructPts.Delete(gpGlobCurrentParam)
+                    pOutVal = gpGlobCurrentParam
                 Else
                     message.AddError(2, strOutFC & ResourceLoader.getTranslation(153605))
                     Exit Sub
@@ -266,8 +266,8 @@ Public Class LORBEVANConnectUnstructuredPoints
             Dim gpbool As ESRI.ArcGIS.Geoprocessing.IGPBoolean = gpGlobCurrentParam
             Dim addDir As Boolean = gpbool.Value
             ' When this sum of lookup table entries is not 10, a message is shown and the tool
-            ' returns without adding a GP error. This check runs after the overwrite step, so an
-            ' existing output may already be deleted by then.
+            ' returns without adding a GP error. An existing output is deleted only after this
+            ' check and the next have passed.
             If 2 * LookupTables.Offsets(5) + LookupTables.Offsets(2) + LookupTables.Offsets(9) <> 10 Then
                 Dim lok As Boolean = NativeMethods.showInvalidateMessage(ResourceLoader.getTranslation(148))
                 Exit Sub
@@ -278,6 +278,12 @@ Public Class LORBEVANConnectUnstructuredPoints
                 Dim lok As Boolean = NativeMethods.showInvalidateMessage(ResourceLoader.getTranslation(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strOutFC & ResourceLoader.getTranslation(153542))
+                gputilConnUnstructPts.Delete(pOutVal)
+            End If
+
             Dim sNewShapeFC As String = String.Empty
             ' add the caption
             Dim captionAlert As String = Me.DisplayName
