@@ -348,10 +348,10 @@ Namespace JalneVik
                 Dim pGPEnvironment As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
 
                 'delete the output feature class (layer) if it exists and overwrite output is true
+                Dim pOutVal As IGPValue = Nothing
                 If m_GPUtilities.Exists(pInputGPVal) Then
                     If pGPEnvironment.OverwriteOutput = True Then
-                        message.AddWarning(sOutPath + ResourceLoader.GetString(153542))
-                        m_GPUtilities.Delete(pInputGPVal)
+                        pOutVal = pInputGPVal
                     Else
                         'the layer exists but overwrite is false
                         message.AddError(2, sOutPath + ResourceLoader.GetString(153605))
@@ -372,6 +372,11 @@ Namespace JalneVik
                 If KeyTable.UnlockExecuteFunction(KeyTable.emPassword()) = False Then
                     NativeMethods.NotifyLicenseFailure(ResourceLoader.GetString(148))
                     Exit Sub
+                End If
+
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(sOutPath + ResourceLoader.GetString(153542))
+                    m_GPUtilities.Delete(pOutVal)
                 End If
 
                 Dim sMsgTitile As String
