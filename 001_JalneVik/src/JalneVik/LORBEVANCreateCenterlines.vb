@@ -408,10 +408,10 @@ Public Class LORBEVANCreateCenterlines
 
             ' An existing output is deleted only when the overwrite setting is on; otherwise an
             ' error is added.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(pGPValue) Then
                 If pGPEnvir.OverwriteOutput = True Then
-                    message.AddWarning(sFLCName & c_sHasBeenOverwritten)
-                    m_gpUtilities.Delete(pGPValue)
+                    pOutVal = pGPValue
                 Else
                     message.AddError(2, sFLCName & c_sWasnotOverwritten)
                     Exit Sub
@@ -466,6 +466,11 @@ Public Class LORBEVANCreateCenterlines
             If KeyTable.CheckBasicLic(KeyTable.fcetInternalTrial()) = False Then     ''Basic License
                 NativeMethods.ETMessage(c_sETCreateCenterlines)              ''License Message Exit Sub
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sFLCName & c_sHasBeenOverwritten)
+                m_gpUtilities.Delete(pOutVal)
             End If
 
             Dim sMessage As String = String.Empty
