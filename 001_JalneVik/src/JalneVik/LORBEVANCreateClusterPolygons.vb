@@ -342,11 +342,11 @@ Public Class LORBEVANCreateClusterPolygons
 
             ' An existing output is deleted only when the geoprocessing overwrite setting is on,
             ' and a warning is logged first.
+            Dim pOutVal As IGPValue = Nothing
             If (gpUtils.Exists(gv)) Then
 
                 If (pGPSetting.OverwriteOutput = True) Then
-                    message.AddWarning(sOutFC & ResourceLoader.GetString(153542))
-                    gpUtils.Delete(gv)
+                    pOutVal = gv
                 Else
                     message.AddError(2, sOutFC & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -378,6 +378,11 @@ Public Class LORBEVANCreateClusterPolygons
             If Not KeyTable.IsExtensionLicensed(KeyTable.GetExtensionCode()) Then
                 Call NativeMethods.ShowLicenseMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sOutFC & ResourceLoader.GetString(153542))
+                gpUtils.Delete(pOutVal)
             End If
 
             ' strPref is passed in empty and is appended to the error text when no output is
