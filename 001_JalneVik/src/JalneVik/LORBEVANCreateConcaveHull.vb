@@ -286,14 +286,14 @@ Public Class LORBEVANCreateConcaveHull
             If TypeOf gpArgsOut Is IGPVariable Then gpArgsOut = gpUtilities.UnpackGPValue(gpArgsOut)
             Dim OutputFC_String As String = gpArgsOut.GetAsText
             Dim pEnv As IGeoProcessorSettings = envMgr
+            Dim pOutVal As IGPValue = Nothing
             If gpUtilities.Exists(gpArgsOut) Then
                 ' With overwrite on, the warning is logged first and then the existing output is
                 ' deleted before the new one is created.
                 If pEnv.OverwriteOutput = True Then
-                    message.AddWarning(OutputFC_String & ResourceLoader.GetString(153542))
 
 
-                    gpUtilities.Delete(gpArgsOut)
+                    pOutVal = gpArgsOut
                 Else
                     message.AddError(2, OutputFC_String & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -320,6 +320,12 @@ Public Class LORBEVANCreateConcaveHull
                 NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(OutputFC_String & ResourceLoader.GetString(153542))
+                gpUtilities.Delete(pOutVal)
+            End If
+
             Dim Out_Put_name As String = String.Empty
             Dim toolname As String = IGpFunction_DisplayName
             Dim emptyll As String = ResourceLoader.GetString(54010)
