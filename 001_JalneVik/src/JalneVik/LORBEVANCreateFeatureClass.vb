@@ -335,10 +335,10 @@ Public Class LORBEVANCreateFeatureClass
 
             ' With overwrite enabled the existing output is deleted before creation; otherwise an
             ' error is added.
+            Dim pOutVal As ESRI.ArcGIS.Geodatabase.IGPValue = Nothing
             If m_gpUtilities.Exists(Me.inputParameter) Then
                 If pGPSettings.OverwriteOutput = True Then
-                    message.AddWarning(outputFC & " already exists" & " deleting old version.")
-                    Me.m_gpUtilities.Delete(Me.inputParameter)
+                    pOutVal = Me.inputParameter
                 Else
                     message.AddError(2, outputFC & " already exists so either delete it or enable overwrite.")
                     Exit Sub
@@ -390,6 +390,11 @@ Public Class LORBEVANCreateFeatureClass
             If Not KeyTable.ValidateKey(KeyTable.GetKey()) Then
                 NativeMethods.ShowLicenseMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFC & " already exists" & " deleting old version.")
+                Me.m_gpUtilities.Delete(pOutVal)
             End If
 
             Dim outputTableName As String = ResourceLoader.GetString(155425)
