@@ -379,10 +379,10 @@ Public Class LORBEVANCreateTilesExtent
             pGPSettings = envMgr
             ' With overwrite on, the existing output is deleted before creation. With overwrite
             ' off, an error is added and execution stops.
+            Dim pOutVal As IGPValue = Nothing
             If pGPUtil.Exists(pInType) Then
                 If pGPSettings.OverwriteOutput Then
-                    message.AddWarning(pInNewFClassName & ResourceLoader.GetString(153542))
-                    pGPUtil.Delete(pInType)
+                    pOutVal = pInType
                 Else
                     message.AddError(2, pInNewFClassName & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -485,6 +485,11 @@ Public Class LORBEVANCreateTilesExtent
             If KeyTable.IsLicenseValid(KeyTable.GpGetLicense()) = False Then
                 NativeMethods.CreateLicFailErr(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pInNewFClassName & ResourceLoader.GetString(153542))
+                pGPUtil.Delete(pOutVal)
             End If
 
             Dim OutputCsr As IFeatureClass
