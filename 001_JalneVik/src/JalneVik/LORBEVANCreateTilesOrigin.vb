@@ -399,12 +399,12 @@ Public Class LORBEVANCreateTilesOrigin
             Dim strOutputLayer As String = inputGPValue.GetAsText()
             Dim pGPEnvironMGR As IGeoProcessorSettings = envMgr
 
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(inputGPValue) Then
                 ' With overwrite output on, the existing feature class is deleted before the
                 ' factory creates the new one, and a warning is added.
                 If pGPEnvironMGR.OverwriteOutput Then
-                    message.AddWarning(strOutputLayer & ET_RES.strInputOverwrite)
-                    m_gpUtilities.Delete(inputGPValue)
+                    pOutVal = inputGPValue
                 Else
                     message.AddError(2, strOutputLayer & ET_RES.strInputExists)
                     Exit Sub
@@ -569,6 +569,11 @@ Public Class LORBEVANCreateTilesOrigin
             If Not App.KeyTable.ValidateKey(App.KeyTable.GetKey()) Then
                 App.NativeMethods.ShowMessage("")
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strOutputLayer & ET_RES.strInputOverwrite)
+                m_gpUtilities.Delete(pOutVal)
             End If
 
             'Polygons create begins:
