@@ -439,6 +439,7 @@ Public Class LORBEVANDeleteMultipleFields
             Dim bViewOutputLayer As Boolean
 
             ' An empty output text means no output path was given.
+            Dim pOutVal As IGPValue = Nothing
             If Not Output_Table.GetAsText() = "" Then
                 'Get the layer as a variant value
                 If TypeOf (Output_Table) Is IGPVariable Then
@@ -453,8 +454,7 @@ Public Class LORBEVANDeleteMultipleFields
                 ' error is added.
                 If CheckDeleteVariants Then
                     If Checkerenv.OverwriteOutput Then
-                        message.AddWarning(outputTempName + NameConste.Existing_Deleted)
-                        gpUtility.Delete(Output_Table)
+                        pOutVal = Output_Table
                     Else
                         message.AddError(2, outputTempName + NameConste.Geoprocessing_Already_Exists)
                         Exit Sub
@@ -510,6 +510,11 @@ Public Class LORBEVANDeleteMultipleFields
             If Not KeyTable.isValidKey(KeyTable.getKey()) Then
                 NativeMethods.setRamdomString(NameConste.GP_InvalidInput)
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputTempName + NameConste.Existing_Deleted)
+                gpUtility.Delete(pOutVal)
             End If
 
 
