@@ -321,10 +321,10 @@ Public Class LORBEVANDensify
 
             ' The existing output is deleted before densifying only when overwrite output is
             ' enabled.
+            Dim pOutVal As IGPValue = Nothing
             If blnExist Then
                 If pGp.OverwriteOutput Then
-                    message.AddWarning(out_name & ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(gp_Value1)
+                    pOutVal = gp_Value1
                 Else
                     message.AddError(2, out_name & ResourceLoader.GetString(153605))
                     Return
@@ -354,6 +354,11 @@ Public Class LORBEVANDensify
             If Not KeyTable.ValidateKey(KeyTable.GetKey()) Then
                 NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Return
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(out_name & ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal)
             End If
 
             Dim SuccessStr As String = ResourceLoader.GetString(155425)
