@@ -299,10 +299,10 @@ Public Class LORBEVANDispersePoints
             Dim environmentMgr As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             If TypeOf m_Value Is IGPVariable Then m_Value = m_GPUtilities.UnpackGPValue(m_Value)
             ' An existing output is deleted only when overwrite is enabled in the environment.
+            Dim pOutVal As IGPValue = Nothing
             If m_GPUtilities.Exists(m_Value) Then
                 If environmentMgr.OverwriteOutput Then
-                    message.AddWarning(outpointfc & My.Resources.r121472)
-                    m_GPUtilities.Delete(m_Value)
+                    pOutVal = m_Value
                 Else
                     message.AddError(2, outpointfc & My.Resources.r121535)
                     Return
@@ -328,6 +328,11 @@ Public Class LORBEVANDispersePoints
             ' displayMessageBox returns True.
             If Not KeyTable.licFound(KeyTable.getEncryptedLine()) Then
                 If Not NativeMethods.displayMessageBox(UnlicensedMessage()) Then Return
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outpointfc & My.Resources.r121472)
+                m_GPUtilities.Delete(pOutVal)
             End If
 
             Dim sProcessDescription As String = My.Resources.r121595
