@@ -623,10 +623,10 @@ Public Class LORBEVANDissolvePolygons
       '
       ' Check if the file exists. If so then check if overwrite is true. If overwrite if true
       '   then delete the feature class.
+      Dim pOutVal As IGPValue = Nothing
       If pGpUtilc.Exists(pInValue) Then
         If pSettings.OverwriteOutput = True Then
-          message.AddWarning(sOutputFC & ResourceLoader.GetString(153542))
-          pGpUtilc.Delete(pInValue)
+          pOutVal = pInValue
         Else
           message.AddError(2, sOutputFC & ResourceLoader.GetString(153605))
           Exit Sub
@@ -722,6 +722,12 @@ Public Class LORBEVANDissolvePolygons
         Call NativeMethods.ShowMessage(ResourceLoader.GetString(148))
         Exit Sub
       End If
+
+      If pOutVal IsNot Nothing Then
+        message.AddWarning(sOutputFC & ResourceLoader.GetString(153542))
+        pGpUtilc.Delete(pOutVal)
+      End If
+
       '
       ' Set the status bar message
       Dim sErrorMessage As String
