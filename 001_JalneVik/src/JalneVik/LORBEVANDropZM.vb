@@ -330,11 +330,11 @@ Public Class LORBEVANDropZM
             path = _inputpoints.GetAsText()
             Dim gpsettings As IGeoProcessorSettings = envMgr
             ' This step runs before the license checks. An existing output is deleted when
-            ' overwrite is on, even if a license check below then ends the run.
+            ' overwrite is on, but only after the license checks below have passed.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtilities.Exists(_inputpoints) Then
                 If gpsettings.OverwriteOutput = True Then
-                    message.AddWarning(path & ResourceLoader.GetString(153542))
-                    gpUtilities.Delete(_inputpoints)
+                    pOutVal = _inputpoints
                 Else
                     ' This records an error and ends the run before any output is created.
                     message.AddError(2, path & ResourceLoader.GetString(153605))
@@ -351,6 +351,11 @@ Public Class LORBEVANDropZM
                     NativeMethods.HasValidLicenseAssaignForTools(ResourceLoader.GetString(148))
                     Exit Sub
                 End If
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(path & ResourceLoader.GetString(153542))
+                gpUtilities.Delete(pOutVal)
             End If
 
             MsgTitle = ResourceLoader.GetString(155425)
