@@ -326,12 +326,12 @@ Public Class LORBEVANErase
             Dim sName As String
             pEnvMgr = envMgr
             bIsPath = (m_gpUtils.Exists(m_gpValue))
+            Dim pOutVal As IGPValue = Nothing
             If bIsPath Then
                 ' An existing output is deleted only when overwrite output is enabled in the
                 ' environment.
                 If pEnvMgr.OverwriteOutput Then
-                    message.AddWarning(strPath & ResourceLoader.GetString(153542))
-                    m_gpUtils.Delete(m_gpValue)
+                    pOutVal = m_gpValue
                 Else
                     message.AddError(2, strPath & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -359,6 +359,12 @@ Public Class LORBEVANErase
                 NativeMethods.SetToErrorEnvVariable(ResourceLoader.GetString(148))
                 Exit Sub
             Else
+
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(strPath & ResourceLoader.GetString(153542))
+                    m_gpUtils.Delete(pOutVal)
+                End If
+
                 Dim LORBEVANStringName As String = ResourceLoader.GetString(155425)
                 sName = DisplayName
                 Dim shortsName As String = ResourceLoader.GetString(155480), bISPGDB As Boolean = True
