@@ -414,10 +414,10 @@ Public Class LORBEVANEsriTINToPolygonZ
 
             ' Existing output is deleted only when the environment allows overwriting, with a
             ' warning logged first. Otherwise an error is added and execution stops.
+            Dim pOutVal As IGPValue = Nothing
             If pGPUtilities.Exists(oData) Then ' -> check it's existence
                 If psGP.OverwriteOutput = True Then
-                    message.AddWarning(sOutData + "ETGWGPAreaCommon_FmMessage_AlreadyExist")
-                    pGPUtilities.Delete(oData)
+                    pOutVal = oData
                 Else
                     message.AddError(2, sOutData + "ETGWGPAreaCommon_FmMessage_HasBeenExists")
                     Exit Sub
@@ -461,6 +461,12 @@ Public Class LORBEVANEsriTINToPolygonZ
                 NativeMethods.CustomMessageBox("ETGWGPAreaCommon_FmMessage_CanNotFindKey")
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sOutData + "ETGWGPAreaCommon_FmMessage_AlreadyExist")
+                pGPUtilities.Delete(pOutVal)
+            End If
+
             '=============================================Kiem tra License ==============================================================
 
             Dim sPath As String = String.Empty
