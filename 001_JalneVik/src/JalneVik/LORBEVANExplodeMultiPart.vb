@@ -419,10 +419,10 @@ Public Class LORBEVANExplodeMultiPart
 
             Dim egc As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = DirectCast(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
             ' An existing output is deleted only when the environment allows overwriting.
+            Dim pOutVal As ESRI.ArcGIS.Geodatabase.IGPValue = Nothing
             If dpe.Exists(dpc) Then
                 If egc.OverwriteOutput Then
-                    message.AddWarning(eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite"))
-                    dpe.Delete(dpc)
+                    pOutVal = dpc
                 Else
                     message.AddError(2, eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite2"))
                     Exit Sub
@@ -476,6 +476,11 @@ Public Class LORBEVANExplodeMultiPart
             If Not App.KeyTable.GSCheck(App.KeyTable.GSCode()) Then
                 Dim fzu As Boolean = App.NativeMethods.LORBEVANMsg(JalneVik.ModuleConstantEnv.ETFNEnv(2)("msgE"))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite"))
+                dpe.Delete(pOutVal)
             End If
 
             ' This dictionary is passed to the exporter empty.
