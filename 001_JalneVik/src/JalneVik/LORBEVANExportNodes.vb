@@ -342,10 +342,10 @@ Public Class LORBEVANExportNodes
 
             ' An existing output is deleted with a warning only when overwrite is on. Otherwise
             ' the tool adds an error and returns before any parameter beyond the output is read.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtils.Exists(m_pValue) Then
                 If gpSettingsATool.OverwriteOutput Then
-                    message.AddWarning(strOutFCName & ResourceLoader.GetString(153542))
-                    m_gpUtils.Delete(m_pValue)
+                    pOutVal = m_pValue
                 Else
                     message.AddError(2, strOutFCName & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -409,11 +409,16 @@ Public Class LORBEVANExportNodes
                 Exit Sub
             End If
 
-            ' The licence is checked out here, after the output may already have been deleted
-            ' above. A failed check shows a message and stops with no error added to the messages.
+            ' The licence is checked out here, before the existing output is deleted. A failed
+            ' check shows a message and stops with no error added to the messages.
             If Not KeyTable.CheckLicense(KeyTable.CheckOutLicense()) Then
                 NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strOutFCName & ResourceLoader.GetString(153542))
+                m_gpUtils.Delete(pOutVal)
             End If
 
             Dim strFctName As String = ResourceLoader.GetString(155425)
