@@ -312,10 +312,10 @@ Namespace JalneVik
                 Dim sOutFeatureClass As String = pInputValue.GetAsText
                 Dim pGPSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
                 ' An existing output is deleted only when the environment allows overwriting.
+                Dim pOutVal As IGPValue = Nothing
                 If pGPUtilities.Exists(pInputValue) Then
                     If pGPSettings.OverwriteOutput Then
-                        message.AddWarning(sOutFeatureClass & " output exists; removing")
-                        pGPUtilities.Delete(pInputValue)
+                        pOutVal = pInputValue
                     Else
                         message.AddError(2, sOutFeatureClass & " output exists; cannot overwrite")
                         Exit Sub
@@ -332,6 +332,11 @@ Namespace JalneVik
                 If Not KeyTable.LicenseManagerKeycodeValid(KeyTable.LicenseManagerKeycode()) Then
                     NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                     Exit Sub
+                End If
+
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(sOutFeatureClass & " output exists; removing")
+                    pGPUtilities.Delete(pOutVal)
                 End If
 
                 Dim sErrorSuffix As String = ResourceLoader.GetString(155425)
