@@ -271,10 +271,10 @@ Public Class LORBEVANFeaturesToConvexPolygons
             Dim outFCName As String = m_GPValue_InputFeatures.GetAsText()
             Dim GPEnv As IGeoProcessorSettings = envMgr
             ' With overwrite on, the existing output is deleted so it can be recreated below.
+            Dim pOutVal As IGPValue = Nothing
             If (m_GPUtilities.Exists(m_GPValue_InputFeatures)) Then
                 If GPEnv.OverwriteOutput = True Then
-                    message.AddWarning(outFCName + m_resourceManager.GetString("GPTools_outfcExist"))
-                    m_GPUtilities.Delete(m_GPValue_InputFeatures)
+                    pOutVal = m_GPValue_InputFeatures
                 Else
                     message.AddError(2, outFCName + m_resourceManager.GetString("GPTools_outfcNoExist"))
                     Exit Sub
@@ -288,6 +288,11 @@ Public Class LORBEVANFeaturesToConvexPolygons
             If Not KeyTable.CheckKey(KeyTable.ReadKey()) Then
                 Call NativeMethods.ExitThisTool(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outFCName + m_resourceManager.GetString("GPTools_outfcExist"))
+                m_GPUtilities.Delete(pOutVal)
             End If
 
             Dim pDisplayName As String = m_resourceManager.GetString("VelriVan_ET_FeaturesToConvexPolygons_OutDisplayName")
