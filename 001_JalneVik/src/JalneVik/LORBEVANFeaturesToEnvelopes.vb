@@ -365,10 +365,10 @@ Public Class LORBEVANFeaturesToEnvelopes
 
             ' Existing output is deleted with a warning when overwriting is enabled. Otherwise an
             ' error is added.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(m_value) Then
                 If pGPSettings.OverwriteOutput = True Then
-                    message.AddWarning(sFile & ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(m_value)
+                    pOutVal = m_value
                 Else
                     message.AddError(2, sFile & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -399,6 +399,11 @@ Public Class LORBEVANFeaturesToEnvelopes
             If Not KeyTable.CheckOutLicences(KeyTable.GetLicenseProductCode()) Then
                 Dim bDummy As Boolean = NativeMethods.SetAndLogError(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sFile & ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal)
             End If
 
             Dim pFCDispName As String = ResourceLoader.GetString(155425)
