@@ -324,10 +324,10 @@ Public Class LORBEVANFeaturesToRectangles
             Dim pGeoProcessor As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
 
             ' delete FC if necessary
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(pOutputFC) Then
                 If pGeoProcessor.OverwriteOutput Then
-                    message.AddWarning(OutputFC_Str & App.ResourceLoader.ane(153542))
-                    m_gpUtilities.Delete(pOutputFC)
+                    pOutVal = pOutputFC
                 Else
                     message.AddError(2, OutputFC_Str & App.ResourceLoader.ane(153605))
                     Exit Sub
@@ -363,6 +363,11 @@ Public Class LORBEVANFeaturesToRectangles
             If Not (App.KeyTable.gb(App.KeyTable.fd)) Then
                 App.NativeMethods.ht(App.ResourceLoader.ane(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(OutputFC_Str & App.ResourceLoader.ane(153542))
+                m_gpUtilities.Delete(pOutVal)
             End If
 
             Dim sid As String = App.ResourceLoader.ane(155425)
