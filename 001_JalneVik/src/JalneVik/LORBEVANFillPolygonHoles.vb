@@ -375,10 +375,10 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
 
             ' If output exists, check the overwriteOutput environment.
 
+            Dim pOutVal As IGPValue = Nothing
             If gpUtilities.Exists(m_value) Then
                 If gpSettings.OverwriteOutput Then
-                    message.AddWarning(outputFile & ResourceLoader.ane(153542))
-                    gpUtilities.Delete(m_value)
+                    pOutVal = m_value
                 Else
                     message.AddError(2, outputFile & ResourceLoader.ane(153605))
                     Exit Sub
@@ -415,6 +415,11 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
             If Not KeyTable.gb(KeyTable.fd()) Then
                 NativeMethods.ht(ResourceLoader.ane(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFile & ResourceLoader.ane(153542))
+                gpUtilities.Delete(pOutVal)
             End If
 
             metaStr = ResourceLoader.ane(155425)
