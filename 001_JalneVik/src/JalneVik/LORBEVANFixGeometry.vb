@@ -302,11 +302,11 @@ Public Class LORBEVANFixGeometry
             gpSettings = envMgr
 
             'First check if the output featureclass already exists
+            Dim pOutVal As IGPValue = Nothing
             If CBool(m_gpUtilities.Exists(m_inputFeatureClass)) Then
                 ' An existing output is deleted only when overwrite is allowed.
                 If gpSettings.OverwriteOutput Then
-                    message.AddWarning(outputFeatureClass & " will be overwritten")
-                    m_gpUtilities.Delete(m_inputFeatureClass)
+                    pOutVal = m_inputFeatureClass
                 Else
                     message.AddError(2, outputFeatureClass & " exists but overwrite flag is not set")
                     Exit Sub
@@ -327,6 +327,11 @@ Public Class LORBEVANFixGeometry
 
                 Dim trialAlert As Boolean = NativeMethods.UserAlertMessage("Extension is not enabled.")
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFeatureClass & " will be overwritten")
+                m_gpUtilities.Delete(pOutVal)
             End If
 
 
