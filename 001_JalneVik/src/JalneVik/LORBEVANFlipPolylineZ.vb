@@ -338,14 +338,14 @@ Public Class LORBEVANFlipPolylineZ
 
 
             Dim GPEnvMGR As IGeoProcessorSettings = envMgr
-            ' An existing output is deleted only when overwrite is on. The deletion happens before
+            ' An existing output is deleted only when overwrite is on. The deletion happens after
             ' the licence checks and before FlipFuncZ runs, so the old output is already gone if
-            ' the run stops or the flip returns Nothing.
+            ' the flip returns Nothing.
+            Dim pOutVal As IGPValue = Nothing
             If (m_GPUtilities.Exists(m_DETemplate) = True) Then
 
                 If GPEnvMGR.OverwriteOutput = True Then
-                    message.AddWarning(outFC & ResourceLoader.GetString(153542))
-                    m_GPUtilities.Delete(m_DETemplate)
+                    pOutVal = m_DETemplate
                 Else
                     message.AddError(2, outFC & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -380,6 +380,12 @@ Public Class LORBEVANFlipPolylineZ
                 Dim mex As Boolean = NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outFC & ResourceLoader.GetString(153542))
+                m_GPUtilities.Delete(pOutVal)
+            End If
+
             Dim aliasName As String = ResourceLoader.GetString(155425)
             Dim GPToolName As String = _DisplayName
             Dim YesNo As Boolean = DialogHelper.ShowToolStatus(ResourceLoader.GetString(155480), GPToolName, True)
