@@ -290,10 +290,10 @@ Public Class LORBEVANGeneralize
       Dim pGPEnvironmentManager As IGeoProcessorSettings = envMgr
 
       ' An existing output is deleted, with a warning, only when the overwrite setting is on.
+      Dim pOutVal As IGPValue = Nothing
       If m_pGPUtilities.Exists(m_inValue) Then
         If pGPEnvironmentManager.OverwriteOutput = True Then
-          message.AddWarning(sFullInputFeatureName & My.Resources.ResETGeoWizTools_CanBeOverwrute)
-          m_pGPUtilities.Delete(m_inValue)
+          pOutVal = m_inValue
         Else
           message.AddError(2, sFullInputFeatureName & My.Resources.ResETGeoWizTools_AlreadyExists)
           Exit Sub
@@ -315,6 +315,11 @@ Public Class LORBEVANGeneralize
       If Not KeyTable.EnableStopExecutionOfToolInMS(KeyTable.GetGeodatabaseHex()) Then
         Call NativeMethods.ShowLicenseMessage(ResourceLoader.GetString(148))
         Exit Sub
+      End If
+
+      If pOutVal IsNot Nothing Then
+        message.AddWarning(sFullInputFeatureName & My.Resources.ResETGeoWizTools_CanBeOverwrute)
+        m_pGPUtilities.Delete(pOutVal)
       End If
 
       Dim pOutputname As String
