@@ -323,10 +323,10 @@ Public Class LORBEVANGeneralizePolygons
             Dim gpSettings As IGeoProcessorSettings = envMgr
             ' An existing output is deleted only when the overwrite setting is on. The warning is
             ' added before the delete.
+            Dim pOutVal As IGPValue = Nothing
             If pGPUtilities.Exists(pValue) Then
                 If gpSettings.OverwriteOutput Then
-                    message.AddWarning(outputFeaturesName & ResourceLoader.PermanentStrings(153542))
-                    pGPUtilities.Delete(pValue)
+                    pOutVal = pValue
                 Else
                     message.AddError(2, outputFeaturesName & ResourceLoader.PermanentStrings(153605))
                     Exit Sub
@@ -365,6 +365,11 @@ Public Class LORBEVANGeneralizePolygons
             If KeyTable.CheckLicense(KeyTable.GetLicenseKey()) = False Then
                 NativeMethods.ExitApp(ResourceLoader.PermanentStrings(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFeaturesName & ResourceLoader.PermanentStrings(153542))
+                pGPUtilities.Delete(pOutVal)
             End If
 
             Dim ioTask As String = ResourceLoader.PermanentStrings(155425)
