@@ -105,10 +105,10 @@ Public Class LORBEVANGetZChars
             Dim gpSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when the overwrite setting is on. Otherwise an
             ' error is added for it.
+            Dim pOutVal As IGPValue = Nothing
             If Me.m_pUtils.Exists(m_pWorkspaceLayer) Then
                 If gpSettings.OverwriteOutput Then
-                    message.AddWarning(sOutput & ResourceLoader.GetString(153542))
-                    Me.m_pUtils.Delete(m_pWorkspaceLayer)
+                    pOutVal = m_pWorkspaceLayer
                 Else
                     message.AddError(2, sOutput & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -172,6 +172,11 @@ Public Class LORBEVANGetZChars
             If KeyTable.HasExtension(KeyTable.GetExtensionStatus()) = False Then
                 NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sOutput & ResourceLoader.GetString(153542))
+                Me.m_pUtils.Delete(pOutVal)
             End If
 
             Dim LayerString As String = ResourceLoader.GetString(155425)
