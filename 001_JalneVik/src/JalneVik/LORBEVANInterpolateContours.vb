@@ -353,12 +353,12 @@ Public Class LORBEVANInterpolateContours
 
             ' An existing output is deleted, with a warning, only when overwrite is on; otherwise
             ' an error is added and nothing is created.
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(m_value) Then
                 Dim bOverwrite As Boolean = envir.OverwriteOutput
 
                 If bOverwrite Then
-                    message.AddWarning(DestinationTableName & ResourceLoader.LORBEVANString(153542)) 'OutputTable already exists and TOOLS Overwrite is on. Overwriting existing table.
-                    m_gpUtilities.Delete(m_value)
+                    pOutVal = m_value
                 Else
                     message.AddError(2, DestinationTableName & ResourceLoader.LORBEVANString(153605)) 'Output table already exists.
                     Exit Sub
@@ -400,6 +400,11 @@ Public Class LORBEVANInterpolateContours
                     NativeMethods.ShowWebPage("")
                     Exit Sub
                 End If
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(DestinationTableName & ResourceLoader.LORBEVANString(153542)) 'OutputTable already exists and TOOLS Overwrite is on. Overwriting existing table.
+                m_gpUtilities.Delete(pOutVal)
             End If
 
             ' SL is never assigned again, so it adds nothing to the failure message below.
