@@ -377,10 +377,10 @@ Public Class LORBEVANInterpolateZForPoints
             Dim pGPEnvMgr As IGeoProcessorSettings = envMgr
 
             'Overwrite Output (condition)
+            Dim pOutVal As IGPValue = Nothing
             If pUTIL.Exists(pInput) Then
                 If pGPEnvMgr.OverwriteOutput Then
-                    message.AddWarning(outputname & ResourceLoader.GetString(153542))
-                    pUTIL.Delete(pInput)
+                    pOutVal = pInput
                 Else
                     message.AddError(2, outputname & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -396,6 +396,11 @@ Public Class LORBEVANInterpolateZForPoints
             If Not KeyTable.CheckAvailability(KeyTable.GetLicenseType()) Then
                 Dim msg As Boolean = NativeMethods.SendInfo(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputname & ResourceLoader.GetString(153542))
+                pUTIL.Delete(pOutVal)
             End If
 
             'initiate
