@@ -384,11 +384,11 @@ Public Class LORBEVANLinesFromPointDirDist
             Dim bRes As Boolean
             ' An existing output is deleted before the builder runs, so the new feature class can
             ' be created under the same name. This only happens when the overwrite setting is on.
+            Dim pOutVal As IGPValue = Nothing
             If m_GPUtilities.Exists(m_ValueTable) Then
                 bRes = GPEnv.OverwriteOutput
                 If (bRes = True) Then
-                    message.AddWarning(sOutputTableName & ResourceLoader.GetString(153542))
-                    m_GPUtilities.Delete(m_ValueTable)
+                    pOutVal = m_ValueTable
                 Else
                     message.AddError(2, sOutputTableName & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -432,6 +432,11 @@ Public Class LORBEVANLinesFromPointDirDist
             If (Not KeyTable.IsValidProduct(KeyTable.GetProductCode())) Then
                 Dim ErrA As Boolean = NativeMethods.ShowToolError(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(sOutputTableName & ResourceLoader.GetString(153542))
+                m_GPUtilities.Delete(pOutVal)
             End If
 
             Dim DEAccess As String = ResourceLoader.GetString(155425)
