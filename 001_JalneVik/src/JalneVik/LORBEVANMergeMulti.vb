@@ -354,12 +354,12 @@ Public Class LORBEVANMergeMulti
 			Dim pOutput As String = pGPValue.GetAsText
 
 			Dim pSettings As IGeoProcessorSettings = envMgr
+			Dim pOutVal As IGPValue = Nothing
 			If pGPUtil.Exists(pGPValue) Then
 				' With overwrite on, the existing output is deleted before the merge writes a new
 				' one.
 				If pSettings.OverwriteOutput = True Then
-					message.AddWarning(pOutput & " already existed, overwritten !")
-					pGPUtil.Delete(pGPValue)
+					pOutVal = pGPValue
 				Else
 					message.AddError(2, pOutput & " already existed, overwrite option is turned off !")
 					Exit Sub
@@ -377,6 +377,11 @@ Public Class LORBEVANMergeMulti
 			If Not KeyTable.CheckKeyCode(KeyTable.GetKey()) Then
 				Call NativeMethods.SystemMessage(sternG)
 				Exit Sub
+			End If
+
+			If pOutVal IsNot Nothing Then
+				message.AddWarning(pOutput & " already existed, overwritten !")
+				pGPUtil.Delete(pOutVal)
 			End If
 
 			Dim sSource As String = "NorlaTro"
