@@ -251,10 +251,10 @@ Public Class LORBEVANMultipointToPolyline
             Dim pEnv As IGeoProcessorSettings = DirectCast(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when overwrite is set, and a warning is logged
             ' first.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtils.Exists(gpInput) Then
                 If (pEnv.OverwriteOutput) Then
-                    message.AddWarning(pOutput + "exists, deleting it.")
-                    gpUtils.Delete(gpInput)
+                    pOutVal = gpInput
                 Else
                     message.AddError(2, pOutput + "exists already and overwrite output is not set.")
                     Exit Sub
@@ -270,6 +270,12 @@ Public Class LORBEVANMultipointToPolyline
                 NativeMethods.ShowLicenseMessage(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(pOutput + "exists, deleting it.")
+                gpUtils.Delete(pOutVal)
+            End If
+
             Dim toolName As String = "Multipoint_To_Polyline"
             Dim lpszItemName As String = ResourceLoader.GetString(155480)
             Dim param As String = ""
