@@ -369,10 +369,10 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
 
             ' An existing output is deleted only when the overwrite setting is on. Otherwise an
             ' error is logged against the output name.
+            Dim pOutVal As IGPValue = Nothing
             If pLORBEVANUtils.Exists(pvalx) Then
                 If gpSettings.OverwriteOutput = True Then
-                    message.AddWarning(strOutFC & ResourceLoader.GetString(153542))
-                    pLORBEVANUtils.Delete(pvalx)
+                    pOutVal = pvalx
                 Else
                     message.AddError(2, strOutFC & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -393,6 +393,11 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
             If Not KeyTable.ValidateKey(KeyTable.GetProductKey()) Then
                 Dim pCmdTextX As Boolean = NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strOutFC & ResourceLoader.GetString(153542))
+                pLORBEVANUtils.Delete(pOutVal)
             End If
 
             Dim pMsgSection As String = ResourceLoader.GetString(155425)
