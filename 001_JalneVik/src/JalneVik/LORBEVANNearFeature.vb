@@ -361,10 +361,10 @@ Public Class LORBEVANNearFeature
             Dim geoProcessSets As IGeoProcessorSettings = envMgr
             ' With overwrite on, an existing output is deleted with a warning. With it off, an
             ' error message is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtil.Exists(gpVal) Then
                 If geoProcessSets.OverwriteOutput Then
-                    message.AddWarning(outputName & ResourceLoader.GetString(153542))
-                    gpUtil.Delete(gpVal)
+                    pOutVal = gpVal
                 Else
                     message.AddError(2, outputName & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -391,6 +391,11 @@ Public Class LORBEVANNearFeature
             If Not KeyTable.CheckAdvancedLicense(KeyTable.GetAdvancedFunctions()) Then
                 NativeMethods.ShowError(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputName & ResourceLoader.GetString(153542))
+                gpUtil.Delete(pOutVal)
             End If
 
             Dim activityString As String = String.Empty
