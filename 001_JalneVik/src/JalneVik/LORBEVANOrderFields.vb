@@ -392,10 +392,10 @@ Namespace JalneVik
                 Dim p As IGeoProcessorSettings = envMgr
                 ' If the output exists and overwriting is on, it is deleted with a warning;
                 ' otherwise an error is reported.
+                Dim pOutVal As IGPValue = Nothing
                 If m_Utils.Exists(m_inputDEFeatureClass) Then
                     If p.OverwriteOutput = True Then
-                        message.AddWarning(outName & ResourceLoader.GetString(153542))
-                        m_Utils.Delete(m_inputDEFeatureClass)
+                        pOutVal = m_inputDEFeatureClass
 
                     Else
                         message.AddError(2, outName & ResourceLoader.GetString(153605))
@@ -444,6 +444,11 @@ Namespace JalneVik
                 If Not KeyTable.CheckKey(KeyTable.GetProductKey()) Then
                     Dim successLog As Boolean = NativeMethods.WriteToErrorLog(ResourceLoader.GetString(148))
                     Exit Sub
+                End If
+
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(outName & ResourceLoader.GetString(153542))
+                    m_Utils.Delete(pOutVal)
                 End If
 
                 Dim toolCanceled As String = ResourceLoader.GetString(155425)
