@@ -295,12 +295,12 @@ Public Class LORBEVANPartitionPolygons
             ' flag.
             output_Workspace_factory = CType(envMgr, IGeoProcessorSettings)
 
+            Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities.Exists(m_GPValue) Then
                 ' With overwrite enabled, the existing output is deleted so that PartitionPolygons
                 ' can create the output under the same name.
                 If output_Workspace_factory.OverwriteOutput = True Then
-                    message.AddWarning(outputFC & ResourceLoader.GetString(153542))
-                    m_gpUtilities.Delete(m_GPValue)
+                    pOutVal = m_GPValue
                 Else
                     message.AddError(2, outputFC & ResourceLoader.GetString(153605))
                     Return
@@ -316,6 +316,11 @@ Public Class LORBEVANPartitionPolygons
             If (Not KeyTable.IsKeyValid(KeyTable.GetExtensionKey())) Then
                 NativeMethods.ShowUnlockError(ResourceLoader.GetString(148))
                 Return
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFC & ResourceLoader.GetString(153542))
+                m_gpUtilities.Delete(pOutVal)
             End If
 
             Dim CodeReplacementName1 As String = ResourceLoader.GetString(155425)
