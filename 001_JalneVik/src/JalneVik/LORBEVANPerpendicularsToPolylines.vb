@@ -412,10 +412,10 @@ Public Class LORBEVANPerpendicularsToPolylines
 
             ' With overwrite enabled, an existing output is deleted before any new output is
             ' written, and a warning records the deletion.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtilities.Exists(gpValue) Then
                 If settings.OverwriteOutput Then
-                    message.AddWarning(outputPath & ResourceLoader.GetString(153542))
-                    gpUtilities.Delete(gpValue)
+                    pOutVal = gpValue
                 Else
                     message.AddError(2, outputPath & ResourceLoader.GetString(153605))
                     Return
@@ -445,6 +445,11 @@ Public Class LORBEVANPerpendicularsToPolylines
                 NativeMethods.ShowMessage(ResourceLoader.GetString(148))
 
                 Return
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputPath & ResourceLoader.GetString(153542))
+                gpUtilities.Delete(pOutVal)
             End If
 
             Dim toolName As String
