@@ -523,13 +523,13 @@ Namespace JalneVik
                 gpSetting = CType(envMgr, IGeoProcessorSettings)
                 ' An existing output is deleted, with a warning, only when the environment allows
                 ' overwriting; otherwise an error is added.
+                Dim pOutVal As IGPValue = Nothing
                 If (m_GPUtils.Exists(m_gpValue)) Then
                     'delete existing outputfeatureclass
 
                     If (gpSetting.OverwriteOutput = True) Then
-                        message.AddWarning(OutputFC + ResourceLoader.GetString(153542))
 
-                        m_GPUtils.Delete(m_gpValue)
+                        pOutVal = m_gpValue
                     Else
                         message.AddError(2, OutputFC + ResourceLoader.GetString(153605))
                         Return
@@ -557,6 +557,11 @@ Namespace JalneVik
                 If Not KeyTable.CheckExtension(KeyTable.GetLicenseLevel()) Then
                     NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                     Return
+                End If
+
+                If pOutVal IsNot Nothing Then
+                    message.AddWarning(OutputFC + ResourceLoader.GetString(153542))
+                    m_GPUtils.Delete(pOutVal)
                 End If
 
                 Dim msg1 As String
