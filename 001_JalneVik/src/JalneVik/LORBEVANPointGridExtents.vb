@@ -359,10 +359,10 @@ Public Class LORBEVANPointGridExtents
             Dim gpEnvironmentManager As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' When overwrite is on, the existing output is deleted with a warning before the grid
             ' is created under the same name.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtil.Exists(m_value) Then
                 If gpEnvironmentManager.OverwriteOutput Then
-                    message.AddWarning(fcName & ResourceLoader.GetString(153542))
-                    gpUtil.Delete(m_value)
+                    pOutVal = m_value
                 Else
                     message.AddError(2, fcName & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -446,6 +446,11 @@ Public Class LORBEVANPointGridExtents
             If KeyTable.CheckLicensedControl(KeyTable.CheckLicense()) = False Then
                 Call NativeMethods.ShowCriticalMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(fcName & ResourceLoader.GetString(153542))
+                gpUtil.Delete(pOutVal)
             End If
 
             '
