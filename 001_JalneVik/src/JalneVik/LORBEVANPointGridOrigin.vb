@@ -360,13 +360,13 @@ Public Class LORBEVANPointGridOrigin
             'Get the geoprocessor environments
             Dim geoProcessEnv As IGeoProcessorSettings : geoProcessEnv = CType(envMgr, IGeoProcessorSettings)
             'Find out if we are allowed to overwrite the output
+            Dim pOutVal As IGPValue = Nothing
             If gputilities.Exists(outputFC) Then
                 'Get out parameter from the environment
                 If geoProcessEnv.OverwriteOutput = True Then
-                    message.AddWarning(outputFCName & ResourceLoader.GetString(153542))
                     ' The existing data is deleted before the new feature class is built, so a
                     ' failed CreateIndexGrid leaves neither the old nor the new output.
-                    gputilities.Delete(outputFC)
+                    pOutVal = outputFC
                 Else
                     message.AddError(2, outputFCName & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -479,6 +479,11 @@ Public Class LORBEVANPointGridOrigin
                 Call NativeMethods.WriteWarning(ResourceLoader.GetString(148))
 
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFCName & ResourceLoader.GetString(153542))
+                gputilities.Delete(pOutVal)
             End If
 
             Dim failText As String = ResourceLoader.GetString(155425)
