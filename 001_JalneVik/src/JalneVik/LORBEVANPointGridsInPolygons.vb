@@ -353,10 +353,10 @@ fine:
             Dim pGPSettings As IGeoProcessorSettings = envMgr
             ' Existing output is deleted only when the environment allows overwriting; otherwise
             ' an error is added.
+            Dim pOutVal As IGPValue = Nothing
             If pGPUtilities2.Exists(pDTValue) Then
                 If pGPSettings.OverwriteOutput Then
-                    message.AddWarning(strLayFolder & ResourceLoader.GetString(153542))
-                    pGPUtilities2.Delete(pDTValue)
+                    pOutVal = pDTValue
                 Else
                     message.AddError(2, strLayFolder & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -435,6 +435,11 @@ fine:
             If Not KeyTable.CheckLicense2(KeyTable.CheckAdvancedtheme()) Then
                 NativeMethods.CheckNeedMem(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strLayFolder & ResourceLoader.GetString(153542))
+                pGPUtilities2.Delete(pOutVal)
             End If
 
             Dim ssg As String
