@@ -409,10 +409,10 @@ Public Class LORBEVANPointToMultipoint
             Dim pBEditor As IGeoProcessorSettings = envMgr
             ' An existing output is deleted with a warning only when the environment allows
             ' overwriting. Otherwise an error is added and the run stops.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtilities.Exists(in_value) Then
                 If pBEditor.OverwriteOutput = True Then
-                    message.AddWarning(outputFC & ResourceLoader.GetString(153542))
-                    gpUtilities.Delete(in_value)
+                    pOutVal = in_value
                 Else
                     message.AddError(2, outputFC & ResourceLoader.GetString(153605))
                     Exit Sub
@@ -471,9 +471,8 @@ Public Class LORBEVANPointToMultipoint
             End If
             Dim SIDFN As String = in_value.GetAsText()
 
-            ' The run stops with a message unless this sum of table entries equals 10. Both
-            ' licence checks come after the overwrite step, so an existing output may already be
-            ' deleted when either check stops the run.
+            ' The run stops with a message unless this sum of table entries equals 10. An
+            ' existing output is deleted only after both licence checks have passed.
             Dim curLicenseLevel As Integer = (2 * LookupTables.Offsets(5) + LookupTables.Offsets(2) + LookupTables.Offsets(9))
             If curLicenseLevel <> 10 Then
                 msgShown = NativeMethods.ShowMessage(ResourceLoader.GetString(148))
@@ -485,6 +484,12 @@ Public Class LORBEVANPointToMultipoint
                 NativeMethods.ShowMessage(ResourceLoader.GetString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputFC & ResourceLoader.GetString(153542))
+                gpUtilities.Delete(pOutVal)
+            End If
+
             Dim retString As String = ResourceLoader.GetString(155425)
             Dim strRetName As String = DisplayName
             Dim customMsg As String = ResourceLoader.GetString(155480)
