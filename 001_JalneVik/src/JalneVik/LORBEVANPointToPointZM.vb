@@ -350,10 +350,10 @@ Public Class LORBEVANPointToPointZM
 
             ' When overwrite is on, an existing output is deleted with a warning before creation.
             ' Otherwise an error is added.
+            Dim pOutVal As IGPValue = Nothing
             If dub.Exists(dtz) Then
                 If pEnvMgr.OverwriteOutput = True Then
-                    message.AddWarning(ePath & App.ResourceLoader.GetString(153542))
-                    dub.Delete(dtz)
+                    pOutVal = dtz
                 Else
                     message.AddError(2, ePath & App.ResourceLoader.GetString(153605))
                     Exit Sub
@@ -410,6 +410,11 @@ Public Class LORBEVANPointToPointZM
             If Not App.KeyTable.ValidateKey(App.KeyTable.GetKey()) Then
                 App.NativeMethods.ShowLicenseMessage(App.ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(ePath & App.ResourceLoader.GetString(153542))
+                dub.Delete(pOutVal)
             End If
 
 
