@@ -499,10 +499,10 @@ ExitSub:
 
             ' An existing output is deleted only when the environment allows overwriting;
             ' otherwise an error is added.
+            Dim pOutVal As IGPValue = Nothing
             If (m_pUtilities.Exists(pValue) = True) Then 'overwrite check
                 If pGeoProcessorSettings.OverwriteOutput = True Then
-                    message.AddWarning(strOutputToleranceFC + " FC already exists - overwriting FC")
-                    Call m_pUtilities.Delete(pValue)
+                    pOutVal = pValue
                 Else
                     message.AddError(2, strOutputToleranceFC + " FC already exists - cannot overwrite")
                     Exit Sub
@@ -581,6 +581,11 @@ ExitSub:
             ElseIf Not (KeyTable.CheckPassword(KeyTable.GetPassword())) Then
                 NativeMethods.SendUnregisteredMsg(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strOutputToleranceFC + " FC already exists - overwriting FC")
+                Call m_pUtilities.Delete(pOutVal)
             End If
 
             Dim sToolName As String = Me.DisplayName
