@@ -472,10 +472,10 @@ Namespace JalneVik
                 Dim gpset As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
 
                 ' An existing output is deleted only when the overwrite setting is on.
+                Dim pOutVal As IGPValue = Nothing
                 If gpUtilities.Exists(Me.pInputFeatureLayer) = True Then
                     If gpset.OverwriteOutput = True Then
-                        message.AddWarning(OutPointFCName + " exists, overwriting it!")
-                        gpUtilities.Delete(Me.pInputFeatureLayer)
+                        pOutVal = Me.pInputFeatureLayer
                     Else
 
                         message.AddError(2, OutPointFCName + " exists already, cannot overwrite it!")
@@ -554,6 +554,12 @@ Namespace JalneVik
                         NativeMethods.ReportError(ResourceLoader.GetString(148))
                         Return
                     End If
+
+                    If pOutVal IsNot Nothing Then
+                        message.AddWarning(OutPointFCName + " exists, overwriting it!")
+                        gpUtilities.Delete(pOutVal)
+                    End If
+
                     ' Init variables
                     Dim MessageHead As String
                     Dim FeatName As String
