@@ -436,10 +436,10 @@ Public Class LORBEVANPointsToPieSegments
             Dim lGPSetting As IGeoProcessorSettings = envMgr
             ' An existing output is deleted with a warning only when the overwrite-output setting
             ' is on.
+            Dim pOutVal As IGPValue = Nothing
             If m_GPUtilities.Exists(m_DataPrepare) Then
                 If lGPSetting.OverwriteOutput = True Then
-                    message.AddWarning(lOutputFC_Name + " already exists. This will be overwritten.")
-                    Call m_GPUtilities.Delete(m_DataPrepare)
+                    pOutVal = m_DataPrepare
                 Else
                     message.AddError(2, lOutputFC_Name + " already exists.")
                     Exit Sub
@@ -494,6 +494,11 @@ Public Class LORBEVANPointsToPieSegments
             If KeyTable.ValidateExtensionLicenses(KeyTable.IsExtLicensed()) = False Then
                 NativeMethods.SetToolResult(LORBEVANPointsToPieSegments_InvalidLicense)
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(lOutputFC_Name + " already exists. This will be overwritten.")
+                Call m_GPUtilities.Delete(pOutVal)
             End If
 
             Dim pOutputFeatureclass As IFeatureClass
