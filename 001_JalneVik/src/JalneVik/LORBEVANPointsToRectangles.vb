@@ -395,10 +395,10 @@ Public Class LORBEVANPointsToRectangles
             gpSettings = envMgr
 
             'Make sure the output does not exist already
+            Dim pOutVal As IGPValue = Nothing
             If Me.m_gpUtilities.Exists(m_pParamFeatureLayer) Then
                 If gpSettings.OverwriteOutput Then
-                    message.AddWarning(strMeasureUnit + App.ResourceLoader.GetString(153542))
-                    Me.m_gpUtilities.Delete(m_pParamFeatureLayer)
+                    pOutVal = m_pParamFeatureLayer
                 Else
                     message.AddError(2, strMeasureUnit + App.ResourceLoader.GetString(153605))
                     Return
@@ -451,6 +451,11 @@ Public Class LORBEVANPointsToRectangles
             If App.KeyTable.CheckLicense(App.KeyTable.GetLicenseKey()) = False Then
                 App.NativeMethods.ShowMessage(App.ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(strMeasureUnit + App.ResourceLoader.GetString(153542))
+                Me.m_gpUtilities.Delete(pOutVal)
             End If
 
             Dim pOutFeatureClass As IFeatureClass
