@@ -312,10 +312,10 @@ Public Class LORBEVANPolygonAdjacency
 
             Dim pSettings As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = envMgr
             ' With overwrite enabled, an existing output is deleted before the result is created.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtils.Exists(gpValue) Then
                 If pSettings.OverwriteOutput Then
-                    message.AddWarning(outFC & ResourceLoader.GetHelpString(153542))
-                    gpUtils.Delete(gpValue)
+                    pOutVal = gpValue
                 Else
                     message.AddError(2, outFC & ResourceLoader.GetHelpString(153605))
                     Exit Sub
@@ -345,6 +345,12 @@ Public Class LORBEVANPolygonAdjacency
                 NativeMethods.Exception_Message(ResourceLoader.GetHelpString(148))
                 Exit Sub
             End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outFC & ResourceLoader.GetHelpString(153542))
+                gpUtils.Delete(pOutVal)
+            End If
+
             Dim progLabel = ResourceLoader.GetHelpString(155425)
             Dim toolName As String = DisplayName
 
