@@ -309,7 +309,7 @@ Public Class LORBEVANFindClosestPoint
 
         Dim bProgressOpen As Boolean = False
         Try
-            ' Execute receives the live values and stores them in place of the cached definitions.
+            ' A local array holds the live values; the field keeps the cached definitions.
             Dim [paramArray] As IArray = paramvalues
 
             'get the Function arguments that were specified in the function dialog box
@@ -345,12 +345,12 @@ Public Class LORBEVANFindClosestPoint
 
 
             'if the output already exists then try to delete it. 
+            Dim pOutVal As IGPValue = Nothing
             If gp.Exists(pGPPoint) Then
                 ' When overwrite is on, the existing output is deleted before the new one is
                 ' created. When it is off, an error message is added.
                 If gpEnvironmentMgr.OverwriteOutput = True Then
-                    message.AddWarning(OutputFeatureClass + ResourceLoader.GetString(153542))
-                    gp.Delete(pGPPoint)
+                    pOutVal = pGPPoint
                 Else
                     message.AddError(2, OutputFeatureClass + ResourceLoader.GetString(153605))
                     Exit Sub
@@ -376,6 +376,11 @@ Public Class LORBEVANFindClosestPoint
             If KeyTable.CheckLicenseCode(KeyTable.GetLicenseCode()) = False Then
                 NativeMethods.ShowReasonMessage(ResourceLoader.GetString(148))
                 Exit Sub
+            End If
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(OutputFeatureClass + ResourceLoader.GetString(153542))
+                gp.Delete(pOutVal)
             End If
 
             Dim strEmpty As String = String.Empty
