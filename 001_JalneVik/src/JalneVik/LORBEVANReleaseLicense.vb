@@ -573,10 +573,9 @@ Public Class LORBEVANRemoveDuplicates
         Dim Clipclass As IFeatureClass = Nothing
 
         Try
-            ' From here the cached paramArray holds the runtime values instead of ParameterInfo.
-            ' Validate rebuilds it only when it is Nothing, so later validation on this instance
-            ' reads this array.
-            [paramArray] = paramvalues
+            ' A local paramArray holds the runtime values; the field keeps the cached definitions
+            ' for later Validate calls on this instance.
+            Dim [paramArray] As ESRI.ArcGIS.esriSystem.IArray = paramvalues
 
             'INPUTLAYER
             Dim inputParam As IGPParameter
@@ -616,13 +615,14 @@ Public Class LORBEVANRemoveDuplicates
 
             ' An existing output is deleted only when overwriting is enabled in the environment,
             ' and the warning is logged first.
+            Dim pOutVal As IGPValue = Nothing
             If gpUtilities.Exists(inputVariable) Then    'if exists on a Disk
                 If gpEnvironmentMgr.OverwriteOutput Then
-                    message.AddWarning(outputLayerString + ResourceLoader.GetString(153542))    ' dataset will be overwritten
-                    gpUtilities.Delete(inputVariable)
+                    pOutVal = inputVariable
 
                 Else
                     message.AddError(2, outputLayerString + ResourceLoader.GetString(153605))    ' exists and therefore it can not be overwritten
+                    Exit Sub
                 End If
             End If
 
@@ -640,6 +640,11 @@ Public Class LORBEVANRemoveDuplicates
                 Exit Sub
             End If
 #End Region
+
+            If pOutVal IsNot Nothing Then
+                message.AddWarning(outputLayerString + ResourceLoader.GetString(153542))    ' dataset will be overwritten
+                gpUtilities.Delete(pOutVal)
+            End If
 
             '################################################################
             '####################   START EXECUTION ##########################
