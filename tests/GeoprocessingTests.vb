@@ -68,8 +68,12 @@ Public Class GeoprocessingTests
         Assert.False(messages.GetMessage(3).IsError)     ' a cell size of 10 is accepted
     End Sub
 
+    ''' <summary>
+    ''' Unregistered, the key check stops the run; an existing output is deleted only once all
+    ''' checks have passed, so with overwrite on it stays, and no overwrite warning is given.
+    ''' </summary>
     <Fact>
-    Public Sub ExecuteDeletesAnExistingOutputWithAWarningWhenOverwriteIsOn()
+    Public Sub ExecuteKeepsAnExistingOutputWhenOverwriteIsOnAndTheKeyCheckStopsTheRun()
         Dim tool = GetTool("Clip")
         Dim polygons = MakeShapefile("polygons", esriGeometryType.esriGeometryPolygon)
         Dim output = MakeShapefile("out", esriGeometryType.esriGeometryPolygon)
@@ -78,8 +82,8 @@ Public Class GeoprocessingTests
 
         tool.Execute(params, Nothing, New GPEnvironmentManager With {.OverwriteOutput = True}, messages)
 
-        Assert.Equal(esriGPMessageType.esriGPMessageTypeWarning, messages.GetMessage(0).Type)
-        Assert.Empty(IO.Directory.GetFiles(_dir, "out.*"))
+        Assert.Equal(0, messages.Count)
+        Assert.True(IO.File.Exists(output))
         Assert.True(IO.File.Exists(polygons))
     End Sub
 
