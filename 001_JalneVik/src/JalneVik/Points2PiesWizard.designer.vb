@@ -85,7 +85,7 @@ Partial Class Points2PiesWizard
         Me.LayerPage.Controls.Add(Me.Step1Label)
         Me.LayerPage.Controls.Add(Me.Step0Label)
         Me.LayerPage.Controls.Add(Me.cmdResultShape)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "Crea un mapa de coropletas"
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
         Me.LayerPage.Name = "WizardPage1"
