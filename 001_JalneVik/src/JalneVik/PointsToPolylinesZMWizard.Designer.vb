@@ -79,7 +79,7 @@ Partial Class PointsToPolylinesZMWizard
         Me.LayerPage.Controls.Add(Me.cmbLay)
         Me.LayerPage.Controls.Add(Me.labS1)
         Me.LayerPage.Controls.Add(Me.labS0)
-        Me.LayerPage.FinishEnabled = True
+        Me.LayerPage.FinishEnabled = False
         Me.LayerPage.HelpText = "Select your input point layer and specify a name for the result feature class/sh"& _
             "apefile."
         Me.LayerPage.Location = New System.Drawing.Point(0, 50)
