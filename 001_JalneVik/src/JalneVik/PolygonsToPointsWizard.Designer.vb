@@ -70,7 +70,7 @@ Partial Class PolygonsToPointsWizard
         Me.FirstPage.Controls.Add(Me.cmbLay)
         Me.FirstPage.Controls.Add(Me.labS1)
         Me.FirstPage.Controls.Add(Me.labS0)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "Note that fields populated are those indirectly used by the wizard. There may be " & _
             "other fields, maybe required by desktop."
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
