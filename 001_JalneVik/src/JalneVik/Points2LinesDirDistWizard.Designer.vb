@@ -81,7 +81,7 @@ Partial Class Points2LinesDirDistWizard
         Me.FirstPage.Controls.Add(Me.labS1)
         Me.FirstPage.Controls.Add(Me.labS0)
         Me.FirstPage.Controls.Add(Me.cmdResultShape)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "Your ArcMap data frame needs to closest point pair layer with both X and Y cartes" & _
             "ian coordinates in it to use this wizard."
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
