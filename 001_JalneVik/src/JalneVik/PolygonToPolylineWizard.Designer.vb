@@ -56,7 +56,7 @@ Partial Class PolygonToPolylineWizard
     Me.ResultPage.Controls.Add(Me.cmbLay)
     Me.ResultPage.Controls.Add(Me.labS1)
     Me.ResultPage.Controls.Add(Me.labS0)
-    Me.ResultPage.FinishEnabled = True
+    Me.ResultPage.FinishEnabled = False
     Me.ResultPage.HelpText = "Convert polygon to polyline "
     Me.ResultPage.Location = New System.Drawing.Point(0, 50)
     Me.ResultPage.Name = "WizardPage1"
