@@ -63,7 +63,7 @@ Partial Class PointsToPointsZMWizard
         Me.MainPage.Controls.Add(Me.cmbLay)
         Me.MainPage.Controls.Add(Me.ResultPromptLabel)
         Me.MainPage.Controls.Add(Me.LayerPromptLabel)
-        Me.MainPage.FinishEnabled = True
+        Me.MainPage.FinishEnabled = False
         Me.MainPage.HelpText = App.ResourceLoader.GetString(211843)
         Me.MainPage.Location = New System.Drawing.Point(0, 50)
         Me.MainPage.Name = App.ResourceLoader.GetString(202320)
