@@ -57,7 +57,7 @@ Partial Class PolygonToMaxInscribedWizard
         Me.FirstPage.Controls.Add(Me.cmbLay)
         Me.FirstPage.Controls.Add(Me.labS1)
         Me.FirstPage.Controls.Add(Me.labS0)
-        Me.FirstPage.FinishEnabled = True
+        Me.FirstPage.FinishEnabled = False
         Me.FirstPage.HelpText = "code for FAQ item goes here ..."
         Me.FirstPage.Location = New System.Drawing.Point(0, 50)
         Me.FirstPage.Name = "WizardPage1"
