@@ -148,6 +148,7 @@ Public Class PolygonCharacteristicsWizard
             If Not KeyTable.FeatureIsBigEnough(KeyTable.LimitFeatureCount(100, pInputFeatClass.FeatureCount(Nothing))) Then
                 Call NativeMethods.Message_SetFeatReduce(sSWindowCaption)
                 Call DialogHelper.WriteTextLogFileAppend(GeneralStrLng.GWModuleText(54), sSWindowCaption, True)
+                Call DialogHelper.WriteTextLogFileAppend(GeneralStrLng.GWModuleText(55), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
