@@ -219,6 +219,7 @@ Public Class PolygonToPolylineAdvancedWizard
                 sLogText = ResourceLoader.GetString(54127)
                 bNewLine = True
                 DialogHelper.WriteLog(sLogText, sCaption, bNewLine)
+                DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
