@@ -186,6 +186,8 @@ Public Class Points2PiesWizard
                 pBoolMsg = App.NativeMethods.MensajeOK(SaveInTable)
                 strMsg = TorsaTec.Resources.Strings.lblProcessFine2
                 pDoIt = App.DialogHelper.LogMessage(strMsg, SaveInTable, True)
+                strMsg = TorsaTec.Resources.Strings.Msg_Description
+                App.DialogHelper.LogMessage(strMsg, "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
