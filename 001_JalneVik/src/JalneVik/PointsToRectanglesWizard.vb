@@ -231,6 +231,7 @@ Public Class PointsToRectanglesWizard
 
                 NativeMethods.ht(title)
                 DialogHelper.xo(ResourceLoader.ane(54127), title, True)
+                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
