@@ -199,6 +199,7 @@ Public Class PointsToRegularPolygonsWizard
                 messageText = App.ResourceLoader.ane(54127)
                 messageFlag = True
                 App.DialogHelper.xo(messageText, toolName, messageFlag)
+                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
 
                 Me.Close()
                 Me.Finalize()
