@@ -166,6 +166,7 @@ Public Class PointsOnPolylinesWizard
                 Dim blnGoBackOne As Boolean = NativeMethods.ht(strFormTitle)
                 Msg = ResourceLoader.ane(54127)
                 DialogHelper.xo(Msg, strFormTitle, True)
+                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
