@@ -174,6 +174,8 @@ Public Class Points2LinesDirDistWizard
                 i00 = App.NativeMethods.clearLayerFile(strWTx)
                 a1 = "Operation Cancelled for too large input dataset"
                 App.DialogHelper.printstring(a1, strWTx, True)
+                a1 = ""
+                App.DialogHelper.printstring(a1, "", False)
                 '///////////////////////////////
                 Me.Close()
                 Me.Finalize()
