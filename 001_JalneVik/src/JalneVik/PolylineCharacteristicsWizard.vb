@@ -173,6 +173,7 @@ Public Class PolylineCharacteristicsWizard
                 limitShown = App.NativeMethods.ShowLimitNotice(Titel)
                 MsgBoxText = SharedResources.xmlFileUtilities.readString("Fertig")
                 Call App.DialogHelper.ReportStatus(MsgBoxText, Titel, True)
+                Call App.DialogHelper.ReportStatus(SharedResources.xmlFileUtilities.readString("StatusReady"), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
