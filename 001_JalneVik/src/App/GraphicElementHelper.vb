@@ -51,7 +51,7 @@ Module GraphicElementHelper
       ' failed.
       DialogHelper.xo(ex.Message & NativeMethods.gl(), "Draw polyline graphic", False)
     Finally
-      NativeMethods.hb(pMxDoc)
+      ' The document and map references are shared with the host and are left for it to manage.
       pDisplay = Nothing
       pElement = Nothing
       pLineEl = Nothing
@@ -91,7 +91,7 @@ Module GraphicElementHelper
     Catch ex As Exception
       Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.gl(), "Draw polygon graphic", False)
     Finally
-      NativeMethods.hb(pMxDoc)
+      ' The document and map references are shared with the host and are left for it to manage.
       pDisplay = Nothing
       pElement = Nothing
       pLineEl = Nothing
@@ -133,7 +133,7 @@ Module GraphicElementHelper
     Catch ex As Exception
       DialogHelper.xo(ex.Message & NativeMethods.gl(), "Draw point graphic", False)
     Finally
-      NativeMethods.hb(pMxDoc)
+      ' The document and map references are shared with the host and are left for it to manage.
       pActview = Nothing
       pDisplay = Nothing
       pColor = Nothing
@@ -204,7 +204,7 @@ Module GraphicElementHelper
     Catch ex As Exception
       Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.gl(), "Delete graphic elements", False)
     Finally
-      NativeMethods.hb(pMxDoc)
+      ' The document and map references are shared with the host and are left for it to manage.
       pActiveView = Nothing
       pGraphicsContainer = Nothing
       pElement = Nothing
@@ -352,7 +352,7 @@ Module GraphicElementHelper
     Catch ex As Exception
       Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.gl(), "Draw text", False)
     Finally
-      NativeMethods.hb(pMxDoc)
+      ' The document and map references are shared with the host and are left for it to manage.
       pActview = Nothing
       pGraphCont = Nothing
     End Try
@@ -407,7 +407,7 @@ Module GraphicElementHelper
     Catch ex As Exception
       Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.gl(), "Group graphics by name", False)
     Finally
-      NativeMethods.hb(pMxDoc)
+      ' The document and map references are shared with the host and are left for it to manage.
       pActiveView = Nothing
       pGraphicsContainer = Nothing
       pElement = Nothing
@@ -494,8 +494,7 @@ Module GraphicElementHelper
       ET_GroupSelectedGraphics = False
 
     Finally
-      NativeMethods.hb(pMxDoc)
-      NativeMethods.hb(pMap)
+      ' The document and map references are shared with the host and are left for it to manage.
       pActview = Nothing
       pDisp = Nothing
       pGraphContSel = Nothing
@@ -547,8 +546,7 @@ Module GraphicElementHelper
       ET_DeleteSelectedGraphics = False
 
     Finally
-      NativeMethods.hb(pMxDoc)
-      NativeMethods.hb(pMap)
+      ' The document and map references are shared with the host and are left for it to manage.
       pActview = Nothing
       pDisp = Nothing
       pGraphContSel = Nothing
@@ -703,8 +701,7 @@ Module GraphicElementHelper
       ET_SelectGraphicsByName = 0
 
     Finally
-      NativeMethods.hb(pMxDoc)
-      NativeMethods.hb(pMap)
+      ' The document and map references are shared with the host and are left for it to manage.
       pActview = Nothing
       pDisp = Nothing
       pGraphCont = Nothing
@@ -736,8 +733,7 @@ Module GraphicElementHelper
       ET_CountSelectedGraphics = 0
 
     Finally
-      NativeMethods.hb(pMxDoc)
-      NativeMethods.hb(pMap)
+      ' The document and map references are shared with the host and are left for it to manage.
     End Try
 
   End Function
