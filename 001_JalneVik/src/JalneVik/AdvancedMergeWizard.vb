@@ -174,12 +174,7 @@ Public Class AdvancedMergeWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
         Finally
             If f IsNot Nothing Then f.Dispose()
-            ' pDoc and pMap are taken before Try, so they are released on every exit path,
-            ' including the early Return and Exit Sub.
-            Dim pUnk As Object = pDoc
-            App.NativeMethods.ReleaseComObject(pUnk)
-            pUnk = pMap
-            App.NativeMethods.ReleaseComObject(pUnk)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 #End Region
