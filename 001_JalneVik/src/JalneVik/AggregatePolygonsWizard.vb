@@ -107,7 +107,6 @@ Public Class AggregatePolygonsWizard
         Dim sOut As String
         Dim m_pOutFeatClass As IFeatureClass
         Dim bCloseRes As Boolean
-        Dim pRelease As Object
 
         pApp = App.AppContext.MxApplication
         pMxDoc = pApp.Document
@@ -222,12 +221,7 @@ Public Class AggregatePolygonsWizard
         dlgConsole.Dispose()
 
         Me.Close()
-        ' The COM references to the document and map are released only after the modal result
-        ' dialog has returned.
-        pRelease = pMxDoc
-        App.NativeMethods.ReleaseObject(pRelease)
-        pRelease = pMap
-        App.NativeMethods.ReleaseObject(pRelease)
+        ' The document and map references are shared with the host and are left for it to manage.
     End Sub
 
 #End Region ' finish
