@@ -101,7 +101,6 @@ Public Class AllocateWizard
     strField1 = Me.cmbCustName.Text
     Dim errmsg, tabNameTwo, tabNameOne As String
     Dim resultShapeFc2 As ESRI.ArcGIS.Geodatabase.IFeatureClass
-    Dim comObj As Object
 
     If IsNumeric(Me._txtTolerance.Text) Then
       zoomFactor = Convert.ToDouble(Me._txtTolerance.Text)
@@ -201,11 +200,7 @@ Public Class AllocateWizard
     dlg.ShowDialog()
     dlg.Dispose()
     Me.Close()
-    ' The document and map references are released only after the result dialog has closed.
-    comObj = pMxDoc
-    Call NativeMethods.ReleaseComObject(comObj)
-    comObj = pMap
-    Call NativeMethods.ReleaseComObject(comObj)
+    ' The document and map references are shared with the host and are left for it to manage.
   End Sub
 
   Private Sub cmbLay_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbLay.SelectedIndexChanged
