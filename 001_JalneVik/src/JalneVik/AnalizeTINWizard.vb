@@ -209,10 +209,7 @@ Public Class AnalizeTINWizard
         Catch ex As System.Exception
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' This runs on every exit path, including the Exit Sub branches and exceptions
-            ' reported by the Catch.
-            App.NativeMethods.hb(mxDoc)
-            App.NativeMethods.hb(LcMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
