@@ -105,7 +105,6 @@ Public Class BufferPolylinesWizard
         Dim fl As String
         Dim bo As Boolean
         Dim otherText As String
-        Dim obj As Object
 
         ' The location is checked only when an existing class is to be replaced. On failure the
         ' wizard stays open and the output path text is cleared.
@@ -224,9 +223,7 @@ Public Class BufferPolylinesWizard
         checkForShp.Dispose()
         Me.Close()
 
-        ' The map and document COM references are released after the form is closed.
-        obj = pMxDoc : NativeMethods.ReleaseObject(obj)
-        obj = pMap : NativeMethods.ReleaseObject(obj)
+        ' The document and map references are shared with the host and are left for it to manage.
     End Sub
 
     ''' <summary>
