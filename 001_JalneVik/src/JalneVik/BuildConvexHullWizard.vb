@@ -141,10 +141,7 @@ Public Class BuildConvexHullWizard
             MsgBox(ex.Message, MsgBoxStyle.Critical Or MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
-            ' The Finally block also runs after the Exit Sub above and after a caught exception,
-            ' so these COM references are always released.
-            App.NativeMethods.ReleaseObject(CObj(pMxDoc))
-            App.NativeMethods.ReleaseObject(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
     End Sub
