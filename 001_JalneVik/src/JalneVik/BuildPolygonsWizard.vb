@@ -250,11 +250,7 @@ Public Class BuildPolygonsWizard
         Dim res2 As DialogResult = newFrm.ShowDialog
         newFrm.Dispose()
         Me.Close()
-        ' Release the COM references to the document and map once the result dialog has closed.
-        Dim objRelease As Object = pMapDoc
-        NativeMethods.ReleaseObject(objRelease)
-        objRelease = pMap
-        NativeMethods.ReleaseObject(objRelease)
+        ' The document and map references are shared with the host and are left for it to manage.
     End Sub
 
 
