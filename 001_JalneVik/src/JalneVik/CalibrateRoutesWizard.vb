@@ -222,10 +222,7 @@ Public Class CalibrateRoutesWizard
             Call DialogHelper.xo(ResourceLoader.ane(54036), String.Empty, False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Finally runs on every exit, including the early Exit Sub paths and any caught
-            ' exception.
-            NativeMethods.hb(CObj(pMxDoc))
-            NativeMethods.hb(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
