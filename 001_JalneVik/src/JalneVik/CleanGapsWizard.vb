@@ -174,10 +174,7 @@ Public Class CleanGapsWizard
             DialogHelper.setDisplayMessage(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' This Finally also runs after each Exit Sub inside the Try, so the document and map
-            ' are released on every path out of Finish.
-            NativeMethods.releaseObject(mxDoc)
-            NativeMethods.releaseObject(mMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
