@@ -307,10 +307,7 @@ Public Class CleanPseudoWizard
         Catch ex As Exception
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Finally also runs on each Exit Sub inside the Try, so both objects are released on
-            ' every path.
-            NativeMethods.hb(pMxd)
-            NativeMethods.hb(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
