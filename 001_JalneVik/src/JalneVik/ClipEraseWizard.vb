@@ -204,8 +204,7 @@ Public Class ClipEraseWizard
             DialogHelper.xShow(dMsg, sWizardName, bShow)
         Finally
             ' This block runs on every exit from the Try, including the early Exit Sub.
-            NativeMethods.ReleaseCOMObject(CObj(pMxDoc))
-            NativeMethods.ReleaseCOMObject(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
             If fResult IsNot Nothing Then fResult.Dispose()
 
         End Try
