@@ -106,8 +106,6 @@ Public Class ClosestPointsWizard
     '*****************************************************************************
     'OK
     Private Sub ET_OK() Handles WizardControl.FinishClick
-        ' document and oMap are released in Finally on every exit path, including the early Exit
-        ' Sub returns.
         Dim m_Application As ESRI.ArcGIS.Framework.IApplication = CType(AppContext.MxApplication, ESRI.ArcGIS.Framework.IApplication)
         Dim document As ESRI.ArcGIS.ArcMapUI.IMxDocument = CType(m_Application.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument)
         Dim oMap As ESRI.ArcGIS.Carto.IMap = document.FocusMap
@@ -225,8 +223,7 @@ Public Class ClosestPointsWizard
             DialogHelper.ET_FehlerMeldung_ein(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            NativeMethods.ET_ReleaseCOMObject(document)
-            NativeMethods.ET_ReleaseCOMObject(oMap)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
 
