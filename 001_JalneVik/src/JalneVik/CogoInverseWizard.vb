@@ -97,7 +97,6 @@ Public Class CogoInverseWizard
         Dim pMxDoc As IMxDocument = pMxApp.Document
         Dim pMap As IMap = pMxDoc.FocusMap
         ' Any exception is reported in a message box, and the wizard stays open.
-        ' The Finally still releases the document and map.
         Dim frm As ResultLogoForm = Nothing
         Try
 
@@ -235,12 +234,7 @@ Public Class CogoInverseWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, DeclarationsIn.titleList)
         Finally
             If frm IsNot Nothing Then frm.Dispose()
-            ' Releases the COM references to the document and map. This runs on every exit path,
-            ' including the early Exit Subs.
-            Dim pReleaseObj As Object = pMxDoc
-            NativeMethods.ReleaseObject(pReleaseObj)
-            pReleaseObj = pMap
-            NativeMethods.ReleaseObject(pReleaseObj)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 #End Region
