@@ -75,7 +75,6 @@ Public Class ConnectPointsWizard
         Dim pMap As ESRI.ArcGIS.Carto.IMap
         Dim pMxDoc As ESRI.ArcGIS.ArcMapUI.IMxDocument = CType(pApp.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument)
         pMap = pMxDoc.FocusMap
-        Dim pComObject As Object
 
         Try
             '$$$ Connexion des Points
@@ -173,7 +172,6 @@ Public Class ConnectPointsWizard
             FeatureConnectionPoint = App.ConnectPointsProcessor.ConnectPoints(InputFeatures, OutputFeaturesName, iMaxFeaturesToProcess, dCutOffDistance, ProcessDupes)
 
             If Not (FeatureConnectionPoint Is Nothing) Then
-                ' pMap is used here, so releasing it in Finally must stay after this call.
                 App.LayerLookup.RefreshNewLayer(FeatureConnectionPoint, pMap)
                 FeatCleanLyr.ResultLabel.Text = App.ResourceLoader.GetString(137087)
                 App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54127), MyTitleConnectPoints, True)
@@ -203,12 +201,7 @@ Public Class ConnectPointsWizard
             App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Runs on success, early exit or exception, releasing the document and map references
-            ' taken at the top.
-            pComObject = pMxDoc
-            App.NativeMethods.ReleaseObject(pComObject)
-            pComObject = pMap
-            App.NativeMethods.ReleaseObject(pComObject)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
