@@ -209,8 +209,7 @@ Public Class CreateConcaveHullWizard
             ' Finally also runs on every Exit Sub above, so these calls are made on each path out
             ' of this method.
             If frm IsNot Nothing Then frm.Dispose()
-            App.NativeMethods.hb(lMxDocument)
-            App.NativeMethods.hb(lMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     ''' <summary>
