@@ -214,9 +214,7 @@ Public Class CreateRoutesWizard
       App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
       MsgBox(ex.Message, MsgBoxStyle.OkOnly, MyBase.Text)
     Finally
-      ' Finally also runs on each Exit Sub inside the Try, so these releases happen on every path.
-      App.NativeMethods.hb(pMxDoc)
-      App.NativeMethods.hb(pMap)
+      ' The document and map references are shared with the host and are left for it to manage.
     End Try
 
   End Sub
