@@ -202,13 +202,7 @@ Public Class DensifyWizard
             DialogHelper.writelogx(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, vbOKOnly, err_Head)
         Finally
-            ' This runs on every exit from the Try, including the early Exit Sub when the output
-            ' check fails, so the map and document references are always released.
-            Dim obj As Object
-            obj = pMxDoc
-            NativeMethods.cleanMem(obj)
-            obj = myMap
-            NativeMethods.cleanMem(obj)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
