@@ -187,9 +187,7 @@ Public Class DissolveEventsWizard
             DialogHelper.CommitLog(ResourceLoader.GetString(54021), Me.Text, True)
             DialogHelper.CommitLog(ResourceLoader.GetString(54036), "", False)
         Finally
-            ' Runs on every path, including after an early exit or an exception.
-            NativeMethods.ReleaseComObject(CObj(myDoc))
-            NativeMethods.ReleaseComObject(CObj(myFocusMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
