@@ -282,12 +282,7 @@ Public Class ExportToGoogleWizard
             DialogHelper.xo(ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl(), Me.Text, False)
             Exit Sub
         Finally
-            'Make sure the application releases its lock on the map and document.
-            Dim marshalObj As Object
-            marshalObj = pMxDoc
-            NativeMethods.hb(marshalObj)
-            marshalObj = pMap
-            NativeMethods.hb(marshalObj)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
@@ -550,9 +545,7 @@ Public Class ExportToGoogleWizard
         Catch
             Return Nothing
         Finally
-            'Make sure the application releases its lock on the document.
-            Dim RC As Object = pDoc
-            NativeMethods.hb(RC)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Function
 
