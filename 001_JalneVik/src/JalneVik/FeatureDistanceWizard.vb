@@ -160,10 +160,7 @@ Public Class FeatureDistanceWizard
             DialogHelper.MsgAltFormFieldValues("Remarks", "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical)
         Finally
-            ' Finally also runs on the Exit Sub after a failed class removal, so both COM
-            ' references are released on every path out of the Try.
-            NativeMethods.ReleaseObject(CObj(pMxDoc))
-            NativeMethods.ReleaseObject(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
     End Sub
