@@ -162,10 +162,7 @@ Public Class LocatePolygonsWizard
 
         Finally
 
-            ' Finally also runs on the early Exit Sub above and after a caught error, so both COM
-            ' objects are released on every path.
-            App.NativeMethods.MareObjeto(document)
-            App.NativeMethods.MareObjeto(Map)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
 
