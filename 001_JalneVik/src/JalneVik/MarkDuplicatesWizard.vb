@@ -164,10 +164,7 @@ Public Class MarkDuplicatesWizard
             DialogHelper.xo(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Finally runs on every exit path, including the early Exit Sub branches and any
-            ' exception caught above, so pMxDoc and pMap are released on each of them.
-            NativeMethods.hb(CObj(pMxDoc))
-            NativeMethods.hb(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
