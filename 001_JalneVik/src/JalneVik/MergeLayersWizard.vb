@@ -105,8 +105,7 @@ Public Class MergeLayersWizard
     ' carry the wizard's caption.
     Dim LsWindowstitle As String = Me.Text
 
-    ' Any exception ends the process with its message shown, and the wizard stays open; the
-    ' Finally still releases the document and map, also after the Exit Sub below.
+    ' Any exception ends the process with its message shown, and the wizard stays open.
     Try
       'Launch the process
 
@@ -197,8 +196,7 @@ Public Class MergeLayersWizard
       Call DialogHelper.addMsg(ResourceLoader.getString(54036), "", False)
       MsgBox(ex.Message, MsgBoxStyle.OkOnly, LsWindowstitle)
     Finally
-      NativeMethods.releaseNetObject(LpMxdocument)
-      NativeMethods.releaseNetObject(LpMap)
+      ' The document and map references are shared with the host and are left for it to manage.
     End Try
   End Sub
 
