@@ -213,11 +213,7 @@ Public Class NearFeatureWizard
 
         Me.Close()
 
-        Dim pObj As Object
-        pObj = pMxDoc
-        App.NativeMethods.hb(pObj)
-        pObj = pMap
-        App.NativeMethods.hb(pObj)
+        ' The document and map references are shared with the host and are left for it to manage.
 
     End Sub
 
