@@ -192,10 +192,7 @@ Public Class PointAngleAndPositionWizard
             DialogHelper.xo(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' hb runs in Finally so pMxDoc and pMap reach it on every exit path, including the
-            ' Exit Sub branches and a caught exception.
-            NativeMethods.hb(pMxDoc)
-            NativeMethods.hb(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
