@@ -211,10 +211,7 @@ Public Class PointIntersectionWizard
             MsgBox(ex.Message, , Me.Text)
 
         Finally
-            ' Finally runs on every way out of the Try, including each Exit Sub, so both calls
-            ' happen once per Finish click.
-            NativeMethods.hb((pDoc))
-            NativeMethods.hb((pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
