@@ -225,9 +225,7 @@ Public Class Points2LinesDirDistWizard
             App.DialogHelper.printstring("", "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' The Finally block runs on every Exit Sub above as well as on normal completion.
-            App.NativeMethods.releaseObject(mxdoc)
-            App.NativeMethods.releaseObject(ActiveDataFrame)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
