@@ -87,7 +87,6 @@ Public Class Points2PiesWizard
         Dim pLayer As IFeatureLayer
         Dim pResultFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
         Dim pDoIt As Boolean
-        Dim pObj As Object
 
         Try
             Dim SaveInTable As String
@@ -240,12 +239,7 @@ Public Class Points2PiesWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
-            ' pMxDoc and pMap are set before the Try, so both are released on every path,
-            ' including the early exits and a caught exception.
-            pObj = pMxDoc
-            App.NativeMethods.ReleaseCOMObject(pObj)
-            pObj = pMap
-            App.NativeMethods.ReleaseCOMObject(pObj)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
