@@ -205,10 +205,7 @@ Public Class PointsOnPolylinesWizard
             DialogHelper.xo(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, , Me.Text)
         Finally
-            ' hb runs in Finally for both objects, so it is reached on every exit path, including
-            ' the early Exit Sub branches.
-            NativeMethods.hb(MxDoc)
-            NativeMethods.hb(Map)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
