@@ -220,10 +220,7 @@ Public Class PointsToPolylinesZMWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
 
-            ' Only the document and map references taken at the start are released here, on
-            ' success and on failure alike.
-            App.NativeMethods.ReleaseCOM(mxdoc)
-            App.NativeMethods.ReleaseCOM(map)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
 
