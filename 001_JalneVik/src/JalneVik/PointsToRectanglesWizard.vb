@@ -280,10 +280,7 @@ Public Class PointsToRectanglesWizard
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally
-            ' Finally also runs on every Exit Sub inside the Try, so the document and map
-            ' references are released on each return path.
-            NativeMethods.hb(CObj(pMxdoc))
-            NativeMethods.hb(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
