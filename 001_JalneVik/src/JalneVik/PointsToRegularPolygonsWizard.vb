@@ -90,7 +90,6 @@ Public Class PointsToRegularPolygonsWizard
         Dim messageText As String
         Dim messageFlag As Boolean
         Dim extraText As String
-        Dim comObject As Object
 
         ' Any exception ends the handler with its message shown. The wizard then stays open, and
         ' the Finally still runs.
@@ -256,12 +255,7 @@ Public Class PointsToRegularPolygonsWizard
             App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Exit Sub inside the Try still runs this Finally, so the document and map references
-            ' are released on every path, early exits included.
-            comObject = mainDocument
-            App.NativeMethods.hb(comObject)
-            comObject = ActMap
-            App.NativeMethods.hb(comObject)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
