@@ -87,7 +87,6 @@ Public Class PolygonCharacteristicsWizard
         Dim pMap As ESRI.ArcGIS.Carto.IMap = pDocument.FocusMap
         Dim pResultFeatClass As IFeatureClass
         Dim bAsLines, bCaldepth, bcalfractal As Boolean
-        Dim oRelease As Object
 
         Try
             sSWindowCaption = Me.Text 'Get formname for statusbarprogressor
@@ -212,12 +211,7 @@ Public Class PolygonCharacteristicsWizard
             Call DialogHelper.WriteTextLogFileAppend(GeneralStrLng.GWModuleText(55), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Finally runs on every exit, including the early Exit Sub paths, so the COM
-            ' references to the document and map are always released.
-            oRelease = pDocument
-            NativeMethods.ReleaseObject(oRelease)
-            oRelease = pMap
-            NativeMethods.ReleaseObject(oRelease)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
