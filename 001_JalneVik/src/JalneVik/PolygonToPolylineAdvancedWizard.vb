@@ -149,7 +149,6 @@ Public Class PolygonToPolylineAdvancedWizard
         Dim sLogText As String
         Dim bNewLine As Boolean
         Dim sLogText2 As String
-        Dim pRelease As Object
         Try
             sCaption = Me.Text
             sLayer = cmbLay.Text
@@ -272,12 +271,7 @@ Public Class PolygonToPolylineAdvancedWizard
             DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' The map document and map references are released on every path, including the early
-            ' Exit Sub paths and exceptions.
-            pRelease = pMxDoc
-            NativeMethods.ReleaseComObject(pRelease)
-            pRelease = pMap
-            NativeMethods.ReleaseComObject(pRelease)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
