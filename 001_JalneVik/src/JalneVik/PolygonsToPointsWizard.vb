@@ -163,10 +163,7 @@ Public Class PolygonsToPointsWizard
             App.DialogHelper.etFWA("Elapsed: ", "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' The Finally block also runs after the early Exit Sub when the output cannot be
-            ' written.
-            App.NativeMethods.ManageLyrMemory(myMxDc)
-            App.NativeMethods.ManageLyrMemory(myMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
 
