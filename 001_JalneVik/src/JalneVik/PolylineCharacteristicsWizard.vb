@@ -241,10 +241,7 @@ Public Class PolylineCharacteristicsWizard
             Call App.DialogHelper.ReportStatus(SharedResources.xmlFileUtilities.readString("StatusReady"), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            ' Any exception ends the handler after the Catch shows its message. This
-            ' Finally still releases the COM references to the document and map.
-            Call App.NativeMethods.ReleaseObject(CObj(pMxDoc))
-            Call App.NativeMethods.ReleaseObject(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
