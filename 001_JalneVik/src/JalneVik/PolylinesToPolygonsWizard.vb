@@ -104,7 +104,6 @@ Public Class PolylinesToPolygonsWizard
         Dim logMessage As String
         Dim logFlag As Boolean
         Dim logDetail As String
-        Dim pComObject As Object
         Try
             ' get all the data from the form
             CurrentApp = Me.Text
@@ -192,12 +191,7 @@ Public Class PolylinesToPolygonsWizard
             App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
             MsgBox(lbtnERR.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Finally also runs after the Exit Sub above, so pMxDoc and pMap reach hb on every
-            ' path, including when an exception is caught.
-            pComObject = pMxDoc
-            App.NativeMethods.hb(pComObject)
-            pComObject = pMap
-            App.NativeMethods.hb(pComObject)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
