@@ -252,9 +252,7 @@ Public Class RandomPointsInPolygonsWizard
         pFRes.Dispose()
         Me.Close()
 
-        'release data
-        Call NativeMethods.ReleaseObject((pMxDoc))
-        Call NativeMethods.ReleaseObject((pMap))
+        ' The document and map references are shared with the host and are left for it to manage.
     End Sub
 #End Region
 
