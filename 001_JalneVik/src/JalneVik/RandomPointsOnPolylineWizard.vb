@@ -230,10 +230,7 @@ Public Class RandomPointsOnPolylineWizard
             Call DialogHelper.ReportStatus(msg, Title & ResourceLoader.GetString(307437), True)
             ErrInfo.Description = msg
         Finally
-            ' This runs on every path, including each early Exit Sub, so the document and map COM
-            ' references are always released.
-            Call NativeMethods.ReleaseObject(CObj(IMapDocument))
-            Call NativeMethods.ReleaseObject(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
