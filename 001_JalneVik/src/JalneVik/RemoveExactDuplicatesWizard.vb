@@ -166,12 +166,7 @@ Public Class RemoveExactDuplicatesWizard
             Call DialogHelper.SetProgressLabel(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Runs on every exit path, including the early Exit Sub returns, and releases the
-            ' document and map references.
-            Dim objRelease As Object = pMxDoc
-            Call NativeMethods.ReleaseObject(objRelease)
-            objRelease = pMap
-            Call NativeMethods.ReleaseObject(objRelease)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
     Private Sub cmbLay_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmbLay.SelectedIndexChanged
