@@ -260,10 +260,7 @@ Public Class SmoothPolylinesWizard
             App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Exit Sub inside the Try still runs this Finally block, so pDoc and pMap reach hb on
-            ' every path: success, the early exits and a caught exception.
-            App.NativeMethods.hb(pDoc)
-            App.NativeMethods.hb(pMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
