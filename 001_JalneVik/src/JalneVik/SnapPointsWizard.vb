@@ -106,8 +106,6 @@ Public Class SnapPointsWizard
         Dim myMap As IMap
         myMap = pDocu.FocusMap
 
-        ' The Finally block calls hb on the document and the map on every path out of this Sub,
-        ' including each early Exit Sub below.
         Try
             Dim DataTitle As String
             Dim LayerName As String
@@ -246,8 +244,7 @@ Public Class SnapPointsWizard
         Finally
             'this is the End of Command Process
 
-            App.NativeMethods.hb(pDocu)
-            App.NativeMethods.hb(myMap)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
