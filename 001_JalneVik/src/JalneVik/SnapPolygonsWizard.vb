@@ -142,7 +142,6 @@ Public Class SnapPolygonsWizard
         Dim nSunView As Boolean
         Dim ret As String
         Dim sLog As String
-        Dim p_obj As Object
 
         Try
 
@@ -278,12 +277,7 @@ Public Class SnapPolygonsWizard
             DialogHelper.AddLogMessage(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Runs even after the Catch, so the COM references to the document and map are
-            ' released on every exit.
-            p_obj = pMxDoc
-            NativeMethods.ReleaseObject(p_obj)
-            p_obj = focusMap
-            NativeMethods.ReleaseObject(p_obj)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
