@@ -74,7 +74,6 @@ Public Class SpiderAttributesWizard
         Dim myCurrentMap As IMap
         Dim pMxDocument As IMxDocument = CType(pApplication.Document, IMxDocument)
         myCurrentMap = pMxDocument.FocusMap
-        Dim comObject As Object
         Try
             Dim theWizTitle As String = Me.Text()
             Dim originsFClassLayerName As String = cmbLay.Text
@@ -171,12 +170,7 @@ Public Class SpiderAttributesWizard
             DialogHelper.StdStatus("RUNNING", "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' This runs on every exit, including the early Exit Subs, so the document and map
-            ' references are always released.
-            comObject = pMxDocument
-            NativeMethods.ReleaseObject(comObject)
-            comObject = myCurrentMap
-            NativeMethods.ReleaseObject(comObject)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
