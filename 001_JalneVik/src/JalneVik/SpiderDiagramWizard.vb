@@ -227,12 +227,7 @@ Public Class SpiderDiagramWizard
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
 
-            ' Runs on every exit from the Try, including the early Exit Sub paths, and releases
-            ' the document and map references.
-            Dim comObject As Object = p_MxDocument
-            NativeMethods.ReleaseCOMObject(comObject)
-            comObject = p_Map
-            NativeMethods.ReleaseCOMObject(comObject)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
 
