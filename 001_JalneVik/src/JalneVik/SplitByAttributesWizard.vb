@@ -107,7 +107,6 @@ Public Class SplitByAttributesWizard
         Dim bres As Boolean
         Dim msg As String
         Dim strTempResult As String
-        Dim objRelease As Object
 
         Dim pApp As IApplication = App.AppContext.MxApplication
         Dim pDoc As IMxDocument
@@ -213,12 +212,7 @@ Public Class SplitByAttributesWizard
             Call DialogHelper.WriteStatusBar(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' pDoc and pMap are released on every path, including early exits and exceptions. pApp
-            ' is not released here.
-            objRelease = pDoc
-            NativeMethods.ReleaseComObject(objRelease)
-            objRelease = pMap
-            NativeMethods.ReleaseComObject(objRelease)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
     End Sub
