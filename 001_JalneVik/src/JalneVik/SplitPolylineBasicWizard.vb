@@ -259,9 +259,7 @@ Public Class SplitPolylineBasicWizard
             App.DialogHelper.xo(rm.GetString("progressbar_M_warning_label"), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Runs on every way out of the Try, including the early Exit Sub returns.
-            App.NativeMethods.hb(CObj(pMXDoc))
-            App.NativeMethods.hb(CObj(pMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
