@@ -236,10 +236,7 @@ Public Class SplitPolylineWizard
             DialogHelper.UpdateMessages(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' This runs on every path, including the early Exit Sub returns, so the document and
-            ' map references are always released.
-            NativeMethods.ReleaseComObject(CObj(mxDoc))
-            NativeMethods.ReleaseComObject(CObj(pFocusMap))
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
