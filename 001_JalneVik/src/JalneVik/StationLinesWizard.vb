@@ -212,9 +212,7 @@ Public Class StationLinesWizard
 			DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
 			MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
 		Finally
-			' This runs on every exit path, including the early Exit Sub returns above.
-			NativeMethods.cleanMemory(v_doc)
-			NativeMethods.cleanMemory(v_MyMap)
+			' The document and map references are shared with the host and are left for it to manage.
 		End Try
 	End Sub
 
