@@ -214,12 +214,7 @@ Public Class ThinPointsWizard
             App.DialogHelper.AddLogMessage(My.Resources.SummaryOut, "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
-            ' Runs on every path, including the early exits, so the document and map references
-            ' are always released.
-            Dim comObj As Object = pMxDoc
-            App.NativeMethods.ReleaseComObject(comObj)
-            comObj = pMap
-            App.NativeMethods.ReleaseComObject(comObj)
+            ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
 
