@@ -327,13 +327,7 @@ Public Class TransferPolygonAttributesWizard
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
 
-            ' Every Exit Sub inside the Try still runs this Finally, so pDoc and pMap are released
-            ' on all paths.
-            Dim pReleased As Object
-            pReleased = pDoc
-            NativeMethods.esriReleaseObject(pReleased)
-            pReleased = pMap
-            NativeMethods.esriReleaseObject(pReleased)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
     End Sub
