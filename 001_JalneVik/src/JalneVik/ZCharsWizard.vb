@@ -231,12 +231,7 @@ Public Class ZCharsWizard
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
 
-            ' Runs on every path, including each Exit Sub, so the document and map references are
-            ' always released.
-            Dim relObj As Object = pDoc
-            App.NativeMethods.ReleaseObject(relObj)
-            relObj = pMap
-            App.NativeMethods.ReleaseObject(relObj)
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
 
