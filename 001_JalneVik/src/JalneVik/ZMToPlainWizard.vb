@@ -109,8 +109,6 @@ Public Class ZMToPlainWizard
         'Variable for message output
         Dim useCaption As String = Me.Text
 
-        ' Obtained before the Try so the Finally block can release the document and map whatever
-        ' happens inside.
         Dim thisApplication As ESRI.ArcGIS.Framework.IApplication = CType(AppContext.MxApplication, ESRI.ArcGIS.Framework.IApplication)
         Dim thisDocument As ESRI.ArcGIS.ArcMapUI.IMxDocument = CType(thisApplication.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument)
         Dim thisMap As ESRI.ArcGIS.Carto.IMap = thisDocument.FocusMap
@@ -198,9 +196,7 @@ Public Class ZMToPlainWizard
         Finally
 
             'Final cleanup
-            NativeMethods.releaseObjectAfterUse(CObj(thisDocument))
-            ' Released in Finally so the references also drop when the Catch reports an error.
-            NativeMethods.releaseObjectAfterUse(CObj(thisMap))
+            ' The document and map references are shared with the host and are left for it to manage.
 
         End Try
 
