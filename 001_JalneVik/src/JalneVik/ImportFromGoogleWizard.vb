@@ -138,7 +138,8 @@ Public Class ImportFromGoogleWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
-
+            DialogHelper.WriteLog(ResourceLoader.GetResString(54036), "", False)
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.
         End Try
