@@ -275,6 +275,10 @@ Public Class PointIntersectionWizard
 
 #Region "OutputShapefileHandlingserr_Template"
 
+    Private Sub cmbLay1_SelectedIndexChanged(ByVal sender As Object, ByVal e As EventArgs) Handles cmbLay1.SelectedIndexChanged
+        Commoncontrol_Condition()
+    End Sub
+
     Private Sub cmdResultShape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResultShape.Click
         If Me.cmbLay.SelectedIndex < 0 Then
             Dim r As MsgBoxResult = MsgBox(("Please select proper shapefile layer name."), , ResourceLoader.ane(148))
