@@ -153,6 +153,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(43786), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -231,6 +233,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(12567), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -285,6 +289,8 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(26134), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -336,6 +342,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(32443), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -388,6 +396,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(48969), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -444,6 +454,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(54647), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -511,6 +523,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(40512), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -560,6 +574,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(42041), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -609,6 +625,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(49469), True)
+            Call DialogHelper.ReportError(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
