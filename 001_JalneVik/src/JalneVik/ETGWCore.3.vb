@@ -206,6 +206,8 @@ Partial Public Class ETGWCore
                 SortShapes = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(20508), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             SortShapes = Nothing
         End Try
     End Function
@@ -353,6 +355,8 @@ Partial Public Class ETGWCore
                 BuildThiessen = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(54889), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             BuildThiessen = Nothing
         End Try
 
@@ -411,6 +415,8 @@ Partial Public Class ETGWCore
                 ConnectToClosestPoint = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(51646), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             ConnectToClosestPoint = Nothing
         End Try
     End Function
@@ -472,6 +478,8 @@ Partial Public Class ETGWCore
                 ConnectUnstructuredPoints = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(51343), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             ConnectUnstructuredPoints = Nothing
         End Try
     End Function
@@ -529,6 +537,8 @@ Partial Public Class ETGWCore
                 ConvexHull = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(26008), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             ConvexHull = Nothing
         End Try
     End Function
@@ -648,6 +658,8 @@ Partial Public Class ETGWCore
                 CreateConcaveHull = pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(41373), True)
+            DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             CreateConcaveHull = Nothing
         End Try
     End Function
