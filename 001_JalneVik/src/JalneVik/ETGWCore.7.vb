@@ -190,6 +190,9 @@ Partial Public Class ETGWCore
 
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(36410), True)
+            'Failed
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -277,6 +280,9 @@ Partial Public Class ETGWCore
 
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(29312), True)
+            'Failed
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -387,6 +393,9 @@ Partial Public Class ETGWCore
 
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(50652), True)
+            'Failed
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -578,6 +587,9 @@ Partial Public Class ETGWCore
 
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(37005), True)
+            'Failed
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -656,6 +668,9 @@ Partial Public Class ETGWCore
 
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(11155), True)
+            'Failed
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -753,6 +768,9 @@ Partial Public Class ETGWCore
 
             Return pOutFC
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(9355), True)
+            'Failed
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
