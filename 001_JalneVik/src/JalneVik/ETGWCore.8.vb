@@ -162,6 +162,8 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(11992), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return Nothing
         End Try
     End Function
@@ -219,6 +221,8 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(10527), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return Nothing
         End Try
     End Function
@@ -283,6 +287,8 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(52782), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return Nothing
         End Try
     End Function
@@ -334,6 +340,8 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(11651), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return Nothing
         End Try
     End Function
@@ -496,6 +504,8 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(22251), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return Nothing
         End Try
     End Function
@@ -579,6 +589,8 @@ Partial Public Class ETGWCore
             Return pOutFC
 
         Catch ex As Exception
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54021) & ex.Message, ResourceLoader.Message(10193), True) 'Operation is completed with errors
+            Call DialogHelper.WriteToLog(ResourceLoader.Message(54036), "", False) 'clearing the message text box
             Return Nothing
         End Try
     End Function
