@@ -157,6 +157,8 @@ Namespace JalneVik
                 End If
 
             Catch ex As Exception
+                DialogHelper.AddGenMessage("Failed to execute the tool." & vbNewLine & ex.Message, "Vector grid (extent)(tool)", True)
+                DialogHelper.AddGenMessage(ResourceLoader.GetString(54036), "", False)
                 Return Nothing
             End Try
         End Function
@@ -205,6 +207,8 @@ Namespace JalneVik
                 End If
 
             Catch ex As Exception
+                DialogHelper.AddGenMessage("Failed to execute the tool." & vbNewLine & ex.Message, "Vector Grid (Origin)(tool)", True)
+                DialogHelper.AddGenMessage(ResourceLoader.GetString(54036), "", False)
                 Return Nothing
             End Try
         End Function
@@ -253,6 +257,8 @@ Namespace JalneVik
                     Return pOutFC
                 End If
             Catch ex As Exception
+                DialogHelper.AddGenMessage("Failed to execute the tool." & vbNewLine & ex.Message, "Build polygon ZTIN (tool)", True)
+                DialogHelper.AddGenMessage(ResourceLoader.GetString(54036), "", False)
                 Return Nothing
             End Try
         End Function
@@ -307,6 +313,8 @@ Namespace JalneVik
                     Return pOutFC
                 End If
             Catch ex As Exception
+                DialogHelper.AddGenMessage("Failed to execute the tool." & vbNewLine & ex.Message, "Analyze ZTIN (tool)", True)
+                DialogHelper.AddGenMessage(ResourceLoader.GetString(54036), "", False)
                 Return Nothing
             End Try
         End Function
@@ -360,6 +368,8 @@ Namespace JalneVik
                     Return pOutFC
                 End If
             Catch ex As Exception
+                DialogHelper.AddGenMessage("Failed to execute the tool." & vbNewLine & ex.Message, "Interpolate contours (tool)", True)
+                DialogHelper.AddGenMessage(ResourceLoader.GetString(54036), "", False)
                 Return Nothing
             End Try
         End Function
@@ -417,6 +427,8 @@ Namespace JalneVik
                     Return pOutFC
                 End If
             Catch ex As Exception
+                DialogHelper.AddGenMessage("Failed to execute the tool." & vbNewLine & ex.Message, "Interpolate Z for points", True)
+                DialogHelper.AddGenMessage(ResourceLoader.GetString(54036), "", False)
                 Return Nothing
             End Try
         End Function
