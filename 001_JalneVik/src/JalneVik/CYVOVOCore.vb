@@ -19,7 +19,7 @@ Namespace JalneVik
 ''' <summary>
 ''' Every public function follows the same order: check the input, pass the licence checks, call a
 ''' helper, then log success or failure. None of them throw. An exception returns False or Nothing
-''' and skips the closing log lines.
+''' after the failure and closing log lines.
 ''' </summary>
 Partial Public Class CYVOVOCore
 
@@ -103,6 +103,8 @@ Partial Public Class CYVOVOCore
             End If
             Return bSuccess
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(17107), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return False
         End Try
     End Function
@@ -295,6 +297,8 @@ Partial Public Class CYVOVOCore
             Return pOutFC
 
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(48447), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -358,6 +362,8 @@ Partial Public Class CYVOVOCore
 
             Return bSuccess
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(15664), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return False
         End Try
     End Function
@@ -415,6 +421,8 @@ Partial Public Class CYVOVOCore
 
             Return bSuccess
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(15902), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return False
         End Try
     End Function
@@ -484,6 +492,8 @@ Partial Public Class CYVOVOCore
             End If
             Return pOutFC
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(28095), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -544,6 +554,8 @@ Partial Public Class CYVOVOCore
             End If
             Return pOutFC
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(27748), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -604,6 +616,8 @@ Partial Public Class CYVOVOCore
             End If
             Return pOutFC
         Catch ex As Exception
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(27391), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetMessage(54036), "", False)
             Return Nothing
         End Try
     End Function
