@@ -162,6 +162,8 @@ Partial Public Class CYVOVOCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(37734), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -228,6 +230,8 @@ Partial Public Class CYVOVOCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(38171), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -283,6 +287,8 @@ Partial Public Class CYVOVOCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(55948), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -337,6 +343,8 @@ Partial Public Class CYVOVOCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(47866), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -390,6 +398,8 @@ Partial Public Class CYVOVOCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(52281), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -473,6 +483,8 @@ Partial Public Class CYVOVOCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(37141), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
 
@@ -598,6 +610,8 @@ Partial Public Class CYVOVOCore
                 Return bFlag
             End If
         Catch ex As Exception
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54021) + ex.Message, ResourceLoader.GetString(21052), True)
+            DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
             Return False
         End Try
 
