@@ -162,6 +162,11 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(12236), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return Nothing
         End Try
     End Function
@@ -223,6 +228,11 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(17276), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return Nothing
         End Try
     End Function
@@ -339,6 +349,11 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(24990), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return Nothing
         End Try
     End Function
@@ -384,6 +399,11 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(16024), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return Nothing
         End Try
     End Function
@@ -513,6 +533,11 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(14268), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return False
         End Try
     End Function
@@ -581,6 +606,11 @@ Partial Public Class CYVOVOCore
             End If
 
         Catch ex As Exception
+            Try
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54021) & ex.Message, ResourceLoader.GetMessage(26296), True)
+                DialogHelper.WriteLog(ResourceLoader.GetMessage(54036), "", False)
+            Catch
+            End Try
             Return Nothing
         End Try
     End Function
