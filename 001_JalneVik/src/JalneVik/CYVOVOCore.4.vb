@@ -384,6 +384,8 @@ Partial Public Class CYVOVOCore
 
         Catch e As Exception
 
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54021) & e.Message, ResourceLoader.GetString(34151), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
 
         End Try
@@ -456,6 +458,8 @@ Partial Public Class CYVOVOCore
 
         Catch e As Exception
 
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54021) & e.Message, ResourceLoader.GetString(57332), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
 
         End Try
@@ -533,6 +537,8 @@ Partial Public Class CYVOVOCore
 
         Catch e As Exception
 
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54021) & e.Message, ResourceLoader.GetString(21896), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
 
         End Try
@@ -603,6 +609,8 @@ Partial Public Class CYVOVOCore
 
         Catch e As Exception
 
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54021) & e.Message, ResourceLoader.GetString(39600), True)
+            DialogHelper.WriteMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
 
         End Try
