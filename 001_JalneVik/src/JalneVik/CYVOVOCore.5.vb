@@ -233,6 +233,8 @@ Partial Public Class CYVOVOCore
             DialogHelper.WriteLog("Completed", "", False)
             Return pOutFClass
         Catch ex As Exception
+            DialogHelper.WriteLog("Failed to create output. " & ex.Message, "PointGridOrigin", True)
+            DialogHelper.WriteLog("Completed", "", False)
             Return Nothing
         End Try
 
@@ -334,6 +336,8 @@ Partial Public Class CYVOVOCore
             DialogHelper.WriteLog("Completed", "", False)
             Return pOutFClass
         Catch ex As Exception
+            DialogHelper.WriteLog("Failed to create output. " & ex.Message, "PointGridsInPolygons", True)
+            DialogHelper.WriteLog("Completed", "", False)
             Return Nothing
         End Try
     End Function
@@ -410,6 +414,8 @@ Partial Public Class CYVOVOCore
             DialogHelper.WriteLog("Completed", "", False)
             Return pOutFClass
         Catch ex As Exception
+            DialogHelper.WriteLog("Failed to create output. " & ex.Message, "RandomPointsInPolygons", True)
+            DialogHelper.WriteLog("Completed", "", False)
             Return Nothing
         End Try
     End Function
@@ -481,6 +487,8 @@ Partial Public Class CYVOVOCore
             DialogHelper.WriteLog("Completed", "", False)
             Return pOutFClass
         Catch ex As Exception
+            DialogHelper.WriteLog("Failed to create output. " & ex.Message, "RandomPointsOnPolylines", True)
+            DialogHelper.WriteLog("Completed", "", False)
             Return Nothing
         End Try
     End Function
@@ -578,6 +586,8 @@ Partial Public Class CYVOVOCore
             DialogHelper.WriteLog("Completed", "", False)
             Return pOutFC
         Catch ex As Exception
+            DialogHelper.WriteLog("Failed to create output. " & ex.Message, "SquareGridsInPolygons", True)
+            DialogHelper.WriteLog("Completed", "", False)
             Return Nothing
         End Try
     End Function
