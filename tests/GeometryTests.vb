@@ -81,9 +81,7 @@ Public Class GeometryTests
     Public Sub DensifyWizardTakesASpacingBeingTyped()
         Dim pLine As IPolyline = New Polyline
         Dim pIn As IFeatureClass = OneShapeClass("typed", "POLYLINE", pLine, {0, 0, 9, 0})
-        Dim app As New ESRI.ArcGIS.Framework.AppRef
-        AppContext.MxApplication = app
-        CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.AddLayer(New ESRI.ArcGIS.Carto.FeatureLayer With {.Name = "typed", .FeatureClass = pIn})
+        JobData.ShowInMap(pIn)
         Using wiz As New JalneVik.DensifyWizard
             wiz.Show()
             wiz.txtResult.Text = Path.Combine(m_Folder, "typed_out.shp")

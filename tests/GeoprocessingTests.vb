@@ -114,25 +114,10 @@ Public Class GeoprocessingTests
     <Fact>
     Public Sub CleanPseudoRunsWithTwoFieldRulesThatNameTheSamePartnerField()
         Dim tool = GetTool("CleanPseudo")
-        Dim fields As IFieldsEdit = New FieldsClass
-        Dim oid As IFieldEdit = New FieldClass
-        oid.Name = "FID" : oid.Type = esriFieldType.esriFieldTypeOID
-        fields.AddField(oid)
-        Dim geometryDef As IGeometryDefEdit = New GeometryDefClass
-        geometryDef.GeometryType = esriGeometryType.esriGeometryPolyline
-        Dim shape As IFieldEdit = New FieldClass
-        shape.Name = "Shape" : shape.Type = esriFieldType.esriFieldTypeGeometry : shape.GeometryDef = geometryDef
-        fields.AddField(shape)
-        For Each name In {"A", "B", "W"}
-            Dim field As IFieldEdit = New FieldClass
-            field.Name = name : field.Type = esriFieldType.esriFieldTypeDouble
-            fields.AddField(field)
-        Next
-        Dim ws As IFeatureWorkspace = New ShapefileWorkspaceFactory().OpenFromFile(_dir, 0)
-        ws.CreateFeatureClass("roads", fields, Nothing, Nothing, esriFeatureType.esriFTSimple, "Shape", "")
+        Dim lines = MakeLinesWithFieldsABW("roads")
         ' Rows of field, rule, partner field: A and B both weighted by W.
         Dim weighted As String = App.ResourceLoader.GetString(186611)
-        Dim params = Parameters(tool, IO.Path.Combine(_dir, "roads.shp"), IO.Path.Combine(_dir, "merged.shp"), "", "A " & weighted & " W;B " & weighted & " W")
+        Dim params = Parameters(tool, lines, IO.Path.Combine(_dir, "merged.shp"), "", "A " & weighted & " W;B " & weighted & " W")
         Dim messages As IGPMessages = New GPMessages
 
         tool.Execute(params, Nothing, New GPEnvironmentManager, messages)

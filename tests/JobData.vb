@@ -110,6 +110,15 @@ Friend Module JobData
         Return Feats(pFC).Select(Function(f) String.Join(", ", FeatureClassBuilder2.Vertices(f.Shape).Select(Function(q) Math.Round(q.X, 3) & " " & Math.Round(q.Y, 3) & If(bZ, " " & Math.Round(q.Z, 3), "")))).ToList()
     End Function
 
+    ''' <summary>A map as the host hands it over, showing the classes given under their names.</summary>
+    Friend Sub ShowInMap(ParamArray ByVal classes As IFeatureClass())
+        Dim app As New ESRI.ArcGIS.Framework.AppRef
+        AppContext.MxApplication = app
+        For Each pFC In classes
+            CType(app.Document, ESRI.ArcGIS.ArcMapUI.IMxDocument).FocusMap.AddLayer(New ESRI.ArcGIS.Carto.FeatureLayer With {.Name = pFC.AliasName, .FeatureClass = pFC})
+        Next
+    End Sub
+
     ''' <summary>Calls act with every modal form as soon as it shows (a timer on the dialog's message loop); closes one still open after.</summary>
     Friend Sub WhileModal(ByVal act As Action(Of Form), ByVal run As Action)
         Dim answer As New Timer With {.Interval = 100}

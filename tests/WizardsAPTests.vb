@@ -37,15 +37,6 @@ Public Class WizardsAPTests
         End Using
     End Sub
 
-    ''' <summary>A map as the host hands it over, showing the classes given under their names.</summary>
-    Private Shared Sub ShowInMap(ParamArray ByVal classes As IFeatureClass())
-        Dim app As New AppRef
-        AppContext.MxApplication = app
-        For Each pFC In classes
-            CType(app.Document, IMxDocument).FocusMap.AddLayer(New FeatureLayer With {.Name = pFC.AliasName, .FeatureClass = pFC})
-        Next
-    End Sub
-
     ''' <summary>The output a browse dialog would fill, set in the wizard's field of that name.</summary>
     Private Shared Sub SetOutput(ByVal wiz As Form, ByVal sField As String, ByVal sPath As String)
         Dim info As New AppContext.DatasetNameInfo
@@ -57,7 +48,7 @@ Public Class WizardsAPTests
     <Fact>
     Public Sub AdvancedMergeOffersTheTargetsToleranceAndFinishesOnlyWithAValidOne()
         Dim folder As String = JobData.NewFolder("wzam")
-        ShowInMap(JobData.MakeClass(Path.Combine(folder, "a.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(0, 0, 10, 10), "a")),
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(folder, "a.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(0, 0, 10, 10), "a")),
                   JobData.MakeClass(Path.Combine(folder, "b.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(5, 5, 15, 15), "b")))
         Using wiz As New JalneVik.AdvancedMergeWizard
             wiz.Show()
@@ -76,7 +67,7 @@ Public Class WizardsAPTests
     <Fact>
     Public Sub BuildPolygonsKeepsFinishOffOnTheFirstPage()
         Dim folder As String = JobData.NewFolder("wzbp")
-        ShowInMap(JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 10.0, 0.0}, "r")))
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 10.0, 0.0}, "r")))
         Using wiz As New JalneVik.BuildPolygonsWizard
             wiz.Show()
             wiz.cmbLay.SelectedIndex = 0
@@ -88,7 +79,7 @@ Public Class WizardsAPTests
     <Fact>
     Public Sub CleanPolylineLeavesAnOverlapsClassNoLongerAskedFor()
         Dim folder As String = JobData.NewFolder("wzcl")
-        ShowInMap(JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 10.0, 0.0}, "r")))
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 10.0, 0.0}, "r")))
         JobData.MakeClass(Path.Combine(folder, "over.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 5.0, 10.0, 5.0}, "o"))
         Using wiz As New JalneVik.CleanPolylineWizard
             wiz.Show()
@@ -112,7 +103,7 @@ Public Class WizardsAPTests
     <Fact>
     Public Sub CleanPointLeavesAnOverlapsClassNoLongerAskedFor()
         Dim folder As String = JobData.NewFolder("wzcp")
-        ShowInMap(JobData.MakeClass(Path.Combine(folder, "wells.shp"), JobData.Pt, "NAME:S", False, JobData.Row({1.0, 1.0}, "w"), JobData.Row({1.0, 1.0}, "v")))
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(folder, "wells.shp"), JobData.Pt, "NAME:S", False, JobData.Row({1.0, 1.0}, "w"), JobData.Row({1.0, 1.0}, "v")))
         JobData.MakeClass(Path.Combine(folder, "over.shp"), JobData.Pt, "NAME:S", False, JobData.Row({5.0, 5.0}, "o"))
         Using wiz As New JalneVik.CleanPointWizard
             wiz.Show()
@@ -137,7 +128,7 @@ Public Class WizardsAPTests
     <Fact>
     Public Sub ClipEraseReachesTheTolerancePageAndFinishesOnlyWithAValidTolerance()
         Dim folder As String = JobData.NewFolder("wzce")
-        ShowInMap(JobData.MakeClass(Path.Combine(folder, "a.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(0, 0, 10, 10), "a")),
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(folder, "a.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(0, 0, 10, 10), "a")),
                   JobData.MakeClass(Path.Combine(folder, "b.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(5, 5, 15, 15), "b")))
         Using wiz As New JalneVik.ClipEraseWizard(JalneVik.msVelriVan4_2)
             wiz.Show()
@@ -155,35 +146,19 @@ Public Class WizardsAPTests
         End Using
     End Sub
 
-    ''' <summary>A map of shapefile layers made in a temp folder, handed to the wizards as the host hands it over.</summary>
-    Private Shared Sub MapOf(ParamArray ByVal items As (String, ShapeType, String)())
-        Dim folder As String = Path.Combine(Path.GetTempPath(), "wzap_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(folder)
-        Dim app As New AppRef
-        AppContext.MxApplication = app
-        Dim pMap As IMap = CType(app.Document, IMxDocument).FocusMap
-        For Each item In items
-            Using writer = Shapefile.OpenWrite(Path.Combine(folder, item.Item1 & ".shp"), New Shapefiles.Writers.ShapefileWriterOptions(item.Item2, New Dbf.Fields.DbfField() {New Dbf.Fields.DbfCharacterField("NAME", 10)}))
-                writer.Geometry = New NetTopologySuite.IO.WKTReader().Read(item.Item3)
-                writer.Fields(0).Value = item.Item1
-                writer.Write()
-            End Using
-            Dim pFC As IFeatureClass = CType(New ShapefileWorkspaceFactory().OpenFromFile(folder, 0), IFeatureWorkspace).OpenFeatureClass(item.Item1)
-            pMap.AddLayer(New FeatureLayer With {.Name = item.Item1, .FeatureClass = pFC})
-        Next
-    End Sub
-
     ''' <summary>
     ''' The user picks the input layer and the output, then the height layer last: Finish comes on once
     ''' all three are set.
     ''' </summary>
     <Fact>
     Public Sub FeaturesTo3DWizardEnablesFinishWhenTheHeightLayerIsPickedLast()
-        MapOf(("roads", ShapeType.PolyLine, "LINESTRING(0 0, 10 10)"), ("surface", ShapeType.Polygon, "POLYGON((0 0, 0 10, 10 10, 10 0, 0 0))"))
+        Dim folder As String = JobData.NewFolder("wz3d")
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 10.0, 10.0}, "roads")),
+                  JobData.MakeClass(Path.Combine(folder, "surface.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(0, 0, 10, 10), "surface")))
         Using wiz As New JalneVik.FeaturesTo3DWizard
             wiz.Show()
             ' The output box as the output dialog leaves it, then the input layer: the height is still missing.
-            wiz.txtResult.Text = Path.Combine(Path.GetTempPath(), "roads3d.shp")
+            wiz.txtResult.Text = Path.Combine(folder, "roads3d.shp")
             wiz.cmbLay.SelectedItem = "roads"
             Assert.False(wiz.MainWizard.cmdFinish.Enabled)
             wiz.cmbLay1.SelectedItem = "surface"
@@ -197,10 +172,11 @@ Public Class WizardsAPTests
     ''' </summary>
     <Fact>
     Public Sub GeneralizeWizardKeepsFinishOffWhileTheToleranceIsOnlyASignOrAPoint()
-        MapOf(("roads", ShapeType.PolyLine, "LINESTRING(0 0, 5 1, 10 0)"))
+        Dim folder As String = JobData.NewFolder("wzgn")
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 5.0, 1.0, 10.0, 0.0}, "roads")))
         Using wiz As New JalneVik.GeneralizeWizard
             wiz.Show()
-            wiz.txtResult.Text = Path.Combine(Path.GetTempPath(), "roads_gen.shp")
+            wiz.txtResult.Text = Path.Combine(folder, "roads_gen.shp")
             wiz.cmbLay.SelectedItem = "roads"
             wiz.MainWizard.cmdNext.PerformClick()
             For Each sPartial In {"-", "."}
