@@ -215,7 +215,7 @@ Public Class LORBEVANRenode
                                 pFieldsNew = FieldHelper.UniqueNumberFieldsadd(pNewFields)
 
                             Else
-                                pReturnMessages.ReplaceError(2, 2, pParam.DisplayName & ResourceLoader.GetString(155366))
+                                pReturnMessages.ReplaceError(i, 2, pParam.DisplayName & ResourceLoader.GetString(155366))
 
                             End If
 
@@ -249,7 +249,7 @@ Public Class LORBEVANRenode
                             If pIndex = -1 Then
                                 Dim pF As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
                                 pF.Name = My.Resources.Tables.Shape_Length
-                                pF.Type = esriFieldType.esriFieldTypeGeometry
+                                pF.Type = esriFieldType.esriFieldTypeDouble
                                 pAppendFields.AddField(pF)
                             End If
 
