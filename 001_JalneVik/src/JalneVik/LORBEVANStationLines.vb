@@ -254,6 +254,7 @@ Public Class LORBEVANStationLines
                                     Dim pFeatureClassName1 As IClone = outDEFields
                                     Dim pNewFDSObjectClassFields As IFieldsEdit = pFeatureClassName1.Clone
                                     Dim pNewFDSObjectClassFields1 As IFields = Nothing
+                                    Cartography = sBaseName
                                     If Cartography = ResourceLoader.GetString(62093) Then
                                         pNewFDSObjectClassFields1 = FieldHelper.DeleteFromPointToFields(pNewFDSObjectClassFields, Nothing)
                                     ElseIf Cartography = ResourceLoader.GetString(66182) Or Cartography = ResourceLoader.GetString(62112) Then
