@@ -321,7 +321,8 @@ Public Class LORBEVANTransferAttributes
                         ' Rows whose field is not in the area layer are dropped. When a field
                         ' repeats, only its first row is kept in newFields. newFields maps source
                         ' field name to output type text.
-                        For loopCount As Integer = 0 To outputvaluetable.RecordCount - 1
+                        Dim loopCount As Integer = 0
+                        Do While loopCount < outputvaluetable.RecordCount
                             Dim pNewField As IGPValue = outputvaluetable.GetValue(loopCount, 0)
                             If pNewField.IsEmpty = False Then
                                 Dim pInputField As String = pNewField.GetAsText
@@ -353,15 +354,18 @@ Public Class LORBEVANTransferAttributes
 
                                     If newFields.ContainsKey(pInputField) = True Then
                                         outputvaluetable.RemoveRecord(loopCount)
+                                        loopCount -= 1
                                     Else
                                         newFields.Add(pInputField, pFieldName)
                                     End If
                                 Else
                                     outputvaluetable.RemoveRecord(loopCount)
+                                    loopCount -= 1
                                 End If
 
                             End If
-                        Next
+                            loopCount += 1
+                        Loop
 
                         Dim fc As IFields = Nothing
 
