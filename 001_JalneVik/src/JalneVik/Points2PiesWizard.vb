@@ -235,6 +235,7 @@ Public Class Points2PiesWizard
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.LogMessage(ex.Message, Me.Text, True)
             App.DialogHelper.LogMessage(TorsaTec.Resources.Strings.Msg_Description, "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
