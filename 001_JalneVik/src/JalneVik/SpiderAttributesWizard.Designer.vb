@@ -325,7 +325,7 @@ Partial Class SpiderAttributesWizard
         'opMiddle
         '
         Me.MiddleOption.AutoSize = True
-        Me.MiddleOption.Font = New System.Drawing.Font("Symbol", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.MiddleOption.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.MiddleOption.Location = New System.Drawing.Point(16, 44)
         Me.MiddleOption.Name = "opMiddle"
         Me.MiddleOption.Size = New System.Drawing.Size(205, 17)
@@ -338,7 +338,7 @@ Partial Class SpiderAttributesWizard
         '
         Me.ClosestOption.AutoSize = True
         Me.ClosestOption.Checked = True
-        Me.ClosestOption.Font = New System.Drawing.Font("Symbol", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
+        Me.ClosestOption.Font = New System.Drawing.Font("Arial", 8.0!, System.Drawing.FontStyle.Regular, System.Drawing.GraphicsUnit.Point, CType(0, Byte))
         Me.ClosestOption.Location = New System.Drawing.Point(16, 20)
         Me.ClosestOption.Name = "opDestClosest"
         Me.ClosestOption.Size = New System.Drawing.Size(210, 17)
