@@ -21,6 +21,7 @@ Partial Public Class Tin
         Dim i, j, id, iLoop As Integer
         Dim bContinue As Boolean = False
         Dim iBadTriangle As Integer = 0
+        Dim binWriter As BinaryWriter = Nothing
 
         Try
 
@@ -207,7 +208,7 @@ Partial Public Class Tin
 
             Dim iEdge As Integer = 0
 
-            Dim binWriter As New BinaryWriter(File.Open(_sFileName, FileMode.Create))
+            binWriter = New BinaryWriter(File.Open(_sFileName, FileMode.Create))
             ' Int32 header holding the highest ID assigned. For example, with IDs 3 and 4, id ends
             ' at 5 and 4 is written.
             binWriter.Write(CInt(id - 1))
@@ -529,6 +530,9 @@ Partial Public Class Tin
             Return -iEdge
 
         Catch ex As Exception
+            If Not binWriter Is Nothing Then
+                binWriter.Close()
+            End If
             App.DialogHelper.ShowMessage("can't delete feature class" & ex.Message & App.NativeMethods.GetMessageFooter(), "", False)
             Return -99
         End Try
