@@ -330,6 +330,9 @@ Partial Public Class Tin
             Dim newVertex As New clsVertex(P.x, P.y, P.z)
             newVertex.Id = vertexID
             Dim existTriangle As clsTriangle = SplitTriangle(beHE, newVertex, 0, ResourceLoader.GetString(55840))
+            If existTriangle Is Nothing Then
+                Return False
+            End If
             _lastTriangle = existTriangle
             Dim flag As Boolean = False
             Dim fhe, he As clsHEdge
@@ -643,12 +646,12 @@ Partial Public Class Tin
 
             angle2 = Math.Atan2(tempPoint.y - tY, tempPoint.x - tX)
             If angle2 < 0 Then angle2 += 2 * Pi
-            minDm = Math.Abs(angle2 - angle1)
+            minDm = AngleDiff(angle2, angle1)
             ' The comparisons are strict, so on a tie the triHE midpoint wins over the end vertex,
             ' which wins over the next midpoint.
-            If Math.Abs(angle2 - minAngle) < minDm Then
-                minDm = Math.Abs(angle2 - minAngle)
-                If Math.Abs(angle2 - angle4) < minDm Then
+            If AngleDiff(angle2, minAngle) < minDm Then
+                minDm = AngleDiff(angle2, minAngle)
+                If AngleDiff(angle2, angle4) < minDm Then
                     targetCPoint.x = tTestP2X
                     targetCPoint.y = tTestP2Y
                 Else
@@ -656,7 +659,7 @@ Partial Public Class Tin
                     targetCPoint.x = tTestP1X
                     targetCPoint.y = tTestP1Y
                 End If
-            ElseIf Math.Abs(angle2 - angle4) < minDm Then
+            ElseIf AngleDiff(angle2, angle4) < minDm Then
                 targetCPoint.x = tTestP2X
                 targetCPoint.y = tTestP2Y
             Else
@@ -667,6 +670,11 @@ Partial Public Class Tin
         Catch
             PickNearestEdgePoint = Nothing
         End Try
+    End Function
+
+    Private Function AngleDiff(ByVal a As Double, ByVal b As Double) As Double
+        Dim d As Double = Math.Abs(a - b)
+        Return Math.Min(d, 2 * Pi - d)
     End Function
 
 
