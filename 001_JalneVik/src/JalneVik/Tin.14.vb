@@ -20,8 +20,8 @@ Partial Public Class Tin
             Dim rVxnext As Double = (_vList(edge.nextHE.TargetVertex - 1).X + _vList(edge.nextHE.twinHE.TargetVertex - 1).X) / 2
             Dim rVynext As Double = (_vList(edge.nextHE.TargetVertex - 1).Y + _vList(edge.nextHE.twinHE.TargetVertex - 1).Y) / 2
             Dim pc As clsPoint = path(path.Count - 1)
-            ' Angles are shifted into [0, 2π). The differences below are plain absolute values
-            ' with no wrap-around, so 0.1 and 6.2 radians count as far apart.
+            ' Angles are shifted into [0, 2π). The differences below wrap around the circle,
+            ' so 0.1 and 6.2 radians count as close together.
             Dim ang1 As Double = Math.Atan2(rMy - pc.y, rMx - pc.x)
             If ang1 < 0.0# Then ang1 = ang1 + 2.0# * Pi
             Dim ang2 As Double = Math.Atan2(rV2y - pc.y, rV2x - pc.x)
@@ -33,12 +33,12 @@ Partial Public Class Tin
             Dim angDir As Double = Math.Atan2(pc.y - rVyprevious, pc.x - rVxprevious)
             If angDir < 0.0# Then angDir = angDir + 2.0# * Pi
             Dim rDiff12 As Double
-            rDiff12 = Math.Abs(angDir - ang1)
+            rDiff12 = AngleDiff(angDir, ang1)
             ' On a tie the midpoint beats the vertex, and either beats the next edge's midpoint,
             ' because only a strictly smaller difference replaces the current choice.
-            If Math.Abs(angDir - ang2) < rDiff12 Then
-                rDiff12 = Math.Abs(angDir - ang2)
-                If Math.Abs(angDir - ang3) < rDiff12 Then
+            If AngleDiff(angDir, ang2) < rDiff12 Then
+                rDiff12 = AngleDiff(angDir, ang2)
+                If AngleDiff(angDir, ang3) < rDiff12 Then
                     candidate.x = rVxnext
                     candidate.y = rVynext
                 Else
@@ -46,7 +46,7 @@ Partial Public Class Tin
                     candidate.y = rV2y
                 End If
             Else
-                If Math.Abs(angDir - ang3) < rDiff12 Then
+                If AngleDiff(angDir, ang3) < rDiff12 Then
                     candidate.x = rVxnext
                     candidate.y = rVynext
                 Else
