@@ -89,6 +89,8 @@ Partial Public Class Tin
             Dim strs As String = ex.Message & NativeMethods.gl()
             DialogHelper.xo(strs, strm, False)
             Return False
+        Finally
+            If omsFS IsNot Nothing Then omsFS.Close()
         End Try
     End Function
     Private Function LoadVertices(ByVal SName As String) As Boolean
@@ -102,8 +104,8 @@ Partial Public Class Tin
                 _vList = New List(Of clsVertex)
 
                 'Open input stream for S & Z file
-                Dim xys As New IO.FileStream(tinSPath, IO.FileMode.Open, IO.FileAccess.Read)
-                Dim zs As New IO.FileStream(tinZPath, IO.FileMode.Open, IO.FileAccess.Read)
+                Using xys As New IO.FileStream(tinSPath, IO.FileMode.Open, IO.FileAccess.Read)
+                Using zs As New IO.FileStream(tinZPath, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim br1 As New IO.BinaryReader(xys)
                 Dim br2 As New IO.BinaryReader(zs)
 
@@ -122,6 +124,8 @@ Partial Public Class Tin
                 br2.Close()
                 xys.Close()
                 zs.Close()
+                End Using
+                End Using
             Else
                 Dim strm As String = "Private Function LoadVertices(ByVal SName As String) As Boolean"
                 Dim strs As String = "Cannot find TIN file...."
@@ -152,7 +156,7 @@ Partial Public Class Tin
             If IO.File.Exists(triPPath) And IO.File.Exists(triEPath) Then
                 Dim p, e, e1 As Integer
                 'Open input stream for PAT file
-                Dim triPS As New IO.FileStream(triPPath, IO.FileMode.Open, IO.FileAccess.Read)
+                Using triPS As New IO.FileStream(triPPath, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim triPBR As New IO.BinaryReader(triPS)
 
                 For t = 0 To _triangles - 1
@@ -186,9 +190,10 @@ Partial Public Class Tin
 
                 triPBR.Close()
                 triPS.Close()
+                End Using
 
                 'Open input stream for EDGES file
-                Dim triES As New IO.FileStream(triEPath, IO.FileMode.Open, IO.FileAccess.Read)
+                Using triES As New IO.FileStream(triEPath, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim triEBR As New IO.BinaryReader(triES)
 
                 For t = 0 To _tList.Count - 1
@@ -250,6 +255,7 @@ Partial Public Class Tin
 
                 triES.Close()
                 triES.Close()
+                End Using
             Else
                 Dim strm As String = "Private Function LoadTriangles(ByVal SName As String) As Boolean"
                 Dim strs As String = "Cannot find TIN file...."
@@ -270,7 +276,7 @@ Partial Public Class Tin
     ''' </summary>
     Private Function CopyFileSafe(ByVal sourcePath As String, ByVal destPath As String) As Boolean
         Try
-            My.Computer.FileSystem.CopyFile(sourcePath, destPath)
+            My.Computer.FileSystem.CopyFile(sourcePath, destPath, True)
             Return True
         Catch ex As Exception
             DialogHelper.xo(Err.Description, "Private Function CopyFileSafe(ByVal sourcePath As String, ByVal destPath As String) As Boolean", False)
@@ -304,13 +310,15 @@ Partial Public Class Tin
 
         Dim tinMsxPath As String = SName & "tinmsx.adf"
         Dim tinMskPath As String = SName & "tinmsk.adf"
+        Dim tinMsxFS As IO.FileStream = Nothing
+        Dim tinMskFS As IO.FileStream = Nothing
 
         Try
             'Checks for existence of tin files
             If IO.File.Exists(tinMsxPath) And IO.File.Exists(tinMskPath) Then
 
                 'Read in tinmsx file
-                Dim tinMsxFS As IO.FileStream = OpenSharedFile(tinMsxPath)
+                tinMsxFS = OpenSharedFile(tinMsxPath)
                 If tinMsxFS Is Nothing Then
                     ' If the shared open fails, the file is copied to a temp path and the copy is
                     ' read instead.
@@ -341,7 +349,7 @@ Partial Public Class Tin
                 tinMsxBR.Close()
 
                 'Read in tinmsk file
-                Dim tinMskFS As IO.FileStream = OpenSharedFile(tinMskPath)
+                tinMskFS = OpenSharedFile(tinMskPath)
                 If tinMskFS Is Nothing Then
                     Dim tempDirPath As String = GetTempFileName() 'Get temporary file path
                     Dim didCopy As Boolean = CopyFileSafe(tinMskPath, tempDirPath) 'Copy file
@@ -409,6 +417,9 @@ Partial Public Class Tin
             Dim strs As String = ex.Message & NativeMethods.gl()
             DialogHelper.xo(strs, strm, False)
             Return False
+        Finally
+            If tinMsxFS IsNot Nothing Then tinMsxFS.Close()
+            If tinMskFS IsNot Nothing Then tinMskFS.Close()
         End Try
     End Function
     ''' <summary>
@@ -422,7 +433,7 @@ Partial Public Class Tin
             If IO.File.Exists(hListPath) Then
 
                 'Open input stream for HULL file
-                Dim hFS As New IO.FileStream(hListPath, IO.FileMode.Open, IO.FileAccess.Read)
+                Using hFS As New IO.FileStream(hListPath, IO.FileMode.Open, IO.FileAccess.Read)
                 Dim hBR As New IO.BinaryReader(hFS)
 
                 Dim i As Integer
@@ -439,6 +450,7 @@ Partial Public Class Tin
 
                 hBR.Close()
                 hFS.Close()
+                End Using
             Else
                 Dim strm As String = "Private Function LoadHull(ByVal SName As String) As Boolean"
                 Dim strs As String = "Cannot find TIN file...."
@@ -500,6 +512,7 @@ Partial Public Class Tin
                     Dim strm As String = "Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer"
                     Dim strs As String = "Operation Cancelled!"
                     DialogHelper.xo(strs, strm, False)
+                    Return 1000001
                 End If
                 frmProg.updateProgress("Writing XYZ", "", 2)
             End If
@@ -514,6 +527,7 @@ Partial Public Class Tin
                     Dim strm As String = "Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer"
                     Dim strs As String = "Operation Cancelled!"
                     DialogHelper.xo(strs, strm, False)
+                    Return 1000001
                 End If
                 frmProg.updateProgress("Writing PAT", "", 3)
             End If
@@ -528,6 +542,7 @@ Partial Public Class Tin
                     Dim strm As String = "Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer"
                     Dim strs As String = "Operation Cancelled!"
                     DialogHelper.xo(strs, strm, False)
+                    Return 1000001
                 End If
                 frmProg.updateProgress("Writing DA", "", 4)
             End If
@@ -543,8 +558,8 @@ Partial Public Class Tin
                 Return 1000099
             End If
 
-            ' Returns -1 on success and 1000099 on any failure. Each failure has already been
-            ' reported before the return.
+            ' Returns -1 on success, 1000001 on cancel and 1000099 on any failure. Each failure has
+            ' already been reported before the return.
             Return -1
 
         Catch exp As Exception
@@ -561,7 +576,7 @@ Partial Public Class Tin
         Try
             ' Writes the same 104-byte layout that LoadHeader reads, with zeros in every support
             ' slot.
-            Dim nodeBW As New IO.BinaryWriter(IO.File.Open(nodePath, IO.FileMode.Create))
+            Using nodeBW As New IO.BinaryWriter(IO.File.Open(nodePath, IO.FileMode.Create))
             Dim t As Integer = 0
             WriteBigEndianInt32(_nodes, nodeBW) '4 bytes of _nodes
             WriteBigEndianInt32(_triangles, nodeBW) '4 bytes of _ntriangles
@@ -585,6 +600,7 @@ Partial Public Class Tin
                 WriteBigEndianInt32(t, nodeBW) '3 Sets of 4 bytes of support
             Next
             nodeBW.Close()
+            End Using
             Return True
         Catch ex As Exception
             Dim strm As String = "Private Function WriteHeader(ByVal SName As String) As Boolean"
@@ -599,8 +615,8 @@ Partial Public Class Tin
 
         Try
             'Open writer object
-            Dim tinSBW As New IO.BinaryWriter(IO.File.Open(tinSPath, IO.FileMode.Create))
-            Dim tinZBW As New IO.BinaryWriter(IO.File.Open(tinZPath, IO.FileMode.Create))
+            Using tinSBW As New IO.BinaryWriter(IO.File.Open(tinSPath, IO.FileMode.Create))
+            Using tinZBW As New IO.BinaryWriter(IO.File.Open(tinZPath, IO.FileMode.Create))
 
             ' This writes _vList.Count nodes while the header holds _nodes, so the two must agree
             ' for the files to load again.
@@ -613,6 +629,8 @@ Partial Public Class Tin
             'Close writer object
             tinSBW.Close()
             tinZBW.Close()
+            End Using
+            End Using
 
             Return True
 
@@ -628,8 +646,8 @@ Partial Public Class Tin
         Dim triPPath As String = SName & "tript.adf"
         Dim triEPath As String = SName & "trie.adf"
         Try
-            Dim triPBW As New IO.BinaryWriter(IO.File.Open(triPPath, IO.FileMode.Create))
-            Dim triEBW As New IO.BinaryWriter(IO.File.Open(triEPath, IO.FileMode.Create))
+            Using triPBW As New IO.BinaryWriter(IO.File.Open(triPPath, IO.FileMode.Create))
+            Using triEBW As New IO.BinaryWriter(IO.File.Open(triEPath, IO.FileMode.Create))
             Dim trilHex As Integer
             Dim trilType As Integer
 
@@ -690,6 +708,8 @@ Partial Public Class Tin
             Next
             triPBW.Close()
             triEBW.Close()
+            End Using
+            End Using
 
             Return True
 
