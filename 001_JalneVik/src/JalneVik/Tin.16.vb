@@ -47,12 +47,14 @@ Partial Public Class Tin
 
     Dim msxFileName As String = fName & ResourceLoader.GetString(198990)
     Dim mskFileName As String = fName & ".$sk"
+    Dim msxwriter As BinaryWriter = Nothing
+    Dim mskwriter As BinaryWriter = Nothing
 
     Try
       ' FileMode.Create truncates any existing file of the same name, so an earlier save is
       ' replaced, not appended to.
-      Dim msxwriter As New BinaryWriter(File.Open(msxFileName, FileMode.Create))
-      Dim mskwriter As New BinaryWriter(File.Open(mskFileName, FileMode.Create))
+      msxwriter = New BinaryWriter(File.Open(msxFileName, FileMode.Create))
+      mskwriter = New BinaryWriter(File.Open(mskFileName, FileMode.Create))
 
       '*****************
       ' Write msx file
@@ -113,6 +115,9 @@ Partial Public Class Tin
       ' triangles
       WriteBigEndianInt32(_mskRec2Num, mskwriter)
       WriteBigEndianInt32(_mskRec2Len, mskwriter)
+      If _mskLen = 0 Then
+        _mskLen = (_tList.Count + 31) \ 32
+      End If
       WriteBigEndianInt32(_mskLen, mskwriter)
 
       WriteBigEndianInt32(_mskStartIndex, mskwriter)
@@ -126,8 +131,8 @@ Partial Public Class Tin
         msklength += 1
       End If
 
-      ' The header was already written with the value _mskLen held on entry. This only sizes the
-      ' mask array when no length was set before.
+      ' _mskLen was already set before the header was written, so this only applies when it is
+      ' still unset.
       If _mskLen = 0 Then
         _mskLen = msklength
       End If
@@ -157,6 +162,8 @@ Partial Public Class Tin
       Return True
 
     Catch ex As Exception
+      If msxwriter IsNot Nothing Then msxwriter.Close()
+      If mskwriter IsNot Nothing Then mskwriter.Close()
       DialogHelper.ShowMessage(ResourceLoader.GetString(62936) & ex.Message & NativeMethods.NewLine(), ResourceLoader.GetString(199028), False)
       Return False
     End Try
@@ -173,7 +180,7 @@ Partial Public Class Tin
     Dim vorFileName As String = fName & ".vor"
 
     Try
-      Dim vorwriter As New BinaryWriter(File.Open(vorFileName, FileMode.Create))
+      Using vorwriter As New BinaryWriter(File.Open(vorFileName, FileMode.Create))
 
       '*****************
       ' Write vor file
@@ -184,6 +191,7 @@ Partial Public Class Tin
 
       ' close the file
       vorwriter.Close()
+      End Using
 
       Return True
 
@@ -354,10 +362,13 @@ Partial Public Class Tin
       Dim dy As Double = MaxY - _ymin
 
       Dim lrg As Double = Math.Max(dx, dy)
+      If lrg <= 0 Then
+        lrg = 1.0
+      End If
 
       ' This puts the outer vertices far beyond the data. An extent of 10 x 4 gives lrg = 20000,
-      ' so v0 is at xmin - 20000. If every point shares one location, dx and dy are 0 and all four
-      ' vertices sit at the centre.
+      ' so v0 is at xmin - 20000. If every point shares one location, dx and dy are 0 and a unit
+      ' extent is used, so v0 is at xmin - 2000.
       lrg = lrg * 2000
 
       ' create 2 fake triangles (make them large values)
@@ -472,7 +483,7 @@ Partial Public Class Tin
       If retval = -1 Then
         ' ncount only scales the percentage shown. For example, 1002 points give ncount 1000, so
         ' point 250 reports 25%.
-        retval = Me.InsertPoints(pts, epsilon, nVerts - 2, progdialogform)
+        retval = Me.InsertPoints(pts, epsilon, Math.Max(nVerts - 2, 1), progdialogform)
         If retval = -1 Then
           retval = Me.ComputeConvexHull()
         End If
