@@ -82,6 +82,7 @@ Partial Public Class Tin
         Dim vertex As clsVertex
         Dim candidate As clsHEdge
         Dim vertexIndex As Integer
+        Dim tooLong As Boolean
         Dim other As clsVertex
         Dim firstEdge, twin As clsHEdge
         Try
@@ -102,7 +103,10 @@ Partial Public Class Tin
                     current = vertex.Edge
                     firstEdge = current
                     twin = current.twinHE
-                    If current.index = 0 And twin.index = 0 Then
+                    tooLong = current.edgeLength(_vList) > maxLength
+                    If tooLong Then
+                        vertex.Z += 1
+                    ElseIf current.index = 0 And twin.index = 0 Then
                         other = _vList.Item(twin.TargetVertex - 1)
                         If other.Z < 2 Then
                             candidate = current
@@ -110,9 +114,9 @@ Partial Public Class Tin
                     End If
                     ' Stepping with nextHE.twinHE visits every half-edge that ends at this vertex,
                     ' so twin.TargetVertex is always the neighbour at the far end. The walk stops
-                    ' once it is back at vertex.Edge.
+                    ' once it is back at vertex.Edge, and is skipped when that first edge is too long.
                     current = current.nextHE.twinHE
-                    Do Until current Is firstEdge
+                    Do Until current Is firstEdge Or tooLong
                         twin = current.twinHE
                         ' One edge longer than maxLength drops whatever was found so far and still
                         ' raises the vertex count by one, so this vertex takes no edge in this
@@ -490,7 +494,7 @@ Partial Public Class Tin
                         candidate = Nothing
                         ' Lengths are ascending, so the first candidate beyond maxDistance means
                         ' none later can qualify. It is marked -100 and the search ends.
-                        For position = 1 To UBound(hedges, 1) - 1
+                        For position = 1 To UBound(hedges, 1)
                             candidate = hedges(position)
                             candidateLength = lengths(position)
                             If candidateLength > maxDistance Then
