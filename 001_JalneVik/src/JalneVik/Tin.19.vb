@@ -280,7 +280,7 @@ Partial Public Class Tin
 
                     System.Array.Sort(weights, candidates)
 
-                    For candidateIndex = 0 To UBound(candidates) - 1
+                    For candidateIndex = 0 To UBound(candidates)
                         candidate = candidates(candidateIndex)
                         candidateLength = candidate.edgeLength(_vList)
                         ' An over-long candidate is marked -100 and skipped. The first candidate
