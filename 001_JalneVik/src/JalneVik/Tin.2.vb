@@ -41,6 +41,8 @@ Partial Public Class Tin
                 ii = 1000098
             End If
         Catch ex As Exception
+            If br1 IsNot Nothing Then br1.Close()
+            If fis1 IsNot Nothing Then fis1.Close()
             Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
             Dim sBS As String
             Dim ct As Boolean
@@ -455,6 +457,9 @@ Partial Public Class Tin
                                 thE = New List(Of clsHEdge)
                             End If
                         Next
+                        If thE.Count > 0 Then
+                            clcThE.Add(thE)
+                        End If
                         '
                         For Each lEdges As List(Of clsHEdge) In clcThE ' change edge type for pid
                             If lEdges.Count > 0 Then
@@ -631,6 +636,9 @@ Partial Public Class Tin
                                 thE = New List(Of clsHEdge)
                             End If
                         Next
+                        If thE.Count > 0 Then
+                            clcThE.Add(thE)
+                        End If
                         '
                         'ASSIGN FILE ID TO EDGE
                         '
