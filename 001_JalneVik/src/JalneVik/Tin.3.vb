@@ -34,9 +34,10 @@ Partial Public Class Tin
         Dim vertexCountOutput As Integer, jj As Integer, moreVts As Boolean
         Dim epx As Integer, sp As Integer
         p0 = Nothing : newp = Nothing : pRowsAdded = 0 : versionZpoint = False
+        Dim writer As IO.BinaryWriter = Nothing
         Try
             _epsilon = EPSILON
-            Dim writer As New IO.BinaryWriter(IO.File.Open(outbinaryTin, IO.FileMode.Create))
+            writer = New IO.BinaryWriter(IO.File.Open(outbinaryTin, IO.FileMode.Create))
 
             If Not frm Is Nothing Then versionZpoint = True
             If versionZpoint Then
@@ -143,6 +144,7 @@ Partial Public Class Tin
             If versionZpoint Then frm.Hide() : System.Windows.Forms.Application.DoEvents()
             writer.Close() : Return 0 - pRowsAdded
         Catch ex As Exception
+            If writer IsNot Nothing Then writer.Close()
             errstr = cHeaderBinFileReadError & ex.Message & App.NativeMethods.enter()
             caption = "Cancel" : response = App.DialogHelper.reportError(errstr, caption, False)
             Return 1000099
