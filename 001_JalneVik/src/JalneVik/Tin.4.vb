@@ -626,6 +626,7 @@ Partial Public Class Tin
             Return -c
         Catch ex As Exception
             msj = "Error: " & ex.Message & App.NativeMethods.GetNewLine()
+            fileWriter.Close()
             msjTit = "ET GeoWizards-Export TIN_t"
             statOut = False
             App.DialogHelper.ShowMessage(msj, msjTit, statOut)
