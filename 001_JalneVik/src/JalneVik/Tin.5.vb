@@ -21,6 +21,8 @@ Partial Public Class Tin
         'Fout 1000001 - Gebruiker kanselleer
         'Fout 1000099 - Onvoorsiene Fout
 
+        Dim bw As BinaryWriter = Nothing
+
         Try
 
             Dim cell As clsTriangle = Nothing
@@ -73,7 +75,6 @@ Partial Public Class Tin
             Dim breakIt As Boolean = False
 
             Dim arr As Integer
-            Dim bw As BinaryWriter
 
             Dim pKey As KeyValuePair(Of Integer, List(Of clsHEdge))
             Dim bKey As KeyValuePair(Of Integer, List(Of clsHEdge))
@@ -690,6 +691,12 @@ Partial Public Class Tin
             Dim title As String = ResourceLoader.GetString(196092)
             Dim pStopMessage As Boolean = False
             DialogHelper.ShowMessage(message, title, pStopMessage)
+            If Not bw Is Nothing Then
+                Try
+                    bw.Close()
+                Catch
+                End Try
+            End If
             Return 1000099
         End Try
 
@@ -888,6 +895,10 @@ Partial Public Class Tin
             Dim title As String = ResourceLoader.GetString(196382)
             Dim pStopMessage As Boolean = False
             DialogHelper.ShowMessage(message, title, pStopMessage)
+            Try
+                bw.Close()
+            Catch
+            End Try
             Return 1000099
         End Try
     End Function
