@@ -447,7 +447,7 @@ Namespace JalneVik
                                 ' With a single counted midpoint the average would sit on that
                                 ' edge, so all region edge midpoints are averaged instead, e.g.
                                 ' (0,0), (4,0) and (2,6) give (2,2).
-                                If cutCount = 1 Then
+                                If cutCount <= 1 Then
                                     iMidXTot = 0
                                     iMidYTot = 0
                                     cutCount = 0
@@ -892,7 +892,7 @@ Namespace JalneVik
                     End If
                 Next
 
-                ' The writer is closed only on this path.
+                ' The writer is closed here and again in Finally on every path.
                 bw.Close()
                 If runIn Then
                     fProgress.Hide()
@@ -906,6 +906,8 @@ Namespace JalneVik
                 ' The error text includes ex.Message and NativeMethods.GetErrorDetails(); 1000099
                 ' is kept apart from the cancel code 1000001.
                 Return 1000099
+            Finally
+                bw.Close()
             End Try
         End Function
 
