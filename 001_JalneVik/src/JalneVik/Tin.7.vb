@@ -352,7 +352,7 @@ Partial Public Class Tin
                                         ' start. Instead, all stream midpoints of the cell are
                                         ' averaged. For example, (0,0), (2,0) and (1,3) give
                                         ' (1,1).
-                                        If nodeC = 1 Then
+                                        If nodeC <= 1 Then
                                             sumX = 0 : sumY = 0 : nodeC = 0
                                             For mtri = 0 To streams.Count - 1
                                                 e = streams(mtri)
@@ -368,7 +368,7 @@ Partial Public Class Tin
                                         avgNode = New clsPoint(cx, cy, 0.0F)
                                     End If
                                 Else
-                                    If nodeC = 1 Then
+                                    If nodeC <= 1 Then
                                         sumX = 0 : sumY = 0 : nodeC = 0
                                         For mtri = 0 To streams.Count - 1
                                             eStream = streams(mtri)
@@ -770,6 +770,7 @@ Partial Public Class Tin
             title = ResourceLoader.GetString(196851)
             cancelled = False
             Call DialogHelper.ShowMessage(step2, title, cancelled)
+            mBW.Close()
             Return 1000099
         End Try
     End Function
