@@ -320,7 +320,7 @@ Namespace JalneVik
                                 t.inDA = 0
                                 t.Edge.twinHE.edgeType = 2
                                 t.Edge.nextHE.twinHE.edgeType = 2
-                                t.Edge.nextHE.nextHE.twinHE.edgeType = 0
+                                t.Edge.nextHE.nextHE.edgeType = 0
                             ElseIf t.Edge.twinHE.triangle.inDA = 0 And t.Edge.nextHE.twinHE.triangle.inDA = 1 And t.Edge.nextHE.nextHE.twinHE.triangle.inDA = 1 Then
                                 t.inDA = 0
                                 t.Edge.edgeType = 0
@@ -659,6 +659,7 @@ Namespace JalneVik
             Catch ex As Exception
                 Dim rsl As Boolean = App.DialogHelper.ShowMessage(App.ResourceLoader.GetString(62936) & ex.Message & App.NativeMethods.NewLine(), App.ResourceLoader.GetString(196929), False)
                 ' Any exception from the steps above ends here.
+                fs.Close()
                 Return 1000099
             End Try
         End Function
