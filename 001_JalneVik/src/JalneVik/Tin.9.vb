@@ -252,6 +252,7 @@ Partial Public Class Tin
                             ' the vertex its last edge ends at. A new run whose first edge starts
                             ' at such a vertex (the twin's target) is appended to that run
                             ' instead.
+                            Dim e0 As clsHEdge = el(0)
                             Do While el.Count > 0
                                 con = el(0)
                                 If Not (con.twinHE.edgeType = he) Then
@@ -280,9 +281,17 @@ Partial Public Class Tin
                                 End If
                             Loop
                             If sg.Count > 0 Then
-                                ' A leftover run whose end vertex is already a key is only logged
-                                ' and is not written.
-                                If rl.ContainsKey(sg(sg.Count - 1).TargetVertex) Then
+                                ' A leftover run that ends where the first run starts is joined in
+                                ' front of it. Any other leftover run whose end vertex is already a
+                                ' key is only logged and is not written.
+                                Dim fk As Integer = -1
+                                For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In rl
+                                    If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.TargetVertex = sg(sg.Count - 1).TargetVertex Then fk = kvp2.Key
+                                Next kvp2
+                                If fk <> -1 Then
+                                    sg.AddRange(rl(fk))
+                                    rl(fk) = sg
+                                ElseIf rl.ContainsKey(sg(sg.Count - 1).TargetVertex) Then
                                     Debug.Print(ResourceLoader.GetString(196204) & sg(sg.Count - 1).TargetVertex)
                                     Debug.Print(ResourceLoader.GetString(196253) & _vList(sg(sg.Count - 1).TargetVertex - 1).X & ResourceLoader.GetString(66455) & _vList(sg(sg.Count - 1).TargetVertex - 1).Y)
                                 Else
