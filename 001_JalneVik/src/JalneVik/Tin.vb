@@ -505,7 +505,7 @@ Partial Public Class Tin
 
             _nodes = _vList.Count
             _triangles = _tList.Count
-            _snodes = 4                                                             'number of virtual vertices of the bounding box
+            _snodes = 8                                                             'number of virtual vertices of the bounding grid
             _dnodes = _nodes - _snodes
             _dtriangles = 0
 
@@ -681,8 +681,6 @@ Partial Public Class Tin
             If Not rslt Then Return rslt
 
             rslt = LoadHull(fname)
-            ' The form is hidden only after LoadHull, even when that last step fails.
-            If showProgress Then frmNo.Hide()
             Return rslt
         Catch exc As Exception
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
@@ -690,6 +688,8 @@ Partial Public Class Tin
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
             Return False
+        Finally
+            If showProgress Then frmNo.Hide()
         End Try
     End Function
 
@@ -745,11 +745,11 @@ Partial Public Class Tin
     ''' <param name="frmNo">Progress form</param>
     ''' <returns>Integer representing the error code. -1 for no error, 0 if the file's extent lies outside the bounds, 1000098 if no file was found, 1000099 if an error occurred.</returns>
     Friend Function LoadFileInBounds(ByVal fname As String, ByVal lowerbound As Double, ByRef frmNo As frmRun) As Integer
+        Dim fstream As FileStream = Nothing
         Try
             If File.Exists(fname) Then
 
                 Dim rslt As Integer
-                Dim fstream As FileStream
                 Dim bReader As BinaryReader
                 Dim x1, x2, x1_now, x2_now, y1, y2, y1_now, y2_now As Double
                 Dim fileInfo As System.IO.FileInfo
@@ -803,6 +803,8 @@ Partial Public Class Tin
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
             Return 1000099
+        Finally
+            If fstream IsNot Nothing Then fstream.Close()
         End Try
     End Function
 
@@ -908,11 +910,11 @@ Partial Public Class Tin
     Friend Function LoadFromFileFiltered(ByVal fname As String, ByVal lowerbound As Double, ByVal spatialReference As String, _
                                          ByVal filtermode As String, ByRef frmRun As frmRun) As Integer
         Dim rslt As Integer
+        Dim fstream As FileStream = Nothing
         Try
 
             If File.Exists(fname) Then
 
-                Dim fstream As FileStream
                 Dim bReader As BinaryReader
                 Dim fileinfo As System.IO.FileInfo
                 Dim flength As Long
@@ -967,6 +969,8 @@ Partial Public Class Tin
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
             Return 1000099
+        Finally
+            If fstream IsNot Nothing Then fstream.Close()
         End Try
     End Function
 
@@ -979,10 +983,10 @@ Partial Public Class Tin
     ''' <returns>Integer representing the error code. -1 for no error, 1000098 if no file was found, 1000099 if an error occurred.</returns>
     Friend Function LoadWithTempFile(ByVal fname As String, ByVal lowerbound As Double, ByVal spatialReference As String, _
                                      ByVal filtermode As String, ByRef frmRun As frmRun) As Integer
+        Dim fstream As FileStream = Nothing
         Try
 
             If File.Exists(fname) Then
-                Dim fstream As FileStream
                 Dim bReader As BinaryReader
                 Dim fileinfo As System.IO.FileInfo
                 Dim flength As Long
@@ -1014,9 +1018,9 @@ Partial Public Class Tin
                 bReader.Close()
                 fstream.Close()
 
-                ' The temporary file's existence decides the outcome here, not the value returned
-                ' by SimplifyToFile, which is overwritten below.
-                If File.Exists(tempName) Then
+                ' The value returned by SimplifyToFile and the temporary file's existence decide
+                ' the outcome here.
+                If rslt <= 0 AndAlso File.Exists(tempName) Then
                     fileinfo = My.Computer.FileSystem.GetFileInfo(tempName)
                     flength = fileinfo.Length
                     fstream = New FileStream(tempName, FileMode.Open, FileAccess.Read)
@@ -1029,9 +1033,10 @@ Partial Public Class Tin
                     fstream.Close()
                     ' The hull is traced only after the temporary file's reader has been closed.
                     If rslt < 0 Then rslt = ComputeConvexHull()
-                Else
+                ElseIf rslt <= 0 Then
                     rslt = 1000098
                 End If
+                File.Delete(tempName)
                 Return rslt
 
             Else
@@ -1043,6 +1048,8 @@ Partial Public Class Tin
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
             Return 1000099
+        Finally
+            If fstream IsNot Nothing Then fstream.Close()
         End Try
     End Function
 End Class
