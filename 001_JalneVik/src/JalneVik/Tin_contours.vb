@@ -171,6 +171,8 @@ Partial Public Class Tin
 
             ExportFacets = 1000099
 
+        Finally
+            fstr.Close()
         End Try
 
     End Function
@@ -262,6 +264,8 @@ Partial Public Class Tin
         Catch ex As Exception
             App.DialogHelper.xo(App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl(), App.ResourceLoader.ane(195762), False)
             ExportEdges = 1000099
+        Finally
+            fstr.Close()
         End Try
     End Function
     ''' <summary>
@@ -276,6 +280,7 @@ Partial Public Class Tin
         Dim totalLines As New List(Of clsHEdge)
         Dim ditches As New List(Of clsEdge)
         Dim dCnt As Integer = 0
+        Dim fstr As System.IO.BinaryWriter = Nothing
         Try
             If Not pForm Is Nothing Then
                 useVal = True
@@ -473,7 +478,7 @@ Partial Public Class Tin
 
             Loop
             'write to record
-            Dim fstr As New System.IO.BinaryWriter(System.IO.File.Open(fileName, IO.FileMode.Create))
+            fstr = New System.IO.BinaryWriter(System.IO.File.Open(fileName, IO.FileMode.Create))
 
             ' The file is opened only after trimming, so a cancel or error before this point
             ' leaves any existing file untouched.
@@ -512,6 +517,8 @@ Partial Public Class Tin
 
             ExportContours = 1000099
 
+        Finally
+            If fstr IsNot Nothing Then fstr.Close()
         End Try
     End Function
 End Class
