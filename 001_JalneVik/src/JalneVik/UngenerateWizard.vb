@@ -85,6 +85,7 @@ Public Class UngenerateWizard
         pApp = AppContext.MxApplication
         pMxDoc = pApp.Document
         pMap = pMxDoc.FocusMap
+        Dim frm As ResultLogoForm = Nothing
         Try
             sWinTxt = Me.Text
             sLayerName = cmbLay.Text
@@ -107,7 +108,7 @@ Public Class UngenerateWizard
                 bFromLayer = False
             End If
             sFileOutput = String.Empty
-            Dim frm As ResultLogoForm = New ResultLogoForm
+            frm = New ResultLogoForm
             frm.Text = sWinTxt
             ' The layer is looked up by the display text of the combo box, so the name shown must
             ' match the map layer name.
@@ -139,13 +140,14 @@ Public Class UngenerateWizard
             frm.Top = Me.Top
             frm.Owner = Me.Owner
             Dim iRet As DialogResult = frm.ShowDialog()
-            frm.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            DialogHelper.LogToolInit(ex.Message, Me.Text, True)
             DialogHelper.LogToolInit(ResourceLoader.ReturnString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
+            If frm IsNot Nothing Then frm.Dispose()
             ' These run on every path, including when the export throws.
             ' The document and map references are shared with the host and are left for it to manage.
         End Try
