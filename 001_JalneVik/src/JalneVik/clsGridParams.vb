@@ -33,7 +33,7 @@ Public Class clsGridParams
         Dim h As Double
         Dim w As Double
         ' If pEnv is Nothing, or a zero cell size makes the count infinite so CInt throws, the
-        ' error is caught. Any field not yet set stays zero.
+        ' error is passed on to the caller and no grid is returned.
         Try
             _cellsize = dCellSize
             ' Padding adds one cell on every side. The origin moves down and left by one cell, and
@@ -57,6 +57,7 @@ Public Class clsGridParams
             _upperRightX = _lowerLeftX + (_width * _cellsize)
             _upperRightY = _lowerLeftY + (_height * _cellsize)
         Catch ex As Exception
+            Throw
         End Try
     End Sub
 
