@@ -820,6 +820,9 @@ Public Class clsTopology
         contCurrentPoly = False
         npolys = 0
         doProg = False
+        If Not frmProg Is Nothing Then
+            doProg = True
+        End If
 
         Try
 
