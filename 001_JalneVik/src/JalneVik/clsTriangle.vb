@@ -96,8 +96,10 @@ Public Class clsTriangle
 			ax = vList(_he.TargetVertex - 1).X
 			ay = vList(_he.TargetVertex - 1).Y
 
-			' The centre starts at (0,0). With collinear corners getCenter leaves it there, and
-			' the result becomes the distance from the origin.
+			' The centre starts at infinity. With collinear corners getCenter leaves it there, and
+			' the result becomes infinite.
+			bx = Double.PositiveInfinity
+			by = Double.PositiveInfinity
 			Call getCenter(vList, bx, by)
 
 			dx = bx - ax
