@@ -266,7 +266,7 @@ Public Class GenerateWizard
             ' offsets of the wizard, the page and the grid.
             cellLeft = Me.Wizard.Left + Me.FieldsPage.Left + FieldGrid.Left + rect.Left
             cellTop = Me.Wizard.Top + Me.FieldsPage.Top + FieldGrid.Top + rect.Top
-            Dim w As Integer = FieldGrid(flxColumn, flxRow).Size.Width
+            Dim w As Integer
             Dim itemvalue As String
             itemvalue = String.Empty
             Dim selectItem(3) As String
@@ -421,7 +421,7 @@ Public Class GenerateWizard
             If AppServices.ComputerInstance.FileSystem.FileExists(filepath) = True Then
 
                 Dim row As String
-                Dim sr As TextReader = New StreamReader(filepath)
+                Using sr As TextReader = New StreamReader(filepath)
 
                 ' Read and display the lines from the file until the end 
                 ' of the file is reached.
@@ -445,6 +445,7 @@ Public Class GenerateWizard
                     End If
                     row = sr.ReadLine
                 Next
+                End Using
 
             Else
                 MsgBox(GetETString(244886))
@@ -504,12 +505,12 @@ Public Class GenerateWizard
         Dim Getfile As New FileInfo(filepath)
         Try
             If Getfile.Exists Then
-                Dim sr As StreamReader = Getfile.OpenText
+                Using sr As StreamReader = Getfile.OpenText
                 Dim line As String
 
                 line = sr.ReadLine()
                 If Len(line) = 0 Then
-                    Do While Len(line) = 0 Or Not sr.EndOfStream
+                    Do While Len(line) = 0 And Not sr.EndOfStream
                         line = sr.ReadLine
                         If sr.EndOfStream Then
                             Return GetETString(99569)
@@ -576,6 +577,7 @@ Public Class GenerateWizard
                 Else
                     Return GetETString(172824)
                 End If
+                End Using
             End If
             Return GetETString(99569)
         Catch
@@ -592,11 +594,11 @@ Public Class GenerateWizard
         Dim Getfile As New FileInfo(filepath)
         Try
             If Getfile.Exists Then
-                Dim sr As StreamReader = Getfile.OpenText
+                Using sr As StreamReader = Getfile.OpenText
                 Dim line As String
                 line = sr.ReadLine()
                 If Len(line) = 0 Then
-                    Do While Len(line) = 0 Or Not sr.EndOfStream
+                    Do While Len(line) = 0 And Not sr.EndOfStream
                         line = sr.ReadLine
                     Loop
                     If Len(line) = 0 Then
@@ -607,6 +609,7 @@ Public Class GenerateWizard
                 line = NativeMethods.CleanData(line)
                 zfield = NativeMethods.CleanData(zfield)
                 Return line
+                End Using
             End If
             Return String.Empty
         Catch
@@ -725,7 +728,7 @@ Public Class GenerateWizard
                     If FieldDictionary.ContainsKey(subfname1) Then
                         i = 1
                         While FieldDictionary.ContainsKey(subfname1)
-                            subfname1 = Strings.Left(fname, 8) & i
+                            subfname1 = Replace(Strings.Left(fname, 8), GetETString(67186), GetETString(67122)) & i
                             i = i + 1
                             ' Suffixes run from 1 to 98, and 8 characters plus two digits still
                             ' fit in 10. If every suffix is already taken, Add throws and the
@@ -755,7 +758,7 @@ Public Class GenerateWizard
                     If FieldDictionary.ContainsKey(subfname1) Then
                         i = 1
                         While FieldDictionary.ContainsKey(subfname1)
-                            subfname1 = fname & i
+                            subfname1 = Replace(fname, GetETString(67186), GetETString(67122)) & i
                             i = i + 1
                             If i > 98 Then
                                 Exit While
