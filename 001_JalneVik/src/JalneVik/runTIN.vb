@@ -170,13 +170,18 @@ Public Module runTIN
             End If
 
             oTin = New Tin
-            ' This load reports success as a Boolean rather than a code. A failed load returns
-            ' 1000098 right away and skips the cleanup below.
+            ' This load reports success as a Boolean rather than a code. A failed load cleans up
+            ' and returns 1000098 right away.
             ret = oTin.LoadWithProgress(sInTinFullName, tR)
 
             If ret = True Then
                 nRet = oTin.WriteFile(triFileName, tR)
             Else
+                If bP = True Then
+                    tR.Close()
+                    tR.Dispose()
+                End If
+                bRetc = oTin.ReleaseTopology
                 tiESRITin2PolygonZTin = 1000098
                 Exit Function
             End If
@@ -204,8 +209,8 @@ Public Module runTIN
     End Function
 
     ''' <summary>
-    ''' Unlike the other jobs, this one neither closes the progress window nor releases topology
-    ''' before returning.
+    ''' Like the other jobs, this one closes the progress window and releases topology before
+    ''' returning.
     ''' </summary>
     Public Function tiPolygonZTin2ESRITin(ByVal binFileName As String, ByVal sOutTinName As String, _
                 ByVal dFuzzy As Double, ByVal bP As Boolean, ByVal hW As Integer) As Integer
@@ -214,6 +219,7 @@ Public Module runTIN
         Dim x1 As Integer
         Dim y1 As Integer
         Dim nRet As Integer
+        Dim bRetc As Boolean
         Dim oTin As Tin
 
         Try
@@ -233,6 +239,12 @@ Public Module runTIN
                 nRet = oTin.writeTin(sOutTinName, tR)
             End If
 
+            If bP = True Then
+                tR.Close()
+                tR.Dispose()
+            End If
+
+            bRetc = oTin.ReleaseTopology
             tiPolygonZTin2ESRITin = nRet
 
         Catch ex As Exception
@@ -856,6 +868,11 @@ Public Module runTIN
             If ret = True Then
                 nRet = oTin.ExportFacets(outFileName, bPeaks, bNoFlat, tR)
             Else
+                If bP = True Then
+                    tR.Close()
+                    tR.Dispose()
+                End If
+                bRetc = oTin.ReleaseTopology
                 tiNodesFromESRITin = 1000098
                 Exit Function
             End If
@@ -906,11 +923,16 @@ Public Module runTIN
             Dim bPeaks As Boolean = False
             Dim bNoFlat As Boolean = False
 
-            ' A non-negative load result is not returned. It is replaced by 1000098, and the
-            ' progress window is left as it is.
+            ' A non-negative load result is not returned. It is replaced by 1000098, after the
+            ' progress window is closed and topology released.
             If nRet < 0 Then
                 nRet = oTin.ExportFacets(outFileName, bPeaks, bNoFlat, tR)
             Else
+                If bP = True Then
+                    tR.Close()
+                    tR.Dispose()
+                End If
+                bRetc = oTin.ReleaseTopology
                 tiNodesFromPolygonZTin = 1000098
                 Exit Function
             End If
@@ -964,6 +986,11 @@ Public Module runTIN
             If ret = True Then
                 nRet = oTin.ExportFacets(outFileName, bPeaks, bNoFlat, tR)
             Else
+                If bP = True Then
+                    tR.Close()
+                    tR.Dispose()
+                End If
+                bRetc = oTin.ReleaseTopology
                 tiPeaksAndSinksFromESRITin = 1000098
                 Exit Function
             End If
@@ -1017,6 +1044,11 @@ Public Module runTIN
             If nRet < 0 Then
                 nRet = oTin.ExportFacets(outFileName, bPeaks, bNoFlat, tR)
             Else
+                If bP = True Then
+                    tR.Close()
+                    tR.Dispose()
+                End If
+                bRetc = oTin.ReleaseTopology
                 tiPeaksAndSinksFromPolygonZTin = 1000098
                 Exit Function
             End If
@@ -1068,6 +1100,11 @@ Public Module runTIN
             If ret = True Then
                 nRet = oTin.ExportEdges(outFileName, sOption, tR)
             Else
+                If bP = True Then
+                    tR.Close()
+                    tR.Dispose()
+                End If
+                bRetc = oTin.ReleaseTopology
                 tiEdgesFromESRITin = 1000098
                 Exit Function
             End If
@@ -1121,6 +1158,11 @@ Public Module runTIN
                 sOption = getString(111004)
                 nRet = oTin.ExportEdges(outFileName, sOption, tR)
             Else
+                If bP = True Then
+                    tR.Close()
+                    tR.Dispose()
+                End If
+                bRetc = oTin.ReleaseTopology
                 tiEdgesFromPolygonZTin = 1000098
                 Exit Function
             End If
