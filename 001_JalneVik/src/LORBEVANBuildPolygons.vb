@@ -365,7 +365,7 @@ Implements IGPFunction, IGPToolBackground
 
         Try
 
-            pArr = paramvalues
+            Dim pArr As IArray = paramvalues
             Dim pGPParameter As IGPParameter = pArr.Element(0)
             pValue = pGPParameter.Value
             Dim pFC As IFeatureClass = Nothing
@@ -395,6 +395,7 @@ Implements IGPFunction, IGPToolBackground
                     pGPUtilities.Delete(pValue)
                 Else
                     message.AddError(2, outputFC & ResourceLoader.GetString(153605))
+                    Exit Sub
                 End If
             End If
 
