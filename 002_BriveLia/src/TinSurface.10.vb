@@ -12,7 +12,7 @@ Partial Public Class TinSurface
         '   b, create output file records for DA (records created here will not be re-written later)
         '4. Reset the triangle flags
         Dim bRet As Boolean = False
-        Dim bw As BinaryWriter
+        Dim bw As BinaryWriter = Nothing
 
         ' FileMode.Create overwrites any existing file of that name.
         Try
@@ -539,6 +539,10 @@ Next_Hex:
         Catch ex As Exception
             tCommon.ET_WriteLogEntry("Polygon output aborted. Error message: " & ex.Message & tCommon.ET_GetVerString(), "ERROR", False)
             Return 1000099
+        Finally
+            If Not bw Is Nothing Then
+                bw.Close()
+            End If
         End Try
 
     End Function
