@@ -11,6 +11,7 @@ Partial Public Class TinSurface
 
             Dim intPolyCount As Integer = 0
             Dim boolDoProgress As Boolean = False
+            Dim pWriter As BinaryWriter = Nothing
             Try
                 If Not frmProg Is Nothing Then
                     boolDoProgress = True
@@ -171,7 +172,7 @@ Partial Public Class TinSurface
                 Dim boolInHole As Boolean = False
                 Dim i2 As Integer = 0
                 Dim intSteps As Integer
-                Dim pWriter As New BinaryWriter(File.Open(outFileName, FileMode.Create))
+                pWriter = New BinaryWriter(File.Open(outFileName, FileMode.Create))
                 ' The header is the highest region ID assigned, not the number of regions written.
                 ' Example: regions 3 and 4 give polyID = 5, so 4 is written. If no region is
                 ' found, 2 is written.
@@ -452,6 +453,9 @@ Partial Public Class TinSurface
                 Return 0 - intPolyCount
             Catch ex As Exception
                 tCommon.ET_WriteLogEntry("Error creating polygon file: " & ex.Message & ET_GetVerString(), sET_GENERIC_LOG_FILE, False)
+                If Not pWriter Is Nothing Then
+                    pWriter.Close()
+                End If
                 Return -99
             End Try
         End Function
