@@ -339,6 +339,8 @@ cont1:
                 'swap the halfedge links
                 next1 = p1.he.twinHE
                 prev2 = p1.he.nextHE
+                currentTri = next1
+                curentTemp = prev2
                 reachedQ2 = False
             Loop Until triangulatedOK
 
