@@ -539,9 +539,9 @@ Partial Public Class TinSurface
                         stopAt = True
                     ElseIf (v Is _vList(hTmp.twinHE.nextHE.DestinationVertex - 1)) Then
                         stopAt = True
-                    ElseIf (v Is hTmp.nextHE Or v Is hTmp.nextHE.twinHE) Then
+                    ElseIf (v Is hTmp.twinHE.nextHE Or v Is hTmp.twinHE.nextHE.twinHE) Then
                         stopAt = True
-                    ElseIf (v Is hTmp.nextHE.nextHE Or v Is hTmp.nextHE.nextHE.twinHE) Then
+                    ElseIf (v Is hTmp.twinHE.nextHE.nextHE Or v Is hTmp.twinHE.nextHE.nextHE.twinHE) Then
                         stopAt = True
                     Else
                         hTmp = hTmp.twinHE.nextHE
