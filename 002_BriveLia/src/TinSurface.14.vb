@@ -389,7 +389,9 @@ Partial Public Class TinSurface
             Dim t1 As clsTriangle 'Trekant modsat
             Dim heE As clsHEdge, heF As clsHEdge
 
-            _lastTriangle = SplitTriangle(heIn, v, 0, CET_WP_AddVertex)
+            Dim tSplit As clsTriangle = SplitTriangle(heIn, v, 0, CET_WP_AddVertex)
+            If tSplit Is Nothing Then Return False
+            _lastTriangle = tSplit
 
             Exists = False
             Dim tHE As clsHEdge = _vList.Item(_vList.Count - 1).he.twinHE
@@ -716,10 +718,13 @@ Partial Public Class TinSurface
             ' Ties keep the earlier candidate in the order: midpoint of he, then vertex, then
             ' midpoint of he.nextHE.
             dAng2 = Math.Abs(angL2 - ang1)
+            If dAng2 > Pi Then dAng2 = 2 * Pi - dAng2
             dAng3 = Math.Abs(angL2 - ang2)
+            If dAng3 > Pi Then dAng3 = 2 * Pi - dAng3
 
             If dAng3 < dAng2 Then
                 Dim dAng4 As Double = Math.Abs(angL2 - ang3)
+                If dAng4 > Pi Then dAng4 = 2 * Pi - dAng4
                 If dAng4 < dAng3 Then
                     cPoint.X = a2x
                     cPoint.Y = a2y
@@ -729,6 +734,7 @@ Partial Public Class TinSurface
                 End If
             Else
                 Dim dAng4 As Double = Math.Abs(angL2 - ang3)
+                If dAng4 > Pi Then dAng4 = 2 * Pi - dAng4
                 If dAng4 < dAng2 Then
                     cPoint.X = a2x
                     cPoint.Y = a2y
