@@ -20,10 +20,10 @@ Partial Public Class TinSurface
     ''' reading fails.
     ''' </summary>
     Private Function LoadHeader(ByVal bName As String) As Boolean
+        Dim fsCore As FileStream = Nothing
 
         Try
 
-            Dim fsCore As FileStream
             Dim binCore As BinaryReader
 
             Dim lmsxFName As String = bName & ".lmsx"
@@ -91,6 +91,8 @@ Partial Public Class TinSurface
                               False)
 
             Return False
+        Finally
+            If fsCore IsNot Nothing Then fsCore.Close()
         End Try
 
     End Function
@@ -98,8 +100,8 @@ Partial Public Class TinSurface
     Private Function LoadVertices(ByVal bName As String) As Boolean
         Dim fName As String = bName & ".mse"
         Dim fName1 As String = bName & ".msz"
-        Dim fsNodes As FileStream
-        Dim fsZ As FileStream
+        Dim fsNodes As FileStream = Nothing
+        Dim fsZ As FileStream = Nothing
         Dim binNodes As BinaryReader
         Dim binZ As BinaryReader
         Dim x As Double
@@ -149,6 +151,9 @@ Partial Public Class TinSurface
                               False)
 
             Return False
+        Finally
+            If fsNodes IsNot Nothing Then fsNodes.Close()
+            If fsZ IsNot Nothing Then fsZ.Close()
         End Try
 
     End Function
@@ -160,13 +165,13 @@ Partial Public Class TinSurface
     Private Function LoadTriangles(ByVal bName As String) As Boolean
         Dim indName As String = bName & ".mse"
         Dim diaName As String = bName & ".msq"
+        Dim fs As FileStream = Nothing
+        Dim fsInd As FileStream = Nothing
 
         Try
 
 
             If File.Exists(indName) And File.Exists(diaName) Then
-                Dim fs As FileStream
-                Dim fsInd As FileStream
 
                 Dim bin As BinaryReader
                 Dim binInd As BinaryReader
@@ -305,6 +310,9 @@ Partial Public Class TinSurface
                              False)
 
             Return False
+        Finally
+            If fsInd IsNot Nothing Then fsInd.Close()
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
     End Function
@@ -316,8 +324,10 @@ Partial Public Class TinSurface
     Private Function LoadMask(ByVal bName As String) As Boolean
         Dim maskxStr As String = bName & ".mkx"
         Dim maskStr As String = bName & ".msk"
-        Dim fs As FileStream
-        Dim fsMask As FileStream
+        Dim fs As FileStream = Nothing
+        Dim fsMask As FileStream = Nothing
+        Dim tempFileName As String = ""
+        Dim tempMaskFile As String = ""
         Dim bin As BinaryReader
         Dim binMask As BinaryReader
         Dim temp As Integer
@@ -333,7 +343,7 @@ Partial Public Class TinSurface
                 fs = OpenSharedFile(maskxStr)
 
                 If fs Is Nothing Then
-                    Dim tempFileName = CreateTempFileName()
+                    tempFileName = CreateTempFileName()
                     Dim ttfAvail = CopyFileSafely(maskxStr, tempFileName)
 
                     If ttfAvail = True Then
@@ -369,7 +379,7 @@ Partial Public Class TinSurface
                 fsMask = OpenSharedFile(maskStr)
 
                 If fsMask Is Nothing Then
-                    Dim tempMaskFile = CreateTempFileName()
+                    tempMaskFile = CreateTempFileName()
                     Dim mtfAvail = CopyFileSafely(maskStr, tempMaskFile)
 
                     If mtfAvail = True Then
@@ -448,13 +458,18 @@ Partial Public Class TinSurface
                  False)
 
             Return False
+        Finally
+            If fs IsNot Nothing Then fs.Close()
+            If fsMask IsNot Nothing Then fsMask.Close()
+            DeleteTempFile(tempFileName)
+            DeleteTempFile(tempMaskFile)
         End Try
 
     End Function
 
     Private Function LoadHull(ByVal bName As String) As Boolean
         Dim fName As String = bName & ".mst"
-        Dim fs As FileStream
+        Dim fs As FileStream = Nothing
         Dim bin As BinaryReader
 
         Dim inTmp As Integer
@@ -501,6 +516,8 @@ Partial Public Class TinSurface
                               False)
 
             Return False
+        Finally
+            If fs IsNot Nothing Then fs.Close()
         End Try
 
     End Function
@@ -511,10 +528,9 @@ Partial Public Class TinSurface
 
     Private Function SaveNodes(ByVal baseName As String) As Boolean
         Dim cFileName As String = baseName & "\base.msx"
+        Dim bin As BinaryWriter = Nothing
 
         Try
-
-            Dim bin As BinaryWriter
 
             bin = New BinaryWriter(File.Open(cFileName, FileMode.Create))
 
@@ -555,17 +571,18 @@ Partial Public Class TinSurface
                                    False)
 
             Return False
+        Finally
+            If bin IsNot Nothing Then bin.Close()
         End Try
     End Function
 
     Private Function SaveVertices(ByVal baseName As String) As Boolean
         Dim fName As String = baseName & "\vpall.mse"
         Dim fName1 As String = baseName & "\zpall.msz"
+        Dim binNodes As BinaryWriter = Nothing
+        Dim binZ As BinaryWriter = Nothing
 
         Try
-
-            Dim binNodes As BinaryWriter
-            Dim binZ As BinaryWriter
 
             binNodes = New BinaryWriter(File.Open(fName, FileMode.Create))
             binZ = New BinaryWriter(File.Open(fName1, FileMode.Create))
@@ -587,6 +604,9 @@ Partial Public Class TinSurface
                              False)
 
             Return False
+        Finally
+            If binNodes IsNot Nothing Then binNodes.Close()
+            If binZ IsNot Nothing Then binZ.Close()
         End Try
 
     End Function
@@ -594,11 +614,10 @@ Partial Public Class TinSurface
     Private Function SaveTriangles(ByVal baseName As String) As Boolean
         Dim indName As String = baseName & "\indNo.msa"
         Dim diaName As String = baseName & "\DT.msb"
+        Dim bin As BinaryWriter = Nothing
+        Dim binInd As BinaryWriter = Nothing
 
         Try
-
-            Dim bin As BinaryWriter
-            Dim binInd As BinaryWriter
 
             Dim twnTri As Integer
             Dim twinType As Integer
@@ -675,6 +694,9 @@ Partial Public Class TinSurface
                              False)
 
             Return False
+        Finally
+            If binInd IsNot Nothing Then binInd.Close()
+            If bin IsNot Nothing Then bin.Close()
         End Try
 
     End Function
@@ -692,7 +714,7 @@ Partial Public Class TinSurface
 
         Try
 
-            My.Computer.FileSystem.CopyFile(fName, tmpName)
+            My.Computer.FileSystem.CopyFile(fName, tmpName, True)
             Return True
 
         Catch ex As Exception
@@ -703,6 +725,16 @@ Partial Public Class TinSurface
         End Try
 
     End Function
+
+    Private Sub DeleteTempFile(ByVal tmpName As String)
+        Try
+            If tmpName <> "" Then File.Delete(tmpName)
+        Catch ex As Exception
+            ET_WriteLogEntry(Err.Description, _
+                             "clsTIN.DeleteTmpFile", _
+                             False)
+        End Try
+    End Sub
 
     ''' <summary>
     ''' Returns an empty string when no temporary name can be made.
