@@ -17,11 +17,13 @@ Partial Public Class TinSurface
         ' path must not end in a separator, since one is added here.
         Dim msx As String = path & "\" & ET_GetFilename(4)      'triangules
         Dim msk As String = path & "\" & ET_GetFilename(5)      'triangle adjacenc
+        Dim binWriterMSX As BinaryWriter = Nothing
+        Dim binWriterMSK As BinaryWriter = Nothing
         Try
 
             ' Both files are created, or truncated if present, before any header word is written.
-            Dim binWriterMSX As New BinaryWriter(File.Open(msx, FileMode.Create)) 'triangules
-            Dim binWriterMSK As New BinaryWriter(File.Open(msk, FileMode.Create)) 'adjacency
+            binWriterMSX = New BinaryWriter(File.Open(msx, FileMode.Create)) 'triangules
+            binWriterMSK = New BinaryWriter(File.Open(msk, FileMode.Create)) 'adjacency
 
             'write header of MSX
             WriteInt32(_tinmarker, binWriterMSX)            'marker
@@ -96,6 +98,9 @@ Partial Public Class TinSurface
         Catch ex As Exception
             ET_WriteLogEntry("Saving T-files failed: " & ex.Message & ET_GetVerString(), "Error", False)
             WriteTinFiles = False
+        Finally
+            If binWriterMSX IsNot Nothing Then binWriterMSX.Close()
+            If binWriterMSK IsNot Nothing Then binWriterMSK.Close()
         End Try
     End Function
 
