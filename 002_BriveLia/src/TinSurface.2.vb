@@ -613,6 +613,9 @@ Partial Public Class TinSurface
                                 esToDo = New List(Of clsHEdge)
                             End If
                         Next
+                        If esToDo.Count > 0 Then
+                            hedges.Add(esToDo, Nothing, Nothing, Nothing)
+                        End If
                     End If
 
                     ''' set the edgeType of the line edges
@@ -860,6 +863,9 @@ Partial Public Class TinSurface
                                 esToDo = New List(Of clsHEdge)
                             End If
                         Next
+                        If esToDo.Count > 0 Then
+                            hedges.Add(esToDo, Nothing, Nothing, Nothing)
+                        End If
                     End If
 
                     ''' set the edgeType of the line edges
@@ -938,6 +944,8 @@ Partial Public Class TinSurface
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
         
+        Dim br As System.IO.BinaryReader = Nothing
+        Dim fs As System.IO.FileStream = Nothing
         Try
             ' A missing file returns 1000098 before anything is opened.
             If System.IO.File.Exists(dataFileName) = False Then
@@ -950,9 +958,6 @@ Partial Public Class TinSurface
             Dim finfo As System.IO.FileInfo = _
                 My.Computer.FileSystem.GetFileInfo(dataFileName)
             flen = finfo.Length
-
-            Dim br As System.IO.BinaryReader
-            Dim fs As System.IO.FileStream
 
             ' open file and create binary reader
             fs = New System.IO.FileStream(dataFileName, _
@@ -994,6 +999,12 @@ Partial Public Class TinSurface
 
             fs.Close()
 
+            If rslt > 0 Then
+                System.IO.File.Delete(tempFile)
+                addSoftLines = rslt
+                Exit Function
+            End If
+
             If System.IO.File.Exists(tempFile) Then
                 finfo = My.Computer.FileSystem.GetFileInfo(tempFile)
                 flen = finfo.Length
@@ -1011,6 +1022,7 @@ Partial Public Class TinSurface
                 br.Close()
 
                 fs.Close()
+                System.IO.File.Delete(tempFile)
 
                 ' A negative result is success; only then is the TIN finalised. Positive error
                 ' codes pass through unchanged.
@@ -1025,6 +1037,12 @@ Partial Public Class TinSurface
 
         Catch ex As Exception
             Call tCommon.ET_WriteLogEntry(MyHost.EmbeddedData.ah(3755) & ex.Message & tCommon.ET_GetVerString(), MyHost.EmbeddedData.ah(4173), False)
+            If Not br Is Nothing Then
+                br.Close()
+            End If
+            If Not fs Is Nothing Then
+                fs.Close()
+            End If
             addSoftLines = 1000099
         End Try
 
@@ -1064,6 +1082,8 @@ Partial Public Class TinSurface
     '                   1000099     Unexpected Error
     '''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
+    Dim br As System.IO.BinaryReader = Nothing
+    Dim fs As System.IO.FileStream = Nothing
     Try
         If System.IO.File.Exists(dataFileName) = False Then
             createNBPolys = 1000098
@@ -1075,9 +1095,6 @@ Partial Public Class TinSurface
         Dim finfo As System.IO.FileInfo = _
             My.Computer.FileSystem.GetFileInfo(dataFileName)
         flen = finfo.Length
-
-        Dim br As System.IO.BinaryReader
-        Dim fs As System.IO.FileStream
 
         ' open file and create binary reader
         fs = New System.IO.FileStream(dataFileName, _
@@ -1112,6 +1129,12 @@ Partial Public Class TinSurface
 
     Catch ex As Exception
         Call tCommon.ET_WriteLogEntry(MyHost.EmbeddedData.ah(3755) & ex.Message & tCommon.ET_GetVerString(), MyHost.EmbeddedData.ah(4227), False)
+        If Not br Is Nothing Then
+            br.Close()
+        End If
+        If Not fs Is Nothing Then
+            fs.Close()
+        End If
         createNBPolys = 1000099
     End Try
 
