@@ -30,7 +30,7 @@ Partial Public Class TinSurface
         Dim dblX As Double
         Dim dblY As Double
         Dim flElev As Single
-        Dim brTarget As IO.BinaryWriter        'output index file
+        Dim brTarget As IO.BinaryWriter = Nothing        'output index file
         Dim lngX As Integer
         Dim i As Integer
 
@@ -173,6 +173,8 @@ Partial Public Class TinSurface
         Catch ex As Exception
             tCommon.ET_WriteLogEntry("Error Exporting Section Index: " & ex.Message & tCommon.ET_GetVerString(), "Error", False)
             Return 1000099
+        Finally
+            If Not brTarget Is Nothing Then brTarget.Close()
         End Try
     End Function
 #End Region
