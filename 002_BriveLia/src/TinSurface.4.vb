@@ -162,7 +162,7 @@ Partial Public Class TinSurface
                 Next iPt
                 ptIndex = 0
                 cumVertices = New List(Of clsVertex)
-                [continue] = False
+                [continue] = (fPoints.Count = 0)
                 addedPoints = New List(Of clsPoint)
                 Do While [continue] = False
                     thisPnt = fPoints(ptIndex)
@@ -583,6 +583,7 @@ Partial Public Class TinSurface
                         If frmProg.cancelPressed Then
                             ET_WriteLogEntry("User Cancelled", "Warning00", False)
                             wTriangles = 1000001
+                            wrt.Close()
                             Exit Function
                         End If
                         frmProg.updateProgress("", "", ptCount)
@@ -614,6 +615,7 @@ Partial Public Class TinSurface
             wTriangles = -ptCount
         Catch ex As Exception
             ET_WriteLogEntry(" Write Triangulation: Trapped Error - " & ex.Message & ET_GetVerString(), "Verbose", False)
+            wrt.Close()
             wTriangles = 1000099
         End Try
     End Function
