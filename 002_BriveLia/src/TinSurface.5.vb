@@ -50,6 +50,7 @@ Partial Public Class TinSurface
                     If iCount Mod iProgStep = 0 Then
                         If frmProg.cancelPressed Then
                             tCommon.ET_WriteLogEntry(EmbeddedData.ah(3897), EmbeddedData.ah(4548), False)
+                            bw.Close()
                             Return 1000001
                         End If
                         frmProg.updateProgress("", "", iCount)
@@ -161,6 +162,7 @@ Partial Public Class TinSurface
             Return -iCount
         Catch ex As Exception
             tCommon.ET_WriteLogEntry(EmbeddedData.ah(3755) & ex.Message & tCommon.ET_GetVerString.Invoke(), EmbeddedData.ah(4548), False)
+            bw.Close()
             Return 1000099
         End Try
     End Function
@@ -251,6 +253,7 @@ Partial Public Class TinSurface
             Return -iCount
         Catch ex As Exception
             tCommon.ET_WriteLogEntry(EmbeddedData.ah(3755) & ex.Message & tCommon.ET_GetVerString.Invoke(), EmbeddedData.ah(4627), False)
+            bw.Close()
             Return 1000099
         End Try
     End Function
@@ -481,6 +484,7 @@ Partial Public Class TinSurface
             Return -iCount
         Catch ex As Exception
             tCommon.ET_WriteLogEntry(EmbeddedData.ah(3755) & ex.Message & tCommon.ET_GetVerString.Invoke(), EmbeddedData.ah(4711), False)
+            If Not bw Is Nothing Then bw.Close()
             Return 1000099
         End Try
     End Function
