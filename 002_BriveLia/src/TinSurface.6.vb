@@ -61,6 +61,7 @@ Partial Public Class TinSurface
         bInFrmProg = False
         polyCount = 0
         bStarted = False
+        Dim writer1 As BinaryWriter = Nothing
 
         '-------------------------------------
         'use the progress form if there is one
@@ -91,7 +92,7 @@ Partial Public Class TinSurface
             '---------------------------------------------------
             'open the output file
             '---------------------------------------------------
-            Dim writer1 As New BinaryWriter( _
+            writer1 = New BinaryWriter( _
                                 File.Open(outFileName, FileMode.Create))
 
             '---------------------------------------------------
@@ -663,6 +664,8 @@ Partial Public Class TinSurface
                                           "write_Cluster_Polygons", _
                                           False)
             wClusterPolygons = 1000099
+        Finally
+            If writer1 IsNot Nothing Then writer1.Close()
         End Try
 
 
@@ -865,6 +868,8 @@ Partial Public Class TinSurface
                                           "write_Thiessen_Polygons", _
                                           False)
             wThiessenPolygons = 1000099
+        Finally
+            writer1.Close()
         End Try
 
     End Function
