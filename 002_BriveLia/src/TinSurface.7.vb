@@ -1029,6 +1029,7 @@ Partial Public Class TinSurface
                exErr.Message & ET_GetVerString(), _
                "", False)
 
+            bw.Close()
             wCenterLinesIn = 1000099
             Exit Function
         End Try
