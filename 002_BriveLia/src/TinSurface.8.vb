@@ -8,7 +8,7 @@ Partial Public Class TinSurface
     Public Function wCenterlinesOut(ByVal outFileName As String, ByVal minWidth As Double, ByVal maxWidth As Double, ByRef frmProg As frmRun) As Integer
         ' write out all centreline vectors
 
-        Dim srm As New System.IO.BinaryWriter(System.IO.File.Open(outFileName, IO.FileMode.Create))
+        Dim srm As System.IO.BinaryWriter = Nothing
         '
         Dim sNewLine As Boolean = False
         Dim bShowProgress As Boolean
@@ -27,6 +27,7 @@ Partial Public Class TinSurface
         '
         bShowProgress = False
         Try
+            srm = New System.IO.BinaryWriter(System.IO.File.Open(outFileName, IO.FileMode.Create))
             If frmProg IsNot Nothing Then
                 bShowProgress = True
             End If
@@ -369,8 +370,8 @@ Partial Public Class TinSurface
                                 ptAve = FindSmoothingPoint(edgeL, ptLines, dictEdges)
                                 If ptAve Is Nothing Then
                                     ' we are going with the average value of all available lines within the group
-                                    If iCount = 1 Then
-                                        ' With only one candidate, the average would be that
+                                    If iCount <= 1 Then
+                                        ' With at most one candidate, the average would be at best that
                                         ' single midpoint. Instead the centre is taken as the mean
                                         ' of all edge midpoints in the loop: midpoints (0,0),
                                         ' (4,0) and (2,3) give (2,1).
@@ -397,7 +398,7 @@ Partial Public Class TinSurface
                                 End If
                             Else
                                 ' use the average node as a mid point value
-                                If iCount = 1 Then
+                                If iCount <= 1 Then
                                     dTotal2 = 0
                                     dTotal3 = 0
                                     iCount = 0
@@ -858,6 +859,8 @@ Partial Public Class TinSurface
             tCommon.ET_WriteLogEntry("Error in wCenterlinesOut" & vbNewLine & ex.Message & tCommon.ET_GetVerString.Invoke(), "", False)
             wCenterlinesOut = 1000099
             GoTo sub_exit
+        Finally
+            If srm IsNot Nothing Then srm.Close()
         End Try
         '
 sub_exit:
