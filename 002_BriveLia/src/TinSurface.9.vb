@@ -322,7 +322,7 @@ nxtq:
                             s.inDA = 0
                             s.he.twinHE.edgeType = 2
                             s.he.nextHE.twinHE.edgeType = 2
-                            s.he.nextHE.nextHE.twinHE.edgeType = 0
+                            s.he.nextHE.nextHE.edgeType = 0
                         ElseIf s.he.twinHE.triangle.inDA = 0 And s.he.nextHE.twinHE.triangle.inDA = 1 And s.he.nextHE.nextHE.twinHE.triangle.inDA = 1 Then
                             s.inDA = 0
                             s.he.edgeType = 0
@@ -679,6 +679,8 @@ nxtq:
         Catch ex As Exception
             Call ET_WriteLogEntry("Aggregate polygon contours failed: " & ex.Message & ET_GetVerString(), "Information", False)
             Return 1000099
+        Finally
+            outF.Close()
         End Try
 
     End Function
