@@ -831,6 +831,8 @@ Partial Public Class TinSurface
 
         Catch ex As Exception
             ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString(), "Create Tin from Points", False)
+            If binReader IsNot Nothing Then binReader.Close()
+            If dataStream IsNot Nothing Then dataStream.Close()
             createNPoints = 1000099
         End Try
 
@@ -912,6 +914,8 @@ Partial Public Class TinSurface
 
         Catch ex As Exception
             ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString(), "Add points", False)
+            If binReader IsNot Nothing Then binReader.Close()
+            If dataStream IsNot Nothing Then dataStream.Close()
             addTinPoints = 1000099
         End Try
 
@@ -961,6 +965,8 @@ Partial Public Class TinSurface
 
         Catch ex As Exception
             ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString(), "Create new blines", False)
+            If binReader IsNot Nothing Then binReader.Close()
+            If dataStream IsNot Nothing Then dataStream.Close()
             createNBLines = 1000099
         End Try
 
@@ -1011,6 +1017,8 @@ Partial Public Class TinSurface
 
         Catch ex As Exception
             ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString(), "Create tin from breaklines", False)
+            If binReader IsNot Nothing Then binReader.Close()
+            If dataStream IsNot Nothing Then dataStream.Close()
             createTinLines = 1000099
         End Try
 
@@ -1088,6 +1096,8 @@ Partial Public Class TinSurface
 
         Catch ex As Exception
             ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString(), "Add hard Breaklines", False)
+            If binReader IsNot Nothing Then binReader.Close()
+            If dataStream IsNot Nothing Then dataStream.Close()
             addHardLines = 1000099
         End Try
 
