@@ -111,7 +111,7 @@ Public Class clsTopology
                         y = reader.ReadDouble              'Y
                         firstFew = reader.ReadInt16         'pointType
                         bytesRead += CType(18, Long)
-                        If Not (x = 0.0) And Not (y = 0.0) And Not (firstFew = -1) Then
+                        If Not (x = 0.0 And y = 0.0 And firstFew = -1) Then
                             pList.Add(New clsTopPnt(x, y, firstFew))
                         End If
                     Next
@@ -731,6 +731,9 @@ Public Class clsTopology
         isPart = False
         processedCnt = 0
         showProgress = False
+        If Not frmProg Is Nothing Then
+            showProgress = True
+        End If
         Try
             Dim i, j, k, ringCnt As Integer
             Dim firstE, eln As clsTopEdge
