@@ -217,6 +217,8 @@ Public Module tCommon
             If bok Then
                 lRes = cTin.wTriangles(triFileName, PF)          ' output the triangles to ESRI
             Else
+                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
+                gok = cTin.releaseTIN()     'release the TIN from memory
                 Return 1000098
             End If
             If bP Then
@@ -257,6 +259,11 @@ Public Module tCommon
             If lRes < 0 Then
                 lRes = cTin.writeTin(sOutTinName, PF)          ' output the triangles to ESRI
             End If
+            If bP Then
+                PF.Close() : PF.Dispose() 'remove progress form from screen and memory
+            End If
+            cTin.releaseTIN()     'release the TIN from memory
+            GC.Collect()        ' collect garbage
 
             res = lRes
         Catch ex As Exception
@@ -774,6 +781,8 @@ Public Module tCommon
             If bok Then
                 lRes = cTin.wNodes(outFileName, bPeaksAndSinks, bNoFlat, PF)          ' output the nodes
             Else
+                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
+                gok = cTin.releaseTIN()     'release the TIN from memory
                 Return 1000098
             End If
             If bP Then
@@ -820,6 +829,8 @@ Public Module tCommon
             If lRes < 0 Then
                 lRes = cTin.wNodes(outFileName, bPeaksAndSinks, bNoFlat, PF)          ' output the nodes
             Else
+                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
+                gok = cTin.releaseTIN()     'release the TIN from memory
                 Return 1000098
             End If
             If bP Then
@@ -865,6 +876,8 @@ Public Module tCommon
             If bok Then
                 lRes = cTin.wNodes(outFileName, bDoPeaksAndSinks, bNoFlat, PF)          ' output the peaks and sinks
             Else
+                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
+                gok = cTin.releaseTIN()     'release the TIN from memory
                 Return 1000098
             End If
             If bP Then
@@ -909,6 +922,8 @@ Public Module tCommon
             If lRes < 0 Then
                 lRes = cTin.wNodes(outFileName, bDoPeaksAndSinks, bNoFlat, PF)          ' output the peaks and sinks
             Else
+                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
+                gok = cTin.releaseTIN()     'release the TIN from memory
                 Return 1000098
             End If
             If bP Then
@@ -957,6 +972,8 @@ Public Module tCommon
             If bok Then
                 lRes = cTin.wEdges(outFileName, sOption, PF)   ' output EdgeAxis or EdgeMidPt lines to binary file
             Else
+                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
+                gok = cTin.releaseTIN()     'release the TIN from memory
                 Return 1000098
             End If
             If bP Then
@@ -1003,6 +1020,8 @@ Public Module tCommon
                 Dim sOption As String = "EDGEPERPMPS" ' get Perp Edge Mid Points
                 lRes = cTin.wEdges(outFileName, sOption, PF)          ' output EdgePerpPtMp lines to binary file
             Else
+                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
+                gok = cTin.releaseTIN()     'release the TIN from memory
                 Return 1000098
             End If
             If bP Then
