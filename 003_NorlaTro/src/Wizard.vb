@@ -124,6 +124,10 @@ Public Class Wizard
         Set(ByVal Value As WizardPage)
             Try
                 m_SelectedItem = Value
+                If Pages.IndexOf(Value) >= 0 Then
+                    m_lCurrentItem = Pages.IndexOf(Value)
+                    BeginItemSelection("")
+                End If
             Catch ex As Exception
                 'do nothing
             End Try
