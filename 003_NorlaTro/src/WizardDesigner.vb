@@ -79,7 +79,7 @@ Public Class WizardDesigner
             While ContainsWizardPage(sNewPageName & count.ToString())
                 Interlocked.Increment(count)
             End While
-            newPageToAdd.Text = ""
+            newPageToAdd.Text = sNewPageName & count.ToString()
 
             Dim nIndex As Integer = wiz.Pages.Add(newPageToAdd)
             componentChangeSvc.OnComponentChanged(wiz, Nothing, Nothing, Nothing)
@@ -93,6 +93,7 @@ Public Class WizardDesigner
     End Sub
 
     Friend Sub RemovePage(ByVal sender As Object, ByVal e As EventArgs)
+        Dim transaction As DesignerTransaction = Nothing
         Try
             Dim designerHost As IDesignerHost = DirectCast(GetService(GetType(IDesignerHost)), IDesignerHost)
             Dim changeService As IComponentChangeService = DirectCast(GetService(GetType(IComponentChangeService)), IComponentChangeService)
@@ -105,7 +106,7 @@ Public Class WizardDesigner
                 MsgBox("Select some pages, too. Else we are unable to determine where to start the next.")
                 Return
             End If
-            Dim transaction As DesignerTransaction = designerHost.CreateTransaction("Delete Wizard Page")
+            transaction = designerHost.CreateTransaction("Delete Wizard Page")
             changeService.OnComponentChanging(wiz, Nothing)
 
             ' The page leaves the collection before its component is destroyed, and both
@@ -119,6 +120,9 @@ Public Class WizardDesigner
                 wiz.SetActivePage("Page1")
             End If
         Catch ex As Exception
+            If transaction IsNot Nothing Then
+                transaction.Cancel()
+            End If
             ' With no pages left, any failure is reported as deleting the last page.
             If wiz.Pages.Count > 0 Then
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Information, Application.ProductName)
