@@ -267,7 +267,7 @@ Public Class LORBEVANSnapPoints
                             If OIndex = -1 Then
                                 Dim pField As IFieldEdit = New FieldClass()
                                 pField.Name_2 = "ORIG_NEAR_X"
-                                pField.Type_2 = esriFieldType.esriFieldTypeInteger
+                                pField.Type_2 = esriFieldType.esriFieldTypeDouble
                                 pInCloneFields.AddField(pField)
 
                             End If
@@ -275,7 +275,7 @@ Public Class LORBEVANSnapPoints
                             If OIndex = -1 Then
                                 Dim pField As IFieldEdit = New FieldClass()
                                 pField.Name_2 = "ORIG_NEAR_Y"
-                                pField.Type_2 = esriFieldType.esriFieldTypeString
+                                pField.Type_2 = esriFieldType.esriFieldTypeDouble
                                 pInCloneFields.AddField(pField)
 
                             End If
