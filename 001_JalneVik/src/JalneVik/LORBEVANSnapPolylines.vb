@@ -362,7 +362,7 @@ Public Class LORBEVANSnapPolylines
         Try
             Dim pval As IGPParameter
             Dim pbool As IGPBoolean
-            ' Store the global variables for later use
+            ' Keep the parameter values locally so the cached definitions stay intact
             Dim paraArray As IArray = paramvalues
 
             ' Obtain the global variables of the function. GPValue objects that represent the values of the tool parameters
