@@ -318,6 +318,10 @@ Public Class LORBEVANSpatialJoin
                                 Dim v_inputFC As IDEFeatureClass = CType(v_table, IDEFeatureClass)
                                 'Join Featureclass
                                 Dim v_tableJoin As IDETable = v_pGPUtilities.DecodeDETable(v_tableValue2)
+                                If v_tableJoin Is Nothing Then
+                                    'is not a valid join table
+                                    Exit For
+                                End If
                                 Dim v_inputFields As IFields = v_tableJoin.Fields
 
                                 ' get fields
