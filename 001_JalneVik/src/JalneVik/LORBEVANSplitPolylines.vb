@@ -526,9 +526,6 @@ Public Class LORBEVANSplitPolylines
                                                         pGPValueTable.SetValue(iRecord3, 2, pGPString)
                                                     End If
                                                 End If
-
-                                                pGPString.Value = String.Empty
-                                                pGPValueTable.SetValue(iRecord3, 2, pGPString)
                                             End If
                                         End If
                                     Else
