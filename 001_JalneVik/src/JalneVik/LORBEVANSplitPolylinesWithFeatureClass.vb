@@ -574,8 +574,6 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 													End If
 
 												End If
-												m_tGPstring.Value = ""
-												ValueTable.SetValue(midx, 2, m_tGPstring)
 											End If
 
 										End If
