@@ -304,7 +304,10 @@ Public Class LORBEVANUniformPointsInPolygons
                             If i = -1 Then
                                 pField05 = New ESRI.ArcGIS.Geodatabase.Field
                                 pField05.Name = "Shape"
-                                pField05.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
+                                pField05.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry
+                                Dim pGeomDef As IGeometryDefEdit = New GeometryDefClass
+                                pGeomDef.GeometryType = esriGeometryType.esriGeometryPoint
+                                pField05.GeometryDef = pGeomDef
                                 pFieldsEdit2.AddField(pField05)
                             End If
                             i = pFieldsEdit2.FindField("InPolyFID")
