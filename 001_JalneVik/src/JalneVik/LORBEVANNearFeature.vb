@@ -235,6 +235,9 @@ Public Class LORBEVANNearFeature
                             End If
                             Dim inputFeatClass As IDEFeatureClass = iptFeatClass
                             geoFeatClassMaster = gpUtil.DecodeDETable(masterValue)
+                            If geoFeatClassMaster Is Nothing Then
+                                Return returnMessages
+                            End If
                             iptClassFields = geoFeatClassMaster.Fields
                             ' Works on a clone so that renaming or adding fields does not change
                             ' the input's own schema.
