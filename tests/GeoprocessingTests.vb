@@ -166,6 +166,19 @@ Public Class GeoprocessingTests
         Assert.DoesNotContain(Enumerable.Range(0, messages.Count).Select(Function(k) messages.GetMessage(k)), Function(m) m.IsError)
     End Sub
 
+    <Fact>
+    Public Sub SplitPolylinesValidateKeepsTheSecondFieldOfACountOnATextField()
+        Dim tool = GetTool("SplitPolylines")
+        Dim lines = IO.Path.Combine(_dir, "named.shp")
+        MakeClass(lines, Ln, "NAME:S,W:D", False, Row({0, 0, 1, 1}, "a", 2.0))
+        Dim count As String = App.ResourceLoader.GetString("strFichaNewField_StatisticsFunction_Count")
+        Dim params = Parameters(tool, lines, IO.Path.Combine(_dir, "split.shp"), App.ResourceLoader.GetString("strMethodparams1Free"), "", "NAME " & count & " W")
+
+        tool.Validate(params, True, New GPEnvironmentManager)
+
+        Assert.Equal("W", CType(CType(params.Element(4), IGPParameter).Value, IGPValueTable).GetValue(0, 2).GetAsText)
+    End Sub
+
     ''' <summary>
     ''' Every tool the factory lists, as the toolbox opens it: its parameters are there, and validating them
     ''' empty neither throws nor passes a tool that has a required input.
