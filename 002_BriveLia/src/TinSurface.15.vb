@@ -10,9 +10,9 @@ Partial Public Class TinSurface
 
         ' The candidates are the midpoint of he, the destination of he and the midpoint of
         ' he.nextHE. The one whose direction from the polygon's last point is closest to the
-        ' direction of the polygon's last segment is returned, measured as the plain absolute
-        ' difference of angles in [0, 2π). A polygon with fewer than two points raises and gives
-        ' Nothing.
+        ' direction of the polygon's last segment is returned, measured as the difference of
+        ' angles in [0, 2π) taken round the circle. A polygon with fewer than two points raises
+        ' and gives Nothing.
         Try
 
             Dim pnt As New clsPoint(0, 0, 0)
@@ -50,8 +50,8 @@ Partial Public Class TinSurface
             If discriminant < 0 Then discriminant += 2 * Pi
 
             ' Compute the right point of view
-            If Abs(discriminant - rearAngle) < Abs(discriminant - foreAngle) Then
-                If Abs(discriminant - betaAngle) < Abs(discriminant - rearAngle) Then
+            If AngleDifference(discriminant, rearAngle) < AngleDifference(discriminant, foreAngle) Then
+                If AngleDifference(discriminant, betaAngle) < AngleDifference(discriminant, rearAngle) Then
                     pnt.X = fX
                     pnt.Y = fY
                 Else
@@ -59,7 +59,7 @@ Partial Public Class TinSurface
                     pnt.Y = rY
                 End If
             Else
-                If Abs(discriminant - betaAngle) < Abs(discriminant - foreAngle) Then
+                If AngleDifference(discriminant, betaAngle) < AngleDifference(discriminant, foreAngle) Then
                     pnt.X = fX
                     pnt.Y = fY
                 Else
@@ -76,6 +76,12 @@ Partial Public Class TinSurface
 
         End Try
 
+    End Function
+
+    Private Function AngleDifference(ByVal a As Double, ByVal b As Double) As Double
+        Dim d As Double = Abs(a - b)
+        If d > Pi Then d = 2 * Pi - d
+        Return d
     End Function
 
     '
