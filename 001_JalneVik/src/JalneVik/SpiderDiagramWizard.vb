@@ -223,6 +223,7 @@ Public Class SpiderDiagramWizard
             Me.Finalize()
 
         Catch ex As Exception
+            DialogHelper.WriteFeedback(ResourceLoader.GetString(54021), Me.Text, True)
             DialogHelper.WriteFeedback(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
@@ -301,8 +302,8 @@ Public Class SpiderDiagramWizard
     End Sub
 
     ''' <summary>
-    ''' Next needs a start layer, a second layer and an output name. This check runs only after a
-    ''' start layer change or the save dialog, not after picking in cmbLay1.
+    ''' Next needs a start layer, a second layer and an output name. This check runs after a
+    ''' start layer change, the save dialog, or a pick in cmbLay1.
     ''' </summary>
     Private Sub LayerPage_QueryStatus()
 
@@ -323,6 +324,10 @@ Public Class SpiderDiagramWizard
         End If
         Me.MainWizard.CurrentPage.NextEnabled = True
 
+    End Sub
+
+    Private Sub cmbLay1_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLay1.SelectedIndexChanged
+        LayerPage_QueryStatus()
     End Sub
 
     Private Sub DistanceBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles DistanceBox.KeyPress
