@@ -133,7 +133,7 @@ Public Class SplitPolylineWizard
             'Mapping of Inputfield <> to Outputfield
             Dim pFieldsCol As New Dictionary(Of String, String)
             Dim pFieldsTyp As New Dictionary(Of String, String)
-            For i = 1 To Me.FieldGrid.RowCount - 1
+            For i = 0 To Me.FieldGrid.RowCount - 1
                 Dim sInField As String
                 Dim sOutField As String
 
@@ -376,6 +376,7 @@ resume_up:
         Else
             ToleranceLabel.Visible = False
             ToleranceTextBox.Visible = False
+            ToleranceTextBox.Text = String.Empty
             UnitsLabel.Visible = False
         End If
         Call checkNextEnablePage2()
