@@ -434,6 +434,7 @@ Public Class TransferPolygonAttributesWizard
         ' The selected names belonged to the previous layer, so they are dropped along with the
         ' old available list.
         Me.SelectedFieldsList.Items.Clear()
+        enableNextWizard1()
     End Sub
 
     Private Sub getNewListOfFields(ByVal layer As String)
