@@ -61,4 +61,18 @@ Public Class WizardsPZTests
         End Using
     End Sub
 
+    <Fact>
+    Public Sub TransferPolygonAttributesEnablesNextWhenTheSecondLayerIsPickedLast()
+        Dim map = CType(AppContext.MxApplication.Document, IMxDocument).FocusMap
+        map.AddLayer(New FeatureLayer With {.Name = "blocks", .FeatureClass = CType(map.Layer(0), IFeatureLayer).FeatureClass})
+        Using wiz As New JalneVik.TransferPolygonAttributesWizard
+            wiz.Show()
+            wiz.FirstLayerCombo.SelectedItem = "parcels"
+            ' The output box is filled as the output dialog fills it, before the second layer.
+            wiz.txtResult.Text = Path.Combine(m_Folder, "moved.shp")
+            wiz.SecondLayerCombo.SelectedItem = "blocks"
+            Assert.True(wiz.MainWizard.cmdNext.Enabled)
+        End Using
+    End Sub
+
 End Class
