@@ -218,6 +218,7 @@ Public Class ShapesToShapesZWizard
             Me.Close()
             Me.Finalize()
         Catch myError As Exception
+            App.DialogHelper.SetGeoProcLog(App.ResourceLoader.GetText(54021), Me.Text, True)
             App.DialogHelper.SetGeoProcLog(App.ResourceLoader.GetText(54036), "", False)
             MsgBox(myError.Message, MsgBoxStyle.Critical, Me.Text)
             Exit Sub
