@@ -227,6 +227,7 @@ Public Class ZCharsWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
+            App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54021), Me.Text, True)
             App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
