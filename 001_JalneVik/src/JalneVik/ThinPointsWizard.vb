@@ -211,6 +211,7 @@ Public Class ThinPointsWizard
             Me.Finalize()
 
         Catch ex As Exception
+            App.DialogHelper.AddLogMessage(My.Resources.StackOut, Me.Text, True)
             App.DialogHelper.AddLogMessage(My.Resources.SummaryOut, "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
