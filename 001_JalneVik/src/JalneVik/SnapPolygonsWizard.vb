@@ -274,6 +274,7 @@ Public Class SnapPolygonsWizard
             Me.Finalize()
 
         Catch ex As Exception
+            DialogHelper.AddLogMessage(ResourceLoader.GetString(54021), Me.Text, True)
             DialogHelper.AddLogMessage(ResourceLoader.GetString(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
