@@ -154,7 +154,7 @@ Public Class LORBEVANPolygonCoordinates
                 ' The domain allows 0 through 8 with both ends inclusive. The parameter is still
                 ' optional, and Execute handles blank text.
                 Dim grnNumbDomain As IGPNumericDomain = New GPNumericDomain
-                grnNumbDomain.AllowEmpty = False
+                grnNumbDomain.AllowEmpty = True
                 grnNumbDomain.LowLimit = 0
                 grnNumbDomain.LowLimitInclusive = True
                 grnNumbDomain.SetHighLimit(True, 8)
