@@ -210,10 +210,13 @@ Namespace JalneVik
                 ' relies on that, so message j belongs to parameter j.
                 m_Messages = m_GPUtilities.InternalValidate(m_paramInfo, paramvalues, updateValues, True, envMgr)
 
-                Dim suWaterParameter As IGPParameter = paramvalues.Element(5)
+                Dim suWaterParameter As IGPParameter = paramvalues.Element(3)
                 Dim waterOutput As IGPValue = m_GPUtilities.UnpackGPValue(suWaterParameter)
                 Dim waterVal As IGPBoolean = CType(waterOutput, IGPBoolean)
                 Dim myID As Boolean = waterVal.Value
+                Dim suMParameter As IGPParameter = paramvalues.Element(4)
+                Dim myM As Boolean = CType(m_GPUtilities.UnpackGPValue(suMParameter), IGPBoolean).Value
+                m_RelOperator = m_GPUtilities.UnpackGPValue(paramvalues.Element(2)).GetAsText()
                 ' Indexes 0 to 5 here and in Execute follow the order in which ParameterInfo adds
                 ' the parameters. Reordering those Add calls changes what every index means.
                 For j As Integer = 0 To m_paramInfo.Count - 1
@@ -355,7 +358,7 @@ Namespace JalneVik
                                     End If
                                 End If
                                 If suFClass.HasM Then
-                                    If myID = False Then
+                                    If myM = False Then
                                         suOutFClass.HasM = False
                                     End If
                                 End If
