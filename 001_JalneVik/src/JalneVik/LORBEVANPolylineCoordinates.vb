@@ -170,7 +170,7 @@ Public Class LORBEVANPolylineCoordinates
                 paramPolylines.ParameterType = esriGPParameterType.esriGPParameterTypeOptional
                 ' Add domain
                 Dim Domain2 As IGPNumericDomain = New GPNumericDomain
-                Domain2.AllowEmpty = False
+                Domain2.AllowEmpty = True
                 Domain2.LowLimit = 0
                 Domain2.LowLimitInclusive = True
                 ' The range is 0 to 8 inclusive. Execute turns the value into an Integer with
