@@ -867,9 +867,9 @@ Namespace JalneVik
 
                         toFieldName = fromFieldPrecision.GetAsText
 
-                        ' A new name that matches, ignoring case, any name still in use stops the
+                        ' A new name that matches, ignoring case, any other name still in use stops the
                         ' tool before anything is written.
-                        If FieldsMapFromNameU.ContainsKey(UCase(toFieldName)) = True Then
+                        If FieldsMapFromNameU.ContainsKey(UCase(toFieldName)) = True AndAlso UCase(toFieldName) <> UCase(fldNewNameU) Then
                             message.AddError(2, toFieldName + ResourceLoader.ane(169342))
                             Exit Sub
                         End If
