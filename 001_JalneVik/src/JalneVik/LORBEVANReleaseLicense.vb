@@ -571,6 +571,7 @@ Public Class LORBEVANRemoveDuplicates
 
         Dim inputClass As IFeatureClass = Nothing
         Dim Clipclass As IFeatureClass = Nothing
+        Dim bProgressShown As Boolean = False
 
         Try
             ' A local paramArray holds the runtime values; the field keeps the cached definitions
@@ -657,6 +658,7 @@ Public Class LORBEVANRemoveDuplicates
             Dim boolIsMiddleOfProgramm As Boolean
             ' Progress is shown before the duplicate removal, which is the long-running step.
             DialogHelper.ShowProgress(ResourceLoader.GetString(155480), strDisplayname, True)
+            bProgressShown = True
 
             '################################################################
             '#############   PERFORM THE ANALYSIS OPERATION  ################
@@ -680,6 +682,7 @@ Public Class LORBEVANRemoveDuplicates
 
         Catch Err As Exception
             message.AddError(2, ResourceLoader.GetString(176082) + Err.Message)
+            If bProgressShown Then DialogHelper.ShowProgress(ResourceLoader.GetString(54036), "", False)
         End Try
     End Sub
 End Class
