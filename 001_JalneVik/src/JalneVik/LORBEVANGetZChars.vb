@@ -530,9 +530,9 @@ Public Class LORBEVANGetZChars
 
                     Dim longDomain1 As IGPNumericDomain
                     longDomain1 = New GPNumericDomainClass
-                    ' An empty value is rejected by this domain. The inclusive limits allow 0
-                    ' through 8.
-                    longDomain1.AllowEmpty = False
+                    ' An empty value is allowed, and Execute then uses 2. The inclusive limits
+                    ' allow 0 through 8.
+                    longDomain1.AllowEmpty = True
                     longDomain1.LowLimit = 0
                     longDomain1.LowLimitInclusive = True
                     longDomain1.SetHighLimit(True, 8)
@@ -555,7 +555,7 @@ Public Class LORBEVANGetZChars
                     Dim longDomain2 As IGPNumericDomain
                     longDomain2 = New GPNumericDomainClass
                     ' Same inclusive 0 through 8 range as the lower bound.
-                    longDomain2.AllowEmpty = False
+                    longDomain2.AllowEmpty = True
                     longDomain2.LowLimit = 0
                     longDomain2.LowLimitInclusive = True
                     longDomain2.SetHighLimit(True, 8)
