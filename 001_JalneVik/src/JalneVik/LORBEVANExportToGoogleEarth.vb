@@ -157,9 +157,9 @@ Public Class LORBEVANExportToGoogleEarth
                 parameter.Name = LORBEVANGlobals88.param_LayerTrans_N
                 parameter.ParameterType = esriGPParameterType.esriGPParameterTypeOptional
                 Dim numericDomain As IGPNumericDomain = New GPNumericDomain
-                ' Transparency must be given and lies in 0 to 100 inclusive. Execute passes it to
-                ' ColorToHex for both the line and the polygon colour.
-                numericDomain.AllowEmpty = False
+                ' Transparency may be left blank (Execute then uses 0) and lies in 0 to 100
+                ' inclusive. Execute passes it to ColorToHex for both the line and the polygon colour.
+                numericDomain.AllowEmpty = True
                 numericDomain.LowLimit = 0
                 numericDomain.LowLimitInclusive = True
                 numericDomain.SetHighLimit(True, 100)
@@ -641,9 +641,9 @@ Public Class LORBEVANExportToGoogleEarth
     Private Sub _IGPFunction_Execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
         Dim fc As IFeatureClass = Nothing
         Try
-            ' From here on, m_paramInfo holds the values being executed rather than the parameter
-            ' definitions.
-            m_paramInfo = paramvalues
+            ' A local m_paramInfo holds the values being executed; the field keeps the parameter
+            ' definitions for a later Validate on this instance.
+            Dim m_paramInfo As IArray = paramvalues
             Dim param As IGPParameter = m_paramInfo.Element(0)
             m_val = param.Value
             ' Values bound from a model arrive as variables and must be unpacked before their text
