@@ -229,6 +229,7 @@ Public Class LORBEVANPolylineToPoints
 
 			Dim pGPBoolean As IGPBoolean = pGPValue
 			Dim bAddLineOrientation As Boolean = pGPBoolean.Value
+			m_sOutputPointFC = pGPUtil.UnpackGPValue(paramvalues.Element(2)).GetAsText()
 
 			' The index i lines up definitions, values and messages, so a message replaced for i
 			' belongs to that parameter.
