@@ -75,4 +75,21 @@ Public Class ToolsIZTests
         Assert.True(IO.File.Exists(existing))
     End Sub
 
+    ''' <summary>
+    ''' RedefineFields' Execute with a row that keeps its field's name and changes only its length and scale:
+    ''' the run reports no name clash.
+    ''' </summary>
+    <Fact>
+    Public Sub RedefineFieldsKeepingAFieldsNameReportsNoClash()
+        Dim input = IO.Path.Combine(_dir, "lots.shp")
+        MakeClass(input, Pg, "VAL:D", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, 2.5))
+        Dim tool As IGPFunction = New JalneVik.LORBEVANRedefineFields()
+        Dim params = Parameters(tool, input, IO.Path.Combine(_dir, "lots_r.shp"), "VAL VAL 12 3")
+        Dim messages As New GPMessages
+
+        tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, New GPEnvironmentManager, messages)
+
+        Assert.False(Enumerable.Range(0, messages.Count).Any(Function(i) messages.GetMessage(i).IsError))
+    End Sub
+
 End Class
