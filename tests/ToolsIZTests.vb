@@ -92,4 +92,18 @@ Public Class ToolsIZTests
         Assert.False(Enumerable.Range(0, messages.Count).Any(Function(i) messages.GetMessage(i).IsError))
     End Sub
 
+    ''' <summary>PolygonToPoints' Validate gives the output schema the fields of the list option set in the same pass.</summary>
+    <Fact>
+    Public Sub PolygonToPointsSchemaHasTheFieldsOfTheOptionPicked()
+        Dim input = IO.Path.Combine(_dir, "lots.shp")
+        MakeClass(input, Pg, "ID:I", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, 1))
+        Dim tool As IGPFunction = New JalneVik.LORBEVANPolygonToPoints()
+        Dim params = Parameters(tool, input, IO.Path.Combine(_dir, "pts.shp"), App.ResourceLoader.GetString(54356))
+
+        tool.Validate(params, True, New GPEnvironmentManager)
+
+        Dim output As IDETable = CType(CType(params.Element(1), IGPParameter).Value, IDETable)
+        Assert.NotEqual(-1, output.Fields.FindField(App.ResourceLoader.GetString(83660)))
+    End Sub
+
 End Class
