@@ -143,10 +143,10 @@ Public Class PointsToPolylinesZMWizard
             Dim sZfield As String = String.Empty
             Dim sMfield As String = String.Empty
 
-            ' The builder gets either a field name or the geometry entry added in getFields when
-            ' the class has Z or M.
-            sZfield = CType(cmbZ.Text, String)
-            sMfield = CType(cmbM.Text, String)
+            ' When Z or M is checked, the builder gets either a field name or the geometry entry
+            ' added in getFields when the class has Z or M.
+            If ZCheckBox.Checked = True Then sZfield = CType(cmbZ.Text, String)
+            If MCheckBox.Checked = True Then sMfield = CType(cmbM.Text, String)
 
             Dim sOrderBy As String
             If OrderCheckBox.Checked = True Then
