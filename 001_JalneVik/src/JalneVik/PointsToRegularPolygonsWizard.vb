@@ -344,7 +344,7 @@ Public Class PointsToRegularPolygonsWizard
             WizardControl.CurrentPage.NextEnabled = False
             Exit Sub
         Else
-            If Math.Abs(CInt(SidesTextBox.Text)) < 3 Or Math.Abs(CInt(SidesTextBox.Text)) > 100 Then
+            If Math.Abs(Math.Round(CDbl(SidesTextBox.Text))) < 3 Or Math.Abs(Math.Round(CDbl(SidesTextBox.Text))) > 100 Then
                 WizardControl.CurrentPage.NextEnabled = False
                 Exit Sub
             End If
