@@ -219,9 +219,9 @@ Public Class PolygonCharacteristicsWizard
         Dim col As New Collection
         ' These output controls are hidden at design time and only appear once a layer is chosen.
         OptionGroup.Visible = True
-        Me.labS2.Visible = True
-        Me.txtResult.Visible = True
-        Me.cmdResultShape.Visible = True
+        Me.labS2.Visible = Not SameOptionButton.Checked
+        Me.txtResult.Visible = Not SameOptionButton.Checked
+        Me.cmdResultShape.Visible = Not SameOptionButton.Checked
         Call Wizard_EnableNext()
     End Sub
 
