@@ -411,8 +411,7 @@ Public Class PolygonToPolylineAdvancedWizard
         If AppContext.SelectOutputClass(sTitle, pOverlap, frm) Then
             OverlapTextBox.Text = pOverlap.fullName
         End If
-        ' A matching name only sets the warning text. ValidateOverlapPage still decides whether
-        ' Finish is enabled.
+        ' A matching name sets the warning text, and ValidateOverlapPage then disables Finish.
         If OverlapTextBox.Text = txtResult.Text Then
             MainWizard.labDescription.Text = ResourceLoader.GetString(263562)
             MainWizard.labDescription.ForeColor = Color.Red
@@ -421,11 +420,12 @@ Public Class PolygonToPolylineAdvancedWizard
     End Sub
 
     ''' <summary>
-    ''' Finish is disabled only when overlaps are requested and no overlap output has been chosen.
+    ''' Finish is disabled only when overlaps are requested and no overlap output has been chosen,
+    ''' or the overlap output matches the boundary output.
     ''' </summary>
     Private Sub ValidateOverlapPage()
         If OverlapCheckBox.Checked Then
-            If OverlapTextBox.Text = String.Empty Then
+            If OverlapTextBox.Text = String.Empty OrElse OverlapTextBox.Text = txtResult.Text Then
                 MainWizard.CurrentPage.FinishEnabled = False
                 Exit Sub
             End If
