@@ -181,10 +181,13 @@ Public Class RemoveExactDuplicatesWizard
 
             Dim pFeatureClass As IFeatureClass = pLayer.FeatureClass
             Dim shpgeo As String = NativeMethods.GetGeometryType(pFeatureClass)
-            ' For this geometry type, the message is shown and the second-layer controls stay as
-            ' they were.
+            ' For this geometry type, the message is shown, the second-layer list is cleared and
+            ' Finish is disabled.
             If shpgeo = ResourceLoader.GetString(68506) Then
                 Call MsgBox(ResourceLoader.GetString(230495), , ResourceLoader.GetString(148))
+                cmbLay1.Items.Clear()
+                cmbLay1.Text = String.Empty
+                Me.MainWizard.CurrentPage.FinishEnabled = False
                 Exit Sub
             End If
 
