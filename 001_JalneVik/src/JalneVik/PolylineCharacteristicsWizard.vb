@@ -255,9 +255,9 @@ Public Class PolylineCharacteristicsWizard
         sTable = New Collection
 
         Me.OptionGroup.Visible = True
-        Me.ShapeNoteLabel.Visible = True
-        Me.txtResult.Visible = True
-        Me.cmdResultShape.Visible = True
+        Me.ShapeNoteLabel.Visible = Not SameOption.Checked
+        Me.txtResult.Visible = Not SameOption.Checked
+        Me.cmdResultShape.Visible = Not SameOption.Checked
         ETFinishAvailable()
     End Sub
 
