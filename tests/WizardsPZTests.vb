@@ -75,4 +75,17 @@ Public Class WizardsPZTests
         End Using
     End Sub
 
+    ''' <summary>A sides value past the Integer range turns Next off, as any value over 100 does.</summary>
+    <Fact>
+    Public Sub RegularPolygonsTurnNextOffForASidesValuePastTheIntegerRange()
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(m_Folder, "wells.shp"), JobData.Pt, "NAME:S", False, JobData.Row({1.0, 1.0}, "w")))
+        Using wiz As New JalneVik.PointsToRegularPolygonsWizard
+            wiz.Show()
+            wiz.cmbLay.SelectedIndex = 0
+            wiz.txtResult.Text = Path.Combine(m_Folder, "hex.shp")
+            wiz.SidesTextBox.Text = "99999999999"
+            Assert.False(wiz.WizardControl.cmdNext.Enabled)
+        End Using
+    End Sub
+
 End Class
