@@ -88,4 +88,25 @@ Public Class WizardsPZTests
         End Using
     End Sub
 
+    ''' <summary>A Z field picked, then unticked again, gives the lines no Z values.</summary>
+    <Fact>
+    Public Sub PointsToLinesLeaveOutAZFieldUntickedAgain()
+        JobData.ShowInMap(JobData.MakeClass(Path.Combine(m_Folder, "wells.shp"), JobData.Pt, "GRP:I,H:D", False, JobData.Row({0.0, 0.0}, 1, 5.5), JobData.Row({10.0, 0.0}, 1, 6.5)))
+        Dim info As New AppContext.DatasetNameInfo
+        AppContext.SetDatasetName(Path.Combine(m_Folder, "lines.shp"), info)
+        Using wiz As New JalneVik.PointsToPolylinesZMWizard("PointsToLine")
+            wiz.Show()
+            GetType(JalneVik.PointsToPolylinesZMWizard).GetField("m_Wizard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
+            wiz.txtResult.Text = info.fullName
+            wiz.cmbLay.SelectedIndex = 0
+            wiz.ZCheckBox.Checked = True
+            wiz.cmbZ.SelectedItem = "H"
+            wiz.ZCheckBox.Checked = False
+            wiz.MainWizard.cmdNext.PerformClick()
+            wiz.cmbID.SelectedItem = "GRP"
+            JobData.WhileModal(Sub(f) f.Close(), Sub() wiz.MainWizard.cmdFinish.PerformClick())
+        End Using
+        Assert.False(NativeMethods.hasZ(CType(New ShapefileWorkspaceFactory().OpenFromFile(m_Folder, 0), IFeatureWorkspace).OpenFeatureClass("lines")))
+    End Sub
+
 End Class
