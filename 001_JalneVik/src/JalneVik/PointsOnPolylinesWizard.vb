@@ -50,8 +50,9 @@ Public Class PointsOnPolylinesWizard
             Next
 
             ' Setting this text raises TextChanged, which runs the Finish check once during
-            ' construction.
+            ' construction, on the layer page; Finish is turned off again there.
             StationDistanceTextBox.Text = (0.5).ToString()
+            LayerPage.FinishEnabled = False
             LayerPage.HelpText = ResourceLoader.ane(38216)
             OptionsPage.HelpText = LayerPage.HelpText
         End If
