@@ -142,9 +142,8 @@ Public Class LORBEVANPolygonCharacteristics
                 pGPParam.ParameterType = esriGPParameterType.esriGPParameterTypeOptional
                 ' Decimals is limited to 0 through 8, both ends inclusive.
                 Dim pGPNumericDomain As IGPNumericDomain = New GPNumericDomain
-                ' The domain rejects an empty value, but Execute still falls back to 2 decimals
-                ' when the text is empty.
-                pGPNumericDomain.AllowEmpty = False
+                ' An empty value is allowed, and Execute then falls back to 2 decimals.
+                pGPNumericDomain.AllowEmpty = True
                 pGPNumericDomain.LowLimit = 0
                 pGPNumericDomain.LowLimitInclusive = True
                 pGPNumericDomain.SetHighLimit(True, 8)
