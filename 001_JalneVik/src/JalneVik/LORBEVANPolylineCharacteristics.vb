@@ -128,7 +128,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
                 ' passed to the builder.
                 Dim domainRange As Geoprocessing.IGPNumericDomain
                 domainRange = New Geoprocessing.GPNumericDomain
-                domainRange.AllowEmpty = False
+                domainRange.AllowEmpty = True
                 domainRange.LowLimit = 0
                 domainRange.LowLimitInclusive = True
                 domainRange.SetHighLimit(True, 8)
