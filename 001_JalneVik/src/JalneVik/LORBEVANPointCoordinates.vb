@@ -154,7 +154,7 @@ Namespace JalneVik
           parameter.ParameterType = esriGPParameterType.esriGPParameterTypeOptional
           Dim nd As ESRI.ArcGIS.Geoprocessing.IGPNumericDomain = New ESRI.ArcGIS.Geoprocessing.GPNumericDomainClass
           ' Both limits are inclusive, so 0 and 8 are accepted.
-          nd.AllowEmpty = False : nd.LowLimit = 0 : nd.LowLimitInclusive = True : nd.SetHighLimit(True, 8)
+          nd.AllowEmpty = True : nd.LowLimit = 0 : nd.LowLimitInclusive = True : nd.SetHighLimit(True, 8)
           parameter.Domain = nd
           parameters.Add(parameter)
 
