@@ -660,10 +660,10 @@ Partial Public Class Tin
                         flag = True
                     ElseIf D Is _vList(the.twinHE.nextHE.TargetVertex - 1) Then
                         flag = True
-                    ElseIf D Is the.nextHE Or D Is the.nextHE.twinHE Then
+                    ElseIf D Is the.twinHE.nextHE Or D Is the.twinHE.nextHE.twinHE Then
                         flag = True
 
-                    ElseIf D Is the.nextHE.nextHE Or D Is the.nextHE.nextHE.twinHE Then
+                    ElseIf D Is the.twinHE.nextHE.nextHE Or D Is the.twinHE.nextHE.nextHE.twinHE Then
                         flag = True
 
                     Else
