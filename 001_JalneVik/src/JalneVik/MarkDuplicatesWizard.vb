@@ -75,12 +75,13 @@ Public Class MarkDuplicatesWizard
         pMap = pMxDoc.FocusMap
         Dim Success As Boolean
         Dim Message, SetName, LayName, sMsg As String
+        Dim messform As ResultLogoForm = Nothing
         Try
             SetName = Me.Text
             LayName = LayerCombo.Text
             sMsg = String.Empty
 
-            Dim messform As New ResultLogoForm
+            messform = New ResultLogoForm
             messform.Text = SetName
 
             Dim pFC As IFeatureClass = Nothing
@@ -100,7 +101,6 @@ Public Class MarkDuplicatesWizard
                 messform.Top = Me.Top - 20
                 messform.Owner = Me.Owner
                 Dim dlgresult As System.Windows.Forms.DialogResult = messform.ShowDialog
-                messform.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -156,7 +156,6 @@ Public Class MarkDuplicatesWizard
             messform.Top = Me.Top
             messform.Owner = Me.Owner
             messform.ShowDialog()
-            messform.Dispose()
             Me.Close()
             Me.Finalize()
 
@@ -164,6 +163,7 @@ Public Class MarkDuplicatesWizard
             DialogHelper.xo(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
+            If messform IsNot Nothing Then messform.Dispose()
             ' The document and map references are shared with the host and are left for it to manage.
         End Try
 
