@@ -255,6 +255,7 @@ Public Class MergeLayersWizard
     'Don't enable the finish button if the output layer name is unknown
     If Me.txtResult.Text = String.Empty Then
       Me.MainWizard.CurrentPage.NextEnabled = False
+      Me.MainWizard.CurrentPage.FinishEnabled = False
       Exit Sub
     End If
 
