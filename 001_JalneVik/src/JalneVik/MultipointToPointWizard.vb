@@ -117,6 +117,7 @@ Public Class MultipointToPointWizard
 
 
             Catch ex As Exception
+                frmTimer.ResultLabel.Text = cmsg0119
                 Call DialogHelper.ShowStatus("", "", False)
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
             Finally
