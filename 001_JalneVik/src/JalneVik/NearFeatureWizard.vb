@@ -165,6 +165,7 @@ Public Class NearFeatureWizard
             pProDlg.Dispose()
             Me.Close()
             Me.Finalize()
+            GC.SuppressFinalize(Me)
             Exit Sub
         End If
 
@@ -177,8 +178,10 @@ Public Class NearFeatureWizard
             bCanceld = App.NativeMethods.ht(strTitle)
             bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54127), strTitle, True)
             bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            pProDlg.Dispose()
             Me.Close()
             Me.Finalize()
+            GC.SuppressFinalize(Me)
             Exit Sub
         End If
 
@@ -327,6 +330,7 @@ Public Class NearFeatureWizard
 
             ControlStatusFinish()
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Information, "Attention")
             Exit Try
         End Try
     End Sub
