@@ -241,11 +241,12 @@ Public Class OverlayEventsWizard
 
     End Sub
     ''' <summary>
-    ''' On the options page, choosing a target turns Finish on; with no target, Next is turned off.
+    ''' On the options page, choosing a target turns Finish on; with no target, Next and Finish are turned off.
     ''' </summary>
     Private Sub LayerHasSelectedFeatures1()
         If TargetCombo.SelectedIndex < 0 Then
             Me.MainWizard.CurrentPage.NextEnabled = False
+            Me.OptionsPage.FinishEnabled = False
         Else
             Me.MainWizard.CurrentPage.FinishEnabled = True
         End If
