@@ -321,7 +321,8 @@ Public Class PerpendicularsWizard
 
             setFinishEnabled()
 
-        Catch
+        Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.OkOnly, sGeoWzdMessages)
         End Try
     End Sub
 
