@@ -240,7 +240,7 @@ Public Class PointAngleAndPositionWizard
         End If
     End Sub
     Private Sub cmbLay1_SelectedIndexChanged(sender As System.Object, e As System.EventArgs) Handles TargetLayerComboBox.SelectedIndexChanged
-        ' Any exception here is swallowed. The tolerance controls then keep their previous state
+        ' Any exception here is shown in a message box. The tolerance controls then keep their previous state
         ' and CheckNext2 is not run again.
         Try
             Dim pGeoDataset As IGeoDataset, pGeoDataset1 As IGeoDataset
@@ -297,7 +297,8 @@ Public Class PointAngleAndPositionWizard
             labTolerance.Visible = True
             UnitsLabel.Visible = True
             CheckNext2()
-        Catch
+        Catch ex As System.Exception
+            MsgBox(ex.Message, MsgBoxStyle.Exclamation, ResourceLoader.ane(148))
         End Try
     End Sub
     Private Sub txtTolerance_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles ToleranceTextBox.KeyPress
