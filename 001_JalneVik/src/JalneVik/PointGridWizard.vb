@@ -137,6 +137,10 @@ Partial Public Class PointGridWizard
                     blnProject = True
                 End If
             End If
+            If blnProject Then
+                pEnvp.SpatialReference = pSpatialRef
+                pEnvp.Project(pSpatialRefOut)
+            End If
             strError = String.Empty
             frmResult = New ResultLogoForm
             frmResult.Text = strTitle
