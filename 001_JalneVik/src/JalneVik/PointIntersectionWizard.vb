@@ -102,6 +102,7 @@ Public Class PointIntersectionWizard
         Dim pApp As ESRI.ArcGIS.Framework.IApplication = CType(AppContext.MxApplication, ESRI.ArcGIS.Framework.IApplication)
         Dim pDoc As IMxDocument = CType(pApp.Document, IMxDocument)
         Dim pMap As IMap = pDoc.FocusMap
+        Dim statusForm As ResultLogoForm = Nothing
         Try
             'global declarations
             Dim FirstInFuncText As String = Me.Text
@@ -128,7 +129,7 @@ Public Class PointIntersectionWizard
                 distance = 0
             End If
             Dim errorMsg As String = String.Empty
-            Dim statusForm As New ResultLogoForm
+            statusForm = New ResultLogoForm
 
             statusForm.Text = FirstInFuncText
 
@@ -149,7 +150,6 @@ Public Class PointIntersectionWizard
                 statusForm.Owner = Me.Owner
 
                 statusForm.ShowDialog()
-                statusForm.Dispose()
                 Me.Close()
                 Me.Finalize()
 
@@ -203,7 +203,6 @@ Public Class PointIntersectionWizard
             statusForm.Top = Me.Top
             statusForm.Owner = Me.Owner
             Dim res = statusForm.ShowDialog()
-            statusForm.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
@@ -211,6 +210,7 @@ Public Class PointIntersectionWizard
             MsgBox(ex.Message, , Me.Text)
 
         Finally
+            If statusForm IsNot Nothing Then statusForm.Dispose()
             ' The document and map references are shared with the host and are left for it to manage.
         End Try
     End Sub
