@@ -109,4 +109,34 @@ Public Class WizardsPZTests
         Assert.False(NativeMethods.hasZ(CType(New ShapefileWorkspaceFactory().OpenFromFile(m_Folder, 0), IFeatureWorkspace).OpenFeatureClass("lines")))
     End Sub
 
+    ''' <summary>An output reference other than the layer's, with the extent left in the layer's coordinates: the grid lies where the layer lies.</summary>
+    <Fact>
+    Public Sub PointGridProjectsTheLayersExtentIntoTheOutputReference()
+        Dim folder As String = JobData.NewFolder("wzpg")
+        JobData.ShowInMap(JobData.MakeClassIn(JobData.Utm33N, Path.Combine(folder, "field.shp"), JobData.Pg, "NAME:S", False, JobData.Row(JobData.Rect(500000, 5000000, 501000, 5001000), "f")))
+        Using wiz As New JalneVik.PointGridWizard
+            wiz.Show()
+            ' The output and the output reference (UTM zone 32N), as their dialogs set them.
+            Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
+            Dim info As New AppContext.DatasetNameInfo
+            AppContext.SetDatasetName(Path.Combine(folder, "grid.shp"), info)
+            wiz.GetType().GetField("pGxDSFull", flags).SetValue(wiz, info)
+            wiz.txtResult.Text = info.fullName
+            wiz.cmbLay.SelectedItem = "field"
+            wiz.GetType().GetField("pSpatialRefOut", flags).SetValue(wiz, New ESRI.ArcGIS.Geometry.SpatialReferenceEnvironment().CreateProjectedCoordinateSystem(32632))
+            ' The layer's own extent, as the input option shows it.
+            wiz.XMinTextBox.Text = "500000" : wiz.XMaxTextBox.Text = "501000"
+            wiz.YMinTextBox.Text = "5000000" : wiz.YMaxTextBox.Text = "5001000"
+            wiz.CellXTextBox.Text = "500"
+            wiz.MainWizard.cmdNext.PerformClick()
+            wiz.MainWizard.cmdNext.PerformClick()
+            JobData.WhileModal(Sub(f) f.Close(), Sub() wiz.MainWizard.cmdFinish.PerformClick())
+        End Using
+        ' In zone 32 the field lies some 470 km east of the 500 km false easting.
+        Dim pFC As IFeatureClass = CType(New ShapefileWorkspaceFactory().OpenFromFile(folder, 0), IFeatureWorkspace).OpenFeatureClass("grid")
+        Dim l As List(Of IFeature) = JobData.Feats(pFC)
+        Assert.NotEmpty(l)
+        Assert.All(l, Sub(f) Assert.InRange(CType(f.Shape, ESRI.ArcGIS.Geometry.IPoint).X, 960000, 985000))
+    End Sub
+
 End Class
