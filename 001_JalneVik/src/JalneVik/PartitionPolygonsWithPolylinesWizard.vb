@@ -164,6 +164,7 @@ Public Class PartitionPolygonsWithPolylinesWizard
                 DialogHelper.ShowMessage(cnsMessageWindowTitle, "", False)
 
                 'cancel 
+                formError.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
