@@ -164,6 +164,7 @@ Public Class PerpendicularsWizard
                 bShow = True
                 DialogHelper.WriteStatusMessage(sMessage, sCaption, bShow)
                 DialogHelper.WriteStatusMessage(sSpdcWizMsg2, "", False)
+                FormMsg.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
