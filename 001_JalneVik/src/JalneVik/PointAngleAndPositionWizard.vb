@@ -156,6 +156,7 @@ Public Class PointAngleAndPositionWizard
                 bStopEdit = NativeMethods.ht(batchTitle)
                 DialogHelper.xo(ResourceLoader.ane(54127), batchTitle, True)
                 DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                formDMsg.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
