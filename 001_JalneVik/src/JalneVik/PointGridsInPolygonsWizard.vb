@@ -176,6 +176,7 @@ Public Class PointGridsInPolygonsWizard
                 Dim Ein As Boolean = NativeMethods.ShowLimitMessage(Titel)
                 DialogHelper.SetStatus(ResourceLoader.GetString(54127), Titel, True)
                 DialogHelper.SetStatus(ResourceLoader.GetString(54036), "", False)
+                ErgebnisForm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
