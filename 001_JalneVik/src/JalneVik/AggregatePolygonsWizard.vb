@@ -184,6 +184,7 @@ Public Class AggregatePolygonsWizard
             App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54127), sOperationName, True)
             App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
 
+            dlgConsole.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
