@@ -166,6 +166,7 @@ Public Class AllocateWizard
       Call NativeMethods.ReportRowLimit(msg)
       Call DialogHelper.ShowTip(ResourceLoader.GetString(54127), msg, True)
       Call DialogHelper.ShowTip(ResourceLoader.GetString(54036), "", False)
+      dlg.Dispose()
       Me.Close()
       Me.Finalize()
       Exit Sub
