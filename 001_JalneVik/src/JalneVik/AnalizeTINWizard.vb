@@ -152,6 +152,7 @@ Public Class AnalizeTINWizard
                     End If
                     App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
 
+                    resultForm.Dispose()
                     Me.Close()
                     Finalize()
                     Exit Sub
