@@ -156,6 +156,7 @@ Public Class BuildPolygonZTINWizard
                 sMessage = ResourceLoader.LocaliseString(54127)
                 Call DialogHelper.ProgressorDialog(sMessage, sHead, True)
                 Call DialogHelper.ProgressorDialog(ResourceLoader.LocaliseString(54036), "", False)
+                cOutXML.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
