@@ -177,6 +177,7 @@ Public Class BuildThiessenWizard
                 isValid = App.DialogHelper.ValidateWriteAccess(caller, formCaption, sendMsg)
                 App.DialogHelper.ValidateWriteAccess(App.ResourceLoader.GetString(54036), "", False)
 
+                oFrm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
