@@ -156,6 +156,7 @@ Public Class CleanDangleWizard
                 Dim bShown As Boolean = App.NativeMethods.ShowFeatureLimitMessage(sWizardName)
                 App.DialogHelper.WriteLogEntry(App.ResourceLoader.GetString(54127), sWizardName, True)
                 App.DialogHelper.WriteLogEntry(App.ResourceLoader.GetString(54036), "", False)
+                f.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
