@@ -129,6 +129,7 @@ Public Class CleanGapsWizard
                 Dim bRes As Boolean = NativeMethods.showLimitMessage(myWizText)
                 DialogHelper.setDisplayMessage(ResourceLoader.GetString(54127), myWizText, True)
                 DialogHelper.setDisplayMessage(ResourceLoader.GetString(54036), "", False)
+                myWiz.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
