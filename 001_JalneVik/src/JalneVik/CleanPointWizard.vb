@@ -180,6 +180,7 @@ Namespace JalneVik
                     stepOK = App.DialogHelper.ShowStatus(partScreen, toolName, showInfoMode)
                     App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), "", False)
 
+                    formFinish.Dispose()
                     Me.Close()
                     Me.Finalize()
                     Exit Sub
