@@ -216,6 +216,7 @@ Public Class CleanPolygonWizard
                 blnLimitShown = NativeMethods.ShowLimitNotice(myForm)
                 DialogHelper.WriteLogfile(ResourceLoader.GetString(54127), myForm, True)
                 DialogHelper.WriteLogfile(ResourceLoader.GetString(54036), "", False)
+                dlg.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Try
