@@ -189,6 +189,7 @@ Partial Public Class CleanPolylineWizard
                 msgTitle = App.ResourceLoader.GetString(54127)
                 Response = App.DialogHelper.WriteLog(msgTitle, sWzName, True)
                 App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
+                Wait.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
