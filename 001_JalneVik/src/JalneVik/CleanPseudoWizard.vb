@@ -260,6 +260,7 @@ Public Class CleanPseudoWizard
                 pMess = ResourceLoader.ane(54127)
                 DialogHelper.xo(pMess, pTitle, True)
                 DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
