@@ -176,6 +176,7 @@ Public Class ClosestPointsWizard
                 bET_IsInEdit = NativeMethods.ET_IsInEdit(aTitel)
                 DialogHelper.ET_FehlerMeldung_ein(ResourceLoader.GetString(54127), aTitel, True)
                 DialogHelper.ET_FehlerMeldung_ein(ResourceLoader.GetString(54036), "", False)
+                Diag1.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
