@@ -153,6 +153,7 @@ Public Class CreateCenterlinesWizard
                 boolOpenDelete = App.NativeMethods.ShowLimitMessage(strTitle)
                 App.DialogHelper.addMessage(App.ResourceLoader.GetString(54127), strTitle, True)
                 App.DialogHelper.addMessage(App.ResourceLoader.GetString(54036), "", False)
+                Run.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
