@@ -170,6 +170,7 @@ Partial Public Class CreateClusterPolygonsWizard
 
                 Dim bLimitShown As Boolean = App.DialogHelper.ShowWaitMessage(App.ResourceLoader.GetString(54127), words, True)
                 App.DialogHelper.ShowWaitMessage(App.ResourceLoader.GetString(54036), "", False)
+                frmWait.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
