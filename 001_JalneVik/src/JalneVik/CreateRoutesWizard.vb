@@ -162,6 +162,7 @@ Public Class CreateRoutesWizard
         Dim idel As Boolean = App.NativeMethods.ht(fcOut)
         App.DialogHelper.xo(App.ResourceLoader.ane(54127), fcOut, True)
         App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+        oFrm.Dispose()
         Me.Close()
         Me.Finalize()
         Exit Sub
