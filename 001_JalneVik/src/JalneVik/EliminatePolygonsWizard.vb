@@ -209,6 +209,7 @@ Public Class EliminatePolygonsWizard
                 cmIsChainAvalaible = True
                 DialogHelper.UpdateChain(pChain, myForm, cmIsChainAvalaible)
                 DialogHelper.UpdateChain("S:[54036]:[]", "", False)
+                OutFile.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
