@@ -157,6 +157,7 @@ Public Class ExportNodesWizard
                 abord = True
                 iret = DialogHelper.WriteToStatus(str_En, wiz_header, abord)
                 iret = DialogHelper.WriteToStatus(JalneVik.LangRes119.OK, "", False)
+                win_prog.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
