@@ -260,6 +260,7 @@ Public Class FeaturesToEHPolygonsWizard
                     Call DialogHelper.ShowStatus(ResourceLoader.GetString(54127), sTitle, True)
                     Call DialogHelper.ShowStatus(ResourceLoader.GetString(54036), "", False)
 
+                    fResults.Dispose()
                     Me.Close()
                     Me.Finalize()
                     Exit Sub
