@@ -135,6 +135,7 @@ Public Class FillPolygonHolesWizard
                 NativeMethods.DestroyDialog(InpFname)
                 DialogHelper.SetMessages(ResourceLoader.GetString(54127), InpFname, True)
                 DialogHelper.SetMessages(ResourceLoader.GetString(54036), "", False)
+                frmResultGeodataset.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
