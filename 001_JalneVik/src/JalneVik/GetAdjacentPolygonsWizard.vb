@@ -157,6 +157,7 @@ Public Class GetAdjacentPolygonsWizard
                 Dim pRes As Boolean = NativeMethods.Verif_Valid_MemberTable(labelWz)
                 Call DialogHelper.ShowMessage(ResourceLoader.GetString(54127), labelWz, True)
                 Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
+                formStrReport.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
