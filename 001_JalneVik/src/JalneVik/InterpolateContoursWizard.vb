@@ -157,6 +157,7 @@ Public Class InterpolateContoursWizard
                 Dim tmpIsWriteRTF As Boolean = True
                 Dim tmpWriteRTF As Boolean = DialogHelper.xo(outtext, msgHeading, tmpIsWriteRTF)
                 DialogHelper.xo("", "", False)
+                pResultWindow.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
