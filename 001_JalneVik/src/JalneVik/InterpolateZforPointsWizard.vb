@@ -149,6 +149,7 @@ Public Class InterpolateZforPointsWizard
                 res = NativeMethods.ht(sCaption)
                 DialogHelper.xo(ResourceLoader.ane(54127), sCaption, True)
                 DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                frmRes.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
