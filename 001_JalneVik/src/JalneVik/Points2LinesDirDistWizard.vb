@@ -177,6 +177,7 @@ Public Class Points2LinesDirDistWizard
                 a1 = ""
                 App.DialogHelper.printstring(a1, "", False)
                 '///////////////////////////////
+                frmResShow.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
