@@ -148,6 +148,7 @@ Public Class PolygonCharacteristicsWizard
                 Call NativeMethods.Message_SetFeatReduce(sSWindowCaption)
                 Call DialogHelper.WriteTextLogFileAppend(GeneralStrLng.GWModuleText(54), sSWindowCaption, True)
                 Call DialogHelper.WriteTextLogFileAppend(GeneralStrLng.GWModuleText(55), "", False)
+                statusbarform.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
