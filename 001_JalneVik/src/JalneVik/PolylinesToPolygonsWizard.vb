@@ -190,6 +190,7 @@ Public Class PolylinesToPolygonsWizard
         Catch lbtnERR As Exception
             App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
             MsgBox(lbtnERR.Message, MsgBoxStyle.Critical, Me.Text)
+            If Not pWaitFrm Is Nothing Then pWaitFrm.Dispose()
         Finally
             ' The document and map references are shared with the host and are left for it to manage.
         End Try
