@@ -189,6 +189,7 @@ Public Class RandomPointsOnPolylineWizard
                 Call DialogHelper.ReportStatus(ResourceLoader.GetString(54127), Title, True)
                 Call DialogHelper.ReportStatus(ResourceLoader.GetString(54036), "", False)
 
+                dlg.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
