@@ -168,6 +168,7 @@ Public Class PointsOnPolylinesWizard
                 Msg = ResourceLoader.ane(54127)
                 DialogHelper.xo(Msg, strFormTitle, True)
                 DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
