@@ -232,6 +232,7 @@ Public Class PointsToRectanglesWizard
                 NativeMethods.ht(title)
                 DialogHelper.xo(ResourceLoader.ane(54127), title, True)
                 DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
