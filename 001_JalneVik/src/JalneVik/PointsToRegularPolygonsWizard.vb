@@ -200,6 +200,7 @@ Public Class PointsToRegularPolygonsWizard
                 App.DialogHelper.xo(messageText, toolName, messageFlag)
                 App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
 
+                pfrmWaitingDialog.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
