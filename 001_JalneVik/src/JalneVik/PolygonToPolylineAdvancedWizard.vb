@@ -219,6 +219,7 @@ Public Class PolygonToPolylineAdvancedWizard
                 bNewLine = True
                 DialogHelper.WriteLog(sLogText, sCaption, bNewLine)
                 DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
+                frmResult.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
