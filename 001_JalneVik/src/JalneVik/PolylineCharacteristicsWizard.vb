@@ -174,6 +174,7 @@ Public Class PolylineCharacteristicsWizard
                 MsgBoxText = SharedResources.xmlFileUtilities.readString("Fertig")
                 Call App.DialogHelper.ReportStatus(MsgBoxText, Titel, True)
                 Call App.DialogHelper.ReportStatus(SharedResources.xmlFileUtilities.readString("StatusReady"), "", False)
+                NewFC.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
