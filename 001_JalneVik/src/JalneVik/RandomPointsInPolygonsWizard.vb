@@ -214,6 +214,7 @@ Public Class RandomPointsInPolygonsWizard
             strLayer = "AbortedDisaruptiveNumShapes"
             Call DialogHelper.SetValue(strLayer, strResult, True)
             Call DialogHelper.SetValue(ResourceLoader.GetString(54036), "", False)
+            pFRes.Dispose()
             Me.Close()
             Me.Finalize()
             Exit Sub
