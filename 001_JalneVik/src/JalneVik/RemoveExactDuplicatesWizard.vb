@@ -131,6 +131,7 @@ Public Class RemoveExactDuplicatesWizard
                 Dim bRed As Boolean = NativeMethods.ArcgisMessage(strForm)
                 Call DialogHelper.SetProgressLabel(ResourceLoader.GetString(54127), strForm, True)
                 Call DialogHelper.SetProgressLabel(ResourceLoader.GetString(54036), "", False)
+                pFom.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
