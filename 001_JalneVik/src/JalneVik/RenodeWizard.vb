@@ -135,6 +135,7 @@ Public Class RenodeWizard
                 addmAccess = True
                 Dim confuz As Boolean = DialogHelper.updateProgWind(msaccessYY, savTit, addmAccess)
                 DialogHelper.updateProgWind(Message(324), "", False)
+                frmRpt.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
