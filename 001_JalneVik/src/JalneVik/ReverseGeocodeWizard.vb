@@ -183,6 +183,7 @@ Public Class ReverseGeocodeWizard
                 sConfigKeyword = "ETGeoWizard_Task"
                 DialogHelper.SetConfigValue(sConfigKeyword, xFormText, True)
                 DialogHelper.SetConfigValue("ETGeoWizard_Subtask", "", False)
+                frm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
