@@ -182,6 +182,7 @@ Public Class SmoothPolygonsWizard
                 App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54127), sWizardName, True)
                 App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
 
+                rFormPolygons.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Return
