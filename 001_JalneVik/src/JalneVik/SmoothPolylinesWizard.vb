@@ -212,6 +212,7 @@ Public Class SmoothPolylinesWizard
                 stc = App.ResourceLoader.ane(54127)
                 App.DialogHelper.xo(stc, sT, True)
                 App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                dlg1.Dispose()
                 Me.Close()
                 MyBase.Finalize()
                 Exit Sub
