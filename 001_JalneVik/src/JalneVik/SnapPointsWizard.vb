@@ -196,6 +196,7 @@ Public Class SnapPointsWizard
                 sExecute = App.ResourceLoader.ane(54127)
                 App.DialogHelper.xo(sExecute, DataTitle, True)
                 App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                DB.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
