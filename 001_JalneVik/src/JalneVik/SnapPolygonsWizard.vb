@@ -227,6 +227,7 @@ Public Class SnapPolygonsWizard
                     nSunView = True
                     DialogHelper.AddLogMessage(ret, sOperation, nSunView)
                     DialogHelper.AddLogMessage(ResourceLoader.GetString(54036), "", False)
+                    frm.Dispose()
                     Me.Close()
                     Me.Finalize()
                     Exit Sub
