@@ -189,6 +189,7 @@ Public Class SnapPolylineWizard
                 txt = ReadResString(6024)
                 DialogHelper.WriteLogFile(txt, strTitle, True)
                 DialogHelper.WriteLogFile(ReadResString(558), "", False)
+                frm.Dispose()
                 Close()
                 Me.Finalize()
                 Exit Sub
