@@ -133,6 +133,7 @@ Public Class SpiderAttributesWizard
                 Const statusMessage As String = "THERE ARE FEATURES WITH NULL SHAPES"
                 DialogHelper.StdStatus(statusMessage, theWizTitle, True)
                 DialogHelper.StdStatus("RUNNING", "", False)
+                aStat.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
