@@ -163,6 +163,7 @@ Public Class SpiderDiagramWizard
                 Dim limitShown As Boolean = NativeMethods.ShowLimitMessage(msgTitle)
                 DialogHelper.WriteFeedback(ResourceLoader.GetString(54127), msgTitle, True)
                 DialogHelper.WriteFeedback(ResourceLoader.GetString(54036), "", False)
+                fReportError.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
