@@ -173,6 +173,7 @@ Public Class SplitByAttributesWizard
                 Call DialogHelper.WriteStatusBar(ResourceLoader.GetString(54127), msg, True)
                 Call DialogHelper.WriteStatusBar(ResourceLoader.GetString(54036), "", False)
 
+                wizForm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
