@@ -173,6 +173,7 @@ Public Class SplitByLocationWizard
                 '
                 vValueSet = DialogHelper.ValidateShowWindow(MSG_BOX_FINISH, sLayerName, True)
                 vValueSet = DialogHelper.ValidateShowWindow(MSG_BOX_BLANK, "", False)
+                e.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
