@@ -220,6 +220,7 @@ Public Class SplitPolylineBasicWizard
                 stepReleased = App.NativeMethods.ht(formTitle)
                 App.DialogHelper.xo(App.ResourceLoader.ane(54127), formTitle, True)
                 App.DialogHelper.xo(rm.GetString("progressbar_M_warning_label"), "", False)
+                resultForm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
