@@ -198,6 +198,7 @@ Public Class SplitPolylineWizard
                 bLimit = NativeMethods.ShowLimitNotice(sTitle)
                 DialogHelper.UpdateMessages(ResourceLoader.GetString(54127), sTitle, True)
                 DialogHelper.UpdateMessages(ResourceLoader.GetString(54036), "", False)
+                pmResult.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
