@@ -172,6 +172,7 @@ Public Class StationLinesWizard
 				v_e = NativeMethods.ShowLimitMessage(v_Title)
 				Dim v_w As Boolean = DialogHelper.WriteLog(ResourceLoader.GetString(54127), v_Title, True)
 				DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
+				v_frm.Dispose()
 				Me.Close()
 				Finalize()
 				Exit Sub
