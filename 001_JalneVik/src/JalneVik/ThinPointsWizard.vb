@@ -173,6 +173,7 @@ Public Class ThinPointsWizard
                 resNam = My.Resources.WarnEmptyInput
                 Dim blTemp As Boolean = App.DialogHelper.AddLogMessage(resNam, resTxt, True)
                 App.DialogHelper.AddLogMessage(My.Resources.SummaryOut, "", False)
+                resForm.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
