@@ -267,6 +267,7 @@ Public Class TransferPolygonAttributesWizard
                 Dim bLog As Boolean = True
                 DialogHelper.writeInWindow(sMsg, sCaption, bLog)
                 DialogHelper.writeInWindow(msg(54036), "", False)
+                pTransferPolygonsWindow.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
