@@ -162,6 +162,7 @@ Public Class ZCharsWizard
                 am = True
                 Dim V0log As Boolean = App.DialogHelper.WriteLog(errStr, wTitle, am)
                 App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
+                fStats2.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -189,6 +190,7 @@ Public Class ZCharsWizard
                         emptyStr = ""
                         am = False
                         App.DialogHelper.WriteLog(msgStr, emptyStr, am)
+                        fStats2.Dispose()
                         Exit Sub
                     End If
                 End If
