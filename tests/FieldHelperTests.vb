@@ -171,6 +171,22 @@ Public Class FieldHelperTests
         Assert.True(NoError(Validated(New JalneVik.LORBEVANTransferAttributes, Out("ta_in"), Out("ta_area"), Out("ta_out"), "VAL")))
     End Sub
 
+    ''' <summary>A repeated field row and one the area layer lacks are dropped, and the rest still validates.</summary>
+    <Fact>
+    Public Sub TransferAttributesValidateDropsARepeatedAndAMissingFieldRow()
+        MakeClass(Out("tr_in"), Pg, "ID:I", False, Row({0, 0, 0, 2, 2, 2, 0, 0}, 1))
+        MakeClass(Out("tr_area"), Pg, "NAME:S,VAL:D", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, "a", 2.5))
+        Dim tool As IGPFunction = New JalneVik.LORBEVANTransferAttributes
+        Dim params As IArray = tool.ParameterInfo
+        Dim texts = {Out("tr_in"), Out("tr_area"), Out("tr_out"), "VAL;VAL;NOPE;NAME"}
+        For i As Integer = 0 To texts.Length - 1
+            CType(params.Element(i), IGPParameter).Value.SetAsText(texts(i))
+        Next
+        Assert.True(NoError(tool.Validate(params, True, New GPEnvironmentManager)))
+        Dim rows As IGPValueTable = CType(CType(params.Element(3), IGPParameter).Value, IGPValueTable)
+        Assert.Equal({"VAL", "NAME"}, Enumerable.Range(0, rows.RecordCount).Select(Function(r) rows.GetValue(r, 0).GetAsText).ToArray())
+    End Sub
+
     <Fact>
     Public Sub CopyFieldsCopiesFromTheFieldSourceIntoTheTarget()
         Dim pTarget As IFeatureClass = MakeClass(Out("pts"), Pt, "NAME:S", False, Row({1, 1}, "a"), Row({2, 2}, "b"))
