@@ -106,4 +106,18 @@ Public Class ToolsIZTests
         Assert.NotEqual(-1, output.Fields.FindField(App.ResourceLoader.GetString(83660)))
     End Sub
 
+    ''' <summary>The renode tool's Validate gives the output schema a double length field and two node fields.</summary>
+    <Fact>
+    Public Sub RenodeValidateTypesTheOutputLengthFieldAsADouble()
+        Dim input = IO.Path.Combine(_dir, "roads.shp")
+        MakeClass(input, Ln, "ID:I", False, Row({0, 0, 10, 10}, 1))
+        Dim tool As IGPFunction = New JalneVik.LORBEVANRenode()
+        Dim params = Parameters(tool, input, IO.Path.Combine(_dir, "renoded.shp"))
+
+        tool.Validate(params, True, New GPEnvironmentManager)
+
+        Dim output As IFields = CType(CType(params.Element(1), IGPParameter).Value, IDETable).Fields
+        Assert.Equal({esriFieldType.esriFieldTypeDouble, esriFieldType.esriFieldTypeInteger, esriFieldType.esriFieldTypeInteger}, Enumerable.Range(0, output.FieldCount).Select(Function(i) output.Field(i).Type).ToArray())
+    End Sub
+
 End Class
