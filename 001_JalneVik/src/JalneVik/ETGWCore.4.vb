@@ -78,7 +78,8 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' Any exception ends the call with Nothing, and no message is shown to the user.
+            App.DialogHelper.ShowMessage(ETWorkbenchGlobals.sGTProcessCouldNotComplete & ex.Message, VelriVan.ETGlobals.csETProximity, True)
+            App.DialogHelper.ShowMessage("Ready", "", False)
             Return Nothing
         End Try
     End Function
@@ -135,6 +136,8 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            App.DialogHelper.ShowMessage(ETWorkbenchGlobals.sGTProcessCouldNotComplete & ex.Message, VelriVan.ETGlobals.csNearFeature, True)
+            App.DialogHelper.ShowMessage("Ready", "", False)
             Return Nothing
         End Try
     End Function
@@ -205,6 +208,8 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            App.DialogHelper.ShowMessage(ETWorkbenchGlobals.sGTProcessCouldNotComplete & ex.Message, VelriVan.ETGlobals.csSpatialJoin, True)
+            App.DialogHelper.ShowMessage("Ready", "", False)
             Return Nothing
         End Try
     End Function
@@ -273,6 +278,8 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            App.DialogHelper.ShowMessage(ETWorkbenchGlobals.sGTProcessCouldNotComplete & ex.Message, VelriVan.ETGlobals.csSpiderDiagram, True)
+            App.DialogHelper.ShowMessage("Ready", "", False)
             Return Nothing
         End Try
     End Function
@@ -334,6 +341,8 @@ Partial Public Class ETGWCore
                 Return pOutFC
             End If
         Catch ex As Exception
+            App.DialogHelper.ShowMessage(ETWorkbenchGlobals.sGTProcessCouldNotComplete & ex.Message, VelriVan.ETGlobals.csSpiderDiagramAttributeLink, True)
+            App.DialogHelper.ShowMessage("Ready", "", False)
             Return Nothing
         End Try
     End Function
@@ -388,7 +397,8 @@ Partial Public Class ETGWCore
             End If
             Return bOutput
         Catch ex As Exception
-            ' Any exception returns False without a message.
+            App.DialogHelper.ShowMessage(ETWorkbenchGlobals.sGTProcessCouldNotComplete & ex.Message, VelriVan.ETGlobals.csBuildNewAttributeIndex, True)
+            App.DialogHelper.ShowMessage("Ready", "", False)
             Return False
         End Try
     End Function
@@ -480,7 +490,8 @@ Partial Public Class ETGWCore
             End If
             Return bOutput
         Catch ex As Exception
-            ' Any exception returns False without a message.
+            App.DialogHelper.ShowMessage(ETWorkbenchGlobals.sGTProcessCouldNotComplete & ex.Message, VelriVan.ETGlobals.csCalculateValues, True)
+            App.DialogHelper.ShowMessage("Ready", "", False)
             Return False
         End Try
     End Function
@@ -538,7 +549,8 @@ Partial Public Class ETGWCore
             End If
             Return bOutput
         Catch ex As Exception
-            ' Any exception returns False without a message.
+            App.DialogHelper.ShowMessage(ETWorkbenchGlobals.sGTProcessCouldNotComplete & ex.Message, VelriVan.ETGlobals.csCalculateArea, True)
+            App.DialogHelper.ShowMessage("Ready", "", False)
             Return False
         End Try
     End Function
