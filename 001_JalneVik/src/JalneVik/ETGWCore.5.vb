@@ -104,8 +104,8 @@ Partial Public Class ETGWCore
             End If
 
         Catch ex As Exception
-            ' Any exception, including one thrown inside a builder, returns Nothing without
-            ' showing the failure messages.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(44034), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -177,7 +177,8 @@ Optional ByVal bSnapToZ As Boolean = False) As IFeatureClass
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' Exceptions end the tool silently with Nothing.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(22833), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -239,6 +240,8 @@ Optional ByVal bSnapToZ As Boolean = False) As IFeatureClass
                 Return pOutFC
             End If
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(22570), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -298,6 +301,8 @@ Optional ByVal bSnapToZ As Boolean = False) As IFeatureClass
                 Return pOutFC
             End If
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(26699), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -401,6 +406,8 @@ Optional ByVal bSnapToZ As Boolean = False) As IFeatureClass
             End If
 
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(21591), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -460,6 +467,8 @@ Optional ByVal bSnapToZ As Boolean = False) As IFeatureClass
                 Return pOutFC
             End If
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(29495), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -531,6 +540,8 @@ Optional ByVal bSnapToZ As Boolean = False) As IFeatureClass
                 Return pOutFC
             End If
         Catch ex As Exception
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(10836), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
@@ -599,7 +610,8 @@ Optional ByVal bSnapToZ As Boolean = False) As IFeatureClass
                 Return pOutFC
             End If
         Catch ex As Exception
-            ' Exceptions end the tool silently with Nothing, as in the other tools.
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54021) & ex.Message, ResourceLoader.GetString(19991), True)
+            Call DialogHelper.ShowMessage(ResourceLoader.GetString(54036), "", False)
             Return Nothing
         End Try
     End Function
