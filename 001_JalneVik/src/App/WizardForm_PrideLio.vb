@@ -321,6 +321,7 @@ Partial Friend Class WizardForm
             Dim wiz = wizardOf(rowIndex)
             If wiz IsNot Nothing AndAlso Not wiz.IsDisposed Then
                 wiz.ShowDialog(Me)
+                wiz.Dispose()
                 If UCase(New ErrorReport().Get_CloseMainForm()) = "TRUE" Then Me.Close()
             End If
         Catch ex As System.Reflection.TargetInvocationException
