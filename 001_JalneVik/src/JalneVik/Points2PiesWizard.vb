@@ -187,6 +187,7 @@ Public Class Points2PiesWizard
                 pDoIt = App.DialogHelper.LogMessage(strMsg, SaveInTable, True)
                 strMsg = TorsaTec.Resources.Strings.Msg_Description
                 App.DialogHelper.LogMessage(strMsg, "", False)
+                frmInLineResults.Dispose()
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
