@@ -222,7 +222,7 @@ Public Class ThinPointsWizard
 
     ''' <summary>
     ''' Picking a layer sets the reference distance, shows the result controls and fills the
-    ''' backlink field list. Any exception is swallowed, leaving the previous state.
+    ''' backlink field list. Any exception is shown in a message, leaving the previous state.
     ''' </summary>
     Private Sub cmbRefLayer_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmbLay.SelectedIndexChanged
         Try
@@ -265,6 +265,7 @@ Public Class ThinPointsWizard
             UnitsLabel.Text = lSR
 
         Catch ex As Exception
+            MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         End Try
     End Sub
 
