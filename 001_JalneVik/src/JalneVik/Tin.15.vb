@@ -312,6 +312,8 @@ Partial Public Class Tin
         Dim tinMskPath As String = SName & "tinmsk.adf"
         Dim tinMsxFS As IO.FileStream = Nothing
         Dim tinMskFS As IO.FileStream = Nothing
+        Dim tempMsxPath As String = ""
+        Dim tempMskPath As String = ""
 
         Try
             'Checks for existence of tin files
@@ -324,6 +326,7 @@ Partial Public Class Tin
                     ' read instead.
                     Dim tempDirPath As String = GetTempFileName() 'Get temporary file path
                     Dim didCopy As Boolean = CopyFileSafe(tinMsxPath, tempDirPath) 'Copy file
+                    tempMsxPath = tempDirPath
                     If didCopy Then
                         tinMsxFS = OpenSharedFile(tempDirPath)
                     End If
@@ -353,6 +356,7 @@ Partial Public Class Tin
                 If tinMskFS Is Nothing Then
                     Dim tempDirPath As String = GetTempFileName() 'Get temporary file path
                     Dim didCopy As Boolean = CopyFileSafe(tinMskPath, tempDirPath) 'Copy file
+                    tempMskPath = tempDirPath
                     If didCopy Then
                         tinMskFS = OpenSharedFile(tempDirPath)
                     End If
@@ -420,6 +424,8 @@ Partial Public Class Tin
         Finally
             If tinMsxFS IsNot Nothing Then tinMsxFS.Close()
             If tinMskFS IsNot Nothing Then tinMskFS.Close()
+            If tempMsxPath <> "" Then IO.File.Delete(tempMsxPath)
+            If tempMskPath <> "" Then IO.File.Delete(tempMskPath)
         End Try
     End Function
     ''' <summary>
