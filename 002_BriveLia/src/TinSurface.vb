@@ -553,7 +553,7 @@ Partial Public Class TinSurface
 
             _nodes = _vList.Count
             _triangles = _tList.Count
-            _snodes = 4
+            _snodes = 8
             _dnodes = _nodes - _snodes
 
             _dtriangles = 0
