@@ -780,8 +780,8 @@ Partial Public Class TinSurface
 #Region " File writers "
 
     ''' <summary>
-    ''' Writes the surface into the directory tName, creating it if needed. Returns -1 on success
-    ''' and 1000099 on any failure, and the first failing step stops the rest.
+    ''' Writes the surface into the directory tName, creating it if needed. Returns -1 on success,
+    ''' 1000001 on cancel and 1000099 on any failure, and the first failing step stops the rest.
     ''' </summary>
     Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer
         Dim boolProgAvail As Boolean = False
@@ -820,11 +820,12 @@ Partial Public Class TinSurface
             End If
 
             If boolProgAvail = True Then
-                ' A cancel request is only logged. Writing goes on to the next step.
+                ' A cancel request is logged and stops the writing.
                 If frmProg.cancelPressed = True Then
                     ET_WriteLogEntry(STRoutine3, _
                                          "User cancelled operation", _
                                          False)
+                    Return 1000001
                 End If
                 frmProg.updateProgress(STRtmxWritingStruct, _
                                            "", _
@@ -842,6 +843,7 @@ Partial Public Class TinSurface
                     ET_WriteLogEntry(STRoutine3, _
                                          "User cancelled operation", _
                                          False)
+                    Return 1000001
                 End If
                 frmProg.updateProgress(STRtmxWritingVerts, _
                                            "", _
@@ -859,6 +861,7 @@ Partial Public Class TinSurface
                     ET_WriteLogEntry(STRoutine3, _
                                      "User cancelled operation", _
                                      False)
+                    Return 1000001
                 End If
                 frmProg.updateProgress("Writing delaunay triangle structure...", _
                                        "", _
