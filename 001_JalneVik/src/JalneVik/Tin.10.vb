@@ -352,6 +352,7 @@ Partial Public Class Tin
                         Dim bStarted As Boolean = False
 
                         If chain.Count > 0 Then
+                            Dim e0 As clsHEdge = chain(0)
 
                             ' Splits the boundary into runs of edges, dropping edges whose twin is
                             ' also on this boundary. Runs are keyed by the target vertex of their
@@ -393,10 +394,18 @@ Partial Public Class Tin
                                 End If
                             Loop
 
-                            ' If the last run ends where another stored run already ends, it is
-                            ' only printed to the debug output and not written.
+                            ' A last run that ends where the first run starts is joined in front
+                            ' of it. If it ends where another stored run already ends, it is only
+                            ' printed to the debug output and not written.
                             If newChain.Count > 0 Then
-                                If subChains.ContainsKey(newChain(newChain.Count - 1).TargetVertex) Then
+                                Dim fk As Integer = -1
+                                For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In subChains
+                                    If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.TargetVertex = newChain(newChain.Count - 1).TargetVertex Then fk = kvp2.Key
+                                Next kvp2
+                                If fk <> -1 Then
+                                    newChain.AddRange(subChains(fk))
+                                    subChains(fk) = newChain
+                                ElseIf subChains.ContainsKey(newChain(newChain.Count - 1).TargetVertex) Then
                                     Debug.Print("this one has to be a hole" & CStr(newChain(newChain.Count - 1).TargetVertex))
                                     Debug.Print(CStr(_vList(newChain(newChain.Count - 1).TargetVertex - 1).X) & " " & CStr(_vList(newChain(newChain.Count - 1).TargetVertex - 1).Y))
                                 Else
