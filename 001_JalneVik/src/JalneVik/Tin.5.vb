@@ -411,6 +411,7 @@ Partial Public Class Tin
 
                         breakIt = False
                         If gtList.Count > 0 Then
+                            Dim e0 As clsHEdge = gtList(0)
                             Do Until gtList.Count = 0
 
                                 lEdge = gtList(0)
@@ -462,10 +463,18 @@ Partial Public Class Tin
 
                             Loop
 
-                            ' A last run whose end key is already taken is only reported to the
-                            ' debug output and is not written.
+                            ' A last run that ends where the first run starts is joined in front
+                            ' of it. A last run whose end key is already taken is only reported
+                            ' to the debug output and is not written.
                             If lp.Count > 0 Then
-                                If linePart.ContainsKey(lp(lp.Count - 1).TargetVertex) = True Then
+                                Dim fk As Integer = -1
+                                For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In linePart
+                                    If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.TargetVertex = lp(lp.Count - 1).TargetVertex Then fk = kvp2.Key
+                                Next kvp2
+                                If fk <> -1 Then
+                                    lp.AddRange(linePart(fk))
+                                    linePart(fk) = lp
+                                ElseIf linePart.ContainsKey(lp(lp.Count - 1).TargetVertex) = True Then
                                     Debug.Print(ResourceLoader.GetString(196204) & lp(lp.Count - 1).TargetVertex)
 
                                     Debug.Print(ResourceLoader.GetString(196253) & _vList(lp(lp.Count - 1).TargetVertex - 1).X & ResourceLoader.GetString(66455) & _vList(lp(lp.Count - 1).TargetVertex - 1).Y)
