@@ -495,6 +495,7 @@ Namespace JalneVik
                             tList = New Dictionary(Of Integer, List(Of clsHEdge))
                             bInSegment = False
                             If triangleIDList.Count > 0 Then
+                                Dim e0 As clsHEdge = triangleIDList(0)
                                 Do While triangleIDList.Count > 0
                                     edgeID = triangleIDList(0)
                                     ' The ring is cut into chains at half-edges whose twin is also
@@ -530,9 +531,19 @@ Namespace JalneVik
                                     End If
                                 Loop
                                 If sList.Count > 0 Then
-                                    ' A final chain whose end vertex is already a key is not
-                                    ' stored.
-                                    If Not tList.ContainsKey(sList(sList.Count - 1).TargetVertex) Then tList.Add(sList(sList.Count - 1).TargetVertex, sList)
+                                    ' A final chain that ends where the first chain starts is
+                                    ' joined in front of it. A final chain whose end vertex is
+                                    ' already a key is not stored.
+                                    Dim fk As Integer = -1
+                                    For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In tList
+                                        If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.TargetVertex = sList(sList.Count - 1).TargetVertex Then fk = kvp2.Key
+                                    Next kvp2
+                                    If fk <> -1 Then
+                                        sList.AddRange(tList(fk))
+                                        tList(fk) = sList
+                                    ElseIf Not tList.ContainsKey(sList(sList.Count - 1).TargetVertex) Then
+                                        tList.Add(sList(sList.Count - 1).TargetVertex, sList)
+                                    End If
                                 End If
                             End If
 
