@@ -415,6 +415,7 @@ Partial Public Class TinSurface
 
                         bB = False
                         If hEList.Count > 0 Then
+                            Dim e0 As clsHEdge = hEList(0)
                             Do While hEList.Count > 0
                                 hEdge = hEList(0)
                                 ' Every edge in hEList now carries currCode. An edge whose twin
@@ -454,9 +455,17 @@ Partial Public Class TinSurface
 
                             'last one
                             If hEKVPList.Count > 0 Then
-                                ' If a stored piece already ends at the same vertex, this trailing
-                                ' piece is not stored.
-                                If hEPolygonList.ContainsKey(hEKVPList(hEKVPList.Count - 1).DestinationVertex) Then
+                                ' A trailing piece that ends where the first piece starts is joined
+                                ' in front of it. If a stored piece already ends at the same vertex,
+                                ' this trailing piece is not stored.
+                                Dim fk As Integer = -1
+                                For Each kvp2 In hEPolygonList
+                                    If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.DestinationVertex = hEKVPList(hEKVPList.Count - 1).DestinationVertex Then fk = kvp2.Key
+                                Next kvp2
+                                If fk <> -1 Then
+                                    hEKVPList.AddRange(hEPolygonList(fk))
+                                    hEPolygonList(fk) = hEKVPList
+                                ElseIf hEPolygonList.ContainsKey(hEKVPList(hEKVPList.Count - 1).DestinationVertex) Then
                                 Else
                                     hEPolygonList.Add(hEKVPList(hEKVPList.Count - 1).DestinationVertex, hEKVPList)
                                 End If
