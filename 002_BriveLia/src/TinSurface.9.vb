@@ -499,6 +499,7 @@ nxtq:
                         aggLoops = New Dictionary(Of Integer, List(Of clsHEdge))
 
                         firstPass = False
+                        Dim e0 As clsHEdge = If(edgeList.Count > 0, edgeList(0), Nothing)
                         ' Splits the ring into separate loops. An edge whose twin is type 2 is
                         ' dropped and ends the current fragment. Fragments are keyed by the
                         ' destination vertex of their last edge.
@@ -538,10 +539,18 @@ nxtq:
                             edgeList.RemoveAt(0)
                         Loop
 
-                        ' The last fragment is still open when the list runs out. It is dropped if
-                        ' another loop already ends at the same vertex.
+                        ' The last fragment is still open when the list runs out. It is joined in
+                        ' front of the first fragment when it ends where that one starts, and
+                        ' dropped if another loop already ends at the same vertex.
                         If aggLoop.Count > 0 Then
-                            If Not aggLoops.ContainsKey(aggLoop.Item(aggLoop.Count - 1).DestinationVertex) Then
+                            Dim fk As Integer = -1
+                            For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In aggLoops
+                                If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.DestinationVertex = aggLoop(aggLoop.Count - 1).DestinationVertex Then fk = kvp2.Key
+                            Next kvp2
+                            If fk <> -1 Then
+                                aggLoop.AddRange(aggLoops(fk))
+                                aggLoops(fk) = aggLoop
+                            ElseIf Not aggLoops.ContainsKey(aggLoop.Item(aggLoop.Count - 1).DestinationVertex) Then
                                 aggLoops.Add(aggLoop.Item(aggLoop.Count - 1).DestinationVertex, aggLoop)
                             End If
                         End If
