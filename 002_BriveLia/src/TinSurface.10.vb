@@ -357,6 +357,7 @@ Next_t:
                     foundSeg = False
 
                     If excList.Count > 0 Then
+                        Dim e0 As clsHEdge = excList(0)
                         While excList.Count > 0
                             HEFound = excList(0)
                             ' A twin stamped with daID means both halfedges of this edge are on
@@ -396,9 +397,17 @@ Next_t:
                         End While
 
                         If HomogSeg.Count > 0 Then
-                            ' The trailing open segment is kept only if no stored segment already
-                            ' ends at its end vertex; otherwise it is not written.
-                            If SegList.ContainsKey(HomogSeg(HomogSeg.Count - 1).DestinationVertex) = False Then
+                            ' The trailing open segment is joined in front of the first segment
+                            ' when it ends where that one starts. Otherwise it is kept only if no
+                            ' stored segment already ends at its end vertex.
+                            Dim fk As Integer = -1
+                            For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In SegList
+                                If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.DestinationVertex = HomogSeg(HomogSeg.Count - 1).DestinationVertex Then fk = kvp2.Key
+                            Next kvp2
+                            If fk <> -1 Then
+                                HomogSeg.AddRange(SegList(fk))
+                                SegList(fk) = HomogSeg
+                            ElseIf SegList.ContainsKey(HomogSeg(HomogSeg.Count - 1).DestinationVertex) = False Then
                                 SegList.Add(HomogSeg(HomogSeg.Count - 1).DestinationVertex, HomogSeg)
                             End If
                         End If
