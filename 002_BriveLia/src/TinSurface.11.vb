@@ -308,6 +308,7 @@ Partial Public Class TinSurface
                             Dim dPoly As New Dictionary(Of Integer, List(Of clsHEdge))
                             Dim boolInRun As Boolean = False
                             If cPoly.Count > 0 Then
+                                Dim e0 As clsHEdge = cPoly(0)
                                 Do While cPoly.Count > 0
                                     he = cPoly(0)
                                     ' An edge whose twin carries the same tag appears in the ring
@@ -345,7 +346,14 @@ Partial Public Class TinSurface
                                     End If
                                 Loop
                                 If cPolyList.Count > 0 Then
-                                    If dPoly.ContainsKey(cPolyList(cPolyList.Count - 1).DestinationVertex) Then
+                                    Dim fk As Integer = -1
+                                    For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In dPoly
+                                        If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.DestinationVertex = cPolyList(cPolyList.Count - 1).DestinationVertex Then fk = kvp2.Key
+                                    Next kvp2
+                                    If fk <> -1 Then
+                                        cPolyList.AddRange(dPoly(fk))
+                                        dPoly(fk) = cPolyList
+                                    ElseIf dPoly.ContainsKey(cPolyList(cPolyList.Count - 1).DestinationVertex) Then
 
                                     Else
                                         dPoly.Add(cPolyList(cPolyList.Count - 1).DestinationVertex, cPolyList)
