@@ -61,6 +61,9 @@ Partial Public Class TinSurface
             WriteInt32(_mskRec1Val, binWriterMSK)
             WriteInt32(_mskRec2Num, binWriterMSK)
             WriteInt32(_mskRec2Len, binWriterMSK)
+            If _mskLen = 0 Then
+                _mskLen = (_tList.Count + 31) \ 32
+            End If
             WriteInt32(_mskLen, binWriterMSK)
             WriteInt32(_mskStartIndex, binWriterMSK)
             WriteInt32(_mskEndIndex, binWriterMSK)
