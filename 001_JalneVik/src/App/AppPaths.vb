@@ -121,8 +121,7 @@ Module AppPaths
     ''' Writes the parts of the lines (or polygon rings) of pFC, moved by sh, as the line records the
     ''' engine reads (ReadPointBlocks, ReadTopology): the 40-byte extent header, then per part an Int32
     ''' part number (from 1), an Int32 point count and X, Y (Double), Z (Single) per point, the last
-    ''' point a (0, 0) separator with Z 2147483647: the readers keep a part's edges only when a
-    ''' separator follows it. With bTopology
+    ''' point a (0, 0) separator with Z 2147483647. With bTopology
     ''' the records are segments for clsTopology.createTopology instead: no header, Int32 id, Int32
     ''' count, X, Y (Double) and an Int16 type 0 per point. Returns the number of parts written.
     ''' </summary>
