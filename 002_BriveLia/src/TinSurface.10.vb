@@ -400,13 +400,8 @@ Next_t:
                             ' The trailing open segment is joined in front of the first segment
                             ' when it ends where that one starts. Otherwise it is kept only if no
                             ' stored segment already ends at its end vertex.
-                            Dim fk As Integer = -1
-                            For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In SegList
-                                If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.DestinationVertex = HomogSeg(HomogSeg.Count - 1).DestinationVertex Then fk = kvp2.Key
-                            Next kvp2
-                            If fk <> -1 Then
-                                HomogSeg.AddRange(SegList(fk))
-                                SegList(fk) = HomogSeg
+                            If JoinedToFirstRun(SegList, HomogSeg, e0) Then
+                                ' The last run now leads the first run.
                             ElseIf SegList.ContainsKey(HomogSeg(HomogSeg.Count - 1).DestinationVertex) = False Then
                                 SegList.Add(HomogSeg(HomogSeg.Count - 1).DestinationVertex, HomogSeg)
                             End If
@@ -554,5 +549,18 @@ Next_Hex:
             End If
         End Try
 
+    End Function
+
+    ' A last run of boundary edges that ends where the first run (the one starting with e0) begins
+    ' is joined in front of that run, under the first run's key. Returns True when it was joined.
+    Private Shared Function JoinedToFirstRun(ByVal runs As Dictionary(Of Integer, List(Of clsHEdge)), ByVal lastRun As List(Of clsHEdge), ByVal e0 As clsHEdge) As Boolean
+        Dim fk As Integer = -1
+        For Each kvp As KeyValuePair(Of Integer, List(Of clsHEdge)) In runs
+            If kvp.Value(0) Is e0 AndAlso e0.twinHE.DestinationVertex = lastRun(lastRun.Count - 1).DestinationVertex Then fk = kvp.Key
+        Next kvp
+        If fk = -1 Then Return False
+        lastRun.AddRange(runs(fk))
+        runs(fk) = lastRun
+        Return True
     End Function
 End Class

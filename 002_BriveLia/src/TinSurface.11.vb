@@ -346,13 +346,8 @@ Partial Public Class TinSurface
                                     End If
                                 Loop
                                 If cPolyList.Count > 0 Then
-                                    Dim fk As Integer = -1
-                                    For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In dPoly
-                                        If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.DestinationVertex = cPolyList(cPolyList.Count - 1).DestinationVertex Then fk = kvp2.Key
-                                    Next kvp2
-                                    If fk <> -1 Then
-                                        cPolyList.AddRange(dPoly(fk))
-                                        dPoly(fk) = cPolyList
+                                    If JoinedToFirstRun(dPoly, cPolyList, e0) Then
+                                        ' The last run now leads the first run.
                                     ElseIf dPoly.ContainsKey(cPolyList(cPolyList.Count - 1).DestinationVertex) Then
 
                                     Else

@@ -458,13 +458,8 @@ Partial Public Class TinSurface
                                 ' A trailing piece that ends where the first piece starts is joined
                                 ' in front of it. If a stored piece already ends at the same vertex,
                                 ' this trailing piece is not stored.
-                                Dim fk As Integer = -1
-                                For Each kvp2 In hEPolygonList
-                                    If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.DestinationVertex = hEKVPList(hEKVPList.Count - 1).DestinationVertex Then fk = kvp2.Key
-                                Next kvp2
-                                If fk <> -1 Then
-                                    hEKVPList.AddRange(hEPolygonList(fk))
-                                    hEPolygonList(fk) = hEKVPList
+                                If JoinedToFirstRun(hEPolygonList, hEKVPList, e0) Then
+                                    ' The last run now leads the first run.
                                 ElseIf hEPolygonList.ContainsKey(hEKVPList(hEKVPList.Count - 1).DestinationVertex) Then
                                 Else
                                     hEPolygonList.Add(hEKVPList(hEKVPList.Count - 1).DestinationVertex, hEKVPList)

@@ -543,13 +543,8 @@ nxtq:
                         ' front of the first fragment when it ends where that one starts, and
                         ' dropped if another loop already ends at the same vertex.
                         If aggLoop.Count > 0 Then
-                            Dim fk As Integer = -1
-                            For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In aggLoops
-                                If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.DestinationVertex = aggLoop(aggLoop.Count - 1).DestinationVertex Then fk = kvp2.Key
-                            Next kvp2
-                            If fk <> -1 Then
-                                aggLoop.AddRange(aggLoops(fk))
-                                aggLoops(fk) = aggLoop
+                            If JoinedToFirstRun(aggLoops, aggLoop, e0) Then
+                                ' The last run now leads the first run.
                             ElseIf Not aggLoops.ContainsKey(aggLoop.Item(aggLoop.Count - 1).DestinationVertex) Then
                                 aggLoops.Add(aggLoop.Item(aggLoop.Count - 1).DestinationVertex, aggLoop)
                             End If

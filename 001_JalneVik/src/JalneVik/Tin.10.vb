@@ -398,13 +398,8 @@ Partial Public Class Tin
                             ' of it. If it ends where another stored run already ends, it is only
                             ' printed to the debug output and not written.
                             If newChain.Count > 0 Then
-                                Dim fk As Integer = -1
-                                For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In subChains
-                                    If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.TargetVertex = newChain(newChain.Count - 1).TargetVertex Then fk = kvp2.Key
-                                Next kvp2
-                                If fk <> -1 Then
-                                    newChain.AddRange(subChains(fk))
-                                    subChains(fk) = newChain
+                                If JoinedToFirstRun(subChains, newChain, e0) Then
+                                    ' The last run now leads the first run.
                                 ElseIf subChains.ContainsKey(newChain(newChain.Count - 1).TargetVertex) Then
                                     Debug.Print("this one has to be a hole" & CStr(newChain(newChain.Count - 1).TargetVertex))
                                     Debug.Print(CStr(_vList(newChain(newChain.Count - 1).TargetVertex - 1).X) & " " & CStr(_vList(newChain(newChain.Count - 1).TargetVertex - 1).Y))

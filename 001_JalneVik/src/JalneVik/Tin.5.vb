@@ -467,13 +467,8 @@ Partial Public Class Tin
                             ' of it. A last run whose end key is already taken is only reported
                             ' to the debug output and is not written.
                             If lp.Count > 0 Then
-                                Dim fk As Integer = -1
-                                For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In linePart
-                                    If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.TargetVertex = lp(lp.Count - 1).TargetVertex Then fk = kvp2.Key
-                                Next kvp2
-                                If fk <> -1 Then
-                                    lp.AddRange(linePart(fk))
-                                    linePart(fk) = lp
+                                If JoinedToFirstRun(linePart, lp, e0) Then
+                                    ' The last run now leads the first run.
                                 ElseIf linePart.ContainsKey(lp(lp.Count - 1).TargetVertex) = True Then
                                     Debug.Print(ResourceLoader.GetString(196204) & lp(lp.Count - 1).TargetVertex)
 

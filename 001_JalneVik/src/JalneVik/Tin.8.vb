@@ -534,13 +534,8 @@ Namespace JalneVik
                                     ' A final chain that ends where the first chain starts is
                                     ' joined in front of it. A final chain whose end vertex is
                                     ' already a key is not stored.
-                                    Dim fk As Integer = -1
-                                    For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In tList
-                                        If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.TargetVertex = sList(sList.Count - 1).TargetVertex Then fk = kvp2.Key
-                                    Next kvp2
-                                    If fk <> -1 Then
-                                        sList.AddRange(tList(fk))
-                                        tList(fk) = sList
+                                    If JoinedToFirstRun(tList, sList, e0) Then
+                                        ' The last run now leads the first run.
                                     ElseIf Not tList.ContainsKey(sList(sList.Count - 1).TargetVertex) Then
                                         tList.Add(sList(sList.Count - 1).TargetVertex, sList)
                                     End If

@@ -284,13 +284,8 @@ Partial Public Class Tin
                                 ' A leftover run that ends where the first run starts is joined in
                                 ' front of it. Any other leftover run whose end vertex is already a
                                 ' key is only logged and is not written.
-                                Dim fk As Integer = -1
-                                For Each kvp2 As KeyValuePair(Of Integer, List(Of clsHEdge)) In rl
-                                    If kvp2.Value(0) Is e0 AndAlso kvp2.Value(0).twinHE.TargetVertex = sg(sg.Count - 1).TargetVertex Then fk = kvp2.Key
-                                Next kvp2
-                                If fk <> -1 Then
-                                    sg.AddRange(rl(fk))
-                                    rl(fk) = sg
+                                If JoinedToFirstRun(rl, sg, e0) Then
+                                    ' The last run now leads the first run.
                                 ElseIf rl.ContainsKey(sg(sg.Count - 1).TargetVertex) Then
                                     Debug.Print(ResourceLoader.GetString(196204) & sg(sg.Count - 1).TargetVertex)
                                     Debug.Print(ResourceLoader.GetString(196253) & _vList(sg(sg.Count - 1).TargetVertex - 1).X & ResourceLoader.GetString(66455) & _vList(sg(sg.Count - 1).TargetVertex - 1).Y)
@@ -388,6 +383,19 @@ Partial Public Class Tin
         Finally
             If x IsNot Nothing Then x.Close()
         End Try
+    End Function
+
+    ' A last run of boundary edges that ends where the first run (the one starting with e0) begins
+    ' is joined in front of that run, under the first run's key. Returns True when it was joined.
+    Private Shared Function JoinedToFirstRun(ByVal runs As Dictionary(Of Integer, List(Of clsHEdge)), ByVal lastRun As List(Of clsHEdge), ByVal e0 As clsHEdge) As Boolean
+        Dim fk As Integer = -1
+        For Each kvp As KeyValuePair(Of Integer, List(Of clsHEdge)) In runs
+            If kvp.Value(0) Is e0 AndAlso e0.twinHE.TargetVertex = lastRun(lastRun.Count - 1).TargetVertex Then fk = kvp.Key
+        Next kvp
+        If fk = -1 Then Return False
+        lastRun.AddRange(runs(fk))
+        runs(fk) = lastRun
+        Return True
     End Function
 End Class
 End Namespace
