@@ -165,7 +165,6 @@ Public Class NearFeatureWizard
             pProDlg.Dispose()
             Me.Close()
             Me.Finalize()
-            GC.SuppressFinalize(Me)
             Exit Sub
         End If
 
@@ -181,7 +180,6 @@ Public Class NearFeatureWizard
             pProDlg.Dispose()
             Me.Close()
             Me.Finalize()
-            GC.SuppressFinalize(Me)
             Exit Sub
         End If
 
