@@ -254,10 +254,9 @@ Public Class LORBEVANStationLines
                                     Dim pFeatureClassName1 As IClone = outDEFields
                                     Dim pNewFDSObjectClassFields As IFieldsEdit = pFeatureClassName1.Clone
                                     Dim pNewFDSObjectClassFields1 As IFields = Nothing
-                                    Cartography = sBaseName
-                                    If Cartography = ResourceLoader.GetString(62093) Then
+                                    If sBaseName = ResourceLoader.GetString(62093) Then
                                         pNewFDSObjectClassFields1 = FieldHelper.DeleteFromPointToFields(pNewFDSObjectClassFields, Nothing)
-                                    ElseIf Cartography = ResourceLoader.GetString(66182) Or Cartography = ResourceLoader.GetString(62112) Then
+                                    ElseIf sBaseName = ResourceLoader.GetString(66182) Or sBaseName = ResourceLoader.GetString(62112) Then
                                         Dim bUse11 As Boolean = True
                                         ' Whether or not an error is raised, a False result ends
                                         ' the loop, so no later parameter is checked on this pass.
