@@ -216,6 +216,8 @@ Namespace JalneVik
                 Dim myID As Boolean = waterVal.Value
                 Dim suMParameter As IGPParameter = paramvalues.Element(4)
                 Dim myM As Boolean = CType(m_GPUtilities.UnpackGPValue(suMParameter), IGPBoolean).Value
+                ' The value is kept as text because the coded domain uses the same string as both
+                ' code and name. It is read before the loop, because index 1 needs it.
                 m_RelOperator = m_GPUtilities.UnpackGPValue(paramvalues.Element(2)).GetAsText()
                 ' Indexes 0 to 5 here and in Execute follow the order in which ParameterInfo adds
                 ' the parameters. Reordering those Add calls changes what every index means.
@@ -375,9 +377,7 @@ Namespace JalneVik
                                 m_GPUtilities.PackGPValue(suFLayerClassValue, gpParam)
                             End If
                         ElseIf j = 2 Then
-                            ' The value is kept as text because the coded domain uses the same
-                            ' string as both code and name.
-                            m_RelOperator = m_inValue.GetAsText
+                            'read before the loop
                         ElseIf j = 3 Then
                             'ignore - BooleanType
                         ElseIf j = 4 Then
