@@ -364,7 +364,6 @@ Public Class LORBEVANPolylineToPoints
 						End If
 						'>>>>>>>>>>>>>>>>>
 					ElseIf i = 2 Then
-						m_sOutputPointFC = pInValue.GetAsText
 						'>>>>>>>>>>>>>>>>>
 					ElseIf i = 3 Then
 					ElseIf i = 4 Then
