@@ -106,11 +106,16 @@ Public Class FieldHelperTests
 
     ''' <summary>A tool's Validate with its parameters filled from texts, as the host's dialog does.</summary>
     Private Function Validated(ByVal tool As IGPFunction, ParamArray ByVal texts As String()) As IGPMessages
+        Return tool.Validate(Parameters(tool, texts), True, New GPEnvironmentManager)
+    End Function
+
+    ''' <summary>The tool's parameters with values set from texts, as the host fills them.</summary>
+    Private Shared Function Parameters(ByVal tool As IGPFunction, ParamArray ByVal texts As String()) As IArray
         Dim params As IArray = tool.ParameterInfo
         For i As Integer = 0 To texts.Length - 1
             CType(params.Element(i), IGPParameter).Value.SetAsText(texts(i))
         Next
-        Return tool.Validate(params, True, New GPEnvironmentManager)
+        Return params
     End Function
 
     Private Function Out(ByVal sName As String) As String
@@ -150,11 +155,7 @@ Public Class FieldHelperTests
         MakeClass(Out("rx_old"), Pg, "ID:I", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, 1))
         Dim run = Function(sOut As String, sDistance As String) As IGPMessages
                       Dim tool As IGPFunction = New JalneVik.LORBEVANPointsToRegularPolygons
-                      Dim params As IArray = tool.ParameterInfo
-                      Dim texts = {Out("rx_in"), sOut, "4", "Apex", "", "", sDistance}
-                      For i As Integer = 0 To texts.Length - 1
-                          CType(params.Element(i), IGPParameter).Value.SetAsText(texts(i))
-                      Next
+                      Dim params As IArray = Parameters(tool, Out("rx_in"), sOut, "4", "Apex", "", "", sDistance)
                       Dim messages As New GPMessages
                       tool.Execute(params, New ESRI.ArcGIS.Display.CancelTracker, New GPEnvironmentManager With {.OverwriteOutput = True}, messages)
                       Return messages
@@ -177,11 +178,7 @@ Public Class FieldHelperTests
         MakeClass(Out("tr_in"), Pg, "ID:I", False, Row({0, 0, 0, 2, 2, 2, 0, 0}, 1))
         MakeClass(Out("tr_area"), Pg, "NAME:S,VAL:D", False, Row({0, 0, 0, 1, 1, 1, 0, 0}, "a", 2.5))
         Dim tool As IGPFunction = New JalneVik.LORBEVANTransferAttributes
-        Dim params As IArray = tool.ParameterInfo
-        Dim texts = {Out("tr_in"), Out("tr_area"), Out("tr_out"), "VAL;VAL;NOPE;NAME"}
-        For i As Integer = 0 To texts.Length - 1
-            CType(params.Element(i), IGPParameter).Value.SetAsText(texts(i))
-        Next
+        Dim params As IArray = Parameters(tool, Out("tr_in"), Out("tr_area"), Out("tr_out"), "VAL;VAL;NOPE;NAME")
         Assert.True(NoError(tool.Validate(params, True, New GPEnvironmentManager)))
         Dim rows As IGPValueTable = CType(CType(params.Element(3), IGPParameter).Value, IGPValueTable)
         Assert.Equal({"VAL", "NAME"}, Enumerable.Range(0, rows.RecordCount).Select(Function(r) rows.GetValue(r, 0).GetAsText).ToArray())
