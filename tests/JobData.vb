@@ -119,6 +119,13 @@ Friend Module JobData
         Next
     End Sub
 
+    ''' <summary>The output a browse dialog would fill, set in the wizard's field of that name.</summary>
+    Friend Sub SetOutput(ByVal wiz As Form, ByVal sField As String, ByVal sPath As String)
+        Dim info As New AppContext.DatasetNameInfo
+        AppContext.SetDatasetName(sPath, info)
+        wiz.GetType().GetField(sField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
+    End Sub
+
     ''' <summary>Calls act with every modal form as soon as it shows (a timer on the dialog's message loop); closes one still open after.</summary>
     Friend Sub WhileModal(ByVal act As Action(Of Form), ByVal run As Action)
         Dim answer As New Timer With {.Interval = 100}

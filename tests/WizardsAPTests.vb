@@ -37,13 +37,6 @@ Public Class WizardsAPTests
         End Using
     End Sub
 
-    ''' <summary>The output a browse dialog would fill, set in the wizard's field of that name.</summary>
-    Private Shared Sub SetOutput(ByVal wiz As Form, ByVal sField As String, ByVal sPath As String)
-        Dim info As New AppContext.DatasetNameInfo
-        AppContext.SetDatasetName(sPath, info)
-        wiz.GetType().GetField(sField, Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
-    End Sub
-
     ''' <summary>The target's XY tolerance (0.001) is offered, not rounded to 0; a tolerance of 0 turns Finish off on the last page.</summary>
     <Fact>
     Public Sub AdvancedMergeOffersTheTargetsToleranceAndFinishesOnlyWithAValidOne()

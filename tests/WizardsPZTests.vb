@@ -92,12 +92,10 @@ Public Class WizardsPZTests
     <Fact>
     Public Sub PointsToLinesLeaveOutAZFieldUntickedAgain()
         JobData.ShowInMap(JobData.MakeClass(Path.Combine(m_Folder, "wells.shp"), JobData.Pt, "GRP:I,H:D", False, JobData.Row({0.0, 0.0}, 1, 5.5), JobData.Row({10.0, 0.0}, 1, 6.5)))
-        Dim info As New AppContext.DatasetNameInfo
-        AppContext.SetDatasetName(Path.Combine(m_Folder, "lines.shp"), info)
         Using wiz As New JalneVik.PointsToPolylinesZMWizard("PointsToLine")
             wiz.Show()
-            GetType(JalneVik.PointsToPolylinesZMWizard).GetField("m_Wizard", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, info)
-            wiz.txtResult.Text = info.fullName
+            JobData.SetOutput(wiz, "m_Wizard", Path.Combine(m_Folder, "lines.shp"))
+            wiz.txtResult.Text = Path.Combine(m_Folder, "lines.shp")
             wiz.cmbLay.SelectedIndex = 0
             wiz.ZCheckBox.Checked = True
             wiz.cmbZ.SelectedItem = "H"
@@ -117,13 +115,10 @@ Public Class WizardsPZTests
         Using wiz As New JalneVik.PointGridWizard
             wiz.Show()
             ' The output and the output reference (UTM zone 32N), as their dialogs set them.
-            Dim flags = Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance
-            Dim info As New AppContext.DatasetNameInfo
-            AppContext.SetDatasetName(Path.Combine(folder, "grid.shp"), info)
-            wiz.GetType().GetField("pGxDSFull", flags).SetValue(wiz, info)
-            wiz.txtResult.Text = info.fullName
+            JobData.SetOutput(wiz, "pGxDSFull", Path.Combine(folder, "grid.shp"))
+            wiz.txtResult.Text = Path.Combine(folder, "grid.shp")
             wiz.cmbLay.SelectedItem = "field"
-            wiz.GetType().GetField("pSpatialRefOut", flags).SetValue(wiz, New ESRI.ArcGIS.Geometry.SpatialReferenceEnvironment().CreateProjectedCoordinateSystem(32632))
+            wiz.GetType().GetField("pSpatialRefOut", Reflection.BindingFlags.NonPublic Or Reflection.BindingFlags.Instance).SetValue(wiz, New ESRI.ArcGIS.Geometry.SpatialReferenceEnvironment().CreateProjectedCoordinateSystem(32632))
             ' The layer's own extent, as the input option shows it.
             wiz.XMinTextBox.Text = "500000" : wiz.XMaxTextBox.Text = "501000"
             wiz.YMinTextBox.Text = "5000000" : wiz.YMaxTextBox.Text = "5001000"
