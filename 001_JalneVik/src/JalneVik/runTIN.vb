@@ -170,20 +170,14 @@ Public Module runTIN
             End If
 
             oTin = New Tin
-            ' This load reports success as a Boolean rather than a code. A failed load cleans up
-            ' and returns 1000098 right away.
+            ' This load reports success as a Boolean rather than a code. A failed load returns
+            ' 1000098 after the clean-up below.
             ret = oTin.LoadWithProgress(sInTinFullName, tR)
 
             If ret = True Then
                 nRet = oTin.WriteFile(triFileName, tR)
             Else
-                If bP = True Then
-                    tR.Close()
-                    tR.Dispose()
-                End If
-                bRetc = oTin.ReleaseTopology
-                tiESRITin2PolygonZTin = 1000098
-                Exit Function
+                nRet = 1000098
             End If
 
             If bP = True Then
@@ -868,13 +862,7 @@ Public Module runTIN
             If ret = True Then
                 nRet = oTin.ExportFacets(outFileName, bPeaks, bNoFlat, tR)
             Else
-                If bP = True Then
-                    tR.Close()
-                    tR.Dispose()
-                End If
-                bRetc = oTin.ReleaseTopology
-                tiNodesFromESRITin = 1000098
-                Exit Function
+                nRet = 1000098
             End If
 
             If bP = True Then
@@ -928,13 +916,7 @@ Public Module runTIN
             If nRet < 0 Then
                 nRet = oTin.ExportFacets(outFileName, bPeaks, bNoFlat, tR)
             Else
-                If bP = True Then
-                    tR.Close()
-                    tR.Dispose()
-                End If
-                bRetc = oTin.ReleaseTopology
-                tiNodesFromPolygonZTin = 1000098
-                Exit Function
+                nRet = 1000098
             End If
 
             If bP = True Then
@@ -986,13 +968,7 @@ Public Module runTIN
             If ret = True Then
                 nRet = oTin.ExportFacets(outFileName, bPeaks, bNoFlat, tR)
             Else
-                If bP = True Then
-                    tR.Close()
-                    tR.Dispose()
-                End If
-                bRetc = oTin.ReleaseTopology
-                tiPeaksAndSinksFromESRITin = 1000098
-                Exit Function
+                nRet = 1000098
             End If
 
             If bP = True Then
@@ -1044,13 +1020,7 @@ Public Module runTIN
             If nRet < 0 Then
                 nRet = oTin.ExportFacets(outFileName, bPeaks, bNoFlat, tR)
             Else
-                If bP = True Then
-                    tR.Close()
-                    tR.Dispose()
-                End If
-                bRetc = oTin.ReleaseTopology
-                tiPeaksAndSinksFromPolygonZTin = 1000098
-                Exit Function
+                nRet = 1000098
             End If
 
             If bP = True Then
@@ -1100,13 +1070,7 @@ Public Module runTIN
             If ret = True Then
                 nRet = oTin.ExportEdges(outFileName, sOption, tR)
             Else
-                If bP = True Then
-                    tR.Close()
-                    tR.Dispose()
-                End If
-                bRetc = oTin.ReleaseTopology
-                tiEdgesFromESRITin = 1000098
-                Exit Function
+                nRet = 1000098
             End If
 
             If bP = True Then
@@ -1158,13 +1122,7 @@ Public Module runTIN
                 sOption = getString(111004)
                 nRet = oTin.ExportEdges(outFileName, sOption, tR)
             Else
-                If bP = True Then
-                    tR.Close()
-                    tR.Dispose()
-                End If
-                bRetc = oTin.ReleaseTopology
-                tiEdgesFromPolygonZTin = 1000098
-                Exit Function
+                nRet = 1000098
             End If
 
             If bP = True Then
