@@ -212,14 +212,12 @@ Public Module tCommon
 
             Dim cTin As New TinSurface
             ' readTin reports success as a Boolean rather than a result code. When it is False,
-            ' the function returns 1000098 at once.
+            ' the function returns 1000098 after the clean-up below.
             bok = cTin.readTin(sInTinFullName, PF)      ' read the TIN from a .tin file
             If bok Then
                 lRes = cTin.wTriangles(triFileName, PF)          ' output the triangles to ESRI
             Else
-                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
-                gok = cTin.releaseTIN()     'release the TIN from memory
-                Return 1000098
+                lRes = 1000098
             End If
             If bP Then
                 PF.Close() : PF.Dispose() 'remove progress form from screen and memory
@@ -781,9 +779,7 @@ Public Module tCommon
             If bok Then
                 lRes = cTin.wNodes(outFileName, bPeaksAndSinks, bNoFlat, PF)          ' output the nodes
             Else
-                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
-                gok = cTin.releaseTIN()     'release the TIN from memory
-                Return 1000098
+                lRes = 1000098
             End If
             If bP Then
                 PF.Close() : PF.Dispose() 'remove progress form from screen and memory
@@ -829,9 +825,7 @@ Public Module tCommon
             If lRes < 0 Then
                 lRes = cTin.wNodes(outFileName, bPeaksAndSinks, bNoFlat, PF)          ' output the nodes
             Else
-                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
-                gok = cTin.releaseTIN()     'release the TIN from memory
-                Return 1000098
+                lRes = 1000098
             End If
             If bP Then
                 PF.Close() : PF.Dispose() 'remove progress form from screen and memory
@@ -876,9 +870,7 @@ Public Module tCommon
             If bok Then
                 lRes = cTin.wNodes(outFileName, bDoPeaksAndSinks, bNoFlat, PF)          ' output the peaks and sinks
             Else
-                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
-                gok = cTin.releaseTIN()     'release the TIN from memory
-                Return 1000098
+                lRes = 1000098
             End If
             If bP Then
                 PF.Close() : PF.Dispose() 'remove progress form from screen and memory
@@ -922,9 +914,7 @@ Public Module tCommon
             If lRes < 0 Then
                 lRes = cTin.wNodes(outFileName, bDoPeaksAndSinks, bNoFlat, PF)          ' output the peaks and sinks
             Else
-                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
-                gok = cTin.releaseTIN()     'release the TIN from memory
-                Return 1000098
+                lRes = 1000098
             End If
             If bP Then
                 PF.Close() : PF.Dispose() 'remove progress form from screen and memory
@@ -972,9 +962,7 @@ Public Module tCommon
             If bok Then
                 lRes = cTin.wEdges(outFileName, sOption, PF)   ' output EdgeAxis or EdgeMidPt lines to binary file
             Else
-                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
-                gok = cTin.releaseTIN()     'release the TIN from memory
-                Return 1000098
+                lRes = 1000098
             End If
             If bP Then
                 PF.Close() : PF.Dispose() 'remove progress form from screen and memory
@@ -1020,9 +1008,7 @@ Public Module tCommon
                 Dim sOption As String = "EDGEPERPMPS" ' get Perp Edge Mid Points
                 lRes = cTin.wEdges(outFileName, sOption, PF)          ' output EdgePerpPtMp lines to binary file
             Else
-                If bP Then PF.Close() : PF.Dispose() 'remove progress form from screen and memory
-                gok = cTin.releaseTIN()     'release the TIN from memory
-                Return 1000098
+                lRes = 1000098
             End If
             If bP Then
                 PF.Close() : PF.Dispose() 'remove progress form from screen and memory
