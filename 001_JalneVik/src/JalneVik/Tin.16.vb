@@ -115,8 +115,15 @@ Partial Public Class Tin
       ' triangles
       WriteBigEndianInt32(_mskRec2Num, mskwriter)
       WriteBigEndianInt32(_mskRec2Len, mskwriter)
+      ' This is the ceiling of Count / 32, one Int32 per 32 triangles. For example, 70 triangles
+      ' gives 70 \ 32 = 2 with remainder 6, so 3 ints (96 bits).
+      Dim msklength As Integer = _tList.Count \ 32
+      If _tList.Count Mod 32 > 0 Then
+        msklength += 1
+      End If
+      ' The header holds the mask length, so it is set here when no length was set before.
       If _mskLen = 0 Then
-        _mskLen = (_tList.Count + 31) \ 32
+        _mskLen = msklength
       End If
       WriteBigEndianInt32(_mskLen, mskwriter)
 
@@ -124,19 +131,6 @@ Partial Public Class Tin
       WriteBigEndianInt32(_mskEndIndex, mskwriter)
 
       ' write out the mask data
-      Dim msklength As Integer = _tList.Count \ 32
-      ' This is the ceiling of Count / 32, one Int32 per 32 triangles. For example, 70 triangles
-      ' gives 70 \ 32 = 2 with remainder 6, so 3 ints (96 bits).
-      If _tList.Count Mod 32 > 0 Then
-        msklength += 1
-      End If
-
-      ' _mskLen was already set before the header was written, so this only applies when it is
-      ' still unset.
-      If _mskLen = 0 Then
-        _mskLen = msklength
-      End If
-
       ' The mask is sized from _mskLen, not from the triangle count. Set(i) raises
       ' ArgumentOutOfRangeException if _tList.Count exceeds _mskLen * 32.
       Dim maskelement(_mskLen - 1) As Integer
