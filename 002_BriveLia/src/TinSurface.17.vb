@@ -61,14 +61,6 @@ Partial Public Class TinSurface
             WriteInt32(_mskRec1Val, binWriterMSK)
             WriteInt32(_mskRec2Num, binWriterMSK)
             WriteInt32(_mskRec2Len, binWriterMSK)
-            If _mskLen = 0 Then
-                _mskLen = (_tList.Count + 31) \ 32
-            End If
-            WriteInt32(_mskLen, binWriterMSK)
-            WriteInt32(_mskStartIndex, binWriterMSK)
-            WriteInt32(_mskEndIndex, binWriterMSK)
-
-            'data
             Dim len As Int32 = _tList.Count \ 32
             ' Rounds up to whole 32-bit words, e.g. 70 triangles need 2 full words plus 1, giving
             ' 3.
@@ -81,6 +73,11 @@ Partial Public Class TinSurface
             If _mskLen = 0 Then
                 _mskLen = len
             End If
+            WriteInt32(_mskLen, binWriterMSK)
+            WriteInt32(_mskStartIndex, binWriterMSK)
+            WriteInt32(_mskEndIndex, binWriterMSK)
+
+            'data
             ' With no triangles and _mskLen 0 the array is empty and no mask words follow the
             ' header.
             Dim barr(_mskLen - 1) As Integer
