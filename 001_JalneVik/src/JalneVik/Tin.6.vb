@@ -892,8 +892,6 @@ Namespace JalneVik
                     End If
                 Next
 
-                ' The writer is closed here and again in Finally on every path.
-                bw.Close()
                 If runIn Then
                     fProgress.Hide()
                 End If
