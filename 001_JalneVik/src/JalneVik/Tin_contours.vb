@@ -158,7 +158,6 @@ Partial Public Class Tin
                 pForm.Hide()
             End If
 
-            fstr.Close()
             ExportFacets = -cnt
         Catch ex As Exception
             Dim title As String
@@ -258,7 +257,6 @@ Partial Public Class Tin
 
             Next
             If useVal = True Then pForm.Hide()
-            fstr.Close()
             ExportEdges = -cnt
             Exit Function
         Catch ex As Exception
@@ -500,7 +498,6 @@ Partial Public Class Tin
             fstr.Write(_dZero)
             dCnt += 1
 
-            fstr.Close()
             If useVal = True Then
                 pForm.Hide()
             End If
