@@ -717,14 +717,11 @@ Partial Public Class TinSurface
 
             ' Ties keep the earlier candidate in the order: midpoint of he, then vertex, then
             ' midpoint of he.nextHE.
-            dAng2 = Math.Abs(angL2 - ang1)
-            If dAng2 > Pi Then dAng2 = 2 * Pi - dAng2
-            dAng3 = Math.Abs(angL2 - ang2)
-            If dAng3 > Pi Then dAng3 = 2 * Pi - dAng3
+            dAng2 = AngleDifference(angL2, ang1)
+            dAng3 = AngleDifference(angL2, ang2)
 
             If dAng3 < dAng2 Then
-                Dim dAng4 As Double = Math.Abs(angL2 - ang3)
-                If dAng4 > Pi Then dAng4 = 2 * Pi - dAng4
+                Dim dAng4 As Double = AngleDifference(angL2, ang3)
                 If dAng4 < dAng3 Then
                     cPoint.X = a2x
                     cPoint.Y = a2y
@@ -733,8 +730,7 @@ Partial Public Class TinSurface
                     cPoint.Y = a1y
                 End If
             Else
-                Dim dAng4 As Double = Math.Abs(angL2 - ang3)
-                If dAng4 > Pi Then dAng4 = 2 * Pi - dAng4
+                Dim dAng4 As Double = AngleDifference(angL2, ang3)
                 If dAng4 < dAng2 Then
                     cPoint.X = a2x
                     cPoint.Y = a2y
