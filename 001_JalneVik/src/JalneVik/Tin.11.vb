@@ -140,7 +140,7 @@ Namespace JalneVik
                                 onVertex = True
                             Else
                                 Dim leftAngle As Double = Atan2(leftY - startY, leftX - startX)
-                                If Abs(IEEERemainder(direction - leftAngle, 2 * PI)) < 0.04 Then
+                                If AngleDiff(direction, leftAngle) < 0.04 Then
                                     If visited.Contains(leftEdge) Or visited.Contains(leftEdge.twinHE) Then
                                         msg = ResourceLoader.GetString(197803)
                                         caption = ResourceLoader.GetString(197776)
@@ -166,7 +166,7 @@ Namespace JalneVik
                                 onVertex = True
                             Else
                                 Dim rightAngle As Double = Atan2(rightY - startY, rightX - startX)
-                                If Abs(IEEERemainder(direction - rightAngle, 2 * PI)) < 0.04 Then
+                                If AngleDiff(direction, rightAngle) < 0.04 Then
                                     If visited.Contains(rightEdge) Or visited.Contains(rightEdge.twinHE) Then
                                         msg = ResourceLoader.GetString(197803)
                                         caption = ResourceLoader.GetString(197776)
