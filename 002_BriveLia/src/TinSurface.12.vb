@@ -185,7 +185,7 @@ Partial Public Class TinSurface
                     ' The vertex is accepted only if its direction from the start point is within
                     ' 0.04 radians of the segment direction. Otherwise sameAngle stays False and
                     ' the edge is split at vp4 anyway.
-                    If Math.Abs(Math.IEEERemainder(deltaAlpha - dotProd, 2 * Math.PI)) < 0.04 Then
+                    If AngleDifference(deltaAlpha, dotProd) < 0.04 Then
                         'segment is not to be in polyChain more than once, returning error in order to stop triangulation
                         If (visitedEdges.Contains(next1) Or visitedEdges.Contains(next1.twinHE)) Then
                             tCommon.ET_WriteLogEntry("clsTin.tinGetPolyChainTriangles() - 2 vertices connected with 2 polyChain edges", tCommon.ET_GetVerString(), False)
@@ -217,7 +217,7 @@ Partial Public Class TinSurface
 
                         dotProd = Math.Atan2(y3 - y1, x3 - x1)
 
-                        If Math.Abs(Math.IEEERemainder(deltaAlpha - dotProd, 2 * Math.PI)) < 0.04 Then
+                        If AngleDifference(deltaAlpha, dotProd) < 0.04 Then
 
                             'segment is not to be in polyChain more than once, returning error in order to stop triangulation
                             If (visitedEdges.Contains(prev2) Or visitedEdges.Contains(prev2.twinHE)) Then
