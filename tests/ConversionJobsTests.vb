@@ -7,7 +7,7 @@ Imports ESRI.ArcGIS.Geoprocessing
 Imports Xunit
 
 ''' <summary>
-''' The conversion jobs (issue 20): the builders their wizards and tools call, with the arguments
+''' The conversion jobs: the builders their wizards and tools call, with the arguments
 ''' those callers pass, on two squares, an L-shaped and a straight line and two multipoints.
 ''' </summary>
 Public Class ConversionJobsTests

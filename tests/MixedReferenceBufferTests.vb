@@ -5,9 +5,9 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' The jobs of BufferBuilder on two layers in two coordinate systems (issue 39), SpiderDiagram's
-''' result reference and the buffer tool's unit on a layer in feet (issue 40) and in degrees (issue
-''' 43): each builder called as its tool's Execute (after the key check) or its API method calls it.
+''' The jobs of BufferBuilder on two layers in two coordinate systems, SpiderDiagram's
+''' result reference and the buffer tool's unit on a layer in feet and in degrees:
+''' each builder called as its tool's Execute (after the key check) or its API method calls it.
 ''' </summary>
 Public Class MixedReferenceBufferTests
 

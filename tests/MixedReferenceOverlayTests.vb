@@ -5,10 +5,10 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' Overlay, merge, transfer and snap jobs with the second layer in another system (issue 39): each
+''' Overlay, merge, transfer and snap jobs with the second layer in another system: each
 ''' builder called as its API method or wizard calls it, with the input in UTM zone 33N and the second
 ''' layer in WGS 84 over the same ground, gives what it gives with both in UTM; SnapPolygons' check
-''' refuses such a pair. And (issue 43) the overlays' fuzzy tolerance, and clean gaps within the XY tolerance.
+''' refuses such a pair. And the overlays' fuzzy tolerance, and clean gaps within the XY tolerance.
 ''' </summary>
 Public Class MixedReferenceOverlayTests
 

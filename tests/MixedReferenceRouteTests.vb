@@ -5,9 +5,9 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' The jobs on a second layer (issue 39) with the input in UTM zone 33N and the second layer in
+''' The jobs on a second layer with the input in UTM zone 33N and the second layer in
 ''' WGS 84 over the same ground, each builder called as its wizard or API method calls it; and a
-''' chosen reference handed to the stations' and routes' builders (issue 40).
+''' chosen reference handed to the stations' and routes' builders.
 ''' </summary>
 Public Class MixedReferenceRouteTests
 

@@ -5,7 +5,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' The point jobs (issues 27 and 28): dispersing, snapping points and polyline ends, and regular
+''' The point jobs: dispersing, snapping points and polyline ends, and regular
 ''' polygons and rectangles around points, each builder called with the arguments its wizard, its
 ''' tool's Execute (after the key check) or its API method passes.
 ''' </summary>

@@ -5,9 +5,9 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' The polygon jobs of issue 21 (aggregate, clean gaps, transfer, dissolve rules, characteristics,
+''' The polygon jobs (aggregate, clean gaps, transfer, dissolve rules, characteristics,
 ''' eliminate) through the builders their wizards and tools call, with the arguments those pass, on
-''' small classes; and those of issue 28 (shapes at the origin, eliminate's merge types, clean gaps
+''' small classes; and more (shapes at the origin, eliminate's merge types, clean gaps
 ''' without the TIN).
 ''' </summary>
 Public Class PolygonJobsTests

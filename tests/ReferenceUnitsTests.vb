@@ -5,7 +5,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' The reference a job is handed and the layer's own unit (issues 39, 40 and 43): named units on a layer in
+''' The reference a job is handed and the layer's own unit: named units on a layer in
 ''' US feet and on the ground on a layer in degrees, and a grid over an extent from a layer in another system;
 ''' each builder called with the arguments its tool's Execute or API method passes.
 ''' </summary>

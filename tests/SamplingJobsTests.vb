@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Geodatabase
 Imports Xunit
 
 ''' <summary>
-''' The sampling and grid jobs (issue 19): each builder called as its wizard, or its tool's Execute
+''' The sampling and grid jobs: each builder called as its wizard, or its tool's Execute
 ''' after the key check, calls it, with the arguments and hidden-text ids that caller passes, on a
 ''' 10 x 5 rectangle, a 30 x 10 extent and two polylines of lengths 20 and 50.
 ''' </summary>

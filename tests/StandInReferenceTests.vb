@@ -8,7 +8,7 @@ Imports ESRI.ArcGIS.Geometry
 Imports Xunit
 
 ''' <summary>
-''' The host stand-in's references as the jobs meet them (issue 40): a system chosen from a .prj in the
+''' The host stand-in's references as the jobs meet them: a system chosen from a .prj in the
 ''' reference chooser or given as a tool's coordinate-system value, and the default XY tolerance.
 ''' </summary>
 Public Class StandInReferenceTests
