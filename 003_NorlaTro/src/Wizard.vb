@@ -344,7 +344,7 @@ Public Class Wizard
 
     End Sub
 
-    Friend Sub SelectA()
+    Friend Sub SelectPageInDesigner()
 
         If Me.DesignMode = True Then
 
@@ -372,7 +372,7 @@ Public Class Wizard
 
         Try
             BeginItemSelection("")
-            SelectA()
+            SelectPageInDesigner()
             Me.Invalidate()
         Catch ex As Exception
             Throw ex
