@@ -235,7 +235,7 @@ Public Class Wizard
 
                 If Not (CurrentPage Is Nothing) Then
                     Dim wPanel As WizardPage
-                    wPanel = CType(CurrentPage, WizardPage)
+                    wPanel = CurrentPage
 
                     If Me.DesignMode = False Then
                         ' only do this scaling once so do not do
