@@ -142,11 +142,11 @@ Public NotInheritable Class CYVOVOAlternative
 				Exit Sub 
 			End If
 
-			Using deletefrm As New WizardForm
+			Using frmWizard As New WizardForm
 
-            If Not deletefrm Is Nothing And Not deletefrm.Disposing Then
+            If Not frmWizard Is Nothing And Not frmWizard.Disposing Then
                 ' Modal, so OnClick waits until the wizard closes.
-                deletefrm.ShowDialog()
+                frmWizard.ShowDialog()
             End If
 
 			End Using
