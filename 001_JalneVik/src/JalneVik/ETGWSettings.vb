@@ -84,7 +84,7 @@ Public NotInheritable Class ETGWSettings
 
 	Public Overrides Sub OnClick()
 
-		Dim FormNewShub As ResultForm = New ResultForm()
+		Dim frmSettings As ResultForm = New ResultForm()
 
 		Dim bCheck As Boolean
 		Dim iWidth As Integer
@@ -92,22 +92,22 @@ Public NotInheritable Class ETGWSettings
 		Dim ii As Integer
 		Dim jj As Integer
 
-		If (FormNewShub Is Nothing) Or FormNewShub.IsDisposed Then
+		If (frmSettings Is Nothing) Or frmSettings.IsDisposed Then
 			Exit Sub
 		End If
 
-		iWidth = FormNewShub.Width
-		iHeight = FormNewShub.Height
+		iWidth = frmSettings.Width
+		iHeight = frmSettings.Height
 		' SetFormPosition receives the form's current size. ii and jj are used only when it
 		' returns True; otherwise the form keeps its default position.
 		bCheck = NativeMethods.SetFormPosition(ii, jj, iWidth, iHeight)
 		If bCheck Then
-			FormNewShub.Left = ii
-			FormNewShub.Top = jj
+			frmSettings.Left = ii
+			frmSettings.Top = jj
 		End If
 		' ShowDialog keeps this click modal until the settings form closes.
-		Call FormNewShub.ShowDialog()
-		FormNewShub.Dispose()
+		Call frmSettings.ShowDialog()
+		frmSettings.Dispose()
 
 	End Sub
 
