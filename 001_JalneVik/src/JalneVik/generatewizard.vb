@@ -500,7 +500,7 @@ Public Class GenerateWizard
     ''' vote.
     ''' </summary>
     Private Function GetTableTypeValue(ByVal filepath As String) As String
-        Dim identicalrow As Integer
+        Dim xlsVotes As Integer
         ' Create an instance of StreamReader to read from a file.
         Dim Getfile As New FileInfo(filepath)
         Try
@@ -518,8 +518,8 @@ Public Class GenerateWizard
                     Loop
                 End If
 
-                Dim blankrow As Integer = 0
-                Dim blankrow2 As Integer = 0
+                Dim dbfVotes As Integer = 0
+                Dim txtVotes As Integer = 0
                 Dim row As Integer = 0
 
                 For row = 0 To 100
@@ -550,14 +550,14 @@ Public Class GenerateWizard
                         End If
                         If dbfcount > txtcount Then
                             If dbfcount > xlscount Then
-                                blankrow = blankrow + 1
+                                dbfVotes = dbfVotes + 1
                             Else
-                                identicalrow = identicalrow + 1
+                                xlsVotes = xlsVotes + 1
                             End If
                         ElseIf txtcount > xlscount Then
-                            blankrow2 = blankrow2 + 1
+                            txtVotes = txtVotes + 1
                         Else
-                            identicalrow = identicalrow + 1
+                            xlsVotes = xlsVotes + 1
                         End If
                     End If
 
@@ -566,13 +566,13 @@ Public Class GenerateWizard
                 ' Only a strict majority picks the first or second delimiter, and a tie between
                 ' those two goes to the second. With every count at zero, for example a single
                 ' data line, the result is 172824.
-                If blankrow > blankrow2 Then
-                    If blankrow > identicalrow Then
+                If dbfVotes > txtVotes Then
+                    If dbfVotes > xlsVotes Then
                         Return GetETString(99569)
                     Else
                         Return GetETString(172824)
                     End If
-                ElseIf blankrow2 > identicalrow Then
+                ElseIf txtVotes > xlsVotes Then
                     Return GetETString(99580)
                 Else
                     Return GetETString(172824)
