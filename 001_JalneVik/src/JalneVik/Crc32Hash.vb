@@ -60,9 +60,7 @@ Public Class Crc32Hash
 
     Protected Overrides Function HashFinal() As Byte()
         ' Not applies the final inversion, and the bytes come out in the machine's byte order.
-        Dim retVal As Byte() = BitConverter.GetBytes(Not p_Hash)
-
-        Return retVal
+        Return BitConverter.GetBytes(Not p_Hash)
     End Function
 
     Public Overrides Sub Initialize()

@@ -406,9 +406,7 @@ Public Class GenerateWizard
 
     Private Sub PreviewButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles PreviewButton.Click
         Dim previewDialog As New PreviewForm
-        Dim Sourcetext As String
-        Sourcetext = GetTextTxt(txtSource.Text)
-        previewDialog.PreviewTextBox.Text = Sourcetext
+        previewDialog.PreviewTextBox.Text = GetTextTxt(txtSource.Text)
         previewDialog.ShowDialog()
         previewDialog.Dispose()
     End Sub
@@ -485,9 +483,7 @@ Public Class GenerateWizard
             UpdateNextEnabled()
 
         Catch ex As Exception
-            Dim msg As String
-            msg = GetETString(213450)
-            MsgBox(msg + ex.Message)
+            MsgBox(GetETString(213450) + ex.Message)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.
         End Try
