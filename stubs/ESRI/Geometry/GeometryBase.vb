@@ -188,7 +188,7 @@ Namespace ESRI.ArcGIS.Geometry
         ''' <summary>Cuts a polyline or polygon with a polyline into the pieces left and right of it.</summary>
         Public Sub Cut(cutter As IPolyline, ByRef leftGeom As IGeometry, ByRef rightGeom As IGeometry) Implements ITopologicalOperator.Cut
             Dim pieces As IEnumerable(Of Nts.Geometry)
-            Dim me1 = NtsBridge.ToNts(Me), c = NtsBridge.ToNts(DirectCast(cutter, IGeometry))
+            Dim me1 = NtsBridge.ToNts(Me), c = NtsBridge.ToNts(cutter)
             If Dimension = esriGeometryDimension.esriGeometry2Dimension Then
                 Dim poly As New NetTopologySuite.Operation.Polygonize.Polygonizer()
                 poly.Add(me1.Boundary.Union(c))
