@@ -582,10 +582,10 @@ Public Class GenerateWizard
     End Function
 
     ''' <summary>
-    ''' Returns the first line and passes the line after it back through zfield, both cleaned. A
+    ''' Returns the first line and passes the line after it back through sampleLine, both cleaned. A
     ''' missing file or an error returns String.Empty.
     ''' </summary>
-    Private Function GetTable(ByVal filepath As String, ByRef zfield As String) As String
+    Private Function GetTable(ByVal filepath As String, ByRef sampleLine As String) As String
         ' Create an instance of StreamReader to read from a file.
         Dim Getfile As New FileInfo(filepath)
         Try
@@ -601,9 +601,9 @@ Public Class GenerateWizard
                         Return String.Empty
                     End If
                 End If
-                zfield = sr.ReadLine()
+                sampleLine = sr.ReadLine()
                 line = NativeMethods.CleanData(line)
-                zfield = NativeMethods.CleanData(zfield)
+                sampleLine = NativeMethods.CleanData(sampleLine)
                 Return line
                 End Using
             End If
@@ -619,13 +619,13 @@ Public Class GenerateWizard
         Dim sepString As String = NativeMethods.GetSepSmbl()
         Dim FieldDictionary As Dictionary(Of String, String)
         Dim tableType As String
-        Dim txtpath As String
+        Dim headerLine As String
         Dim orow As Integer
         If AttachCheck.Checked = True Then
             tableType = GetTableTypeValue(txtSource.Text)
-            txtpath = GetTable(txtSource.Text, oField)
-            ' txtpath holds the header line returned by GetTable, not a path.
-            FieldDictionary = GetFieldDictionary(txtpath, oField, tableType)
+            headerLine = GetTable(txtSource.Text, oField)
+            ' GetTable returns the header line and passes the sample line back through oField.
+            FieldDictionary = GetFieldDictionary(headerLine, oField, tableType)
             If Not FieldDictionary Is Nothing Then
                 ' The grid was just cleared, so orow always equals the row index returned by
                 ' Rows.Add.
@@ -684,7 +684,7 @@ Public Class GenerateWizard
     ''' Builds names of at most 10 characters from the header line. Values are the matching
     ''' sample-row entries, or 244915 for every column when the header and sample counts differ.
     ''' </summary>
-    Friend Function GetFieldDictionary(ByVal sourcepath As String, ByVal ofield As String, ByVal tabletype As String) As Dictionary(Of String, String)
+    Friend Function GetFieldDictionary(ByVal headerLine As String, ByVal ofield As String, ByVal tabletype As String) As Dictionary(Of String, String)
         Dim IsRename As Boolean
         Dim rowcount As Integer
         Dim i As Long
@@ -693,13 +693,13 @@ Public Class GenerateWizard
             Dim fieldarray() As String
             Dim fieldtypearray() As String
             If tabletype = GetETString(99569) Then
-                fieldarray = Split(sourcepath, GetETString(66455))
+                fieldarray = Split(headerLine, GetETString(66455))
                 fieldtypearray = Split(ofield, GetETString(66455))
             ElseIf tabletype = GetETString(99580) Then
-                fieldarray = Split(sourcepath, GetETString(67119))
+                fieldarray = Split(headerLine, GetETString(67119))
                 fieldtypearray = Split(ofield, GetETString(67119))
             Else
-                fieldarray = Split(sourcepath, GetETString(75205))
+                fieldarray = Split(headerLine, GetETString(75205))
                 fieldtypearray = Split(ofield, GetETString(75205))
             End If
             If UBound(fieldarray) <> UBound(fieldtypearray) Then
