@@ -81,7 +81,7 @@ Public Class AdvancedMergeWizard
         Dim longMin As Double
         Dim f As App.ResultLogoForm = Nothing
         Try
-            Dim sMsgs As String = CType(Me, System.Windows.Forms.Control).Text
+            Dim sMsgs As String = Me.Text
             Dim sLayCible As String = Me.cmbLay.Text '"Source_Layer"
             Dim HowOverLap As String = Me._cmbLay2.Text
             Dim NoCoincident As String = Me.m_Layer.fullName

@@ -46,7 +46,7 @@ Public Class BuildConvexHullWizard
 #Region "Event Handlers"
     Private Sub BuildConvexHullWizard_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' KeyPreview is set on the form, so F1 reaches here whichever control has focus.
-        Select Case CType(e.KeyCode, System.Windows.Forms.Keys)
+        Select Case e.KeyCode
             Case System.Windows.Forms.Keys.F1
                 Call App.HelpNative.ShowHelp(Me.Handle.ToInt32, (App.ResourceLoader.GetString(205116)))
         End Select

@@ -63,7 +63,7 @@ Public Class DensifyWizard
 
     Private Sub cmbLay_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLay.SelectedIndexChanged
         Dim pflay As IFeatureLayer
-        pflay = CType(LayerLookup.getFeatureLayeFromMap(cmbLay.Text), IFeatureLayer)
+        pflay = LayerLookup.getFeatureLayeFromMap(cmbLay.Text)
         Dim pFC As IFeatureClass
         pFC = pflay.FeatureClass
         Dim pgeo As IGeoDataset

@@ -152,7 +152,7 @@ Public Class DissolveEventsWizard
 
             Dim apageX As New ResultLogoForm
 
-            CType(apageX, Form).Text = strpage3title
+            apageX.Text = strpage3title
             Dim yx As Boolean
             ' The start entry is logged before the dissolve runs, and a success or failure entry
             ' plus a closing entry follow it.

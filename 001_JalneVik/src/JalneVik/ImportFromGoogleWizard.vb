@@ -743,7 +743,7 @@ Public Class ImportFromGoogleWizard
         Finally
             If progressDlg IsNot Nothing Then
                 progressDlg.HideDialog()
-                NativeMethods.ReleaseCOMObject(CObj(progressDlg))
+                NativeMethods.ReleaseCOMObject(progressDlg)
             End If
         End Try
         Return result
@@ -1433,8 +1433,8 @@ Public Class ImportFromGoogleWizard
         Catch ex As Exception
             DialogHelper.WriteLog(ResourceLoader.GetResString(62936) & Err.Description & NativeMethods.GetLogText(), ResourceLoader.GetResString(247571), False)
         Finally
-            NativeMethods.ReleaseCOMObject(CObj(pCursor))
-            NativeMethods.ReleaseCOMObject(CObj(pFeature))
+            NativeMethods.ReleaseCOMObject(pCursor)
+            NativeMethods.ReleaseCOMObject(pFeature)
         End Try
 
     End Sub

@@ -278,7 +278,7 @@ Public Class LocatePointsWizard
     End Sub
 
     Private Sub DistanceTextBox_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles DistanceTextBox.KeyPress
-        Dim c As Char = CType(eventArgs.KeyChar, Char)
+        Dim c As Char = eventArgs.KeyChar
         Dim t As TextBox = CType(eventSender, TextBox)
         ' A True result from NoNumber sets Handled, which drops the typed character.
         eventArgs.Handled = NativeMethods.NoNumber(t, c, False)
