@@ -344,7 +344,7 @@ Public Class AllocateWizard
         pDsField = pDsFields.Field(i)
         ' In esriFieldType, values 0 to 4 are SmallInteger, Integer, Single, Double and String.
         ' OID is 6, so it is added once by the next check and becomes the default choice.
-        If pDsField.Type <= 4 Then
+        If pDsField.Type <= ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString Then
           Call Me.cmbFacName.Items.Add(pDsField.Name)
           Call Me.cmbFacType.Items.Add(pDsField.Name)
         End If
@@ -358,7 +358,7 @@ Public Class AllocateWizard
       Me.cmbCustName.Items.Clear()
       For i = 0 To pDsFields.FieldCount - 1
         pDsField = pDsFields.Field(i)
-        If pDsField.Type <= 4 Then
+        If pDsField.Type <= ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString Then
           Call Me.cmbCustName.Items.Add(pDsField.Name)
         End If
         If pDsField.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeOID Then

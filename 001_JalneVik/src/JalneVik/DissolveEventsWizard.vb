@@ -278,7 +278,7 @@ Public Class DissolveEventsWizard
                 fld = fs.Field(findx)
                 ' esriFieldType values 0 to 4 are small integer, integer, single, double and
                 ' string; date, OID, geometry and later types are left out.
-                If fld.Type <= 4 Then
+                If fld.Type <= esriFieldType.esriFieldTypeString Then
                     cmbIdField.Items.Add(fld.Name)
                 End If
             Next

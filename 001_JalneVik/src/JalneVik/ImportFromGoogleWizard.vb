@@ -1402,7 +1402,7 @@ Public Class ImportFromGoogleWizard
                                     ' replaced before the conversion. A conversion that still
                                     ' fails throws to the Catch, which logs it and drops the whole
                                     ' record.
-                                    If field.Type < 4 Then
+                                    If field.Type < esriFieldType.esriFieldTypeString Then
                                         'validate numeric value
                                         If Not Double.TryParse(Trim(value), System.Globalization.NumberStyles.Any, System.Globalization.CultureInfo.InvariantCulture, Nothing) Then
                                             value = ResourceLoader.GetResString(74199)
