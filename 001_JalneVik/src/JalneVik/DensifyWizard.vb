@@ -89,11 +89,11 @@ Public Class DensifyWizard
             Exit Sub
         Else
             strFilename = wzSc_OPShapeDensOut
-            Dim blok As Boolean
+            Dim gotOutputName As Boolean
             ' On success this fills dat_namefc, which Finish later reads for the output path. On a
             ' cancel the text is cleared, so Next turns off again.
-            blok = AppContext.getOutputName(strFilename, dat_namefc, Me)
-            If blok = True Then
+            gotOutputName = AppContext.getOutputName(strFilename, dat_namefc, Me)
+            If gotOutputName = True Then
                 txtResult.Text = dat_namefc.fullName
             Else
                 txtResult.Text = String.Empty
@@ -135,10 +135,10 @@ Public Class DensifyWizard
         pMxDoc = CType(pApp.Document, IMxDocument)
         Dim myMap As IMap
         myMap = pMxDoc.FocusMap
-        Dim dpi As Double
+        Dim deviation As Double
         Dim tol As Double
         Dim outfn As String
-        Dim puff As String
+        Dim formTitle As String
         Dim onlayer As String
         Dim test2 As Boolean
         Dim formReturn As DialogResult
@@ -146,7 +146,7 @@ Public Class DensifyWizard
         ' Any exception in this block, such as CDbl failing on the text boxes, is caught and
         ' its message shown. The wizard then stays open.
         Try
-            puff = Me.Text
+            formTitle = Me.Text
             onlayer = cmbLay.Text
             outfn = dat_namefc.fullName
             If dat_namefc.classReplace = True Then
@@ -158,33 +158,33 @@ Public Class DensifyWizard
                 End If
             End If
             tol = CDbl(ToleranceBox.Text)
-            dpi = CDbl(DeviationBox.Text)
-            Dim zuviel As String = String.Empty
+            deviation = CDbl(DeviationBox.Text)
+            Dim errorText As String = String.Empty
             'result form
             Dim objform As New ResultLogoForm
-            objform.Text = puff
+            objform.Text = formTitle
             Dim flay As IFeatureLayer = LayerLookup.getFeatureLayeFromMap(onlayer)
             Dim pFC As IFeatureClass = flay.FeatureClass
             Dim WrkMsg As String = "to ShapeFile"
-            DialogHelper.writelogx(WrkMsg, puff, True)
+            DialogHelper.writelogx(WrkMsg, formTitle, True)
 
-            Dim blob As IFeatureClass = Nothing
+            Dim densifiedFC As IFeatureClass = Nothing
             ' Nothing means the densify failed. That gives the failure text and failure log entry
             ' below instead of adding a layer to the map.
-            blob = FeatureClassBuilder.Densify(pFC, outfn, tol, dpi, wz_pdf_ints)
+            densifiedFC = FeatureClassBuilder.Densify(pFC, outfn, tol, deviation, wz_pdf_ints)
 
-            If Not blob Is Nothing Then
-                LayerLookup.addgr2lay(blob, myMap)
+            If Not densifiedFC Is Nothing Then
+                LayerLookup.addgr2lay(densifiedFC, myMap)
                 objform.ResultLabel.Text = "ready"
-                test2 = DialogHelper.writelogx(ResourceLoader.GetString(54127), puff, True)
+                test2 = DialogHelper.writelogx(ResourceLoader.GetString(54127), formTitle, True)
                 DialogHelper.writelogx(ResourceLoader.GetString(54036), "", False)
             Else
-                If zuviel = String.Empty Then
+                If errorText = String.Empty Then
                     objform.ResultLabel.Text = "failure"
                 Else
-                    objform.ResultLabel.Text = zuviel
+                    objform.ResultLabel.Text = errorText
                 End If
-                test2 = DialogHelper.writelogx(ResourceLoader.GetString(54021), puff, True)
+                test2 = DialogHelper.writelogx(ResourceLoader.GetString(54021), formTitle, True)
                 test2 = DialogHelper.writelogx(ResourceLoader.GetString(54036), "", False)
             End If
             ' The result form opens at the wizard's top-left corner and has the same owner as the
