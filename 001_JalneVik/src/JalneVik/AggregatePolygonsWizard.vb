@@ -289,14 +289,14 @@ Public Class AggregatePolygonsWizard
 
         Dim pFeatLayerOL As IFeatureLayer
         Dim pFeatClass As IFeatureClass
-        Dim zGe As ESRI.ArcGIS.Geodatabase.IGeoDataset
+        Dim pGeoDataset As ESRI.ArcGIS.Geodatabase.IGeoDataset
         Dim pSpatRef As ESRI.ArcGIS.Geometry.ISpatialReference2
 
         pFeatLayerOL = App.LayerLookup.FeatureLayer(Me.cmbLay.Text)
 
         pFeatClass = pFeatLayerOL.FeatureClass
-        zGe = pFeatClass
-        pSpatRef = zGe.SpatialReference
+        pGeoDataset = pFeatClass
+        pSpatRef = pGeoDataset.SpatialReference
 
         Me.UnitsLabel.Text = App.NativeMethods.SayMapUnitsLng(pSpatRef)
 
