@@ -59,8 +59,8 @@ Public Class AllocateWizard
   End Sub
 
   Private Sub Wizard1_CancelClick() Handles Wizard1.CancelClick
-    Dim inti As MsgBoxResult = MsgBox(ResourceLoader.GetString(203355), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, ResourceLoader.GetString(203440))
-    If inti = MsgBoxResult.Yes Then
+    Dim resp As MsgBoxResult = MsgBox(ResourceLoader.GetString(203355), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, ResourceLoader.GetString(203440))
+    If resp = MsgBoxResult.Yes Then
       Me.Close()
     End If
   End Sub
@@ -75,7 +75,7 @@ Public Class AllocateWizard
   End Sub
 
   Private Sub Wizard1_FinishClick() Handles Wizard1.FinishClick
-    Dim zoomFactor As Double
+    Dim cutOffDistance As Double
     Dim dlg As ResultLogoForm
     Dim featCount, numFac As Integer
 
@@ -103,11 +103,11 @@ Public Class AllocateWizard
     Dim resultShapeFc2 As ESRI.ArcGIS.Geodatabase.IFeatureClass
 
     If IsNumeric(Me._txtTolerance.Text) Then
-      zoomFactor = Convert.ToDouble(Me._txtTolerance.Text)
+      cutOffDistance = Convert.ToDouble(Me._txtTolerance.Text)
     Else
       ' An empty or non-numeric tolerance falls back to 1,000,000,000 in the facility layer's
       ' units, not necessarily feet.
-      zoomFactor = 1000000000
+      cutOffDistance = 1000000000
     End If
     featCount = pFeatCls.FeatureCount(Nothing)
     If IsNumeric(Me._txtNumFac.Text) Then
@@ -174,7 +174,7 @@ Public Class AllocateWizard
 
     ' Only the first output comes back from Allocate; the second is found afterwards by its name,
     ' and it is added to the map only if that lookup succeeds.
-    resultShapeFc = FacilityAllocator.Allocate(pFeatCls, pFeatCls1, tabNameOne, tabNameTwo, numFac, strField, strFacType, strField1, zoomFactor, errmsg)
+    resultShapeFc = FacilityAllocator.Allocate(pFeatCls, pFeatCls1, tabNameOne, tabNameTwo, numFac, strField, strFacType, strField1, cutOffDistance, errmsg)
 
     If Not resultShapeFc Is Nothing Then
       LayerLookup.AddFeatureClassToMap(resultShapeFc, pMap)
