@@ -56,9 +56,9 @@ Public Class BuildConvexHullWizard
         Call App.HelpNative.ShowHelp(Me.Handle.ToInt32, (App.ResourceLoader.GetString(205116)))
     End Sub
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick
-        Dim j1 As MsgBoxResult
-        j1 = MsgBox(App.ResourceLoader.GetString(203355), MsgBoxStyle.Question + MsgBoxStyle.YesNo, App.ResourceLoader.GetString(203440))
-        If j1 = MsgBoxResult.Yes Then Me.Close()
+        Dim resp As MsgBoxResult
+        resp = MsgBox(App.ResourceLoader.GetString(203355), MsgBoxStyle.Question + MsgBoxStyle.YesNo, App.ResourceLoader.GetString(203440))
+        If resp = MsgBoxResult.Yes Then Me.Close()
     End Sub
     Private Sub MainWizard_OnMoveNext(ByVal sender As NorlaTro.WizardPage) Handles MainWizard.OnMoveNext
         Select Case True
@@ -100,7 +100,7 @@ Public Class BuildConvexHullWizard
             End If
             Dim pInputFC As App.ResultLogoForm = New App.ResultLogoForm
             pInputFC.Text = sFrmTitle
-            Dim fnxx As IFeatureClass = Nothing
+            Dim hullFC As IFeatureClass = Nothing
             Dim slayertoProcess As String = ""
             Dim pFlayer As IFeatureLayer = App.LayerLookup.getFeaturelayer(sSelLayer)
             Dim pFc As IFeatureClass = pFlayer.FeatureClass
@@ -108,9 +108,9 @@ Public Class BuildConvexHullWizard
             App.DialogHelper.AddToArray(App.ResourceLoader.GetString(155480), sFrmTitle, True)
             ' A return of Nothing means no hull was saved. The result dialog below reports either
             ' outcome.
-            fnxx = App.BufferBuilder.getConvexHull(pFc, ssaveAs, dbuffer)
-            If Not fnxx Is Nothing Then
-                App.LayerLookup.add2MAp(fnxx, pMap)
+            hullFC = App.BufferBuilder.getConvexHull(pFc, ssaveAs, dbuffer)
+            If Not hullFC Is Nothing Then
+                App.LayerLookup.add2MAp(hullFC, pMap)
                 pInputFC.ResultLabel.Text = App.ResourceLoader.GetString(137087)
                 App.DialogHelper.AddToArray(App.ResourceLoader.GetString(54127), sFrmTitle, True)
                 App.DialogHelper.AddToArray(App.ResourceLoader.GetString(54036), "", False)
