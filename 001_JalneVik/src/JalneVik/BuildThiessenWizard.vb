@@ -100,7 +100,7 @@ Public Class BuildThiessenWizard
 
         Dim thiessenFCName As String
         Dim thiessenResultFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
-        Dim defaultMapUnits As Double
+        Dim bufferDistance As Double
 
         Dim copyAtt As Boolean
         Dim bufferOption As Boolean
@@ -129,11 +129,11 @@ Public Class BuildThiessenWizard
             If BufferCheck.Checked = True Then
 
                 'buffer the output layer by the defined distance
-                defaultMapUnits = Convert.ToDouble(ToleranceBox.Text)
+                bufferDistance = Convert.ToDouble(ToleranceBox.Text)
 
             Else
                 'assign zero values to variables so they can be passed to the thiessenpolygon subroutine
-                defaultMapUnits = 0
+                bufferDistance = 0
 
             End If
 
@@ -183,7 +183,7 @@ Public Class BuildThiessenWizard
                 Exit Sub
             End If
 
-            thiessenResultFC = App.AppPaths.Thiessenpolygon(inputPoly, thiessenFCName, defaultMapUnits, copyAtt, sDataType)
+            thiessenResultFC = App.AppPaths.Thiessenpolygon(inputPoly, thiessenFCName, bufferDistance, copyAtt, sDataType)
 
             Dim noCaption As String
             ' A Nothing result means generation failed. Only a non-Nothing feature class is added
