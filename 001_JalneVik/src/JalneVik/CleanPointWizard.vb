@@ -174,7 +174,7 @@ Namespace JalneVik
 
                     ' Reached when IsAllowed rejects EvaluateLimit(100, n), where n is the layer's
                     ' total feature count, since FeatureCount(Nothing) applies no filter.
-                    Dim aa As Boolean = App.NativeMethods.ShowLimitMessage(toolName)
+                    Dim limitShown As Boolean = App.NativeMethods.ShowLimitMessage(toolName)
                     partScreen = App.ResourceLoader.GetString(54127)
                     showInfoMode = True
                     stepOK = App.DialogHelper.ShowStatus(partScreen, toolName, showInfoMode)
