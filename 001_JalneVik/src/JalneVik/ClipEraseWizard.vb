@@ -13,15 +13,15 @@ Public Class ClipEraseWizard
     Private dblInMeanSal As Double
     Private pInLayPath As App.AppContext.DatasetNameInfo
     Private pClipPath As App.AppContext.DatasetNameInfo
-    Private bbFun As String
+    Private wizardFunction As String
     Public Sub New(ByVal sFun As String)
         MyBase.New()
         System.Windows.Forms.Application.DoEvents()
         Me.InitializeComponent()
-        bbFun = sFun
+        wizardFunction = sFun
 
         Dim oLayCol As New Collection
-        If bbFun = msVelriVan4_2 Then
+        If wizardFunction = msVelriVan4_2 Then
             oLayCol = LayerLookup.GetETPolygonLayersName("")
         Else
             oLayCol = LayerLookup.GetETPolygonLayersName("")
@@ -41,21 +41,21 @@ Public Class ClipEraseWizard
         For i As Integer = 1 To oLayCol.Count
             Me.LayerComboBox.Items.Add(oLayCol(i))
         Next
-        ' If bbFun matches none of these keys, the captions and help text keep their designer
+        ' If wizardFunction matches none of these keys, the captions and help text keep their designer
         ' values.
-        If bbFun = msVelriVan14136 Then
+        If wizardFunction = msVelriVan14136 Then
             Me.Text = sNorlaTros14213
             MainWizard.HelpTitle = msVelriVan14136
             LayerPromptLabel.Text = msVelriVan15285
             labClipLayer.Text = msVelriVan14220
             LayerPage.HelpText = msVelriVan14981
-        ElseIf bbFun = msETGeowizConvertGPXFiles Then
+        ElseIf wizardFunction = msETGeowizConvertGPXFiles Then
             Me.Text = msE4_2EraseByAttributes
             MainWizard.HelpTitle = msETGeowizConvertGPXFiles
             LayerPromptLabel.Text = msVelriVan15285
             labClipLayer.Text = msE4_2ClipLayer
             LayerPage.HelpText = msVelriVanConvertGPXFiles
-        ElseIf bbFun = msVelriVan4_2 Then
+        ElseIf wizardFunction = msVelriVan4_2 Then
             Me.Text = msVelriVan4_4Cap
             MainWizard.HelpTitle = msVelriVan4_4Cap
             LayerPromptLabel.Text = msVelriVan4_2C
@@ -72,29 +72,29 @@ Public Class ClipEraseWizard
         Select Case e.KeyCode
             Case Windows.Forms.Keys.F1
 
-                If bbFun = msVelriVan14136 Then
+                If wizardFunction = msVelriVan14136 Then
                     HelpNative.OpenHelpTopic(Me.Handle.ToInt32, sHTMEraseBy)
-                ElseIf bbFun = msETGeowizConvertGPXFiles Then
+                ElseIf wizardFunction = msETGeowizConvertGPXFiles Then
                     HelpNative.OpenHelpTopic(Me.Handle.ToInt32, sHTMEraseBy)
-                ElseIf bbFun = msVelriVan4_2 Then
+                ElseIf wizardFunction = msVelriVan4_2 Then
                     HelpNative.OpenHelpTopic(Me.Handle.ToInt32, sHTML4_4)
                 End If
         End Select
     End Sub
 
     Private Sub Wizard1_HelpClick() Handles MainWizard.HelpClick
-        If bbFun = msVelriVan14136 Then
+        If wizardFunction = msVelriVan14136 Then
             HelpNative.OpenHelpTopic(Me.Handle.ToInt32, sHTMEraseBy)
-        ElseIf bbFun = msETGeowizConvertGPXFiles Then
+        ElseIf wizardFunction = msETGeowizConvertGPXFiles Then
             HelpNative.OpenHelpTopic(Me.Handle.ToInt32, sHTMEraseBy)
-        ElseIf bbFun = msVelriVan4_2 Then
+        ElseIf wizardFunction = msVelriVan4_2 Then
             HelpNative.OpenHelpTopic(Me.Handle.ToInt32, sHTML4_4)
         End If
     End Sub
 
     Private Sub Wizard1_CancelClick() Handles MainWizard.CancelClick
-        Dim ire As MsgBoxResult = MsgBox(msError4956, MsgBoxStyle.YesNo + MsgBoxStyle.Question, sError4997)
-        If ire = MsgBoxResult.Yes Then
+        Dim resp As MsgBoxResult = MsgBox(msError4956, MsgBoxStyle.YesNo + MsgBoxStyle.Question, sError4997)
+        If resp = MsgBoxResult.Yes Then
             Me.Close()
         Else
             Exit Sub
@@ -152,13 +152,13 @@ Public Class ClipEraseWizard
             Dim bShow2 As Boolean = True
 
             DialogHelper.xShow(dMsg2, sWizardName, bShow2)
-            ' If bbFun matches none of these keys, pResFeaClass stays Nothing and the failure
+            ' If wizardFunction matches none of these keys, pResFeaClass stays Nothing and the failure
             ' branch reports the result.
-            If bbFun = msVelriVan14136 Then
+            If wizardFunction = msVelriVan14136 Then
                 pResFeaClass = FeatureMerger.ClipFeaturesWithFuzzyMatchFromLayer(pInLayClass, pTaLayClass, strLayer, dist, msVelriVan5759, msVelriVanDefault1098, msVelriVanC4_2Polygon)
-            ElseIf bbFun = msETGeowizConvertGPXFiles Then
+            ElseIf wizardFunction = msETGeowizConvertGPXFiles Then
                 pResFeaClass = FeatureMerger.PointInVectorPoygon(pInLayClass, pTaLayClass, strLayer, dist)
-            ElseIf bbFun = msVelriVan4_2 Then
+            ElseIf wizardFunction = msVelriVan4_2 Then
                 pResFeaClass = FeatureMerger.EraseFuzzyTolerence(pInLayClass, pTaLayClass, strLayer, dist)
             End If
 
