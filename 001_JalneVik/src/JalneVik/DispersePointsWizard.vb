@@ -302,12 +302,12 @@ Public Class DispersePointsWizard
         ' PURPOSE: disVerifyInput
         '==============================================================
         Dim txtBox As System.Windows.Forms.TextBox
-        Dim kp1 As Char
+        Dim keyChar As Char
 
         txtBox = DirectCast(sender, TextBox)
-        kp1 = e.KeyChar
+        keyChar = e.KeyChar
         ' When limInput returns True, e.Handled drops the typed character from the box.
-        e.Handled = NativeMethods.limInput(txtBox, kp1, False)
+        e.Handled = NativeMethods.limInput(txtBox, keyChar, False)
 
     End Sub
 
