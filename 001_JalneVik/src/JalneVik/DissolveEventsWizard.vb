@@ -26,7 +26,7 @@ Namespace JalneVik
 Public Class DissolveEventsWizard
     Dim DefValResultFeatureClass As AppContext.DatasetNameInfo
     Dim _DefaultSpatialReference As ISpatialReference
-    Dim srs As String
+    Dim wizardFunction As String
 
     ''' <summary>
     ''' sFun sets the titles and help text here, and later decides whether Dissolve_Lines gets
@@ -37,7 +37,7 @@ Public Class DissolveEventsWizard
         System.Windows.Forms.Application.DoEvents()
         InitializeComponent()
 
-        srs = sFun
+        wizardFunction = sFun
 
         Dim names As Collection = New Collection
         names = LayerLookup.getMaplayers(ResourceLoader.GetString(9338))
@@ -60,11 +60,11 @@ Public Class DissolveEventsWizard
 
             ' Only the first mode also makes sMulti True on Finish; any other value keeps the
             ' designer titles and gives single-part output.
-            If srs = ResourceLoader.GetString(142328) Then
+            If wizardFunction = ResourceLoader.GetString(142328) Then
                 Me.Text = ResourceLoader.GetString(253096)
                 MainWizard.HelpTitle = ResourceLoader.GetString(253141)
                 ResultPage.HelpText = ResourceLoader.GetString(253172)
-            ElseIf srs = ResourceLoader.GetString(142394) Then
+            ElseIf wizardFunction = ResourceLoader.GetString(142394) Then
                 Me.Text = ResourceLoader.GetString(253350)
                 MainWizard.HelpTitle = ResourceLoader.GetString(253401)
                 ResultPage.HelpText = ResourceLoader.GetString(253438)
@@ -132,7 +132,7 @@ Public Class DissolveEventsWizard
 
             ' Multi-part output only for the first mode.
             Dim sMulti As Boolean
-            If srs = ResourceLoader.GetString(142328) Then
+            If wizardFunction = ResourceLoader.GetString(142328) Then
                 sMulti = True
             Else
                 sMulti = False
@@ -153,13 +153,13 @@ Public Class DissolveEventsWizard
             Dim apageX As New ResultLogoForm
 
             apageX.Text = strpage3title
-            Dim yx As Boolean
+            Dim dissolveDone As Boolean
             ' The start entry is logged before the dissolve runs, and a success or failure entry
             ' plus a closing entry follow it.
             DialogHelper.CommitLog(ResourceLoader.GetString(155480), strpage3title, True)
-            yx = RouteBuilder.Dissolve_Lines(pFeatureLayerstr, DissolveFieldOutpathstr, _IdField, sMulti, sStyle, myFocusMap)
+            dissolveDone = RouteBuilder.Dissolve_Lines(pFeatureLayerstr, DissolveFieldOutpathstr, _IdField, sMulti, sStyle, myFocusMap)
 
-            If yx = True Then
+            If dissolveDone = True Then
                 apageX.ResultLabel.Text = ResourceLoader.GetString(137087)
                 DialogHelper.CommitLog(ResourceLoader.GetString(54127), strpage3title, True)
                 DialogHelper.CommitLog(ResourceLoader.GetString(54036), "", False)
