@@ -453,8 +453,8 @@ Public Class DissolvePolygonsWizard
                     ' cell.
                     Dim xleft As Integer = Wizard1.Left + WizardPage3.Left + pFlexGrid.Left + rc.Left
                     Dim xTop As Integer = Wizard1.Top + WizardPage3.Top + pFlexGrid.Top + rc.Top
-                    Dim Szw As Size = pFlexGrid.Item(m_csup, m_rsup).Size
-                    Dim Swidt As Integer = Szw.Width
+                    Dim cellSize As Size = pFlexGrid.Item(m_csup, m_rsup).Size
+                    Dim cellWidth As Integer = cellSize.Width
                     Dim sizeSTS2() As String = {"ObjectID", ResourceLoader.ane(114681)}
                     Dim sizeSTS1() As String = {"Datestamp", ResourceLoader.ane(114705), ResourceLoader.ane(114690)}
                     ' Only DATE and ID fields have option lists here.
@@ -474,7 +474,7 @@ Public Class DissolvePolygonsWizard
                         selHeight = lstOptions.Items.Count * 15
                     End If
                     lstOptions.Location = New System.Drawing.Point(xleft, xTop)
-                    lstOptions.Width = Swidt
+                    lstOptions.Width = cellWidth
                     lstOptions.Height = CInt(selHeight * SharedDefinitions.DisplayScale)
                     ' Preselects the cell's current rule in the list.
                     lstOptions.SelectedItem = itmStr
