@@ -69,9 +69,9 @@ Public Class ESRITINToPolygonZWizard
     End Sub
 
     Private Sub Wizard1_CancelClick() Handles Wizard1.CancelClick
-        Dim rep As MsgBoxResult
-        rep = MsgBox(ResourceLoader.Message(203355), MsgBoxStyle.YesNo + MsgBoxStyle.Question, ResourceLoader.Message(203440))
-        If rep = MsgBoxResult.Yes Then
+        Dim resp As MsgBoxResult
+        resp = MsgBox(ResourceLoader.Message(203355), MsgBoxStyle.YesNo + MsgBoxStyle.Question, ResourceLoader.Message(203440))
+        If resp = MsgBoxResult.Yes Then
             Me.Close()
         End If
     End Sub
