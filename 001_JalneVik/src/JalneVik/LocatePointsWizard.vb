@@ -175,8 +175,8 @@ Public Class LocatePointsWizard
             pFeatureLayer2 = LayerLookup.GetLayerByName(cmbLay1.Text)
             pFeatureClass2 = pFeatureLayer2.FeatureClass
 
-            Dim off As String
-            off = Me.Text
+            Dim formTitle As String
+            formTitle = Me.Text
 
             Dim lay1 As String, lay2 As String, Idfield As String, outlay As String, toll As Double
             lay1 = cmbLay.Text
@@ -219,12 +219,12 @@ Public Class LocatePointsWizard
             Dim Meter As String
             Meter = String.Empty
             Dim f1 As New ResultLogoForm
-            f1.Text = off
-            DialogHelper.SetWindowPos("Locate points", off, True)
+            f1.Text = formTitle
+            DialogHelper.SetWindowPos("Locate points", formTitle, True)
             res = RouteBuilder.LocatePoints(lay1, lay2, Idfield, outlay, toll, oper, pMap)
             If res Then
                 f1.ResultLabel.Text = ("The Tool has been completed successfully.")
-                DialogHelper.SetWindowPos(ResourceLoader.GetString(54127), off, True)
+                DialogHelper.SetWindowPos(ResourceLoader.GetString(54127), formTitle, True)
                 DialogHelper.SetWindowPos(ResourceLoader.GetString(54036), "", False)
             Else
                 If Meter = String.Empty Then
@@ -232,7 +232,7 @@ Public Class LocatePointsWizard
                 Else
                     f1.ResultLabel.Text = Meter
                 End If
-                DialogHelper.SetWindowPos(ResourceLoader.GetString(54021), off, True)
+                DialogHelper.SetWindowPos(ResourceLoader.GetString(54021), formTitle, True)
                 DialogHelper.SetWindowPos(ResourceLoader.GetString(54036), "", False)
             End If
             f1.StartPosition = FormStartPosition.Manual
