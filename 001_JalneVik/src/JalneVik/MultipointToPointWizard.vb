@@ -79,7 +79,7 @@ Public Class MultipointToPointWizard
                 End If
             End If
             ' Checked is read even while the box is hidden, because hiding it does not clear it.
-            Dim injantChkZM As Boolean = ZmCheckBox.Checked
+            Dim keepZM As Boolean = ZmCheckBox.Checked
             Dim imsg As String = String.Empty
 
             Dim frmTimer As New ResultLogoForm
@@ -93,7 +93,7 @@ Public Class MultipointToPointWizard
             Try
                 Dim fncLayer As IFeatureLayer = returnFeatureLayer(layerName)
                 inputFeatureClass = fncLayer.FeatureClass
-                outputFeatureClass = FeatureClassBuilder2.MultipointToPointsExec(inputFeatureClass, newShape, cz2, injantChkZM)
+                outputFeatureClass = FeatureClassBuilder2.MultipointToPointsExec(inputFeatureClass, newShape, cz2, keepZM)
 
                 ' A non-Nothing result means success: the layer is added to the focus map and Exit
                 ' Try skips the failure message below.
