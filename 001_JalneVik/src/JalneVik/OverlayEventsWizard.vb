@@ -42,12 +42,12 @@ Public Class OverlayEventsWizard
         ' With no layers, or fewer than two, there is nothing to overlay. The target list always
         ' leaves out the source layer, so at least two are needed.
         If collLay Is Nothing Then
-            Dim ddd As MsgBoxResult = MsgBox(JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRmsgBox34), , JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRmsgBox2))
+            Dim resp As MsgBoxResult = MsgBox(JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRmsgBox34), , JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRmsgBox2))
             Me.Close()
             Exit Sub
         End If
         If collLay.Count < 2 Then
-            Dim ddd As MsgBoxResult = MsgBox(JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRmsgBox40), , JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRmsgBox2))
+            Dim resp As MsgBoxResult = MsgBox(JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRmsgBox40), , JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRmsgBox2))
             Me.Close()
             Exit Sub
         End If
@@ -88,9 +88,9 @@ Public Class OverlayEventsWizard
         App.HelpNative.ShowHelp(Me.Handle.ToInt32, "html\deftasks.htm")
     End Sub
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick
-        Dim ddd As MsgBoxResult
-        ddd = MsgBox(JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRform18msgbox), MsgBoxStyle.Question + MsgBoxStyle.YesNo, JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRform18msgbox2))
-        If ddd = MsgBoxResult.Yes Then
+        Dim resp As MsgBoxResult
+        resp = MsgBox(JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRform18msgbox), MsgBoxStyle.Question + MsgBoxStyle.YesNo, JalneVik.ModuleGeo.translate(JalneVik.ModuleGeo.STRform18msgbox2))
+        If resp = MsgBoxResult.Yes Then
             Me.Close()
         End If
     End Sub
