@@ -47,15 +47,13 @@ Public Class AllocateWizard
   Private Sub KeyPressed(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
     Select Case e.KeyCode
       Case Keys.F1
-        Dim inte As Integer = Me.Handle.ToInt32
-        Call HelpNative.ShowHelp(inte, "AllocateWizard.htm")
+        Call HelpNative.ShowHelp(Me.Handle.ToInt32, "AllocateWizard.htm")
       Case Else
     End Select
   End Sub
 
   Private Sub Wizard1_HelpClick() Handles Wizard1.HelpClick
-    Dim inte As Integer = Me.Handle.ToInt32
-    Call HelpNative.ShowHelp(inte, "AllocateWizard.htm")
+    Call HelpNative.ShowHelp(Me.Handle.ToInt32, "AllocateWizard.htm")
   End Sub
 
   Private Sub Wizard1_CancelClick() Handles Wizard1.CancelClick

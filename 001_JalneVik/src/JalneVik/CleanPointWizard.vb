@@ -210,9 +210,8 @@ Namespace JalneVik
                     stepOK = App.DialogHelper.ShowStatus(partScreen, toolName, showInfoMode)
 
                     partScreen = App.ResourceLoader.GetString(54036)
-                    Dim txxt As String = ""
                     showInfoMode = False
-                    Dim curSat As Boolean = App.DialogHelper.ShowStatus(partScreen, txxt, showInfoMode)
+                    Dim curSat As Boolean = App.DialogHelper.ShowStatus(partScreen, "", showInfoMode)
 
 
                 ElseIf messFin = String.Empty Then
@@ -222,9 +221,8 @@ Namespace JalneVik
                     stepOK = App.DialogHelper.ShowStatus(partScreen, toolName, showInfoMode)
 
                     partScreen = App.ResourceLoader.GetString(54036)
-                    Dim txxt As String = ""
                     showInfoMode = False
-                    Dim curSat As Boolean = App.DialogHelper.ShowStatus(partScreen, txxt, showInfoMode)
+                    Dim curSat As Boolean = App.DialogHelper.ShowStatus(partScreen, "", showInfoMode)
 
                 Else
                     formFinish.ResultLabel.Text = messFin
@@ -233,9 +231,8 @@ Namespace JalneVik
                     stepOK = App.DialogHelper.ShowStatus(partScreen, toolName, showInfoMode)
 
                     partScreen = App.ResourceLoader.GetString(54036)
-                    Dim txxt As String = ""
                     showInfoMode = False
-                    Dim curSat As Boolean = App.DialogHelper.ShowStatus(partScreen, txxt, showInfoMode)
+                    Dim curSat As Boolean = App.DialogHelper.ShowStatus(partScreen, "", showInfoMode)
 
                 End If
 
@@ -251,8 +248,7 @@ Namespace JalneVik
                 Me.Finalize()
 
             Catch ex As Exception
-                Dim txxt As String = ""
-                App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), txxt, False)
+                App.DialogHelper.ShowStatus(App.ResourceLoader.GetString(54036), "", False)
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly Or MsgBoxStyle.Critical, Me.Text)
             Finally
                 ' This runs on every exit, including the early Exit Sub paths.
