@@ -1178,7 +1178,7 @@ Public Class ExportToGoogleWizard
         Try
             ' Every lookup here depends on the header entry that styleDictionary adds first.
             Dim styleHeader As String = styleDictionary(ResourceLoader.ane(75361))
-            Dim SC2 As String = Split(styleHeader, ResourceLoader.ane(63065), -1, CompareMethod.Binary)(0)
+            Dim styleKind As String = Split(styleHeader, ResourceLoader.ane(63065), -1, CompareMethod.Binary)(0)
             Dim FN As String = Split(styleHeader, ResourceLoader.ane(63065), -1, CompareMethod.Binary)(1)
             Dim pFields As ESRI.ArcGIS.Geodatabase.IFields
             pFields = pFeature.Fields
@@ -1189,7 +1189,7 @@ Public Class ExportToGoogleWizard
 
             ' Unique-values styles are matched by text and class-breaks styles by numeric range.
             ' Any other kind, including the simple style, returns an empty label.
-            If SC2 = ResourceLoader.ane(75380) Then
+            If styleKind = ResourceLoader.ane(75380) Then
                 Dim strFieldValue As Object = pFeature.Value(intCount).ToString
                 Dim contDictionary As Boolean
                 contDictionary = False
@@ -1209,7 +1209,7 @@ Public Class ExportToGoogleWizard
                     key = ResourceLoader.ane(237723)
                 End If
                 locName = pLabelField & ResourceLoader.ane(66599) & key
-            ElseIf SC2 = ResourceLoader.ane(75393) Then
+            ElseIf styleKind = ResourceLoader.ane(75393) Then
                 'First test to determine if field has missing values
                 If pFeature.Value(intCount) Is Nothing OrElse IsDBNull(pFeature.Value(intCount)) Then
                     ' A missing value gives no label, so the feature is written without a class
