@@ -76,7 +76,7 @@ Public Class FillPolygonHolesWizard
         Dim InpFname As String
         Dim Result As String
         Dim ErrTxt As String
-        Dim OpgF As String
+        Dim outputName As String
 
         Try
             ' The form caption serves as the result dialog title and as the key passed to
@@ -86,7 +86,7 @@ Public Class FillPolygonHolesWizard
             Result = cmbLay.Text
 
             ' pFCName is only filled by GetFullClassNameFromUser in cmdResultShape_Click.
-            OpgF = pFCName.fullName
+            outputName = pFCName.fullName
             ' When an existing class is to be replaced, it must still exist; otherwise the error
             ' is shown in red on the wizard and the wizard stays open.
             If pFCName.classReplace Then
@@ -141,8 +141,8 @@ Public Class FillPolygonHolesWizard
                 Exit Sub
             End If
 
-            ' Holes up to Tolerance in area are filled into OpgF; Nothing means failure.
-            pFClass2 = PolygonGeneralizer.FillHolesByMaxSurface(pFClass, OpgF, "SHAPE", Tolerance, ResourceLoader.GetString(58913), ResourceLoader.GetString(58974))
+            ' Holes up to Tolerance in area are filled into outputName; Nothing means failure.
+            pFClass2 = PolygonGeneralizer.FillHolesByMaxSurface(pFClass, outputName, "SHAPE", Tolerance, ResourceLoader.GetString(58913), ResourceLoader.GetString(58974))
             If Not pFClass2 Is Nothing Then
                 LayerLookup.AddFeatureClassToMap(pFClass2, pMap)
                 frmResultGeodataset.ResultLabel.Text = "Finished: code as shape file."
@@ -187,12 +187,12 @@ Public Class FillPolygonHolesWizard
         cmdResultShape.Visible = True
 
         Dim pFCClass As ESRI.ArcGIS.Geodatabase.IFeatureClass
-        Dim pCfCc As ESRI.ArcGIS.Carto.IFeatureLayer
+        Dim pFeatLayer As ESRI.ArcGIS.Carto.IFeatureLayer
         Dim pGeoDs As IGeoDataset
         Dim pSpRef As ESRI.ArcGIS.Geometry.ISpatialReference2
 
-        pCfCc = LayerLookup.GetLayer(cmbLay.Text)
-        pFCClass = pCfCc.FeatureClass
+        pFeatLayer = LayerLookup.GetLayer(cmbLay.Text)
+        pFCClass = pFeatLayer.FeatureClass
         pGeoDs = pFCClass
         pSpRef = pGeoDs.SpatialReference
 
