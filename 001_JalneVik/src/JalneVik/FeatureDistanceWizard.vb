@@ -76,10 +76,10 @@ Public Class FeatureDistanceWizard
         Dim pApp As IApplication = AppContext.MxApplication
         Dim pMxDoc As IMxDocument = pApp.Document
         Dim pMap As IMap = pMxDoc.FocusMap
-        Dim Agons As Double
+        Dim searchDistance As Double
         Dim layers As String
         Dim Description As String
-        Dim Grfield As String
+        Dim outputName As String
         Dim fm As ResultLogoForm
         Dim lyrFeatureLayer As IFeatureLayer
         Dim pindfcls As IFeatureClass
@@ -91,7 +91,7 @@ Public Class FeatureDistanceWizard
             Description = Me.Text
 
             layers = Me.cmbLay.Text
-            Grfield = Me.resClsF.fullName
+            outputName = Me.resClsF.fullName
             ' An existing output class must be removed before the search writes a new one. If
             ' removal fails, the error is shown in red, the result box is cleared and the wizard
             ' stays open so the user can choose another name.
@@ -103,7 +103,7 @@ Public Class FeatureDistanceWizard
                     Exit Sub
                 End If
             End If
-            Agons = Convert.ToDouble(Me.SearchTolBox.Text)
+            searchDistance = Convert.ToDouble(Me.SearchTolBox.Text)
 
             Dim RemMessage As String
             RemMessage = String.Empty
@@ -123,7 +123,7 @@ Public Class FeatureDistanceWizard
             DialogHelper.MsgAltFormFieldValues(ResourceLoader.GetString(155480), Description, True)
             ' A result of Nothing means no output class was produced. The else branch then reports
             ' the outcome without adding anything to the map.
-            pfcls = BufferBuilder.SearchFeaturesInDistanceBuffer(pindfcls, Grfield, Agons)
+            pfcls = BufferBuilder.SearchFeaturesInDistanceBuffer(pindfcls, outputName, searchDistance)
             If pfcls IsNot Nothing Then
 
                 Call LayerLookup.AddFeatureClassToMap(pfcls, pMap)
@@ -211,13 +211,13 @@ Public Class FeatureDistanceWizard
         End If
 
 
-        Dim formes As Boolean
+        Dim gotOutputName As Boolean
 
         ' The text FullClassName is needed to create featureclass.
-        formes = AppContext.FormClassEsRea(ResourceLoader.GetString(203880), resClsF, Me)
+        gotOutputName = AppContext.FormClassEsRea(ResourceLoader.GetString(203880), resClsF, Me)
         ' If the output dialog fails or is cancelled, the box is cleared, and ControlStep1 then
         ' disables Next.
-        If formes = True Then
+        If gotOutputName = True Then
             ' Store FullClassName in TextBox.
             Me.txtResult.Text = Me.resClsF.fullName
         Else
