@@ -98,7 +98,7 @@ Public Class FlipPolylineZWizard
             Dim bUp As Boolean
             Dim pFclass As IFeatureClass
             Dim pFLayer As IFeatureLayer
-            Dim osfc As ESRI.ArcGIS.Geodatabase.IFeatureClass
+            Dim flippedFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
             Dim strFName As String, strLayer As String, strFname1 As String
             ' The wizard title set in the constructor, reused as the caption of the progress and
             ' result dialogs.
@@ -123,14 +123,14 @@ Public Class FlipPolylineZWizard
 
             DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(155480), strFName, True)
 
-            osfc = Nothing
+            flippedFC = Nothing
             pFLayer = LayerLookup.GetLayerByName(strLayer)
             pFclass = pFLayer.FeatureClass
-            osfc = FeatureClassBuilder.OpenFeatureClass(pFclass, strFname1, bUp)
+            flippedFC = FeatureClassBuilder.OpenFeatureClass(pFclass, strFname1, bUp)
 
             ' Nothing here means no output was produced, so nothing is added to the map.
-            If Not osfc Is Nothing Then
-                LayerLookup.LoadResultIntoArcMap(osfc, pMap)
+            If Not flippedFC Is Nothing Then
+                LayerLookup.LoadResultIntoArcMap(flippedFC, pMap)
                 formLoad.ResultLabel.Text = ResourceLoader.GetString(137087)
                 DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(54127), strFName, True)
                 DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(54036), "", False)
