@@ -12,8 +12,8 @@ Public Class DissolvePolygonsWizard
     ''' Column and row of the last clicked grid cell. The option-list clicks write their value back
     ''' into this cell.
     ''' </summary>
-    Dim m_csup As Integer
-    Dim m_rsup As Integer
+    Dim m_cellColumn As Integer
+    Dim m_cellRow As Integer
 
     Public Sub New()
         Application.DoEvents()
@@ -431,20 +431,20 @@ Public Class DissolvePolygonsWizard
         Try
             ' Clicks on the header row are ignored.
             If e.RowIndex = -1 Then Exit Sub
-            m_csup = e.ColumnIndex
-            m_rsup = e.RowIndex
+            m_cellColumn = e.ColumnIndex
+            m_cellRow = e.RowIndex
             ' A cell with no value makes ToString throw, and the empty Catch then ignores the
             ' click.
-            Dim itmStr As String = pFlexGrid.Item(m_csup, m_rsup).Value.ToString
+            Dim itmStr As String = pFlexGrid.Item(m_cellColumn, m_cellRow).Value.ToString
             lstOptions.Visible = False
             lstFields.Visible = False
-            If m_rsup > -1 Then
+            If m_cellRow > -1 Then
                 lstOptions.Visible = False
                 ' Column index 1 holds the merge rule. Column 0 holds the field name and gets no
                 ' option list.
-                If m_csup = 1 Then 'only for first column 
-                    Dim rc As Rectangle = pFlexGrid.GetCellDisplayRectangle(m_csup, m_rsup, True)
-                    Dim sFname As String = pFlexGrid.Item(0, m_rsup).Value.ToString
+                If m_cellColumn = 1 Then 'only for first column 
+                    Dim rc As Rectangle = pFlexGrid.GetCellDisplayRectangle(m_cellColumn, m_cellRow, True)
+                    Dim sFname As String = pFlexGrid.Item(0, m_cellRow).Value.ToString
                     Dim s As String = cmbLay.Text
                     Dim sFieldType As String = LayerLookup.Layer_Field_Type(s, sFname)
 
@@ -453,7 +453,7 @@ Public Class DissolvePolygonsWizard
                     ' cell.
                     Dim xleft As Integer = Wizard1.Left + WizardPage3.Left + pFlexGrid.Left + rc.Left
                     Dim xTop As Integer = Wizard1.Top + WizardPage3.Top + pFlexGrid.Top + rc.Top
-                    Dim cellSize As Size = pFlexGrid.Item(m_csup, m_rsup).Size
+                    Dim cellSize As Size = pFlexGrid.Item(m_cellColumn, m_cellRow).Size
                     Dim cellWidth As Integer = cellSize.Width
                     Dim sizeSTS2() As String = {"ObjectID", ResourceLoader.ane(114681)}
                     Dim sizeSTS1() As String = {"Datestamp", ResourceLoader.ane(114705), ResourceLoader.ane(114690)}
@@ -489,14 +489,14 @@ Public Class DissolvePolygonsWizard
 
     Private Sub lstOptions_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstOptions.Click
         ' Writes to the cell recorded by the last CellClick.
-        pFlexGrid.Item(m_csup, m_rsup).Value = lstOptions.Text
+        pFlexGrid.Item(m_cellColumn, m_cellRow).Value = lstOptions.Text
         lstOptions.Visible = False
         Call Field_Status()
 
     End Sub
 
     Private Sub lstFields_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles lstFields.Click
-        pFlexGrid.Item(m_csup, m_rsup).Value = lstFields.Text
+        pFlexGrid.Item(m_cellColumn, m_cellRow).Value = lstFields.Text
         lstFields.Visible = False
         Call Field_Status()
     End Sub
