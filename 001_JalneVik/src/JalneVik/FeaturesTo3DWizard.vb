@@ -6,7 +6,7 @@ Public Class FeaturesTo3DWizard
     ''' Filled by SelectOutputDataset. Its fullName, classReplace and location fields drive the
     ''' finish step.
     ''' </summary>
-    Dim xNewShapetimName1 As App.AppContext.DatasetNameInfo
+    Dim m_outputDataset As App.AppContext.DatasetNameInfo
 #End Region
 
 #Region "Constructor"
@@ -98,13 +98,13 @@ Public Class FeaturesTo3DWizard
             Dim LayerFromName As String = cmbLay.Text
 
             Dim LayerFrom1Name As String = cmbLay1.Text
-            Dim newShapeName As String = xNewShapetimName1.fullName
+            Dim newShapeName As String = m_outputDataset.fullName
             ' If the chosen output replaces an existing dataset, that dataset is deleted first.
             ' When deletion fails, a red message is shown, the output path is cleared and no
             ' conversion runs.
-            If xNewShapetimName1.classReplace Then
-                If Not App.AppContext.DeleteDataset(xNewShapetimName1.locationPath, xNewShapetimName1.baseName, xNewShapetimName1.locationCategory) Then
-                    MainWizard.labDescription.Text = App.ResourceLoader.GetString(203465) & xNewShapetimName1.fullName & App.ResourceLoader.GetString(203500)
+            If m_outputDataset.classReplace Then
+                If Not App.AppContext.DeleteDataset(m_outputDataset.locationPath, m_outputDataset.baseName, m_outputDataset.locationCategory) Then
+                    MainWizard.labDescription.Text = App.ResourceLoader.GetString(203465) & m_outputDataset.fullName & App.ResourceLoader.GetString(203500)
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
                     wizTester()
@@ -189,8 +189,8 @@ Public Class FeaturesTo3DWizard
         End If
 
         Dim wizTitle As String = App.ResourceLoader.GetString(203880)
-        If App.AppContext.SelectOutputDataset(wizTitle, xNewShapetimName1, Me) Then
-            txtResult.Text = xNewShapetimName1.fullName
+        If App.AppContext.SelectOutputDataset(wizTitle, m_outputDataset, Me) Then
+            txtResult.Text = m_outputDataset.fullName
         Else
             ' A cancelled selection clears the path, and wizTester then disables Finish.
             txtResult.Text = String.Empty
