@@ -18,7 +18,7 @@ Public Class GetAdjacentPolygonsWizard
     ''' Output feature class chosen through cmdResultShape. Finish reads its fullName, classReplace
     ''' and location fields, so it must be set before Finish can run.
     ''' </summary>
-    Private vtbClass As AppContext.DatasetNameInfo
+    Private m_outputDataset As AppContext.DatasetNameInfo
 
     Public Sub New()
         System.Windows.Forms.Application.DoEvents()
@@ -101,17 +101,17 @@ Public Class GetAdjacentPolygonsWizard
             labelWz = Me.Text
             pNameLayerInput = cmbLay.Text
             KeyField = Me.cmbField.Text
-            pLayerOutput = Me.vtbClass.fullName
+            pLayerOutput = Me.m_outputDataset.fullName
 
             '
             ' if the replace option is checked then the fClassName with path
             '
-            If Me.vtbClass.classReplace Then
+            If Me.m_outputDataset.classReplace Then
                 ' The existing class is deleted before the new one is built. If deletion fails,
                 ' the wizard stays open with a red message so another name can be chosen.
-                If Not (AppContext.ReplaceClassFC(vtbClass.locationPath, vtbClass.baseName, vtbClass.locationCategory)) Then
+                If Not (AppContext.ReplaceClassFC(m_outputDataset.locationPath, m_outputDataset.baseName, m_outputDataset.locationCategory)) Then
                     Wizard1.labDescription.Text = "The feature class with file name -> " + _
-                        vtbClass.fullName + " cannot be deleted. Please try other name."
+                        m_outputDataset.fullName + " cannot be deleted. Please try other name."
                     Wizard1.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
                     Me.updateTB()
@@ -236,8 +236,8 @@ Public Class GetAdjacentPolygonsWizard
         labelWz = "Select the Feature Class"
 
         ' If the chooser is cancelled, the text is cleared, which disables Finish.
-        If (AppContext.pGetSelectFileClasses(labelWz, vtbClass, Me)) Then
-            Me.txtResult.Text = vtbClass.fullName
+        If (AppContext.pGetSelectFileClasses(labelWz, m_outputDataset, Me)) Then
+            Me.txtResult.Text = m_outputDataset.fullName
         Else
             Me.txtResult.Text = String.Empty
         End If
