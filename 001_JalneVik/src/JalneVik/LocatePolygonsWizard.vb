@@ -74,9 +74,9 @@ Public Class LocatePolygonsWizard
         Map = document.FocusMap
         Dim pfl As IFeatureLayer
         Dim ipc1, ipc2 As IFeatureClass
-        Dim AppDoc As String
+        Dim errorMessage As String
         Dim Classname, layer1Name As String
-        Dim ShowTitle, Methodo, ids, Opt, circlename As String
+        Dim ShowTitle, Methodo, ids, Opt, formTitle As String
 
         Dim res11 As Boolean
 
@@ -91,7 +91,7 @@ Public Class LocatePolygonsWizard
             ipc2 = pfl.FeatureClass
 
 
-            circlename = Me.Text
+            formTitle = Me.Text
             layer1Name = FirstLayerComboBox.Text
             Opt = SecondLayerComboBox.Text
             ids = cmbIdField.Text
@@ -116,30 +116,30 @@ Public Class LocatePolygonsWizard
             End If
             ' Starts empty so that a failure with no text from the tool falls back to the generic
             ' message.
-            AppDoc = String.Empty
+            errorMessage = String.Empty
 
             Dim frmpr As New App.ResultLogoForm
-            frmpr.Text = circlename
+            frmpr.Text = formTitle
             ShowTitle = App.ResourceLoader.GetString(155480)
             ' Every run writes an opening task entry. Both outcomes below then write their own
             ' entry and close with a False entry.
-            res11 = App.DialogHelper.writeAppxmlDoctask(ShowTitle, circlename, True)
+            res11 = App.DialogHelper.writeAppxmlDoctask(ShowTitle, formTitle, True)
 
-            res11 = App.RouteBuilder.FindObjectLocatePolygons(Opt, layer1Name, ids, Classname, Methodo, Map, AppDoc)
+            res11 = App.RouteBuilder.FindObjectLocatePolygons(Opt, layer1Name, ids, Classname, Methodo, Map, errorMessage)
 
             If res11 = True Then
                 frmpr.ResultLabel.Text = App.ResourceLoader.GetString(137087)
-                res11 = App.DialogHelper.writeAppxmlDoctask(App.ResourceLoader.GetString(54127), circlename, True)
+                res11 = App.DialogHelper.writeAppxmlDoctask(App.ResourceLoader.GetString(54127), formTitle, True)
                 res11 = App.DialogHelper.writeAppxmlDoctask(App.ResourceLoader.GetString(54036), "", False)
             Else
-                ' A non-empty AppDoc after the call is shown as the failure text.
-                If AppDoc = String.Empty Then
+                ' A non-empty errorMessage after the call is shown as the failure text.
+                If errorMessage = String.Empty Then
                     frmpr.ResultLabel.Text = App.ResourceLoader.GetString(203690)
                 Else
-                    frmpr.ResultLabel.Text = AppDoc
+                    frmpr.ResultLabel.Text = errorMessage
                 End If
                 ShowTitle = App.ResourceLoader.GetString(54021)
-                res11 = App.DialogHelper.writeAppxmlDoctask(ShowTitle, circlename, True)
+                res11 = App.DialogHelper.writeAppxmlDoctask(ShowTitle, formTitle, True)
                 res11 = App.DialogHelper.writeAppxmlDoctask(App.ResourceLoader.GetString(54036), "", False)
             End If
 
