@@ -392,9 +392,6 @@ Module NativeMethods
     Public Function CheckCanRunInBackground() As Boolean
         Return CanRunInBackground()
     End Function
-    Public Function ie() As Boolean
-        Return CanRunInBackground()
-    End Function
     Public Function IsGPBackground() As Boolean
         Return CanRunInBackground()
     End Function

@@ -19,7 +19,7 @@ Public Class LORBEVANCalculateLength
 
     Public Property CanRunInBackground As Boolean Implements IGPToolBackground.CanRunInBackground
         Get
-            Return NativeMethods.ie()
+            Return NativeMethods.CanRunInBackground()
         End Get
         Set(ByVal value As Boolean)
 

@@ -24,7 +24,7 @@ Public Class LORBEVANCopyFields
         Get
             ' Whether the tool may run in the background is decided at call time. Assignments to
             ' this property are ignored.
-            Return NativeMethods.ie()
+            Return NativeMethods.CanRunInBackground()
         End Get
         Set(value As Boolean)
 

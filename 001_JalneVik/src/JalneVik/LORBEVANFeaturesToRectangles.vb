@@ -44,11 +44,11 @@ Public Class LORBEVANFeaturesToRectangles
     End Property
 
     ''' <summary>
-    ''' Assignments are ignored, so background support always comes from ie().
+    ''' Assignments are ignored, so background support always comes from NativeMethods.CanRunInBackground().
     ''' </summary>
     Public Property CanRunInBackground() As Boolean Implements IGPToolBackground.CanRunInBackground
         Get
-            Return App.NativeMethods.ie()
+            Return App.NativeMethods.CanRunInBackground()
         End Get
         Set(ByVal value As Boolean)
             ' Do nothing

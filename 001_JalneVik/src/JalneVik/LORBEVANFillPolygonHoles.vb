@@ -36,11 +36,11 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
 #Region "IGPToolBackground Members"
 
     ''' <summary>
-    ''' The setter ignores the value. The getter asks NativeMethods.ie on every read.
+    ''' The setter ignores the value. The getter asks NativeMethods.CanRunInBackground() on every read.
     ''' </summary>
     Public Property CanRunInBackground() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground.CanRunInBackground
         Get
-            Return NativeMethods.ie()
+            Return NativeMethods.CanRunInBackground()
         End Get
         Set(ByVal value As Boolean)
             'Do nothing here

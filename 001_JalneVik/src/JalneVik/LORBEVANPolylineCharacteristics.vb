@@ -15,11 +15,11 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
 
 #Region "IGPFunction Members"
     ''' <summary>
-    ''' The setter discards its value. The result always comes from NativeMethods.ie.
+    ''' The setter discards its value. The result always comes from NativeMethods.CanRunInBackground().
     ''' </summary>
     Public Property CanRunInBackground() As Boolean Implements Geoprocessing.IGPToolBackground.CanRunInBackground
         Get
-            Return App.NativeMethods.ie()
+            Return App.NativeMethods.CanRunInBackground()
         End Get
         Set(ByVal value As Boolean)
         End Set

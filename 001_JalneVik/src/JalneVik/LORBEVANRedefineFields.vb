@@ -30,7 +30,7 @@ Namespace JalneVik
         ''' </summary>
         Public Property CanRunInBackground() As Boolean Implements IGPToolBackground.CanRunInBackground
             Get
-                Return NativeMethods.ie()
+                Return NativeMethods.CanRunInBackground()
             End Get
             Set(value As Boolean)
             End Set

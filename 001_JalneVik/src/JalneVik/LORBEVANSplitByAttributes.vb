@@ -34,7 +34,7 @@ Public Class LORBEVANSplitByAttributes
 
    Public Property CanRunInBackground() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground.CanRunInBackground
       Get
-         Return App.NativeMethods.ie()
+         Return App.NativeMethods.CanRunInBackground()
       End Get
       Set(ByVal Value As Boolean)
       End Set

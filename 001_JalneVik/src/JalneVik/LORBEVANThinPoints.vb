@@ -35,7 +35,7 @@ Public Class LORBEVANThinPoints
     ''' </summary>
     Public Property CanRunInBackground() As Boolean Implements IGPToolBackground.CanRunInBackground
         Get
-            Return NativeMethods.ie()
+            Return NativeMethods.CanRunInBackground()
         End Get
         Set(ByVal value As Boolean)
 
