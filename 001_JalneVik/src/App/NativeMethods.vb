@@ -869,9 +869,6 @@ Module NativeMethods
         Return Environment.NewLine
     End Function
     ' The files call GetNewLine by these names as well.
-    Public Function gl() As String
-        Return GetNewLine()
-    End Function
     Public Function NewLine() As String
         Return GetNewLine()
     End Function

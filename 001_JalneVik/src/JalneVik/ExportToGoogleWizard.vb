@@ -279,7 +279,7 @@ Public Class ExportToGoogleWizard
         Catch ex As Exception
             ' Any failure shows a message and leaves the wizard open. The Finally block still runs.
             DialogHelper.xo(ResourceLoader.ane(54036), "", False)
-            DialogHelper.xo(ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl(), Me.Text, False)
+            DialogHelper.xo(ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine(), Me.Text, False)
             Exit Sub
         Finally
             ' The document and map references are shared with the host and are left for it to manage.
@@ -1156,7 +1156,7 @@ Public Class ExportToGoogleWizard
             'Return the dictionary for use by other procedures.
             Return pDictionary
         Catch ex As Exception
-            Dim Msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.gl()
+            Dim Msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.GetNewLine()
             Dim Info As String = ResourceLoader.ane(237784)
             Dim logged As Boolean = DialogHelper.xo(Msg, Info, False)
             ' Callers get Nothing instead of a dictionary when any symbol read or cast fails, for
@@ -1294,7 +1294,7 @@ Public Class ExportToGoogleWizard
             Return locName
 
         Catch ex As Exception
-            Dim Msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.gl()
+            Dim Msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.GetNewLine()
 
             Dim Info As String = ResourceLoader.ane(237829)
             Dim logged As Boolean = DialogHelper.xo(Msg, Info, False)
@@ -1328,7 +1328,7 @@ Public Class ExportToGoogleWizard
                 Return retVal
             End If
         Catch
-            Dim msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.gl()
+            Dim msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.GetNewLine()
             Dim Info As String = ResourceLoader.ane(237864)
             Dim logged As Boolean = DialogHelper.xo(msg, Info, False)
             Return String.Empty
@@ -1376,7 +1376,7 @@ Public Class ExportToGoogleWizard
             Return sortedCursor
 
         Catch
-            Dim msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.gl()
+            Dim msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.GetNewLine()
             Dim Info As String = ResourceLoader.ane(237907)
             DialogHelper.xo(msg, Info, False)
             Return Nothing

@@ -363,7 +363,7 @@ Partial Public Class Tin
         Catch ex As Exception
             ' A failure is shown to the user and returns Nothing, the same value as a point
             ' outside the surface, so callers cannot tell the two apart.
-            Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(197911)
             Dim vis As Boolean = False
             Dim dum As Boolean = App.DialogHelper.xo(mstr, title, vis)
@@ -434,7 +434,7 @@ Partial Public Class Tin
         Catch ex As Exception
             ' Reported the same way as in InsertVertex, with its own title; the caller gets
             ' Nothing.
-            Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(197934)
             Dim vis As Boolean = False
             Dim dum As Boolean = App.DialogHelper.xo(mstr, title, vis)
@@ -846,7 +846,7 @@ Partial Public Class Tin
             Return _tList(_tList.Count - 1)
 
         Catch ex As Exception
-            Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(198010)
             Dim vis As Boolean = False
             Dim dum As Boolean = App.DialogHelper.xo(mstr, title, vis)

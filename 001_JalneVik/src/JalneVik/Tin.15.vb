@@ -86,7 +86,7 @@ Partial Public Class Tin
             Return True
         Catch ex As Exception
             Dim strm As String = "Private Function LoadHeader(ByVal SName As String) As Boolean"
-            Dim strs As String = ex.Message & NativeMethods.gl()
+            Dim strs As String = ex.Message & NativeMethods.GetNewLine()
             DialogHelper.xo(strs, strm, False)
             Return False
         Finally
@@ -136,7 +136,7 @@ Partial Public Class Tin
             Return True
         Catch ex As Exception
             Dim strm As String = "Private Function LoadVertices(ByVal SName As String) As Boolean"
-            Dim strs As String = ex.Message & NativeMethods.gl()
+            Dim strs As String = ex.Message & NativeMethods.GetNewLine()
             DialogHelper.xo(strs, strm, False)
             Return False
         End Try
@@ -266,7 +266,7 @@ Partial Public Class Tin
             Return True
         Catch ex As Exception
             Dim strm As String = "Private Function LoadTriangles(ByVal SName As String) As Boolean"
-            Dim strs As String = ex.Message & NativeMethods.gl()
+            Dim strs As String = ex.Message & NativeMethods.GetNewLine()
             DialogHelper.xo(strs, strm, False)
             Return False
         End Try
@@ -418,7 +418,7 @@ Partial Public Class Tin
             Return True
         Catch ex As Exception
             Dim strm As String = "Private Function LoadMask(ByVal SName As String) As Boolean"
-            Dim strs As String = ex.Message & NativeMethods.gl()
+            Dim strs As String = ex.Message & NativeMethods.GetNewLine()
             DialogHelper.xo(strs, strm, False)
             Return False
         Finally
@@ -466,7 +466,7 @@ Partial Public Class Tin
             Return True
         Catch ex As Exception
             Dim strm As String = "Private Function LoadHull(ByVal SName As String) As Boolean"
-            Dim strs As String = ex.Message & NativeMethods.gl()
+            Dim strs As String = ex.Message & NativeMethods.GetNewLine()
             DialogHelper.xo(strs, strm, False)
             Return False
         End Try
@@ -570,7 +570,7 @@ Partial Public Class Tin
 
         Catch exp As Exception
             Dim strm As String = "Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer"
-            Dim strs As String = exp.Message & NativeMethods.gl()
+            Dim strs As String = exp.Message & NativeMethods.GetNewLine()
             DialogHelper.xo(strs, strm, False)
             Return 1000099
         End Try
@@ -610,7 +610,7 @@ Partial Public Class Tin
             Return True
         Catch ex As Exception
             Dim strm As String = "Private Function WriteHeader(ByVal SName As String) As Boolean"
-            Dim strs As String = ex.Message & NativeMethods.gl()
+            Dim strs As String = ex.Message & NativeMethods.GetNewLine()
             DialogHelper.xo(strs, strm, False)
             Return False
         End Try
@@ -642,7 +642,7 @@ Partial Public Class Tin
 
         Catch exp As Exception
             Dim strMethod As String = "Private Function WriteVertices(ByVal SName As String) As Boolean"
-            Dim strError As String = exp.Message & NativeMethods.gl()
+            Dim strError As String = exp.Message & NativeMethods.GetNewLine()
             Dim blnDisplay As Boolean = False
             DialogHelper.xo(strError, strMethod, blnDisplay)
             Return False
@@ -721,7 +721,7 @@ Partial Public Class Tin
 
         Catch ex As Exception
             Dim strm As String = "Private Function WriteTriangles(ByVal SName As String) As Boolean"
-            Dim strs As String = ex.Message & NativeMethods.gl()
+            Dim strs As String = ex.Message & NativeMethods.GetNewLine()
             DialogHelper.xo(strs, strm, False)
             Return False
         End Try

@@ -176,7 +176,7 @@ get_out:
                 removeDataPointsByWeight = True
             End If
         Catch ex As Exception
-            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl()
+            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199442)
             bDisplayHelp = False
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
@@ -312,7 +312,7 @@ get_out:
                 rtnclGoodEdges = elList
             End If
         Catch ex As Exception
-            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl()
+            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199585)
             bDisplayHelp = False
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
@@ -497,7 +497,7 @@ loop_out:
                 PruneEdgeList = True
             End If
         Catch ex As Exception
-            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl()
+            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199698)
             bDisplayHelp = False
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
@@ -612,7 +612,7 @@ NextL:
             End If
 
         Catch ex As Exception
-            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl()
+            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199796)
             bDisplayHelp = False
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
@@ -713,7 +713,7 @@ NextL:
             Next
             GatherEdgesByLength = hedge_array
         Catch ex As Exception
-            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl()
+            sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199831)
             bDisplayHelp = False
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)

@@ -152,7 +152,7 @@ Partial Public Class Tin
                 result = True
             End If
         Catch ex As Exception
-            text2 = ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl()
+            text2 = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             text1 = ResourceLoader.ane(200076)
             optionFlag = False
             DialogHelper.xo(text2, text1, optionFlag)
@@ -331,7 +331,7 @@ AddEdges:
                 result = collapsible
             End If
         Catch ex As Exception
-            text2 = ResourceLoader.ane(62936) & ex.Message & NativeMethods.gl()
+            text2 = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             text1 = ResourceLoader.ane(200105)
             optionFlag = False
             DialogHelper.xo(text2, text1, optionFlag)

@@ -43,7 +43,7 @@ Partial Public Class Tin
         Catch ex As Exception
             If br1 IsNot Nothing Then br1.Close()
             If fis1 IsNot Nothing Then fis1.Close()
-            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String
             Dim ct As Boolean
             sBS = App.ResourceLoader.ane(195356)
@@ -171,7 +171,7 @@ Partial Public Class Tin
         Catch ex As Exception
             ' The error is shown to the user in a dialog before the function returns 1000099, so
             ' callers get a code rather than the exception.
-            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String = App.ResourceLoader.ane(195443)
             Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
             ReadPointRecords = 1000099
@@ -282,7 +282,7 @@ Partial Public Class Tin
             ' values are cancel or error codes.
             ReadPointRecordsCounted = -(i)
         Catch ex As Exception
-            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String = App.ResourceLoader.ane(195443)
             Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
             ReadPointRecordsCounted = 1000099
@@ -487,7 +487,7 @@ Partial Public Class Tin
             ' that existed before this read.
             ReadPointBlocks = -(_vList.Count)
         Catch ex As Exception
-            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String = App.ResourceLoader.ane(195502)
             Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
             ReadPointBlocks = 1000099
@@ -662,7 +662,7 @@ Partial Public Class Tin
             End If
             ReadPointBlocksFromFile = -(_vList.Count)
         Catch ex As Exception
-            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String = App.ResourceLoader.ane(195502)
             Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
             ReadPointBlocksFromFile = 1000099

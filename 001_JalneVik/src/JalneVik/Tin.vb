@@ -242,7 +242,7 @@ Partial Public Class Tin
         Catch exc As Exception
             ' Every failing step shows a dialog with the exception message and returns 1000099.
             ' Success is always -1.
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(194928)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -355,7 +355,7 @@ Partial Public Class Tin
             Return -1
 
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(194951)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -476,7 +476,7 @@ Partial Public Class Tin
             Return -1
 
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(194976)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -583,7 +583,7 @@ Partial Public Class Tin
             Return -1
 
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(194976)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -683,7 +683,7 @@ Partial Public Class Tin
             rslt = LoadHull(fname)
             Return rslt
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195046)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -731,7 +731,7 @@ Partial Public Class Tin
                 Return 1000098
             End If
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195214)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -798,7 +798,7 @@ Partial Public Class Tin
                 Return 1000098
             End If
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195241)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -843,7 +843,7 @@ Partial Public Class Tin
                 Return 1000098
             End If
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195266)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -891,7 +891,7 @@ Partial Public Class Tin
                 Return 1000098
             End If
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             ' This uses the same dialog title as LoadWithTempFile.
             Dim title As String = App.ResourceLoader.ane(195293)
             Dim flag As Boolean = False
@@ -964,7 +964,7 @@ Partial Public Class Tin
                 Return 1000098
             End If
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195331)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)
@@ -1043,7 +1043,7 @@ Partial Public Class Tin
                 Return 1000098
             End If
         Catch exc As Exception
-            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.gl()
+            Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195293)
             Dim flag As Boolean = False
             App.DialogHelper.xo(msg, title, flag)

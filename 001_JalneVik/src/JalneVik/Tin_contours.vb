@@ -163,7 +163,7 @@ Partial Public Class Tin
             Dim title As String
             Dim msg2 As String
             Dim iconYesNo As Boolean
-            msg2 = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            msg2 = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             title = App.ResourceLoader.ane(195698)
             iconYesNo = False
             Dim answer As Boolean = App.DialogHelper.xo(msg2, title, iconYesNo)
@@ -260,7 +260,7 @@ Partial Public Class Tin
             ExportEdges = -cnt
             Exit Function
         Catch ex As Exception
-            App.DialogHelper.xo(App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl(), App.ResourceLoader.ane(195762), False)
+            App.DialogHelper.xo(App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine(), App.ResourceLoader.ane(195762), False)
             ExportEdges = 1000099
         Finally
             fstr.Close()
@@ -507,7 +507,7 @@ Partial Public Class Tin
             Dim title As String
             Dim msg2 As String
             Dim iconYesNo As Boolean
-            msg2 = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.gl()
+            msg2 = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             title = App.ResourceLoader.ane(195846)
             iconYesNo = False
             answer = App.DialogHelper.xo(msg2, title, iconYesNo)
