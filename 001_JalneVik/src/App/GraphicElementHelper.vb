@@ -265,42 +265,42 @@ Module GraphicElementHelper
             Exit Function
           Case ResourceLoader.ane(80913)
             If pFc.ShapeType = esriGeometryType.esriGeometryPolyline Then
-              If NativeMethods.hc(pFc) Then
+              If NativeMethods.HasZ(pFc) Then
                 ET_IsSuitableAll = True
                 Exit Function
               End If
             End If
           Case ResourceLoader.ane(80920)
             If pFc.ShapeType = esriGeometryType.esriGeometryPolygon Then
-              If NativeMethods.hc(pFc) Then
+              If NativeMethods.HasZ(pFc) Then
                 ET_IsSuitableAll = True
                 Exit Function
               End If
             End If
           Case ResourceLoader.ane(80927)
             If pFc.ShapeType = esriGeometryType.esriGeometryPolygon Or pFc.ShapeType = esriGeometryType.esriGeometryPolyline Then
-              If NativeMethods.hc(pFc) Then
+              If NativeMethods.HasZ(pFc) Then
                 ET_IsSuitableAll = True
                 Exit Function
               End If
             End If
           Case ResourceLoader.ane(80938)
             If pFc.ShapeType = esriGeometryType.esriGeometryPoint Or pFc.ShapeType = esriGeometryType.esriGeometryPolyline Then
-              If NativeMethods.hc(pFc) Then
+              If NativeMethods.HasZ(pFc) Then
                 ET_IsSuitableAll = True
                 Exit Function
               End If
             End If
           Case ResourceLoader.ane(80951)
             If pFc.ShapeType = esriGeometryType.esriGeometryPoint Then
-              If NativeMethods.hc(pFc) Then
+              If NativeMethods.HasZ(pFc) Then
                 ET_IsSuitableAll = True
                 Exit Function
               End If
             End If
-          ' This key checks only hc and does not check the shape type.
+          ' This key checks only HasZ and does not check the shape type.
           Case ResourceLoader.ane(80960)
-            If NativeMethods.hc(pFc) Then
+            If NativeMethods.HasZ(pFc) Then
               ET_IsSuitableAll = True
             End If
 

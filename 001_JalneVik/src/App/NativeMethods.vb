@@ -1103,9 +1103,6 @@ Module NativeMethods
     Public Function IsMinType(ByVal fc As G.IFeatureClass) As Boolean
         Return HasZ(fc)
     End Function
-    Public Function hc(ByVal fc As G.IFeatureClass) As Boolean
-        Return HasZ(fc)
-    End Function
     Public Function IsSDEFeatureClass(ByVal fc As G.IFeatureClass) As Boolean
         Return HasZ(fc)
     End Function

@@ -278,13 +278,13 @@ Public Class SnapPointsWizard
 
         pFClass = (App.LayerLookup.bgv(SecondLayerList.Text)).FeatureClass
         pFClass1 = (App.LayerLookup.bgv(LayerList.Text)).FeatureClass
-        If App.NativeMethods.hc(pFClass1) = True Then
+        If App.NativeMethods.HasZ(pFClass1) = True Then
             'z values will be handled
-            If App.NativeMethods.hc(pFClass) = True Then
+            If App.NativeMethods.HasZ(pFClass) = True Then
                 SnapZCheckBox.Visible = True
             Else
                 ' The box is unchecked as well as hidden, so a hidden box can never send bsnapZ =
-                ' True. Z snapping is offered only when hc is True for both the target and the
+                ' True. Z snapping is offered only when HasZ is True for both the target and the
                 ' snap class.
                 SnapZCheckBox.Checked = False
                 SnapZCheckBox.Visible = False
