@@ -1125,9 +1125,6 @@ Module NativeMethods
     Public Function IsHighType(ByVal fc As G.IFeatureClass) As Boolean
         Return HasM(fc)
     End Function
-    Public Function hd(ByVal fc As G.IFeatureClass) As Boolean
-        Return HasM(fc)
-    End Function
     Public Function IsSDERasterCatalog(ByVal fc As G.IFeatureClass) As Boolean
         Return HasM(fc)
     End Function

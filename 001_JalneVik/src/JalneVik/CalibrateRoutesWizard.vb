@@ -413,7 +413,7 @@ Public Class CalibrateRoutesWizard
             End If
         Next
 
-        If NativeMethods.hd(pfcBase) Then
+        If NativeMethods.HasM(pfcBase) Then
             Me.NoMeasureRadio.Enabled = True
         Else
             Me.NoMeasureRadio.Enabled = False
