@@ -1202,9 +1202,6 @@ Module NativeMethods
         Next
         Return sb.ToString()
     End Function
-    Public Function gi(ByVal fc As G.IFeatureClass) As String
-        Return GetFCSchema(fc)
-    End Function
 
     ''' <summary>
     ''' Asks for a where clause selecting features of the named layer, selects them on the layer and

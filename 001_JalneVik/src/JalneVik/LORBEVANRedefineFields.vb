@@ -756,7 +756,7 @@ Namespace JalneVik
                     End If
                 End If
 
-                sFIeldsPref = NativeMethods.gi(pFeatureClass)
+                sFIeldsPref = NativeMethods.GetFCSchema(pFeatureClass)
 
                 pFields = pFeatureClass.Fields
 
