@@ -1233,9 +1233,6 @@ Module NativeMethods
         id.Value = "esriEditor.Editor"
         Return CType(CType(AppContext.MxApplication, ESRI.ArcGIS.Framework.IApplication).FindExtensionByCLSID(id), ESRI.ArcGIS.Editor.IEditor)
     End Function
-    Public Function gh() As ESRI.ArcGIS.Editor.IEditor
-        Return GetEditor()
-    End Function
 #End Region
 
 #Region "Tolerances and units"

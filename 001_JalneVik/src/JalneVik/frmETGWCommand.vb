@@ -48,7 +48,7 @@ Public Class frmETGWCommand
     Private Sub panETGW_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles EtgwPanel.Click
         Try
             Dim curEditor As IEditor
-            curEditor = NativeMethods.gh()
+            curEditor = NativeMethods.GetEditor()
             If curEditor.EditState = esriEditState.esriStateEditing Then
                 MsgBox(ResourceLoader.ane(365))
             Else
