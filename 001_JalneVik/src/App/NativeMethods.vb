@@ -1310,9 +1310,6 @@ Module NativeMethods
     Public Function pInquireAvgVertexDist(ByVal fc As G.IFeatureClass) As Double
         Return XYTolerance(fc)
     End Function
-    Public Function gq(ByVal fc As G.IFeatureClass) As Double
-        Return XYTolerance(fc)
-    End Function
     Public Function mLinearUnit(ByVal fc As G.IFeatureClass) As Double
         Return XYTolerance(fc)
     End Function

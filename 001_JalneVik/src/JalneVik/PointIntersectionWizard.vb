@@ -249,7 +249,7 @@ Public Class PointIntersectionWizard
 
         pFeatureLayer = LayerLookup.bgv(Me.cmbLay.Text)
         pFeatureClass = pFeatureLayer.FeatureClass
-        Dim FBoxValmax As Double = NativeMethods.gq(pFeatureClass)
+        Dim FBoxValmax As Double = NativeMethods.XYTolerance(pFeatureClass)
         ' Any distance already typed is overwritten. Setting Text raises TextChanged and reruns
         ' the Finish check.
         Me.FuzzyTextBox.Text = FBoxValmax.ToString(ResourceLoader.ane(227366))
