@@ -1339,9 +1339,6 @@ Module NativeMethods
     Public Function SpRefUnit(ByVal sr As GC.ISpatialReference) As String
         Return GetUnits(sr)
     End Function
-    Public Function go(ByVal sr As GC.ISpatialReference) As String
-        Return GetUnits(sr)
-    End Function
     Public Function GetUnitsName(ByVal sr As GC.ISpatialReference) As String
         Return GetUnits(sr)
     End Function

@@ -240,7 +240,7 @@ Public Class CalibrateRoutesWizard
         pgeodatast = CType(m_pFeatureClass3, IGeoDataset)
 
         pSpatialReference2 = pgeodatast.SpatialReference
-        UnitsLabel.Text = NativeMethods.go(pSpatialReference2)
+        UnitsLabel.Text = NativeMethods.GetUnits(pSpatialReference2)
         SRefLabel.Text = pSpatialReference2.Name
         ' Picking a new source layer replaces any reference chosen with SRefButton.
         sr = pSpatialReference2
@@ -343,7 +343,7 @@ Public Class CalibrateRoutesWizard
                 MainWizard.labDescription.ForeColor = Color.Red
                 Exit Sub
             End If
-            UnitsLabel.Text = NativeMethods.go(sr)
+            UnitsLabel.Text = NativeMethods.GetUnits(sr)
             MainWizard.labDescription.Text = MainWizard.CurrentPage.HelpText
             MainWizard.labDescription.ForeColor = SystemColors.ControlText
 

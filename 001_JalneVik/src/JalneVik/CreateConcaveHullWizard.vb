@@ -224,7 +224,7 @@ Public Class CreateConcaveHullWizard
         Dim lFC As IFeatureClass = ShapeLay.FeatureClass
         Dim lgeods As IGeoDataset = lFC
         Dim lProjName As ISpatialReference2 = lgeods.SpatialReference
-        Me.SpatialRefLabel.Text = App.NativeMethods.go(lProjName)
+        Me.SpatialRefLabel.Text = App.NativeMethods.GetUnits(lProjName)
         CheckBufferPage()
     End Sub
 

@@ -220,7 +220,7 @@ Public Class GeneralizePolygonsWizard
 
         ' The units text follows the spatial reference of the chosen layer, because the tolerance
         ' is entered in those units.
-        UnitsLabel.Text = App.NativeMethods.go(pFCSpatialRef)
+        UnitsLabel.Text = App.NativeMethods.GetUnits(pFCSpatialRef)
 
         check1PageCondition()
     End Sub

@@ -233,8 +233,8 @@ Public Class InterpolateContoursWizard
         Dim pSpatialRef As ISpatialReference2 = CType(PGeoDataSet.SpatialReference, ISpatialReference2)
         ' Both unit labels follow the spatial reference of the chosen input layer, so base and
         ' interval are entered in that layer's units; they change on each new selection.
-        UnitsLabel.Text = NativeMethods.go(pSpatialRef)
-        Units2Label.Text = NativeMethods.go(pSpatialRef)
+        UnitsLabel.Text = NativeMethods.GetUnits(pSpatialRef)
+        Units2Label.Text = NativeMethods.GetUnits(pSpatialRef)
         SetMyNextButtonStatus()
     End Sub
     Private Sub cmdResultShape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResultShape.Click

@@ -315,7 +315,7 @@ Public Class NearFeatureWizard
             End If
 
             'descrive Unita
-            strUnits = App.NativeMethods.go(pSR)
+            strUnits = App.NativeMethods.GetUnits(pSR)
 
             ' The format rounds to a whole number and gives an empty string for values below 0.5.
             ' An empty string leaves Finish disabled until the user types a value.

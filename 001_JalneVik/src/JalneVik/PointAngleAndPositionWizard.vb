@@ -289,7 +289,7 @@ Public Class PointAngleAndPositionWizard
             Else
                 wd = ipEnvelope.Height / 50
             End If
-            sTypText = NativeMethods.go(pSpatialReference)
+            sTypText = NativeMethods.GetUnits(pSpatialReference)
             ' With the "#.#" format, a value that rounds to zero becomes an empty string, and
             ' CheckNext2 then keeps Finish disabled. For example, 0.04 gives "".
             ToleranceTextBox.Text = wd.ToString("#.#")

@@ -257,7 +257,7 @@ Public Class PointIntersectionWizard
         pSpatialReference = pGeoDataset.SpatialReference
 
 
-        Me.UnitsLabel.Text = NativeMethods.go(pSpatialReference)
+        Me.UnitsLabel.Text = NativeMethods.GetUnits(pSpatialReference)
 
         ' These controls start hidden in the designer and appear only after a first layer is
         ' chosen.

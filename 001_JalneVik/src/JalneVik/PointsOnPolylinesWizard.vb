@@ -225,7 +225,7 @@ Public Class PointsOnPolylinesWizard
         pFeatClass = pIFeatLay.FeatureClass
         pIGeoDataset = pFeatClass
         pSpRf = pIGeoDataset.SpatialReference
-        UnitsLabel.Text = NativeMethods.go(pSpRf)
+        UnitsLabel.Text = NativeMethods.GetUnits(pSpRf)
         pFeatSel = pIFeatLay
         pSelSet = pFeatSel.SelectionSet
 

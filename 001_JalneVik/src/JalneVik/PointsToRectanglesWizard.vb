@@ -301,7 +301,7 @@ Public Class PointsToRectanglesWizard
         pFds = CType(pFC, IGeoDataset)
         pSpatRef = pFds.SpatialReference
 
-        UnitsLabel.Text = NativeMethods.go(pSpatRef)
+        UnitsLabel.Text = NativeMethods.GetUnits(pSpatRef)
 
         cmdResultShape.Visible = True
         txtResult.Visible = True

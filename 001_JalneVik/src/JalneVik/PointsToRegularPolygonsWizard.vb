@@ -269,7 +269,7 @@ Public Class PointsToRegularPolygonsWizard
         layerFeatureClass = App.LayerLookup.bgv(cmbLay.Text).FeatureClass
         layerGeoDataset = layerFeatureClass
         layerSpatialReference = layerGeoDataset.SpatialReference
-        UnitsLabel.Text = App.NativeMethods.go(layerSpatialReference)
+        UnitsLabel.Text = App.NativeMethods.GetUnits(layerSpatialReference)
 
         Me.cmdResultShape.Visible = True
         Me.txtResult.Visible = True

@@ -222,7 +222,7 @@ Public Class PolylinesToPolygonsWizard
         pInFeatClass = pFeatLayer.FeatureClass
         GeODTS = pInFeatClass
         pSpaRef = GeODTS.SpatialReference
-        Me.SpatialReferenceLabel.Text = App.NativeMethods.go(pSpaRef)
+        Me.SpatialReferenceLabel.Text = App.NativeMethods.GetUnits(pSpaRef)
 
         Call CheckEnableShapeFile()
 

@@ -281,7 +281,7 @@ Public Class SmoothPolylinesWizard
         pSpatialRef = pGeoDataset.SpatialReference
         Dim pFeatureSelection As IFeatureSelection = pFeatureClassLay
         Dim pSelectionSet As ISelectionSet = pFeatureSelection.SelectionSet
-        UnitsLabel.Text = App.NativeMethods.go(pSpatialRef)
+        UnitsLabel.Text = App.NativeMethods.GetUnits(pSpatialRef)
         labS1.Visible = True
         txtResult.Visible = True
         cmdResultShape.Visible = True

@@ -259,7 +259,7 @@ Public Class SnapPointsWizard
         pLayer = App.LayerLookup.bgv(LayerList.Text)
         pFClass = pLayer.FeatureClass
         Dim sMess As String
-        sMess = App.NativeMethods.go((CType(pFClass, IGeoDataset)).SpatialReference)
+        sMess = App.NativeMethods.GetUnits((CType(pFClass, IGeoDataset)).SpatialReference)
         Dim selSet As ESRI.ArcGIS.Geodatabase.ISelectionSet
         selSet = CType(pLayer, ESRI.ArcGIS.Carto.IFeatureSelection).SelectionSet
 

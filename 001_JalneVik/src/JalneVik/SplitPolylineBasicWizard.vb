@@ -272,7 +272,7 @@ Public Class SplitPolylineBasicWizard
         fc = FeatureLayer.FeatureClass
         pGeoDataSet = CType(fc, IGeoDataset)
         pSpatialReference = pGeoDataSet.SpatialReference
-        sUnits = App.NativeMethods.go(pSpatialReference)
+        sUnits = App.NativeMethods.GetUnits(pSpatialReference)
 
         Dim pFLayers As IFeatureLayer
         pFLayers = FeatureLayer
