@@ -1431,9 +1431,6 @@ Module NativeMethods
     Public Function GetProgressStep(ByVal n As Integer) As Integer
         Return Math.Max(1, n \ 100)
     End Function
-    Public Function hz(ByVal n As Integer) As Integer
-        Return GetProgressStep(n)
-    End Function
     Public Function ComputeStepInterval(ByVal n As Integer) As Integer
         Return GetProgressStep(n)
     End Function

@@ -46,7 +46,7 @@ Partial Public Class Tin
             Dim dReportScale As Double = Floor(Log10(_tList.Count - 4))
             Dim iMax, iCounter, iReport As Integer
             iMax = _vList.Count
-            iReport = NativeMethods.hz(iMax)
+            iReport = NativeMethods.GetProgressStep(iMax)
 
             bStatus = AppPaths.ix(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199298), ResourceLoader.ane(199357), True)
             iCounter = 0
@@ -211,7 +211,7 @@ get_out:
             Dim dReportScale As Double = Floor(Log10(_tList.Count - 4))
             Dim iMax, iCounter, iReport As Integer
             iMax = _vList.Count
-            iReport = NativeMethods.hz(iMax)
+            iReport = NativeMethods.GetProgressStep(iMax)
 
             bStatus = AppPaths.ix(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199491), ResourceLoader.ane(199556), True)
 
@@ -348,7 +348,7 @@ get_out:
             Dim dReportScale As Double = Floor(Log10(_tList.Count - 4))
             Dim iMax, iCount, iReport As Integer
             iMax = _vList.Count
-            iReport = NativeMethods.hz(iMax)
+            iReport = NativeMethods.GetProgressStep(iMax)
 
             bStatus = AppPaths.ix(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199610), ResourceLoader.ane(199671), True)
             iCount = 0
@@ -527,7 +527,7 @@ loop_out:
             Dim dReportScale As Double = Floor(Log10(_tList.Count - 4))
             Dim iMax, iCount, iReport As Integer
             iMax = _tList.Count
-            iReport = NativeMethods.hz(iMax)
+            iReport = NativeMethods.GetProgressStep(iMax)
 
             bStatus = AppPaths.ix(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199741), ResourceLoader.ane(199671), True)
             iCount = 0

@@ -50,7 +50,7 @@ Partial Public Class Tin
             logScale = Math.Floor(Math.Log10(_tList.Count - 4))
             vertexCount = _vList.Count
 
-            stepSize = NativeMethods.hz(vertexCount)
+            stepSize = NativeMethods.GetProgressStep(vertexCount)
             dialogTitle = ResourceLoader.ane(199610)
             dialogMessage = ResourceLoader.ane(199671)
             isContinuing = AppPaths.ix(swProgress, pStepProg, pTrackCancel, vertexCount, stepSize, dialogTitle, dialogMessage, True)
@@ -206,7 +206,7 @@ Partial Public Class Tin
             logScale = Math.Floor(Math.Log10(_tList.Count - 4))
 
             vertexCount = _vList.Count
-            stepSize = NativeMethods.hz(vertexCount)
+            stepSize = NativeMethods.GetProgressStep(vertexCount)
             dialogTitle = ResourceLoader.ane(199491)
             dialogMessage = ResourceLoader.ane(199556)
             isContinuing = AppPaths.ix(swProgress, pStepProg, pTrackCancel, vertexCount, stepSize, dialogTitle, dialogMessage, True)
