@@ -1542,9 +1542,6 @@ Module NativeMethods
         Return dlg.DoModalEdit(sr, hasXY, hasZ, hasM, False, False, hWnd)
     End Function
     ' The wizards call GetUserSpatialRef by these names as well.
-    Public Function gt(ByVal sr As GC.ISpatialReference, ByVal hasXY As Boolean, ByVal hasZ As Boolean, ByVal hasM As Boolean, ByVal hWnd As Integer) As GC.ISpatialReference
-        Return GetUserSpatialRef(sr, hasXY, hasZ, hasM, hWnd)
-    End Function
     Public Function ModifySrs(ByVal sr As GC.ISpatialReference, ByVal hasXY As Boolean, ByVal hasZ As Boolean, ByVal hasM As Boolean, ByVal hWnd As Integer) As GC.ISpatialReference
         Return GetUserSpatialRef(sr, hasXY, hasZ, hasM, hWnd)
     End Function

@@ -332,7 +332,7 @@ Public Class CalibrateRoutesWizard
 
         pSpatialReference2 = pgeodatast.SpatialReference
 
-        sr = NativeMethods.gt(pSpatialReference2, pSpatialReference2.HasXYPrecision(), pSpatialReference2.HasZPrecision(), pSpatialReference2.HasMPrecision(), Me.Handle.ToInt32)
+        sr = NativeMethods.GetUserSpatialRef(pSpatialReference2, pSpatialReference2.HasXYPrecision(), pSpatialReference2.HasZPrecision(), pSpatialReference2.HasMPrecision(), Me.Handle.ToInt32)
 
         If Not sr Is Nothing Then
             ' If gr returns False, sr goes back to the layer's own reference and the red message

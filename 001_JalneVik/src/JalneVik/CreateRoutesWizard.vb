@@ -314,7 +314,7 @@ Public Class CreateRoutesWizard
 
     Dim geomds As IGeoDataset = fc
     Dim sref As ISpatialReference = geomds.SpatialReference
-    pSR = App.NativeMethods.gt(sref, sref.HasXYPrecision, sref.HasZPrecision, sref.HasMPrecision, Me.Handle.ToInt32)
+    pSR = App.NativeMethods.GetUserSpatialRef(sref, sref.HasXYPrecision, sref.HasZPrecision, sref.HasMPrecision, Me.Handle.ToInt32)
     If Not pSR Is Nothing Then
       If Not App.NativeMethods.gr(sref, pSR) Then
         pSR = sref
