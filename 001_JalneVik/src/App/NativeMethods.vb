@@ -1561,9 +1561,6 @@ Module NativeMethods
         direction = ESRI.ArcGIS.Geometry.esriTransformDirection.esriTransformForward
         Return Nothing
     End Function
-    Public Function hg(ByVal a As GC.ISpatialReference, ByVal b As GC.ISpatialReference, ByRef direction As Integer) As GC.IGeoTransformation
-        Return TransformationAttributes(a, b, direction)
-    End Function
 #End Region
 
 #Region "Key filters for text boxes"

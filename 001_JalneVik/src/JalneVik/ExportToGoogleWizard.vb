@@ -447,7 +447,7 @@ Public Class ExportToGoogleWizard
                             layerInfo.projectionType = ResourceLoader.ane(75630)
                         ElseIf NativeMethods.gr(pSpatRef, spGCS) = False Then
                             'try a direct conversion to WGS84
-                            layerInfo.transParam = NativeMethods.hg(pSpatRef, spGCS, targToC)
+                            layerInfo.transParam = NativeMethods.TransformationAttributes(pSpatRef, spGCS, targToC)
                             layerInfo.projectionType = ResourceLoader.ane(75694)
                             layerInfo.transDirection = targToC
                         Else
