@@ -1514,9 +1514,6 @@ Module NativeMethods
         Return IsSameSpatialReference(GeographicOf(a), GeographicOf(b))
     End Function
     ' The files call CanProject by these names as well.
-    Public Function gr(ByVal a As GC.ISpatialReference, ByVal b As GC.ISpatialReference) As Boolean
-        Return CanProject(a, b)
-    End Function
     Public Function PrjVerify(ByVal a As GC.ISpatialReference, ByVal b As GC.ISpatialReference) As Boolean
         Return CanProject(a, b)
     End Function

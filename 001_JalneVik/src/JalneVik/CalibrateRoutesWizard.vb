@@ -335,9 +335,9 @@ Public Class CalibrateRoutesWizard
         sr = NativeMethods.GetUserSpatialRef(pSpatialReference2, pSpatialReference2.HasXYPrecision(), pSpatialReference2.HasZPrecision(), pSpatialReference2.HasMPrecision(), Me.Handle.ToInt32)
 
         If Not sr Is Nothing Then
-            ' If gr returns False, sr goes back to the layer's own reference and the red message
+            ' If CanProject returns False, sr goes back to the layer's own reference and the red message
             ' is shown.
-            If NativeMethods.gr(pSpatialReference2, sr) = False Then
+            If NativeMethods.CanProject(pSpatialReference2, sr) = False Then
                 sr = pSpatialReference2
                 MainWizard.labDescription.Text = ResourceLoader.ane(209651)
                 MainWizard.labDescription.ForeColor = Color.Red

@@ -316,7 +316,7 @@ Public Class CreateRoutesWizard
     Dim sref As ISpatialReference = geomds.SpatialReference
     pSR = App.NativeMethods.GetUserSpatialRef(sref, sref.HasXYPrecision, sref.HasZPrecision, sref.HasMPrecision, Me.Handle.ToInt32)
     If Not pSR Is Nothing Then
-      If Not App.NativeMethods.gr(sref, pSR) Then
+      If Not App.NativeMethods.CanProject(sref, pSR) Then
         pSR = sref
         MainWizard.labDescription.Text = App.ResourceLoader.ane(209651)
         MainWizard.labDescription.ForeColor = Color.Red

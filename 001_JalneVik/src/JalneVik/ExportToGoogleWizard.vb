@@ -445,7 +445,7 @@ Public Class ExportToGoogleWizard
                             'the layer is already in GCS WGS84
                             layerInfo.transParam = Nothing
                             layerInfo.projectionType = ResourceLoader.ane(75630)
-                        ElseIf NativeMethods.gr(pSpatRef, spGCS) = False Then
+                        ElseIf NativeMethods.CanProject(pSpatRef, spGCS) = False Then
                             'try a direct conversion to WGS84
                             layerInfo.transParam = NativeMethods.TransformationAttributes(pSpatRef, spGCS, targToC)
                             layerInfo.projectionType = ResourceLoader.ane(75694)

@@ -282,7 +282,7 @@ Public Class LORBEVANCalculateLength
                                 ' A spatial reference rejected by this check is an error (severity
                                 ' 2) and blocks the run. Execute repeats the check and falls back
                                 ' to the input's own spatial reference.
-                                If NativeMethods.gr(lpFeatClsSpatRef, lpSpatRef) = False Then
+                                If NativeMethods.CanProject(lpFeatClsSpatRef, lpSpatRef) = False Then
                                     Call lpGPMessages.ReplaceError(lngCounter, 2, ResourceLoader.ane(165044))
                                 Else
                                     ' Geographic and unknown coordinate systems are accepted with
@@ -352,7 +352,7 @@ Public Class LORBEVANCalculateLength
                 Dim lpInputFCSpatRef As ISpatialReference = lpFeatClsSpatRef.SpatialReference
                 ' Here a mismatch does not stop the tool, unlike in Validate. It warns and
                 ' measures in the input's own spatial reference instead.
-                If NativeMethods.gr(lpInputFCSpatRef, lpSpatRef) = False Then
+                If NativeMethods.CanProject(lpInputFCSpatRef, lpSpatRef) = False Then
                     Call message.AddWarning(ResourceLoader.ane(165844))
                     lpSpatRef = lpInputFCSpatRef
                 End If
