@@ -1574,7 +1574,7 @@ Module NativeMethods
         Return True
     End Function
     ' The wizards call FilterNumericKey by these names as well.
-    Public Function gu(ByVal tb As TextBox, ByVal k As Char, ByVal neg As Boolean) As Boolean
+    Public Function RejectNonDecimalKey(ByVal tb As TextBox, ByVal k As Char, ByVal neg As Boolean) As Boolean
         Return FilterNumericKey(tb, k, neg)
     End Function
     Public Function NumericKeyPress(ByVal tb As TextBox, ByVal k As Char, ByVal neg As Boolean) As Boolean
