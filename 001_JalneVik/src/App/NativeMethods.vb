@@ -1718,9 +1718,6 @@ Module NativeMethods
         Return Not (Char.IsDigit(keyChar) OrElse Char.IsControl(keyChar))
     End Function
     ' The wizards call FilterIntegerKey by these names as well.
-    Public Function gv(ByVal tb As TextBox, ByVal k As Char) As Boolean
-        Return FilterIntegerKey(tb, k)
-    End Function
     Public Function FilterDigitKey(ByVal tb As TextBox, ByVal k As Char) As Boolean
         Return FilterIntegerKey(tb, k)
     End Function

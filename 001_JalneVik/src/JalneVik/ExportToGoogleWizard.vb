@@ -319,7 +319,7 @@ Public Class ExportToGoogleWizard
     '   These routines restrict user input to acceptable values.
     Private Sub textCorrectPrec_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles PrecisionBox.KeyPress
         Dim tempTextbox As TextBox = CType(sender, TextBox)
-        e.Handled = NativeMethods.gv(tempTextbox, e.KeyChar)
+        e.Handled = NativeMethods.FilterIntegerKey(tempTextbox, e.KeyChar)
     End Sub
 
 
@@ -1738,7 +1738,7 @@ Public Class ExportToGoogleWizard
     Private Sub FlexGrid_EditingControlShowing_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Dim txtValue As TextBox = CType(sender, TextBox)
         If clickedColumn = 2 Then
-            e.Handled = NativeMethods.gv(txtValue, e.KeyChar)
+            e.Handled = NativeMethods.FilterIntegerKey(txtValue, e.KeyChar)
             If IsNumeric(txtValue.Text & e.KeyChar) Then
                 ' The text is checked as if the key were appended to the end, so transparency
                 ' stays at or below 100. For example, "10" followed by "5" makes 105 and the key

@@ -509,7 +509,7 @@ Public Class PointsToRegularPolygonsWizard
     End Sub
 
     Private Sub txtSides_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles SidesTextBox.KeyPress
-        e.Handled = App.NativeMethods.gv(CType(sender, TextBox), e.KeyChar)
+        e.Handled = App.NativeMethods.FilterIntegerKey(CType(sender, TextBox), e.KeyChar)
     End Sub
 
     Private Sub txtSides_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SidesTextBox.TextChanged

@@ -401,7 +401,7 @@ Public Class SplitPolylineBasicWizard
     ''' </summary>
     Private Sub VerticesTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles VerticesTextBox.KeyPress, SegmentsTextBox.KeyPress
         Dim tx As TextBox = CType(sender, TextBox)
-        e.Handled = App.NativeMethods.gv(tx, e.KeyChar)
+        e.Handled = App.NativeMethods.FilterIntegerKey(tx, e.KeyChar)
 
     End Sub
     Private Sub SegmentsTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles SegmentsTextBox.TextChanged, VerticesTextBox.TextChanged, LengthTextBox.TextChanged
