@@ -1817,9 +1817,6 @@ Module NativeMethods
         Dim alpha As Integer = CInt(Math.Round(255 * (100 - Math.Max(0, Math.Min(100, transparency))) / 100))
         Return alpha.ToString("x2") & ((rgb >> 16) And &HFF).ToString("x2") & ((rgb >> 8) And &HFF).ToString("x2") & (rgb And &HFF).ToString("x2")
     End Function
-    Public Function hq(ByVal color As ESRI.ArcGIS.Display.IColor, ByVal transparency As Double) As String
-        Return ColorToHex(color, transparency)
-    End Function
 
     ''' <summary>The KML id of a layer's style for one class key (the layer name alone for a single symbol).</summary>
     Private Function KmlStyleId(ByVal layerName As String, ByVal key As String) As String

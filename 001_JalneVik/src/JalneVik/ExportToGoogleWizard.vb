@@ -954,7 +954,7 @@ Public Class ExportToGoogleWizard
                         Dim pColor As String
                         Dim pSize As String
                         pMarkerSym = CType(pSym, ESRI.ArcGIS.Display.IMarkerSymbol)
-                        pColor = NativeMethods.hq(pMarkerSym.Color, transp)
+                        pColor = NativeMethods.ColorToHex(pMarkerSym.Color, transp)
                         ' Marker sizes are divided by 12 before they are stored, so a size 18
                         ' marker is stored as 1.5.
                         pSize = CStr(pMarkerSym.Size / 12)
@@ -965,7 +965,7 @@ Public Class ExportToGoogleWizard
                         Dim pColor As String
                         Dim lineWidth As String
                         pLineSym = CType(pSym, ESRI.ArcGIS.Display.ILineSymbol)
-                        pColor = NativeMethods.hq(pLineSym.Color, transp)
+                        pColor = NativeMethods.ColorToHex(pLineSym.Color, transp)
                         lineWidth = pLineSym.Width.ToString
                         pDictionary.Add(pLabelName, pColor & ResourceLoader.ane(63065) & pColor & ResourceLoader.ane(63065) & lineWidth)
                     ElseIf sType = ResourceLoader.ane(9171) Then
@@ -978,9 +978,9 @@ Public Class ExportToGoogleWizard
 
                         pFillSym = CType(pSym, ESRI.ArcGIS.Display.IFillSymbol)
 
-                        pColor = NativeMethods.hq(pFillSym.Color, transp)
+                        pColor = NativeMethods.ColorToHex(pFillSym.Color, transp)
                         pLineSym = pFillSym.Outline
-                        plColor = NativeMethods.hq(pLineSym.Color, transp)
+                        plColor = NativeMethods.ColorToHex(pLineSym.Color, transp)
                         plWidth = pLineSym.Width.ToString
                         pDictionary.Add(pLabelName, pColor & ResourceLoader.ane(63065) & plColor & ResourceLoader.ane(63065) & plWidth)
 
@@ -995,7 +995,7 @@ Public Class ExportToGoogleWizard
                             Dim pColor As String
                             Dim pSize As String
                             pMarkerSym = CType(pSym, ESRI.ArcGIS.Display.IMarkerSymbol)
-                            pColor = NativeMethods.hq(pMarkerSym.Color, transp)
+                            pColor = NativeMethods.ColorToHex(pMarkerSym.Color, transp)
                             pSize = CStr(pMarkerSym.Size / 12)
                             pDictionary.Add(pLabelName, pColor & ResourceLoader.ane(63065) & pColor & ResourceLoader.ane(63065) & pSize)
 
@@ -1005,7 +1005,7 @@ Public Class ExportToGoogleWizard
                             Dim pColor As String
                             Dim lineWidth As String
                             pLineSym = CType(pSym, ESRI.ArcGIS.Display.ILineSymbol)
-                            pColor = NativeMethods.hq(pLineSym.Color, transp)
+                            pColor = NativeMethods.ColorToHex(pLineSym.Color, transp)
                             lineWidth = pLineSym.Width.ToString
                             pDictionary.Add(pLabelName, pColor & ResourceLoader.ane(63065) & pColor & ResourceLoader.ane(63065) & lineWidth)
 
@@ -1017,9 +1017,9 @@ Public Class ExportToGoogleWizard
                             Dim plWidth As String
                             pFillSym = CType(pSym, ESRI.ArcGIS.Display.IFillSymbol)
 
-                            pColor = NativeMethods.hq(pFillSym.Color, transp)
+                            pColor = NativeMethods.ColorToHex(pFillSym.Color, transp)
                             pLineSym = pFillSym.Outline
-                            plColor = NativeMethods.hq(pLineSym.Color, transp)
+                            plColor = NativeMethods.ColorToHex(pLineSym.Color, transp)
                             plWidth = pLineSym.Width.ToString
 
                             pDictionary.Add(pLabelName, pColor & ResourceLoader.ane(63065) & plColor & ResourceLoader.ane(63065) & plWidth)
@@ -1073,7 +1073,7 @@ Public Class ExportToGoogleWizard
                             Dim pColor As String
                             Dim pSize As String
                             pMarkerSym = CType(pSym, ESRI.ArcGIS.Display.IMarkerSymbol)
-                            pColor = NativeMethods.hq(pMarkerSym.Color, transp)
+                            pColor = NativeMethods.ColorToHex(pMarkerSym.Color, transp)
                             pSize = CStr(pMarkerSym.Size / 12)
                             pTempString = pColor & ResourceLoader.ane(63065) & pColor & ResourceLoader.ane(63065) & pSize & ResourceLoader.ane(63065) & pTempString
                         ElseIf sType = ResourceLoader.ane(9338) Then
@@ -1081,7 +1081,7 @@ Public Class ExportToGoogleWizard
                             Dim pColor As String
                             Dim lineWidth As String
                             pLineSym = CType(pSym, ESRI.ArcGIS.Display.ILineSymbol)
-                            pColor = NativeMethods.hq(pLineSym.Color, transp)
+                            pColor = NativeMethods.ColorToHex(pLineSym.Color, transp)
                             lineWidth = pLineSym.Width.ToString
 
                             pTempString = pColor & ResourceLoader.ane(63065) & pColor & ResourceLoader.ane(63065) & lineWidth & ResourceLoader.ane(63065) & pTempString
@@ -1094,9 +1094,9 @@ Public Class ExportToGoogleWizard
 
                             pFillSym = CType(pSym, ESRI.ArcGIS.Display.IFillSymbol)
 
-                            pColor = NativeMethods.hq(pFillSym.Color, transp)
+                            pColor = NativeMethods.ColorToHex(pFillSym.Color, transp)
                             pLineSym = pFillSym.Outline
-                            plColor = NativeMethods.hq(pLineSym.Color, transp)
+                            plColor = NativeMethods.ColorToHex(pLineSym.Color, transp)
                             plWidth = pLineSym.Width.ToString
                             pTempString = pColor & ResourceLoader.ane(63065) & plColor & ResourceLoader.ane(63065) & plWidth & ResourceLoader.ane(63065) & pTempString
                         End If
@@ -1121,7 +1121,7 @@ Public Class ExportToGoogleWizard
                     Dim pColor As String
                     Dim pSize As String
                     pMarkerSym = CType(pSym, ESRI.ArcGIS.Display.IMarkerSymbol)
-                    pColor = NativeMethods.hq(pMarkerSym.Color, transp)
+                    pColor = NativeMethods.ColorToHex(pMarkerSym.Color, transp)
                     pSize = CStr(pMarkerSym.Size / 12)
                     pDictionary.Add(ResourceLoader.ane(75404), pColor & ResourceLoader.ane(63065) & pColor & ResourceLoader.ane(63065) & pSize)
                 ElseIf sType = ResourceLoader.ane(9338) Then
@@ -1129,7 +1129,7 @@ Public Class ExportToGoogleWizard
                     Dim pColor As String
                     Dim lineWidth As String
                     pLineSym = CType(pSym, ESRI.ArcGIS.Display.ILineSymbol)
-                    pColor = NativeMethods.hq(pLineSym.Color, transp)
+                    pColor = NativeMethods.ColorToHex(pLineSym.Color, transp)
                     lineWidth = pLineSym.Width.ToString
                     pDictionary.Add(ResourceLoader.ane(75404), pColor & ResourceLoader.ane(63065) & pColor & ResourceLoader.ane(63065) & lineWidth)
 
@@ -1141,9 +1141,9 @@ Public Class ExportToGoogleWizard
                     Dim plColor As String
                     Dim plWidth As String
                     pFillSym = CType(pSym, ESRI.ArcGIS.Display.IFillSymbol)
-                    pColor = NativeMethods.hq(pFillSym.Color, transp)
+                    pColor = NativeMethods.ColorToHex(pFillSym.Color, transp)
                     pLineSym = pFillSym.Outline
-                    plColor = NativeMethods.hq(pLineSym.Color, transp)
+                    plColor = NativeMethods.ColorToHex(pLineSym.Color, transp)
                     plWidth = pLineSym.Width.ToString
 
                     pDictionary.Add(ResourceLoader.ane(75404), pColor & ResourceLoader.ane(63065) & plColor & ResourceLoader.ane(63065) & plWidth)
