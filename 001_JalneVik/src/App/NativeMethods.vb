@@ -1862,9 +1862,6 @@ Module NativeMethods
             writer.WriteEndElement()
         Next
     End Sub
-    Public Sub hj(ByVal layer As LayerSettings, ByVal writer As System.Xml.XmlWriter, ByVal iconTable As Dictionary(Of String, String))
-        KmlStyles(layer, writer, iconTable)
-    End Sub
 
     ''' <summary>
     ''' Writes a layer's label style: its labels shown at the layer's label scale, or hidden (scale 0)

@@ -679,7 +679,7 @@ Public Class ExportToGoogleWizard
                                                                               pLayerInformation.layerType, _
                                                                               pLayerInformation.layerTransparency)
 
-                    NativeMethods.hj(pLayerInformation, fWriter, Me.styleLookup)
+                    NativeMethods.KmlStyles(pLayerInformation, fWriter, Me.styleLookup)
 
                 End If
 
