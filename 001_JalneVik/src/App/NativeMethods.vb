@@ -1875,9 +1875,6 @@ Module NativeMethods
         writer.WriteEndElement()
         writer.WriteEndElement()
     End Sub
-    Public Sub hk(ByVal layer As LayerSettings, ByVal writer As System.Xml.XmlWriter)
-        KmlGroups(layer, writer)
-    End Sub
 
     ''' <summary>
     ''' Writes one feature as a KML Placemark named name: its shape projected to gcs (through the

@@ -700,7 +700,7 @@ Public Class ExportToGoogleWizard
                 pLayerInformation = CType(LayerInfoColn(vLName), NativeMethods.LayerSettings)
 
                 'create the style settings of the kml file
-                NativeMethods.hk(pLayerInformation, fWriter)
+                NativeMethods.KmlGroups(pLayerInformation, fWriter)
 
             Next
 
