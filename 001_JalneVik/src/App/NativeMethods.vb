@@ -1961,9 +1961,6 @@ Module NativeMethods
         writer.WriteEndElement()
         writer.WriteEndElement()
     End Sub
-    Public Sub hl(ByVal feature As G.IFeature, ByVal layer As LayerSettings, ByVal writer As System.Xml.XmlWriter, ByVal precision As Integer, ByVal zOffset As Double, ByVal altitudeMode As String, ByVal extrude As String, ByVal tessellate As String, ByVal name As String, ByVal gcs As GC.ISpatialReference)
-        Placemark(feature, layer, writer, precision, zOffset, altitudeMode, extrude, tessellate, name, gcs)
-    End Sub
 #End Region
 
 End Module

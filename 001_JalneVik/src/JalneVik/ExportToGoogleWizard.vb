@@ -1835,7 +1835,7 @@ Public Class ExportToGoogleWizard
                     End If
                 End If
 
-                NativeMethods.hl(pFeature, pLayerInformation, pFileStr, localPrecision, zOffset, altitude, altZMode, altMode, calledNote, spGCS)
+                NativeMethods.Placemark(pFeature, pLayerInformation, pFileStr, localPrecision, zOffset, altitude, altZMode, altMode, calledNote, spGCS)
 
                 labelCount = labelCount + 1
                 ' Without registration each layer stops after the first feature past 100. The
