@@ -466,7 +466,7 @@ Public Class LORBEVANCleanPseudo
                                             ' numeric fields. An empty rule gets the numeric
                                             ' default, and any other type gets the general
                                             ' default.
-                                            If CType(_field.Type, System.Int32) <= 3 Then
+                                            If _field.Type <= esriFieldType.esriFieldTypeDouble Then
                                                 StrGPVal.Value = ResourceLoader.GetString(114720)
                                             Else
                                                 StrGPVal.Value = ResourceLoader.GetString(58231)
@@ -477,7 +477,7 @@ Public Class LORBEVANCleanPseudo
                                             groupmessages.ReplaceMessage(i, "")
                                         Else
                                             oldTyp = shpGPValue.GetAsText
-                                            If CType(_field.Type, System.Int32) <= 3 Then
+                                            If _field.Type <= esriFieldType.esriFieldTypeDouble Then
                                                 ' A numeric field accepts only these six rules. Any
                                                 ' other text is reset to the numeric default rather
                                                 ' than reported.
@@ -503,7 +503,7 @@ Public Class LORBEVANCleanPseudo
                                                             Exit For
                                                         Else
                                                             _cfield = _ofields.Field(pos)
-                                                            If CType(_cfield.Type, System.Int32) > 3 Then
+                                                            If _cfield.Type > esriFieldType.esriFieldTypeDouble Then
                                                                 ' A paired rule can only combine with a numeric
                                                                 ' field.
                                                                 groupmessages.ReplaceError(i, 2, ResourceLoader.GetString(186714))   'parametered field is not suitable!

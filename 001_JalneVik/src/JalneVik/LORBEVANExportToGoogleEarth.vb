@@ -886,7 +886,7 @@ Public Class LORBEVANExportToGoogleEarth
                         ' In esriFieldType, values below 4 are SmallInteger, Integer, Single and
                         ' Double, so numFields holds only the numeric fields. Text fields go only
                         ' into layerFields.
-                        If fld.Type < 4 Then
+                        If fld.Type < esriFieldType.esriFieldTypeString Then
                             .numFields.Add(fld.Name)
                         End If
                     End If

@@ -333,7 +333,7 @@ Public Class LORBEVANRandomPointsInPolygons
                                 ' esriFieldType counts SmallInteger, Integer, Single and Double as
                                 ' 0 to 3, so any type above 3 falls outside the numeric types
                                 ' allowed by the poly_id_field domain.
-                                If idFld.Type > 3 Then
+                                If idFld.Type > esriFieldType.esriFieldTypeDouble Then
                                     Validate.ReplaceError(idx, 2, param.Name & ResourceLoader.GetString(190166))
                                 End If
                             Else

@@ -310,7 +310,7 @@ Public Class LORBEVANRandomPointsOnPolylines
                                 ' esriFieldType numbers the four numeric types 0 to 3, so any
                                 ' higher value is a non-numeric field that the domain above would
                                 ' not accept.
-                                If field.Type > 3 Then
+                                If field.Type > esriFieldType.esriFieldTypeDouble Then
                                     pGpMessages.ReplaceError(iParamID, 2, pGPParam.Name & Resources.LORBEVANRandomPointsOnPolylines__23)
                                 End If
                             Else
