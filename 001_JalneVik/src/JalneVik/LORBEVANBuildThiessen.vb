@@ -206,7 +206,7 @@ Public Class LORBEVANBuildThiessen
 
 
                     If i = 0 Then
-                        If m_Utilities.Exists(CType(pParameter, IGPValue)) Then
+                        If m_Utilities.Exists(pParameter) Then
                             in_codefeaclass = pParameter.GetAsText
                             ' Only text containing a semicolon is normalised; other paths are used
                             ' as typed.

@@ -303,7 +303,7 @@ Public Class LORBEVANCreateTilesExtent
                                 pdefc.ShapeType = esriGeometryType.esriGeometryPolygon
                             End If
                             Dim pdet As IDETable = CType(pdefc, IDETable)
-                            pdet.Fields = CType(outfields, IFields)
+                            pdet.Fields = outfields
                             pGPValueOut = pdet
                             pGPUtil.PackGPValue(pGPValueOut, gpParam2)
                         End If

@@ -217,7 +217,7 @@ Public Class LORBEVANPolygonCoordinates
             ' InternalValidate and the loop on one definition. Execute reads the runtime values
             ' from its argument, so later Validate calls reuse the definitions.
             If (pArrayParams Is Nothing) Then pArrayParams = IGPFunction_ParameterInfo
-            gpMessages = CType(m_gpUtilities, IGPUtilities).InternalValidate(pArrayParams, paramvalues, updateValues, True, envMgr)
+            gpMessages = m_gpUtilities.InternalValidate(pArrayParams, paramvalues, updateValues, True, envMgr)
 
             ' Inspect the array of parameters. For each parameter check the informational aspects of the parameter.
             For i = 0 To pArrayParams.Count - 1
@@ -226,15 +226,15 @@ Public Class LORBEVANPolygonCoordinates
                 pParam = paramvalues.Element(i)
                 ' This field is reused as scratch for each parameter and holds only the last
                 ' unpacked value.
-                mGPValueInFlDS = CType(m_gpUtilities, IGPUtilities).UnpackGPValue(pParam)
+                mGPValueInFlDS = m_gpUtilities.UnpackGPValue(pParam)
 
                 pGPmessage = gpMessages.GetMessage(i)
 
                 If i = 0 Then
 
                     If Not (mGPValueInFlDS.IsEmpty) Then
-                        If (CType(m_gpUtilities, IGPUtilities).Exists(mGPValueInFlDS)) Then
-                            If (CType(m_gpUtilities, IGPUtilities).Exists(mGPValueInFlDS)) Then
+                        If (m_gpUtilities.Exists(mGPValueInFlDS)) Then
+                            If (m_gpUtilities.Exists(mGPValueInFlDS)) Then
                                 Name = mGPValueInFlDS.GetAsText()
                                 If (Name.Contains(ResourceLoader.GetString(53818))) Then : Name = PathNormalizer.Normalize(Name) : End If
                                 pVecInPerp = mGPValueInFlDS
@@ -259,7 +259,7 @@ Public Class LORBEVANPolygonCoordinates
                     ' and suffix "S" the field is "CS".
                     If Not (pOutFLayer Is Nothing) And Not (OutputFeature = String.Empty) Then
 
-                        pTable = CType(m_gpUtilities, IGPUtilities).DecodeDETable(pOutFLayer)
+                        pTable = m_gpUtilities.DecodeDETable(pOutFLayer)
 
                         CordiFrm = mGPValueInFlDS.GetAsText
 
@@ -325,7 +325,7 @@ Public Class LORBEVANPolygonCoordinates
                         pParam1 = paramvalues.Element(5)
                         pTable.Fields = pfieldEdit
 
-                        CType(m_gpUtilities, IGPUtilities).PackGPValue(pOutFLayer, pParam1)
+                        m_gpUtilities.PackGPValue(pOutFLayer, pParam1)
                     End If
 
                 ElseIf i = 3 Then
@@ -361,15 +361,15 @@ Public Class LORBEVANPolygonCoordinates
             ' Values can arrive as variables, for example in models. Unpacking yields the actual
             ' value before it is read.
             If TypeOf mGPValueInFlDS Is IGPVariable Then
-                mGPValueInFlDS = CType(m_gpUtilities, IGPUtilities).UnpackGPValue(mGPValueInFlDS)
+                mGPValueInFlDS = m_gpUtilities.UnpackGPValue(mGPValueInFlDS)
             End If
             ' DecodeFeatureLayer fills pInputClass by reference. The second argument is not needed
             ' here.
-            CType(m_gpUtilities, IGPUtilities).DecodeFeatureLayer(mGPValueInFlDS, pInputClass, Nothing)
+            m_gpUtilities.DecodeFeatureLayer(mGPValueInFlDS, pInputClass, Nothing)
 
             param = paramvalues.Element(1)
             mGPValueInFlDS = param.Value
-            If (TypeOf (mGPValueInFlDS) Is IGPVariable) Then : mGPValueInFlDS = CType(m_gpUtilities, IGPUtilities).UnpackGPValue(mGPValueInFlDS) : End If
+            If (TypeOf (mGPValueInFlDS) Is IGPVariable) Then : mGPValueInFlDS = m_gpUtilities.UnpackGPValue(mGPValueInFlDS) : End If
 
             ' Only the exact 9158 code turns centroids on. Blank or any other code leaves it off.
             If Not (Len(mGPValueInFlDS.GetAsText) = 0) Then
@@ -384,7 +384,7 @@ Public Class LORBEVANPolygonCoordinates
 
             param = paramvalues.Element(2)
             mGPValueInFlDS = param.Value
-            If (TypeOf (mGPValueInFlDS) Is IGPVariable) Then : mGPValueInFlDS = CType(m_gpUtilities, IGPUtilities).UnpackGPValue(mGPValueInFlDS) : End If
+            If (TypeOf (mGPValueInFlDS) Is IGPVariable) Then : mGPValueInFlDS = m_gpUtilities.UnpackGPValue(mGPValueInFlDS) : End If
             outCoordinateFormat = mGPValueInFlDS.GetAsText()
 
             ' A blank format falls back to the 8011 code, the same default that Validate previews.
@@ -392,7 +392,7 @@ Public Class LORBEVANPolygonCoordinates
 
             param = paramvalues.Element(3)
             mGPValueInFlDS = param.Value
-            If (TypeOf (mGPValueInFlDS) Is IGPVariable) Then : mGPValueInFlDS = CType(m_gpUtilities, IGPUtilities).UnpackGPValue(mGPValueInFlDS) : End If
+            If (TypeOf (mGPValueInFlDS) Is IGPVariable) Then : mGPValueInFlDS = m_gpUtilities.UnpackGPValue(mGPValueInFlDS) : End If
 
             If (Len(mGPValueInFlDS.GetAsText) = 0) Then
                 ' A blank point count defaults to 2. The domain allows 0 to 8 inclusive, so 2 is
@@ -406,7 +406,7 @@ Public Class LORBEVANPolygonCoordinates
 
             param = paramvalues.Element(4)
             mGPValueInFlDS = param.Value
-            If (TypeOf (mGPValueInFlDS) Is IGPVariable) Then : mGPValueInFlDS = CType(m_gpUtilities, IGPUtilities).UnpackGPValue(mGPValueInFlDS) : End If
+            If (TypeOf (mGPValueInFlDS) Is IGPVariable) Then : mGPValueInFlDS = m_gpUtilities.UnpackGPValue(mGPValueInFlDS) : End If
 
             ' The cast requires the unpacked value to be a boolean. Anything else raises
             ' InvalidCastException, which is reported at the outer handler.
