@@ -8,9 +8,9 @@ Public Class LORBEVANExplodeMultiPart
     Implements ESRI.ArcGIS.Geoprocessing.IGPFunction, ESRI.ArcGIS.Geoprocessing.IGPToolBackground
 
 #Region "Private variables"
-    Private dpc As ESRI.ArcGIS.Geodatabase.IGPValue
-    Private dpd As ESRI.ArcGIS.esriSystem.IArray
-    Private dpe As ESRI.ArcGIS.Geoprocessing.GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilitiesClass
+    Private m_ParamValue As ESRI.ArcGIS.Geodatabase.IGPValue
+    Private m_ParamTemplate As ESRI.ArcGIS.esriSystem.IArray
+    Private m_GPUtilities As ESRI.ArcGIS.Geoprocessing.GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilitiesClass
 #End Region
 
 #Region "IGPFunction Properties"
@@ -177,7 +177,7 @@ Public Class LORBEVANExplodeMultiPart
 
                 Return dev
             Catch
-                ' A Nothing result makes the later dpd.Count in validate throw. The exception
+                ' A Nothing result makes the later m_ParamTemplate.Count in validate throw. The exception
                 ' lands in validate's Catch, so the user gets a parameter error rather than a
                 ' crash.
                 Return Nothing
@@ -190,34 +190,34 @@ Public Class LORBEVANExplodeMultiPart
         Try
 
             App.NativeMethods.ETSingleTokenRuntime()
-            ' The parameter template is built once and cached in dpd for later validate calls.
-            If dpd Is Nothing Then
-                dpd = Me.parameterInfo()
+            ' The parameter template is built once and cached in m_ParamTemplate for later validate calls.
+            If m_ParamTemplate Is Nothing Then
+                m_ParamTemplate = Me.parameterInfo()
             End If
             ' InternalValidate returns one message per parameter, in parameter order. GetMessage,
             ' ReplaceError and ReplaceMessage below use dfi as that index.
-            dfh = Me.dpe.InternalValidate(dpd, paramvalues, updateValues, True, envMgr)
+            dfh = Me.m_GPUtilities.InternalValidate(m_ParamTemplate, paramvalues, updateValues, True, envMgr)
             Dim dfi As Integer
 
-            For dfi = 0 To dpd.Count - 1
+            For dfi = 0 To m_ParamTemplate.Count - 1
 
-                Dim dfj As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(dpd.Element(dfi), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                Dim dfj As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(m_ParamTemplate.Element(dfi), ESRI.ArcGIS.Geoprocessing.IGPParameter)
                 Dim dfk As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(dfi), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-                ' dpc is shared class state. On the dfi = 2 pass it holds the field merge table
+                ' m_ParamValue is shared class state. On the dfi = 2 pass it holds the field merge table
                 ' that is cast below.
-                dpc = dpe.UnpackGPValue(dfk)
+                m_ParamValue = m_GPUtilities.UnpackGPValue(dfk)
                 Dim dfl As ESRI.ArcGIS.Geodatabase.IGPMessage = dfh.GetMessage(dfi)
 
-                If Not dpc.IsEmpty Then
+                If Not m_ParamValue.IsEmpty Then
                     If dfi = 0 Then
-                        If dpe.Exists(dpc) Then
-                            Dim dfm As String = dpc.GetAsText
+                        If m_GPUtilities.Exists(m_ParamValue) Then
+                            Dim dfm As String = m_ParamValue.GetAsText
                             If dfm.Contains("\") Then
                                 dfm = App.PathNormalizer.getDirectoryName(dfm)
                             End If
                         End If
                     ElseIf dfi = 1 Then
-                        Dim dfm As String = dpc.GetAsText
+                        Dim dfm As String = m_ParamValue.GetAsText
                         If dfm.Contains("\") Then
                             dfm = App.PathNormalizer.getDirectoryName(dfm)
                         End If
@@ -228,8 +228,8 @@ Public Class LORBEVANExplodeMultiPart
                         If dfn <> String.Empty Then
 
                             Dim dff As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-                            Dim dfg As ESRI.ArcGIS.Geodatabase.IGPValue = dpe.UnpackGPValue(dff)
-                            Dim dfo As ESRI.ArcGIS.Geodatabase.IDETable = dpe.DecodeDETable(dfg)
+                            Dim dfg As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(dff)
+                            Dim dfo As ESRI.ArcGIS.Geodatabase.IDETable = m_GPUtilities.DecodeDETable(dfg)
                             ' If the input cannot be decoded, the remaining parameters, including
                             ' the field table, are not checked in this pass.
                             If dfo Is Nothing Then Exit For
@@ -275,7 +275,7 @@ Public Class LORBEVANExplodeMultiPart
                             ' The output value is cloned before its shape type and fields are set.
                             ' The copied shape type makes the output hold the input's geometry
                             ' type.
-                            dfr = DirectCast(dpc, ESRI.ArcGIS.esriSystem.IClone)
+                            dfr = DirectCast(m_ParamValue, ESRI.ArcGIS.esriSystem.IClone)
                             Dim dfu As ESRI.ArcGIS.Geodatabase.IGPValue = DirectCast(dfr.Clone, ESRI.ArcGIS.Geodatabase.IGPValue)
                             Dim dfv As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(dfu, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
                             dfv.ShapeType = dfp.ShapeType
@@ -284,26 +284,26 @@ Public Class LORBEVANExplodeMultiPart
                             dfu = DirectCast(dfo, ESRI.ArcGIS.Geodatabase.IGPValue)
                             ' Writing the derived schema back into parameter 1 is what lets the
                             ' dialog and later tools see the output's fields before the tool runs.
-                            dpe.PackGPValue(dfu, dfk)
+                            m_GPUtilities.PackGPValue(dfu, dfk)
                         End If
 
                     ElseIf dfi = 2 Then
                         Dim dff As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
                         Dim dfk1 As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(1), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-                        Dim dfg As ESRI.ArcGIS.Geodatabase.IGPValue = dpe.UnpackGPValue(dff)
-                        Dim dfu As ESRI.ArcGIS.Geodatabase.IGPValue = dpe.UnpackGPValue(dfk1)
+                        Dim dfg As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(dff)
+                        Dim dfu As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(dfk1)
                         Dim dfm As String = dfu.GetAsText
                         If dfm.Contains("\") Then
                             dfm = App.PathNormalizer.getDirectoryName(dfm)
                         End If
                         Dim dfn As String = App.FieldHelper.LORBEVANGetName(dfm)
-                        Dim dfo As ESRI.ArcGIS.Geodatabase.IDETable = dpe.DecodeDETable(dfg)
+                        Dim dfo As ESRI.ArcGIS.Geodatabase.IDETable = m_GPUtilities.DecodeDETable(dfg)
                         If dfo Is Nothing Then Exit For
                         Dim dfp As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(dfo, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
                         Dim dfq As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfo.Fields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
                         Dim dfr As ESRI.ArcGIS.esriSystem.IClone = DirectCast(dfq, ESRI.ArcGIS.esriSystem.IClone)
                         Dim dfs As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfr.Clone, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
-                        Dim dez As ESRI.ArcGIS.Geoprocessing.IGPValueTable = DirectCast(dpc, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
+                        Dim dez As ESRI.ArcGIS.Geoprocessing.IGPValueTable = DirectCast(m_ParamValue, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
 
                         Dim djp As String = String.Empty
                         Dim dfx As Integer
@@ -395,34 +395,34 @@ Public Class LORBEVANExplodeMultiPart
             'read the gp parameters
             'Input Table
             dgy = DirectCast(dpd.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-            dpc = dgy.Value
+            m_ParamValue = dgy.Value
 
             ' Values supplied as model variables must be unpacked before they are read. The same
             ' step is repeated for each parameter.
-            If TypeOf dpc Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
-                dpc = dpe.UnpackGPValue(dpc)
+            If TypeOf m_ParamValue Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
+                m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
             End If
-            Dim dadh As ESRI.ArcGIS.Geodatabase.IGPValue = dpc
+            Dim dadh As ESRI.ArcGIS.Geodatabase.IGPValue = m_ParamValue
             ' DecodeFeatureLayer fills dft by reference.
-            dpe.DecodeFeatureLayer(dadh, dft, Nothing)
+            m_GPUtilities.DecodeFeatureLayer(dadh, dft, Nothing)
 
 
 
             dgy = DirectCast(dpd.Element(1), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-            dpc = dgy.Value
-            If TypeOf dpc Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
-                dpc = dpe.UnpackGPValue(dpc)
+            m_ParamValue = dgy.Value
+            If TypeOf m_ParamValue Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
+                m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
             End If
 
             Dim eztName As String
-            eztName = dpc.GetAsText
+            eztName = m_ParamValue.GetAsText
 
             Dim egc As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = DirectCast(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
             ' An existing output is deleted only when the environment allows overwriting.
             Dim pOutVal As ESRI.ArcGIS.Geodatabase.IGPValue = Nothing
-            If dpe.Exists(dpc) Then
+            If m_GPUtilities.Exists(m_ParamValue) Then
                 If egc.OverwriteOutput Then
-                    pOutVal = dpc
+                    pOutVal = m_ParamValue
                 Else
                     message.AddError(2, eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite2"))
                     Exit Sub
@@ -441,15 +441,15 @@ Public Class LORBEVANExplodeMultiPart
             Next jrx
 
             dgy = DirectCast(dpd.Element(2), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-            dpc = dgy.Value
-            If TypeOf dpc Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
-                dpc = dpe.UnpackGPValue(dpc)
+            m_ParamValue = dgy.Value
+            If TypeOf m_ParamValue Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
+                m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
             End If
 
 
             Dim fztDirectParams As New System.Collections.Generic.Dictionary(Of String, String)
             Dim fzuArray As String = String.Empty
-            dez = DirectCast(dpc, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
+            dez = DirectCast(m_ParamValue, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
             For jrx As Integer = 0 To dez.RecordCount - 1
                 Dim fztX As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(jrx, 0)
                 If Not fztX.IsEmpty Then
@@ -480,7 +480,7 @@ Public Class LORBEVANExplodeMultiPart
 
             If pOutVal IsNot Nothing Then
                 message.AddWarning(eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite"))
-                dpe.Delete(pOutVal)
+                m_GPUtilities.Delete(pOutVal)
             End If
 
             ' This dictionary is passed to the exporter empty.
