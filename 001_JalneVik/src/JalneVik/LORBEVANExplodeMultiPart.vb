@@ -87,51 +87,51 @@ Public Class LORBEVANExplodeMultiPart
     ''' </summary>
     Private ReadOnly Property parameterInfo() As ESRI.ArcGIS.esriSystem.IArray Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.ParameterInfo
         Get
-            Dim ddu As ESRI.ArcGIS.esriSystem.UID = New ESRI.ArcGIS.esriSystem.UIDClass
+            Dim tableControlUID As ESRI.ArcGIS.esriSystem.UID = New ESRI.ArcGIS.esriSystem.UIDClass
             Try
-                ddu.Value = "TableControl"
+                tableControlUID.Value = "TableControl"
 
-                Dim dev As ESRI.ArcGIS.esriSystem.IArray = New ESRI.ArcGIS.esriSystem.Array
-                Dim dcr As ESRI.ArcGIS.Geoprocessing.IGPParameterEdit
+                Dim gpParameters As ESRI.ArcGIS.esriSystem.IArray = New ESRI.ArcGIS.esriSystem.Array
+                Dim param As ESRI.ArcGIS.Geoprocessing.IGPParameterEdit
 
-                dcr = New ESRI.ArcGIS.Geoprocessing.GPParameter
-                dcr.DataType = New ESRI.ArcGIS.Geoprocessing.GPFeatureLayerType
-                dcr.Value = New ESRI.ArcGIS.Geoprocessing.GPFeatureLayer
-                dcr.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionInput
-                dcr.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures")
-                dcr.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures")
-                dcr.Enabled = True
-                dcr.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
-                dev.Add(dcr)
+                param = New ESRI.ArcGIS.Geoprocessing.GPParameter
+                param.DataType = New ESRI.ArcGIS.Geoprocessing.GPFeatureLayerType
+                param.Value = New ESRI.ArcGIS.Geoprocessing.GPFeatureLayer
+                param.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionInput
+                param.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures")
+                param.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures")
+                param.Enabled = True
+                param.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
+                gpParameters.Add(param)
 
-                dcr = New ESRI.ArcGIS.Geoprocessing.GPParameter
-                dcr.DataType = New ESRI.ArcGIS.Geodatabase.DEFeatureClassType
-                dcr.Value = New ESRI.ArcGIS.Geodatabase.DEFeatureClass
-                dcr.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionOutput
-                dcr.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("OutputFeatures")
-                dcr.Enabled = True
-                dcr.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("OutputFeatures")
-                dcr.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
-                dev.Add(dcr)
+                param = New ESRI.ArcGIS.Geoprocessing.GPParameter
+                param.DataType = New ESRI.ArcGIS.Geodatabase.DEFeatureClassType
+                param.Value = New ESRI.ArcGIS.Geodatabase.DEFeatureClass
+                param.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionOutput
+                param.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("OutputFeatures")
+                param.Enabled = True
+                param.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("OutputFeatures")
+                param.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeRequired
+                gpParameters.Add(param)
 
-                dcr = New ESRI.ArcGIS.Geoprocessing.GPParameter
-                Dim ded As ESRI.ArcGIS.esriSystem.UID = New ESRI.ArcGIS.esriSystem.UIDClass
-                ded.Value = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
+                param = New ESRI.ArcGIS.Geoprocessing.GPParameter
+                Dim fieldMapUID As ESRI.ArcGIS.esriSystem.UID = New ESRI.ArcGIS.esriSystem.UIDClass
+                fieldMapUID.Value = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
 
                 ' Merge rules offered in the dropdown. Validate also limits each row to rules that
                 ' fit the field's type.
-                Dim def As ESRI.ArcGIS.Geodatabase.IGPCodedValueDomain = New ESRI.ArcGIS.Geoprocessing.GPCodedValueDomain
-                def.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"))
-                def.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha"))
-                def.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum"))
+                Dim mergeRuleDomain As ESRI.ArcGIS.Geodatabase.IGPCodedValueDomain = New ESRI.ArcGIS.Geoprocessing.GPCodedValueDomain
+                mergeRuleDomain.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"))
+                mergeRuleDomain.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha"))
+                mergeRuleDomain.AddStringCode(JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum"), JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum"))
 
-                Dim dee As ESRI.ArcGIS.Geoprocessing.IGPFieldDomain = New ESRI.ArcGIS.Geoprocessing.GPFieldDomain
-                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)
-                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger)
-                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSingle)
-                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
-                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSmallInteger)
-                dee.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
+                Dim fieldTypeDomain As ESRI.ArcGIS.Geoprocessing.IGPFieldDomain = New ESRI.ArcGIS.Geoprocessing.GPFieldDomain
+                fieldTypeDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)
+                fieldTypeDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger)
+                fieldTypeDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSingle)
+                fieldTypeDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
+                fieldTypeDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSmallInteger)
+                fieldTypeDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
 
                 Dim ded1 As ESRI.ArcGIS.Geoprocessing.IGPFieldDomain = New ESRI.ArcGIS.Geoprocessing.GPFieldDomain
                 ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)
@@ -140,42 +140,42 @@ Public Class LORBEVANExplodeMultiPart
                 ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
                 ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSmallInteger)
 
-                Dim dec As ESRI.ArcGIS.Geoprocessing.IGPCompositeDomain = New ESRI.ArcGIS.Geoprocessing.GPCompositeDomain
-                dec.AddDomain(DirectCast(dee, ESRI.ArcGIS.Geodatabase.IGPDomain))
-                dec.AddDomain(DirectCast(def, ESRI.ArcGIS.Geodatabase.IGPDomain))
+                Dim compositeDomain As ESRI.ArcGIS.Geoprocessing.IGPCompositeDomain = New ESRI.ArcGIS.Geoprocessing.GPCompositeDomain
+                compositeDomain.AddDomain(DirectCast(fieldTypeDomain, ESRI.ArcGIS.Geodatabase.IGPDomain))
+                compositeDomain.AddDomain(DirectCast(mergeRuleDomain, ESRI.ArcGIS.Geodatabase.IGPDomain))
 
                 ' Two-column value table: column 0 is the field name and column 1 is the merge
                 ' rule. Validate and execute read the columns as GetValue(row, 0) and
                 ' GetValue(row, 1).
-                Dim dex As ESRI.ArcGIS.Geoprocessing.IGPValueTableType = New ESRI.ArcGIS.Geoprocessing.GPValueTableType
-                Dim dey As ESRI.ArcGIS.Geodatabase.IGPDataType = New ESRI.ArcGIS.Geodatabase.FieldType
-                dex.AddDataType(dey, JalneVik.ModuleConstantEnv.ETFNEnv(1)("NameCapital") _
-                , 10, ded)
-                Dim dez As ESRI.ArcGIS.Geodatabase.IGPDataType = New ESRI.ArcGIS.Geoprocessing.GPStringType
-                dex.AddDataType(dez, JalneVik.ModuleConstantEnv.ETFNEnv(10)("MergeRule") _
-                , 10, ded)
+                Dim valueTableType As ESRI.ArcGIS.Geoprocessing.IGPValueTableType = New ESRI.ArcGIS.Geoprocessing.GPValueTableType
+                Dim fieldNameType As ESRI.ArcGIS.Geodatabase.IGPDataType = New ESRI.ArcGIS.Geodatabase.FieldType
+                valueTableType.AddDataType(fieldNameType, JalneVik.ModuleConstantEnv.ETFNEnv(1)("NameCapital") _
+                , 10, fieldMapUID)
+                Dim mergeRuleType As ESRI.ArcGIS.Geodatabase.IGPDataType = New ESRI.ArcGIS.Geoprocessing.GPStringType
+                valueTableType.AddDataType(mergeRuleType, JalneVik.ModuleConstantEnv.ETFNEnv(10)("MergeRule") _
+                , 10, fieldMapUID)
 
-                dcr.DataType = DirectCast(dex, ESRI.ArcGIS.Geodatabase.IGPDataType)
+                param.DataType = DirectCast(valueTableType, ESRI.ArcGIS.Geodatabase.IGPDataType)
 
-                Dim dfc As ESRI.ArcGIS.Geoprocessing.IGPValueTable = New ESRI.ArcGIS.Geoprocessing.GPValueTable
-                dfc.AddDataType(dey)
-                dfc.AddDataType(dez)
+                Dim valueTable As ESRI.ArcGIS.Geoprocessing.IGPValueTable = New ESRI.ArcGIS.Geoprocessing.GPValueTable
+                valueTable.AddDataType(fieldNameType)
+                valueTable.AddDataType(mergeRuleType)
 
-                dcr.Value = DirectCast(dfc, ESRI.ArcGIS.Geodatabase.IGPValue)
-                dcr.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionInput
-                dcr.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
-                dcr.Enabled = True
+                param.Value = DirectCast(valueTable, ESRI.ArcGIS.Geodatabase.IGPValue)
+                param.Direction = ESRI.ArcGIS.Geoprocessing.esriGPParameterDirection.esriGPParameterDirectionInput
+                param.DisplayName = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
+                param.Enabled = True
                 ' This string must equal the Name given to parameter 0, or the field list is not
                 ' tied to the input layer.
-                dcr.AddDependency(JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures"))
-                dcr.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
-                dcr.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeOptional
+                param.AddDependency(JalneVik.ModuleConstantEnv.ETFNEnv(10)("InputFeatures"))
+                param.Name = JalneVik.ModuleConstantEnv.ETFNEnv(10)("FieldMap")
+                param.ParameterType = ESRI.ArcGIS.Geoprocessing.esriGPParameterType.esriGPParameterTypeOptional
                 ' The TableControl UID shows the value table as an editable grid in the dialog.
-                dcr.ControlCLSID = ddu
-                dcr.Domain = DirectCast(dec, ESRI.ArcGIS.Geodatabase.IGPDomain)
-                dev.Add(dcr)
+                param.ControlCLSID = tableControlUID
+                param.Domain = DirectCast(compositeDomain, ESRI.ArcGIS.Geodatabase.IGPDomain)
+                gpParameters.Add(param)
 
-                Return dev
+                Return gpParameters
             Catch
                 ' A Nothing result makes the later m_ParamTemplate.Count in validate throw. The exception
                 ' lands in validate's Catch, so the user gets a parameter error rather than a
