@@ -186,7 +186,7 @@ Public Class LORBEVANExplodeMultiPart
     End Property
 
     Private Function validate(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal updateValues As Boolean, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager) As ESRI.ArcGIS.Geodatabase.IGPMessages Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Validate
-        Dim dfh As ESRI.ArcGIS.Geodatabase.IGPMessages = New ESRI.ArcGIS.Geodatabase.GPMessages
+        Dim resultMessages As ESRI.ArcGIS.Geodatabase.IGPMessages = New ESRI.ArcGIS.Geodatabase.GPMessages
         Try
 
             App.NativeMethods.ETSingleTokenRuntime()
@@ -195,188 +195,188 @@ Public Class LORBEVANExplodeMultiPart
                 m_ParamTemplate = Me.parameterInfo()
             End If
             ' InternalValidate returns one message per parameter, in parameter order. GetMessage,
-            ' ReplaceError and ReplaceMessage below use dfi as that index.
-            dfh = Me.m_GPUtilities.InternalValidate(m_ParamTemplate, paramvalues, updateValues, True, envMgr)
-            Dim dfi As Integer
+            ' ReplaceError and ReplaceMessage below use paramIndex as that index.
+            resultMessages = Me.m_GPUtilities.InternalValidate(m_ParamTemplate, paramvalues, updateValues, True, envMgr)
+            Dim paramIndex As Integer
 
-            For dfi = 0 To m_ParamTemplate.Count - 1
+            For paramIndex = 0 To m_ParamTemplate.Count - 1
 
-                Dim dfj As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(m_ParamTemplate.Element(dfi), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-                Dim dfk As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(dfi), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-                ' m_ParamValue is shared class state. On the dfi = 2 pass it holds the field merge table
+                Dim templateParam As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(m_ParamTemplate.Element(paramIndex), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                Dim valueParam As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(paramIndex), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                ' m_ParamValue is shared class state. On the paramIndex = 2 pass it holds the field merge table
                 ' that is cast below.
-                m_ParamValue = m_GPUtilities.UnpackGPValue(dfk)
-                Dim dfl As ESRI.ArcGIS.Geodatabase.IGPMessage = dfh.GetMessage(dfi)
+                m_ParamValue = m_GPUtilities.UnpackGPValue(valueParam)
+                Dim paramMessage As ESRI.ArcGIS.Geodatabase.IGPMessage = resultMessages.GetMessage(paramIndex)
 
                 If Not m_ParamValue.IsEmpty Then
-                    If dfi = 0 Then
+                    If paramIndex = 0 Then
                         If m_GPUtilities.Exists(m_ParamValue) Then
-                            Dim dfm As String = m_ParamValue.GetAsText
-                            If dfm.Contains("\") Then
-                                dfm = App.PathNormalizer.getDirectoryName(dfm)
+                            Dim pathText As String = m_ParamValue.GetAsText
+                            If pathText.Contains("\") Then
+                                pathText = App.PathNormalizer.getDirectoryName(pathText)
                             End If
                         End If
-                    ElseIf dfi = 1 Then
-                        Dim dfm As String = m_ParamValue.GetAsText
-                        If dfm.Contains("\") Then
-                            dfm = App.PathNormalizer.getDirectoryName(dfm)
+                    ElseIf paramIndex = 1 Then
+                        Dim pathText As String = m_ParamValue.GetAsText
+                        If pathText.Contains("\") Then
+                            pathText = App.PathNormalizer.getDirectoryName(pathText)
                         End If
                         ' The output schema is chosen from the value returned for the output's
                         ' folder. "keep" copies every field. "alpha" or "drop" goes through the
                         ' removal helper. Any other value flags parameter 1 and stops validation.
-                        Dim dfn As String = App.FieldHelper.LORBEVANGetName(dfm)
-                        If dfn <> String.Empty Then
+                        Dim schemaMode As String = App.FieldHelper.LORBEVANGetName(pathText)
+                        If schemaMode <> String.Empty Then
 
-                            Dim dff As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-                            Dim dfg As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(dff)
-                            Dim dfo As ESRI.ArcGIS.Geodatabase.IDETable = m_GPUtilities.DecodeDETable(dfg)
+                            Dim inputParam As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                            Dim inputValue As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(inputParam)
+                            Dim deTable As ESRI.ArcGIS.Geodatabase.IDETable = m_GPUtilities.DecodeDETable(inputValue)
                             ' If the input cannot be decoded, the remaining parameters, including
                             ' the field table, are not checked in this pass.
-                            If dfo Is Nothing Then Exit For
-                            Dim dfp As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(dfo, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
-                            Dim dfq As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfo.Fields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
-                            Dim dfr As ESRI.ArcGIS.esriSystem.IClone = DirectCast(dfq, ESRI.ArcGIS.esriSystem.IClone)
+                            If deTable Is Nothing Then Exit For
+                            Dim inputDEFeatureClass As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(deTable, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
+                            Dim inputFields As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(deTable.Fields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                            Dim cloneable As ESRI.ArcGIS.esriSystem.IClone = DirectCast(inputFields, ESRI.ArcGIS.esriSystem.IClone)
                             ' The input's fields are cloned so that adding ORIG_FID or removing
                             ' fields changes only the output schema, never the input's
                             ' description.
-                            Dim dfs As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfr.Clone, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
-                            Dim dfw As ESRI.ArcGIS.Geodatabase.IFields = Nothing
-                            If dfn = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") Then
-                                dfw = App.FieldHelper.CopyFieldsToEdit(DirectCast(dfs, ESRI.ArcGIS.Geodatabase.IFields), Nothing)
-                            ElseIf dfn = JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha") Or dfn = JalneVik.ModuleConstantEnv.ETFNEnv(11)("drop") Then
+                            Dim outFields As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(cloneable.Clone, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                            Dim newFields As ESRI.ArcGIS.Geodatabase.IFields = Nothing
+                            If schemaMode = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") Then
+                                newFields = App.FieldHelper.CopyFieldsToEdit(DirectCast(outFields, ESRI.ArcGIS.Geodatabase.IFields), Nothing)
+                            ElseIf schemaMode = JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha") Or schemaMode = JalneVik.ModuleConstantEnv.ETFNEnv(11)("drop") Then
                                 Dim dnf As Boolean = True
                                 ' Only a true return with dnf cleared raises DALmsg. A false
                                 ' return, or a true return with dnf still True, continues to the
                                 ' field removal.
-                                If App.FieldHelper.DatasetPrimaryKeyList(dfm, dnf) = True Then
+                                If App.FieldHelper.DatasetPrimaryKeyList(pathText, dnf) = True Then
                                     If dnf = False Then
-                                        dfh.ReplaceError(dfi, 2, dfj.DisplayName & JalneVik.ModuleConstantEnv.ETFNEnv(11)("DALmsg"))
+                                        resultMessages.ReplaceError(paramIndex, 2, templateParam.DisplayName & JalneVik.ModuleConstantEnv.ETFNEnv(11)("DALmsg"))
                                         Exit For
                                     End If
                                 End If
-                                dfw = App.FieldHelper.RemovedFromFieldsEdit(DirectCast(dfs, ESRI.ArcGIS.Geodatabase.IFields))
+                                newFields = App.FieldHelper.RemovedFromFieldsEdit(DirectCast(outFields, ESRI.ArcGIS.Geodatabase.IFields))
                             Else
-                                dfh.ReplaceError(dfi, 2, dfj.DisplayName & JalneVik.ModuleConstantEnv.ETFNEnv(11)("mrValue"))
+                                resultMessages.ReplaceError(paramIndex, 2, templateParam.DisplayName & JalneVik.ModuleConstantEnv.ETFNEnv(11)("mrValue"))
                                 Exit For
                             End If
-                            If Not dfw Is Nothing Then
-                                dfs = DirectCast(dfw, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                            If Not newFields Is Nothing Then
+                                outFields = DirectCast(newFields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
                             End If
                             ' ORIG_FID is added only when absent, which avoids a duplicate field
                             ' name when the copied schema already has one. It is Integer so that
                             ' each output row can hold its source feature ID.
-                            Dim dft As Integer = dfs.FindField("ORIG_FID")
-                            If dft = -1 Then
-                                Dim dct As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
-                                dct.Name = "ORIG_FID"
-                                dct.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger
-                                dfs.AddField(DirectCast(dct, ESRI.ArcGIS.Geodatabase.IField))
+                            Dim origFidIndex As Integer = outFields.FindField("ORIG_FID")
+                            If origFidIndex = -1 Then
+                                Dim origFidField As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
+                                origFidField.Name = "ORIG_FID"
+                                origFidField.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger
+                                outFields.AddField(DirectCast(origFidField, ESRI.ArcGIS.Geodatabase.IField))
                             End If
                             ' The output value is cloned before its shape type and fields are set.
                             ' The copied shape type makes the output hold the input's geometry
                             ' type.
-                            dfr = DirectCast(m_ParamValue, ESRI.ArcGIS.esriSystem.IClone)
-                            Dim dfu As ESRI.ArcGIS.Geodatabase.IGPValue = DirectCast(dfr.Clone, ESRI.ArcGIS.Geodatabase.IGPValue)
-                            Dim dfv As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(dfu, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
-                            dfv.ShapeType = dfp.ShapeType
-                            dfo = DirectCast(dfv, ESRI.ArcGIS.Geodatabase.IDETable)
-                            dfo.Fields = DirectCast(dfs, ESRI.ArcGIS.Geodatabase.IFields)
-                            dfu = DirectCast(dfo, ESRI.ArcGIS.Geodatabase.IGPValue)
+                            cloneable = DirectCast(m_ParamValue, ESRI.ArcGIS.esriSystem.IClone)
+                            Dim outputValue As ESRI.ArcGIS.Geodatabase.IGPValue = DirectCast(cloneable.Clone, ESRI.ArcGIS.Geodatabase.IGPValue)
+                            Dim outputDEFeatureClass As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(outputValue, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
+                            outputDEFeatureClass.ShapeType = inputDEFeatureClass.ShapeType
+                            deTable = DirectCast(outputDEFeatureClass, ESRI.ArcGIS.Geodatabase.IDETable)
+                            deTable.Fields = DirectCast(outFields, ESRI.ArcGIS.Geodatabase.IFields)
+                            outputValue = DirectCast(deTable, ESRI.ArcGIS.Geodatabase.IGPValue)
                             ' Writing the derived schema back into parameter 1 is what lets the
                             ' dialog and later tools see the output's fields before the tool runs.
-                            m_GPUtilities.PackGPValue(dfu, dfk)
+                            m_GPUtilities.PackGPValue(outputValue, valueParam)
                         End If
 
-                    ElseIf dfi = 2 Then
-                        Dim dff As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-                        Dim dfk1 As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(1), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-                        Dim dfg As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(dff)
-                        Dim dfu As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(dfk1)
-                        Dim dfm As String = dfu.GetAsText
-                        If dfm.Contains("\") Then
-                            dfm = App.PathNormalizer.getDirectoryName(dfm)
+                    ElseIf paramIndex = 2 Then
+                        Dim inputParam As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                        Dim outputParam As ESRI.ArcGIS.Geoprocessing.IGPParameter = DirectCast(paramvalues.Element(1), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+                        Dim inputValue As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(inputParam)
+                        Dim outputValue As ESRI.ArcGIS.Geodatabase.IGPValue = m_GPUtilities.UnpackGPValue(outputParam)
+                        Dim pathText As String = outputValue.GetAsText
+                        If pathText.Contains("\") Then
+                            pathText = App.PathNormalizer.getDirectoryName(pathText)
                         End If
-                        Dim dfn As String = App.FieldHelper.LORBEVANGetName(dfm)
-                        Dim dfo As ESRI.ArcGIS.Geodatabase.IDETable = m_GPUtilities.DecodeDETable(dfg)
-                        If dfo Is Nothing Then Exit For
-                        Dim dfp As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(dfo, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
-                        Dim dfq As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfo.Fields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
-                        Dim dfr As ESRI.ArcGIS.esriSystem.IClone = DirectCast(dfq, ESRI.ArcGIS.esriSystem.IClone)
-                        Dim dfs As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(dfr.Clone, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
-                        Dim dez As ESRI.ArcGIS.Geoprocessing.IGPValueTable = DirectCast(m_ParamValue, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
+                        Dim schemaMode As String = App.FieldHelper.LORBEVANGetName(pathText)
+                        Dim deTable As ESRI.ArcGIS.Geodatabase.IDETable = m_GPUtilities.DecodeDETable(inputValue)
+                        If deTable Is Nothing Then Exit For
+                        Dim inputDEFeatureClass As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = DirectCast(deTable, ESRI.ArcGIS.Geodatabase.IDEFeatureClass)
+                        Dim inputFields As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(deTable.Fields, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                        Dim cloneable As ESRI.ArcGIS.esriSystem.IClone = DirectCast(inputFields, ESRI.ArcGIS.esriSystem.IClone)
+                        Dim outFields As ESRI.ArcGIS.Geodatabase.IFieldsEdit = DirectCast(cloneable.Clone, ESRI.ArcGIS.Geodatabase.IFieldsEdit)
+                        Dim fieldMapTable As ESRI.ArcGIS.Geoprocessing.IGPValueTable = DirectCast(m_ParamValue, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
 
-                        Dim djp As String = String.Empty
-                        Dim dfx As Integer
+                        Dim ruleText As String = String.Empty
+                        Dim row As Integer
                         ' A row is removed if its field name is not in the input, if it names the
                         ' geometry field, or if it names a non-editable field. Rows with an empty
                         ' name are left unchanged.
-                        For dfx = 0 To dez.RecordCount - 1
-                            Dim dky As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(dfx, 0)
-                            If Not dky.IsEmpty Then
-                                Dim djq As String = dky.GetAsText
-                                Dim djr As Integer = dfs.FindField(djq)
-                                If Not djr = -1 Then
-                                    Dim djs As ESRI.ArcGIS.Geodatabase.IField = dfs.Field(djr)
-                                    If Not djs.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry Then
-                                        If Not djs.Editable Then
+                        For row = 0 To fieldMapTable.RecordCount - 1
+                            Dim fieldNameValue As ESRI.ArcGIS.Geodatabase.IGPValue = fieldMapTable.GetValue(row, 0)
+                            If Not fieldNameValue.IsEmpty Then
+                                Dim fieldName As String = fieldNameValue.GetAsText
+                                Dim fieldIndex As Integer = outFields.FindField(fieldName)
+                                If Not fieldIndex = -1 Then
+                                    Dim currentField As ESRI.ArcGIS.Geodatabase.IField = outFields.Field(fieldIndex)
+                                    If Not currentField.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry Then
+                                        If Not currentField.Editable Then
                                             ' RemoveRecord shifts later rows up and lowers
                                             ' RecordCount while the loop bound stays fixed.
-                                            ' Leaving after one removal keeps dfx from indexing
+                                            ' Leaving after one removal keeps row from indexing
                                             ' past the shrunken table, so later rows go unchecked
                                             ' in this pass.
-                                            dez.RemoveRecord(dfx)
+                                            fieldMapTable.RemoveRecord(row)
                                             Exit For
                                         End If
-                                        Dim dla As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(dfx, 1)
-                                        Dim dlc As ESRI.ArcGIS.Geoprocessing.IGPString = New ESRI.ArcGIS.Geoprocessing.GPString
+                                        Dim ruleValue As ESRI.ArcGIS.Geodatabase.IGPValue = fieldMapTable.GetValue(row, 1)
+                                        Dim ruleString As ESRI.ArcGIS.Geoprocessing.IGPString = New ESRI.ArcGIS.Geoprocessing.GPString
                                         ' A row with no rule defaults to "keep", and the
                                         ' parameter's message is cleared because the row is now
                                         ' valid.
-                                        If dla.IsEmpty Then
-                                            dlc.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
-                                            dez.SetValue(dfx, 1, DirectCast(dlc, ESRI.ArcGIS.Geodatabase.IGPValue))
-                                            dfh.ReplaceMessage(dfi, "")
+                                        If ruleValue.IsEmpty Then
+                                            ruleString.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
+                                            fieldMapTable.SetValue(row, 1, DirectCast(ruleString, ESRI.ArcGIS.Geodatabase.IGPValue))
+                                            resultMessages.ReplaceMessage(paramIndex, "")
                                         Else
-                                            djp = dla.GetAsText
+                                            ruleText = ruleValue.GetAsText
                                             ' In esriFieldType, SmallInteger, Integer, Single and
                                             ' Double have the values 0 to 3. This test therefore
                                             ' selects the numeric fields, which accept "keep" or
                                             ' "sum". All other types accept "keep" or "alpha". An
                                             ' unsuitable rule is reset to "keep" rather than
                                             ' reported, for example "sum" on a String field.
-                                            If djs.Type <= ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble Then
-                                                If Not djp = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") And Not djp = JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum") Then
-                                                    dlc.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
-                                                    dez.SetValue(dfx, 1, DirectCast(dlc, ESRI.ArcGIS.Geodatabase.IGPValue))
-                                                    dfh.ReplaceMessage(dfi, "")
+                                            If currentField.Type <= ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble Then
+                                                If Not ruleText = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") And Not ruleText = JalneVik.ModuleConstantEnv.ETFNEnv(11)("sum") Then
+                                                    ruleString.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
+                                                    fieldMapTable.SetValue(row, 1, DirectCast(ruleString, ESRI.ArcGIS.Geodatabase.IGPValue))
+                                                    resultMessages.ReplaceMessage(paramIndex, "")
                                                 End If
                                             Else
-                                                If Not djp = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") And Not djp = JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha") Then
-                                                    dlc.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
-                                                    dez.SetValue(dfx, 1, DirectCast(dlc, ESRI.ArcGIS.Geodatabase.IGPValue))
-                                                    dfh.ReplaceMessage(dfi, "")
+                                                If Not ruleText = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep") And Not ruleText = JalneVik.ModuleConstantEnv.ETFNEnv(11)("alpha") Then
+                                                    ruleString.Value = JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep")
+                                                    fieldMapTable.SetValue(row, 1, DirectCast(ruleString, ESRI.ArcGIS.Geodatabase.IGPValue))
+                                                    resultMessages.ReplaceMessage(paramIndex, "")
                                                 End If
                                             End If
                                         End If
                                     Else
-                                        dez.RemoveRecord(dfx)
+                                        fieldMapTable.RemoveRecord(row)
                                         Exit For
                                     End If
                                 Else
-                                    dez.RemoveRecord(dfx)
+                                    fieldMapTable.RemoveRecord(row)
                                     Exit For
                                 End If
                             End If
-                        Next dfx
+                        Next row
                     End If
                 End If
-            Next dfi
+            Next paramIndex
 
 
-            Return dfh
+            Return resultMessages
         Catch
-            dfh.AddError(2, JalneVik.ModuleConstantEnv.ETFNEnv(2)("InvalidParameters") & Err.Description & JalneVik.ModuleConstantEnv.ETFNEnv(2)("invprm"))
-            Return dfh
+            resultMessages.AddError(2, JalneVik.ModuleConstantEnv.ETFNEnv(2)("InvalidParameters") & Err.Description & JalneVik.ModuleConstantEnv.ETFNEnv(2)("invprm"))
+            Return resultMessages
         End Try
     End Function
 #End Region
