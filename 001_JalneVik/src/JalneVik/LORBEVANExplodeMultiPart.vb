@@ -384,64 +384,64 @@ Public Class LORBEVANExplodeMultiPart
 #Region "Execute Function"
     Private Sub execute(ByVal paramvalues As ESRI.ArcGIS.esriSystem.IArray, ByVal trackcancel As ESRI.ArcGIS.esriSystem.ITrackCancel, ByVal envMgr As ESRI.ArcGIS.Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
 
-        ' dft is declared outside the Try and stays Nothing if the input layer cannot be decoded.
-        Dim dft As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
+        ' inputFC is declared outside the Try and stays Nothing if the input layer cannot be decoded.
+        Dim inputFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
         Dim bProgressOpen As Boolean = False
         Try
-            Dim dpd As ESRI.ArcGIS.esriSystem.IArray = paramvalues
-            Dim dgy As ESRI.ArcGIS.Geoprocessing.IGPParameter
-            Dim dez As ESRI.ArcGIS.Geoprocessing.IGPValueTable
+            Dim gpParams As ESRI.ArcGIS.esriSystem.IArray = paramvalues
+            Dim gpParam As ESRI.ArcGIS.Geoprocessing.IGPParameter
+            Dim fieldMapTable As ESRI.ArcGIS.Geoprocessing.IGPValueTable
 
             'read the gp parameters
             'Input Table
-            dgy = DirectCast(dpd.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-            m_ParamValue = dgy.Value
+            gpParam = DirectCast(gpParams.Element(0), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+            m_ParamValue = gpParam.Value
 
             ' Values supplied as model variables must be unpacked before they are read. The same
             ' step is repeated for each parameter.
             If TypeOf m_ParamValue Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
                 m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
             End If
-            Dim dadh As ESRI.ArcGIS.Geodatabase.IGPValue = m_ParamValue
-            ' DecodeFeatureLayer fills dft by reference.
-            m_GPUtilities.DecodeFeatureLayer(dadh, dft, Nothing)
+            Dim inputValue As ESRI.ArcGIS.Geodatabase.IGPValue = m_ParamValue
+            ' DecodeFeatureLayer fills inputFC by reference.
+            m_GPUtilities.DecodeFeatureLayer(inputValue, inputFC, Nothing)
 
 
 
-            dgy = DirectCast(dpd.Element(1), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-            m_ParamValue = dgy.Value
+            gpParam = DirectCast(gpParams.Element(1), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+            m_ParamValue = gpParam.Value
             If TypeOf m_ParamValue Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
                 m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
             End If
 
-            Dim eztName As String
-            eztName = m_ParamValue.GetAsText
+            Dim outputName As String
+            outputName = m_ParamValue.GetAsText
 
-            Dim egc As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = DirectCast(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
+            Dim gpSettings As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = DirectCast(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
             ' An existing output is deleted only when the environment allows overwriting.
             Dim pOutVal As ESRI.ArcGIS.Geodatabase.IGPValue = Nothing
             If m_GPUtilities.Exists(m_ParamValue) Then
-                If egc.OverwriteOutput Then
+                If gpSettings.OverwriteOutput Then
                     pOutVal = m_ParamValue
                 Else
-                    message.AddError(2, eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite2"))
+                    message.AddError(2, outputName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite2"))
                     Exit Sub
                 End If
             End If
 
             ' Every editable input field starts with "keep". Non-editable fields never get an
             ' entry, so the table cannot give them a rule.
-            Dim ezus As System.Collections.Generic.Dictionary(Of String, String) = New System.Collections.Generic.Dictionary(Of String, String)
-            Dim ezar As ESRI.ArcGIS.Geodatabase.IFields = dft.Fields
-            For jrx As Integer = 0 To ezar.FieldCount - 1
-                Dim ezas As ESRI.ArcGIS.Geodatabase.IField = ezar.Field(jrx)
-                If ezas.Editable = True Then
-                    ezus.Add(ezas.Name, JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"))
+            Dim fieldRules As System.Collections.Generic.Dictionary(Of String, String) = New System.Collections.Generic.Dictionary(Of String, String)
+            Dim inputFields As ESRI.ArcGIS.Geodatabase.IFields = inputFC.Fields
+            For i As Integer = 0 To inputFields.FieldCount - 1
+                Dim inputField As ESRI.ArcGIS.Geodatabase.IField = inputFields.Field(i)
+                If inputField.Editable = True Then
+                    fieldRules.Add(inputField.Name, JalneVik.ModuleConstantEnv.ETFNEnv(11)("keep"))
                 End If
-            Next jrx
+            Next i
 
-            dgy = DirectCast(dpd.Element(2), ESRI.ArcGIS.Geoprocessing.IGPParameter)
-            m_ParamValue = dgy.Value
+            gpParam = DirectCast(gpParams.Element(2), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+            m_ParamValue = gpParam.Value
             If TypeOf m_ParamValue Is ESRI.ArcGIS.Geodatabase.IGPVariable Then
                 m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
             End If
@@ -449,24 +449,24 @@ Public Class LORBEVANExplodeMultiPart
 
             Dim fztDirectParams As New System.Collections.Generic.Dictionary(Of String, String)
             Dim fzuArray As String = String.Empty
-            dez = DirectCast(m_ParamValue, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
-            For jrx As Integer = 0 To dez.RecordCount - 1
-                Dim fztX As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(jrx, 0)
-                If Not fztX.IsEmpty Then
-                    Dim fzuParamName As String = fztX.GetAsText
-                    Dim fztRowCheck As ESRI.ArcGIS.Geodatabase.IGPValue = dez.GetValue(jrx, 1)
-                    If Not fztRowCheck.IsEmpty Then
-                        Dim fzuParamValue As String = fztRowCheck.GetAsText
+            fieldMapTable = DirectCast(m_ParamValue, ESRI.ArcGIS.Geoprocessing.IGPValueTable)
+            For i As Integer = 0 To fieldMapTable.RecordCount - 1
+                Dim fieldNameValue As ESRI.ArcGIS.Geodatabase.IGPValue = fieldMapTable.GetValue(i, 0)
+                If Not fieldNameValue.IsEmpty Then
+                    Dim fieldName As String = fieldNameValue.GetAsText
+                    Dim ruleValue As ESRI.ArcGIS.Geodatabase.IGPValue = fieldMapTable.GetValue(i, 1)
+                    If Not ruleValue.IsEmpty Then
+                        Dim rule As String = ruleValue.GetAsText
                         ' Rules are applied only to names already present as editable fields, and
                         ' other names are ignored. The dictionary uses the default comparer, so
                         ' the match is case-sensitive: a rule for "name" does not reach a field
                         ' named "NAME".
-                        If ezus.ContainsKey(fzuParamName) Then
-                            ezus(fzuParamName) = fzuParamValue
+                        If fieldRules.ContainsKey(fieldName) Then
+                            fieldRules(fieldName) = rule
                         End If
                     End If
                 End If
-            Next jrx
+            Next i
 
             If Not 2 * App.LookupTables.Offsets(5) + App.LookupTables.Offsets(2) + App.LookupTables.Offsets(9) = 10 Then
                 Dim fzu As Boolean = App.NativeMethods.LORBEVANMsg(JalneVik.ModuleConstantEnv.ETFNEnv(2)("msgE"))
@@ -479,44 +479,44 @@ Public Class LORBEVANExplodeMultiPart
             End If
 
             If pOutVal IsNot Nothing Then
-                message.AddWarning(eztName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite"))
+                message.AddWarning(outputName & JalneVik.ModuleConstantEnv.ETFNEnv(10)("overwrite"))
                 m_GPUtilities.Delete(pOutVal)
             End If
 
             ' This dictionary is passed to the exporter empty.
             Dim fztDEParams As New System.Collections.Generic.Dictionary(Of String, String)
-            Dim fzv As String = JalneVik.ModuleConstantEnv.ETFNEnv(9)("Explode")
-            Dim fzw As String = DisplayName
-            Dim fzx As String = JalneVik.ModuleConstantEnv.ETFNEnv(10)("section")
-            App.DialogHelper.ETBeatTheClock(fzx, fzw, True)
+            Dim explodeText As String = JalneVik.ModuleConstantEnv.ETFNEnv(9)("Explode")
+            Dim toolTitle As String = DisplayName
+            Dim sectionText As String = JalneVik.ModuleConstantEnv.ETFNEnv(10)("section")
+            App.DialogHelper.ETBeatTheClock(sectionText, toolTitle, True)
             bProgressOpen = True
 
-            ' ezus maps each editable field name to its merge rule. The exporter returns Nothing
+            ' fieldRules maps each editable field name to its merge rule. The exporter returns Nothing
             ' on failure, and that case is handled below.
-            Dim fzy As ESRI.ArcGIS.Geodatabase.IFeatureClass = App.FeatureExporter.ETCSExplodeMultiPart(dft, eztName, JalneVik.ModuleConstantEnv.ETFNEnv(12)("ExplodeMultiPart"), JalneVik.ModuleConstantEnv.ETFNEnv(1)("et_geometry"), ezus, fztDEParams, JalneVik.ModuleConstantEnv.ETFNEnv(9)("addSUM"), False, Nothing, False, False)
+            Dim outFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = App.FeatureExporter.ETCSExplodeMultiPart(inputFC, outputName, JalneVik.ModuleConstantEnv.ETFNEnv(12)("ExplodeMultiPart"), JalneVik.ModuleConstantEnv.ETFNEnv(1)("et_geometry"), fieldRules, fztDEParams, JalneVik.ModuleConstantEnv.ETFNEnv(9)("addSUM"), False, Nothing, False, False)
 
-            Dim dgc As String
-            Dim dgb As Boolean
+            Dim statusText As String
+            Dim titled As Boolean
             ' On failure an error is added, the status dialog is closed the same way as on
             ' success, and the method returns.
-            If fzy Is Nothing Then
-                message.AddError(2, JalneVik.ModuleConstantEnv.ETFNEnv(1)("dbcnsvd") & fzw & fzv)
+            If outFC Is Nothing Then
+                message.AddError(2, JalneVik.ModuleConstantEnv.ETFNEnv(1)("dbcnsvd") & toolTitle & explodeText)
 
-                dgc = JalneVik.ModuleConstantEnv.ETFNEnv(3)("end")
-                dgb = True
-                Dim fzx1 As Boolean = App.DialogHelper.ETBeatTheClock(dgc, fzw, dgb)
-                dgc = App.ResourceLoader.GetString(54036)
-                dgb = False
-                Dim fzx4 As Boolean = App.DialogHelper.ETBeatTheClock(dgc, "", dgb)
+                statusText = JalneVik.ModuleConstantEnv.ETFNEnv(3)("end")
+                titled = True
+                Dim fzx1 As Boolean = App.DialogHelper.ETBeatTheClock(statusText, toolTitle, titled)
+                statusText = App.ResourceLoader.GetString(54036)
+                titled = False
+                Dim fzx4 As Boolean = App.DialogHelper.ETBeatTheClock(statusText, "", titled)
 
                 Exit Sub
             End If
-            dgc = JalneVik.ModuleConstantEnv.ETFNEnv(2)("done")
-            dgb = True
-            Dim fzx2 As Boolean = App.DialogHelper.ETBeatTheClock(dgc, fzw, dgb)
-            dgc = App.ResourceLoader.GetString(54036)
-            dgb = False
-            Dim fzx3 As Boolean = App.DialogHelper.ETBeatTheClock(dgc, "", dgb)
+            statusText = JalneVik.ModuleConstantEnv.ETFNEnv(2)("done")
+            titled = True
+            Dim fzx2 As Boolean = App.DialogHelper.ETBeatTheClock(statusText, toolTitle, titled)
+            statusText = App.ResourceLoader.GetString(54036)
+            titled = False
+            Dim fzx3 As Boolean = App.DialogHelper.ETBeatTheClock(statusText, "", titled)
 
 
 
