@@ -14,9 +14,9 @@ Namespace JalneVik
 ''' </summary>
 Public Class LORBEVANPointToPointZM
     Implements IGPFunction, ESRI.ArcGIS.Geoprocessing.IGPToolBackground
-    Private dtz As IGPValue
-    Private dua As IArray
-    Private dub As GPUtilities = New GPUtilitiesClass
+    Private m_ParamValue As IGPValue
+    Private m_ParamTemplate As IArray
+    Private m_GPUtilities As GPUtilities = New GPUtilitiesClass
     Public Property CanRunInBackground() As Boolean Implements IGPToolBackground.CanRunInBackground
         Get
             ' Background execution is decided at run time. The setter ignores assigned values, so
@@ -160,28 +160,28 @@ Public Class LORBEVANPointToPointZM
         Dim QName As String
         Try
             App.NativeMethods.Initialize()
-            ' Parameter definitions are built once and cached in dua. Execute reads the run-time
+            ' Parameter definitions are built once and cached in m_ParamTemplate. Execute reads the run-time
             ' values from a local array.
-            If dua Is Nothing Then dua = ParameterInfo
+            If m_ParamTemplate Is Nothing Then m_ParamTemplate = ParameterInfo
             ' Base validation runs first. Message i belongs to parameter i, so ReplaceError below
             ' can target the output by its index.
-            MsgRes = dub.InternalValidate(dua, paramvalues, updateValues, True, envMgr)
+            MsgRes = m_GPUtilities.InternalValidate(m_ParamTemplate, paramvalues, updateValues, True, envMgr)
 
-            For i As Integer = 0 To dua.Count - 1
-                Param = dua.Element(i)
-                ' Element i of paramvalues is paired with element i of dua, so both arrays must
+            For i As Integer = 0 To m_ParamTemplate.Count - 1
+                Param = m_ParamTemplate.Element(i)
+                ' Element i of paramvalues is paired with element i of m_ParamTemplate, so both arrays must
                 ' keep the same order.
                 pValueTable = paramvalues.Element(i)
-                dtz = dub.UnpackGPValue(pValueTable)
+                m_ParamValue = m_GPUtilities.UnpackGPValue(pValueTable)
 
                 Dim pErr As IGPMessage = MsgRes.GetMessage(i)
 
                 ' Empty values are skipped, so an unset output gets no derived schema.
-                If Not dtz.IsEmpty Then
+                If Not m_ParamValue.IsEmpty Then
 
                     If i = 0 Then
-                        If dub.Exists(dtz) Then
-                            pMessages = dtz.GetAsText()
+                        If m_GPUtilities.Exists(m_ParamValue) Then
+                            pMessages = m_ParamValue.GetAsText()
                             If pMessages.Contains(App.ResourceLoader.GetString(53818)) Then
                                 pMessages = App.PathNormalizer.NormalizeGdbPath(pMessages)
                             End If
@@ -189,7 +189,7 @@ Public Class LORBEVANPointToPointZM
 
                     ElseIf i = 1 Then
 
-                        pMessages = dtz.GetAsText()
+                        pMessages = m_ParamValue.GetAsText()
                         If pMessages.Contains(App.ResourceLoader.GetString(53818)) Then
                             pMessages = App.PathNormalizer.NormalizeGdbPath(pMessages)
                         End If
@@ -202,9 +202,9 @@ Public Class LORBEVANPointToPointZM
 
                             '  ''''''''''''''''''''''''''''''''''''''''''''geodatabase replace
                             QueryParam = paramvalues.Element(0)
-                            gpQuery_Param = dub.UnpackGPValue(QueryParam)
+                            gpQuery_Param = m_GPUtilities.UnpackGPValue(QueryParam)
                             ''''''''''''''''''''''''''''''''''''''''''''check the type of Geodatabase Def or File Geo
-                            Dim inTableDef As IDETable = dub.DecodeDETable(gpQuery_Param)
+                            Dim inTableDef As IDETable = m_GPUtilities.DecodeDETable(gpQuery_Param)
                             ' If the input cannot be decoded as a table definition, the base
                             ' messages are returned as they are and later parameters are not
                             ' checked.
@@ -257,7 +257,7 @@ Public Class LORBEVANPointToPointZM
 
                             ''Field
                             NewFieldParam = paramvalues.Element(2)
-                            gpValue = dub.UnpackGPValue(NewFieldParam)
+                            gpValue = m_GPUtilities.UnpackGPValue(NewFieldParam)
                             FieldName = gpValue.GetAsText()
                             ' A name that is not in the field set gives -1, which leaves Z support
                             ' off below.
@@ -265,13 +265,13 @@ Public Class LORBEVANPointToPointZM
 
                             'Field
                             NewFieldParam = paramvalues.Element(3)
-                            gpValue = dub.UnpackGPValue(NewFieldParam)
+                            gpValue = m_GPUtilities.UnpackGPValue(NewFieldParam)
                             Dim FieldNameConnector As String = gpValue.GetAsText()
                             Dim posConnector As Integer = inFieldsEdit.FindField(FieldNameConnector)
 
-                            Dim re As IClone = dtz
+                            Dim re As IClone = m_ParamValue
                             ' The output value is cloned, so the definition packed below is a new
-                            ' object and dtz is not changed.
+                            ' object and m_ParamValue is not changed.
                             Dim newFeature As IGPValue = CType(re.Clone, IGPValue)
 
                             'copy the gp value
@@ -298,7 +298,7 @@ Public Class LORBEVANPointToPointZM
                             newFeature = inTableDef
                             ' The derived definition is written back into the output parameter
                             ' value so its schema is visible before the tool runs.
-                            dub.PackGPValue(newFeature, pValueTable)
+                            m_GPUtilities.PackGPValue(newFeature, pValueTable)
 
                         End If
                     ElseIf i = 2 Then
@@ -317,32 +317,32 @@ Public Class LORBEVANPointToPointZM
     End Function
 
     Private Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
-        Dim pognt As IFeatureClass = Nothing
+        Dim inputFC As IFeatureClass = Nothing
         Dim bProgressOpen As Boolean = False
         Try
             ' A local array holds the run-time values; the cached parameter definitions stay.
-            Dim dua As IArray = paramvalues
-            Dim Param As IGPParameter = dua.Element(0)
-            dtz = Param.Value
+            Dim gpParams As IArray = paramvalues
+            Dim Param As IGPParameter = gpParams.Element(0)
+            m_ParamValue = Param.Value
 
 
             ' A value supplied as a geoprocessing variable is unpacked first. The same step is
             ' repeated for each parameter below.
-            If TypeOf dtz Is IGPVariable Then
-                dtz = dub.UnpackGPValue(dtz)
+            If TypeOf m_ParamValue Is IGPVariable Then
+                m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
 
             End If
 
             Dim QueryFlt As IQueryFilter = Nothing
-            ' DecodeFeatureLayer fills pognt and QueryFlt through their arguments.
-            dub.DecodeFeatureLayer(dtz, pognt, QueryFlt)
-            Param = dua.Element(1)
-            dtz = Param.Value
-            If TypeOf dtz Is IGPVariable Then
-                dtz = dub.UnpackGPValue(dtz)
+            ' DecodeFeatureLayer fills inputFC and QueryFlt through their arguments.
+            m_GPUtilities.DecodeFeatureLayer(m_ParamValue, inputFC, QueryFlt)
+            Param = gpParams.Element(1)
+            m_ParamValue = Param.Value
+            If TypeOf m_ParamValue Is IGPVariable Then
+                m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
 
             End If
-            Dim ePath = dtz.GetAsText()
+            Dim ePath = m_ParamValue.GetAsText()
 
             Dim pEnvMgr As IGeoProcessorSettings
             pEnvMgr = envMgr
@@ -351,9 +351,9 @@ Public Class LORBEVANPointToPointZM
             ' When overwrite is on, an existing output is deleted with a warning before creation.
             ' Otherwise an error is added.
             Dim pOutVal As IGPValue = Nothing
-            If dub.Exists(dtz) Then
+            If m_GPUtilities.Exists(m_ParamValue) Then
                 If pEnvMgr.OverwriteOutput = True Then
-                    pOutVal = dtz
+                    pOutVal = m_ParamValue
                 Else
                     message.AddError(2, ePath & App.ResourceLoader.GetString(153605))
                     Exit Sub
@@ -363,16 +363,16 @@ Public Class LORBEVANPointToPointZM
             ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
 
             ' Get the input parameter info.
-            Dim eParam As IGPParameter = dua.Element(2)
-            dtz = eParam.Value
-            If TypeOf dtz Is IGPVariable Then dtz = dub.UnpackGPValue(dtz)
-            Dim Unique_ID_Field_Identifier = dtz.GetAsText()
+            Dim eParam As IGPParameter = gpParams.Element(2)
+            m_ParamValue = eParam.Value
+            If TypeOf m_ParamValue Is IGPVariable Then m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
+            Dim Unique_ID_Field_Identifier = m_ParamValue.GetAsText()
             ' FindField gives -1 for a missing name, and the name is then passed on unchanged.
-            Dim Unique_ID_Field_IdentifierIndx = pognt.FindField(Unique_ID_Field_Identifier)
+            Dim Unique_ID_Field_IdentifierIndx = inputFC.FindField(Unique_ID_Field_Identifier)
             Dim m_Field As IField
             '13Nov2012 Run error solve none shape field selection
             If Unique_ID_Field_IdentifierIndx <> -1 Then
-                m_Field = pognt.Fields.Field(Unique_ID_Field_IdentifierIndx)
+                m_Field = inputFC.Fields.Field(Unique_ID_Field_IdentifierIndx)
                 If m_Field.Type = esriFieldType.esriFieldTypeGeometry Then
                     ' A geometry field is replaced by a fixed resource name, so the builder never
                     ' receives the shape field as the identifier.
@@ -380,16 +380,16 @@ Public Class LORBEVANPointToPointZM
                 End If
             End If
 
-            eParam = dua.Element(3)
-            dtz = eParam.Value
+            eParam = gpParams.Element(3)
+            m_ParamValue = eParam.Value
 
-            If TypeOf dtz Is IGPVariable Then dtz = dub.UnpackGPValue(dtz)
-            Dim Unique_ID_Field_Connector = dtz.GetAsText()
-            Dim Unique_ID_Field_ConnectorIndx = pognt.FindField(Unique_ID_Field_Connector)
+            If TypeOf m_ParamValue Is IGPVariable Then m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
+            Dim Unique_ID_Field_Connector = m_ParamValue.GetAsText()
+            Dim Unique_ID_Field_ConnectorIndx = inputFC.FindField(Unique_ID_Field_Connector)
 
             '13Nov2012 Run error solve none shape field selection
             If Unique_ID_Field_ConnectorIndx <> -1 Then
-                m_Field = pognt.Fields.Field(Unique_ID_Field_ConnectorIndx)
+                m_Field = inputFC.Fields.Field(Unique_ID_Field_ConnectorIndx)
                 If m_Field.Type = esriFieldType.esriFieldTypeGeometry Then
                     ' The connector field gets the same geometry-field replacement as the
                     ' identifier.
@@ -414,7 +414,7 @@ Public Class LORBEVANPointToPointZM
 
             If pOutVal IsNot Nothing Then
                 message.AddWarning(ePath & App.ResourceLoader.GetString(153542))
-                dub.Delete(pOutVal)
+                m_GPUtilities.Delete(pOutVal)
             End If
 
 
@@ -423,7 +423,7 @@ Public Class LORBEVANPointToPointZM
             ' The status dialog is updated before the build starts.
             Dim QErr As String = App.ResourceLoader.GetString(155480) : Dim dsjj As Boolean = App.DialogHelper.ReportStatus(QErr, Dname, True)
             bProgressOpen = True
-            Dim pFClass = App.FeatureClassBuilder2.CreatePointToPointZ(pognt, ePath, Unique_ID_Field_Identifier, Unique_ID_Field_Connector)
+            Dim pFClass = App.FeatureClassBuilder2.CreatePointToPointZ(inputFC, ePath, Unique_ID_Field_Identifier, Unique_ID_Field_Connector)
             ' Nothing from the builder means failure. An error is added, and two status calls end
             ' this path before leaving.
             If pFClass Is Nothing Then
