@@ -10,9 +10,9 @@ Public Class LORBEVANCleanPseudo
     Implements ESRI.ArcGIS.Geoprocessing.IGPFunction
     Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground
 
-    Private dmk As IGPValue
-    Private dml As ESRI.ArcGIS.esriSystem.IArray
-    Private dmm As ESRI.ArcGIS.Geoprocessing.GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilities
+    Private m_ParamValue As IGPValue
+    Private m_ParamTemplate As ESRI.ArcGIS.esriSystem.IArray
+    Private m_GPUtilities As ESRI.ArcGIS.Geoprocessing.GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilities
 
     Public Property CanRunInBackground() As Boolean Implements IGPToolBackground.CanRunInBackground
         Get
@@ -245,31 +245,31 @@ Public Class LORBEVANCleanPseudo
             NativeMethods.Verify()
             ' Parameter definitions are built once and reused by later validations. Execute
             ' reads the run values from a local array.
-            If dml Is Nothing Then dml = ParameterInfo
+            If m_ParamTemplate Is Nothing Then m_ParamTemplate = ParameterInfo
             ' Standard checks run first, and the branches below replace messages for specific
             ' parameters.
-            groupmessages = dmm.InternalValidate(dml, paramvalues, updateValues, True, envMgr)
+            groupmessages = m_GPUtilities.InternalValidate(m_ParamTemplate, paramvalues, updateValues, True, envMgr)
 
             ' Indices 0 to 3 must match the order in which ParameterInfo adds parameters: input
             ' layer, output class, kept fields, field rules. Messages are addressed by the same
             ' index.
-            For i = 0 To dml.Count - 1
-                gpParam = dml.Element(i)
+            For i = 0 To m_ParamTemplate.Count - 1
+                gpParam = m_ParamTemplate.Element(i)
                 outParam = paramvalues.Element(i)
-                dmk = dmm.UnpackGPValue(outParam)
+                m_ParamValue = m_GPUtilities.UnpackGPValue(outParam)
                 messages = groupmessages.GetMessage(i)
                 ' Empty parameters skip the custom checks, so the standard messages stay.
-                If dmk.IsEmpty = False Then
+                If m_ParamValue.IsEmpty = False Then
                     If i = 0 Then
-                        If dmm.Exists(dmk) Then
-                            Input_ = dmk.GetAsText
+                        If m_GPUtilities.Exists(m_ParamValue) Then
+                            Input_ = m_ParamValue.GetAsText
                             If Input_.Contains(ResourceLoader.GetString(53818)) Then
                                 Input_ = PathNormalizer.RemoveQuotes(Input_)
                             Else
                             End If
                         End If
                     ElseIf i = 1 Then
-                        typStr = dmk.GetAsText
+                        typStr = m_ParamValue.GetAsText
                         If typStr.Contains(ResourceLoader.GetString(53818)) Then
                             typStr = PathNormalizer.RemoveQuotes(typStr)
                         Else
@@ -296,8 +296,8 @@ Public Class LORBEVANCleanPseudo
                         ' Without an extension, no output schema is derived.
                         If Not exT = String.Empty Then
                             Dim gpParam1 As IGPParameter = paramvalues.Element(0)
-                            fieldGPValue = dmm.UnpackGPValue(gpParam1)
-                            _det = dmm.DecodeDETable(fieldGPValue)
+                            fieldGPValue = m_GPUtilities.UnpackGPValue(gpParam1)
+                            _det = m_GPUtilities.DecodeDETable(fieldGPValue)
 
                             If _det Is Nothing Then
                                 Exit For
@@ -348,7 +348,7 @@ Public Class LORBEVANCleanPseudo
                             ' The output value is cloned, given the input geometry type and the
                             ' converted fields, then packed back. This way the output parameter
                             ' shows the expected schema before the tool runs.
-                            shp_clone = dmk
+                            shp_clone = m_ParamValue
                             shpGPValue = shp_clone.Clone
                             Dim fctype As IDEFeatureClass = shpGPValue
                             fctype.ShapeType = idefeat.ShapeType
@@ -357,15 +357,15 @@ Public Class LORBEVANCleanPseudo
                             _det.Fields = _ofields
                             shpGPValue = _det
 
-                            dmm.PackGPValue(shpGPValue, outParam)
+                            m_GPUtilities.PackGPValue(shpGPValue, outParam)
                         End If
 
                     ElseIf i = 2 Then
                         Dim gpParam1 As IGPParameter = paramvalues.Element(0)
                         Dim gpParam3 As IGPParameter = paramvalues.Element(1)
 
-                        fieldGPValue = dmm.UnpackGPValue(gpParam1)
-                        cmbGPValue = dmm.UnpackGPValue(gpParam3)
+                        fieldGPValue = m_GPUtilities.UnpackGPValue(gpParam1)
+                        cmbGPValue = m_GPUtilities.UnpackGPValue(gpParam3)
 
                         typStr = cmbGPValue.GetAsText
                         If typStr.Contains(ResourceLoader.GetString(53818)) Then
@@ -374,7 +374,7 @@ Public Class LORBEVANCleanPseudo
                         End If
 
                         exT = FieldHelper.GetExtension(typStr)
-                        _det = dmm.DecodeDETable(fieldGPValue)
+                        _det = m_GPUtilities.DecodeDETable(fieldGPValue)
 
                         If _det Is Nothing Then
                             Exit For
@@ -386,7 +386,7 @@ Public Class LORBEVANCleanPseudo
                         _ofields = cloner.Clone
 
                         'value table recordcount
-                        outval = dmk
+                        outval = m_ParamValue
                         ' With zero records, nothing is checked.
                         For scnt = 0 To outval.RecordCount - 1
                             inpGPValue = outval.GetValue(scnt, 0)
@@ -419,8 +419,8 @@ Public Class LORBEVANCleanPseudo
                         Dim gpParam1 As IGPParameter = paramvalues.Element(0)
                         Dim gpParam2 As IGPParameter = paramvalues.Element(1)
 
-                        fieldGPValue = dmm.UnpackGPValue(gpParam1)
-                        cmbGPValue = dmm.UnpackGPValue(gpParam2)
+                        fieldGPValue = m_GPUtilities.UnpackGPValue(gpParam1)
+                        cmbGPValue = m_GPUtilities.UnpackGPValue(gpParam2)
 
                         typStr = cmbGPValue.GetAsText
                         If typStr.Contains(ResourceLoader.GetString(53818)) Then
@@ -429,7 +429,7 @@ Public Class LORBEVANCleanPseudo
                         End If
 
                         exT = FieldHelper.GetExtension(typStr)
-                        _det = dmm.DecodeDETable(fieldGPValue)
+                        _det = m_GPUtilities.DecodeDETable(fieldGPValue)
 
                         If _det Is Nothing Then
                             Exit For
@@ -440,7 +440,7 @@ Public Class LORBEVANCleanPseudo
                         cloner = _fields
                         _ofields = cloner.Clone
 
-                        fieldGPVta = dmk
+                        fieldGPVta = m_ParamValue
                         Dim oldTyp As String
                         oldTyp = String.Empty
                         cmbMsg = String.Empty
@@ -560,31 +560,31 @@ Public Class LORBEVANCleanPseudo
 
         Dim bProgressOpen As Boolean = False
         Try
-            Dim dml As ESRI.ArcGIS.esriSystem.IArray = paramvalues
-            gpParam = dml.Element(0)
-            dmk = gpParam.Value
+            Dim gpParams As ESRI.ArcGIS.esriSystem.IArray = paramvalues
+            gpParam = gpParams.Element(0)
+            m_ParamValue = gpParam.Value
 
             'Inputs gpValue
-            If TypeOf (dmk) Is IGPVariable Then dmk = dmm.UnpackGPValue(dmk)
+            If TypeOf (m_ParamValue) Is IGPVariable Then m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
             Dim queryFilter As IQueryFilter = Nothing
             ' fc comes back holding the input feature class.
-            dmm.DecodeFeatureLayer(dmk, fc, queryFilter)
+            m_GPUtilities.DecodeFeatureLayer(m_ParamValue, fc, queryFilter)
 
             'Output gpValue
-            gpParam = dml.Element(1)
-            dmk = gpParam.Value
-            If TypeOf (dmk) Is IGPVariable Then
-                dmk = dmm.UnpackGPValue(dmk)
+            gpParam = gpParams.Element(1)
+            m_ParamValue = gpParam.Value
+            If TypeOf (m_ParamValue) Is IGPVariable Then
+                m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
             End If
 
-            Dim outParam As String = dmk.GetAsText
+            Dim outParam As String = m_ParamValue.GetAsText
 
             Dim SelearySet As IGeoProcessorSettings = envMgr
             ' An existing output is deleted only when the geoprocessing overwrite setting is on.
             Dim pOutVal As IGPValue = Nothing
-            If dmm.Exists(dmk) Then
+            If m_GPUtilities.Exists(m_ParamValue) Then
                 If SelearySet.OverwriteOutput = True Then
-                    pOutVal = dmk
+                    pOutVal = m_ParamValue
                 Else
                     message.AddError(2, (outParam & ResourceLoader.GetString(153605)))
                     Exit Sub
@@ -592,13 +592,13 @@ Public Class LORBEVANCleanPseudo
             End If
 
             'Selected fields
-            gpParam = dml.Element(2)
-            dmk = gpParam.Value
-            If TypeOf (dmk) Is IGPVariable Then dmk = dmm.UnpackGPValue(dmk)
+            gpParam = gpParams.Element(2)
+            m_ParamValue = gpParam.Value
+            If TypeOf (m_ParamValue) Is IGPVariable Then m_ParamValue = m_GPUtilities.UnpackGPValue(m_ParamValue)
 
-            selType = dmk.GetAsText
+            selType = m_ParamValue.GetAsText
             Dim fldItemList As List(Of String) = New List(Of String)
-            Dim cmbfldValues As IGPValueTable = dmk
+            Dim cmbfldValues As IGPValueTable = m_ParamValue
             ' An empty value table leaves the kept field list empty.
             If cmbfldValues.RecordCount > 0 Then
                 Dim pos As Integer
@@ -628,15 +628,15 @@ Public Class LORBEVANCleanPseudo
             Next i
 
             'Field value rules
-            gpParam = dml.Element(3)
-            dmk = gpParam.Value
-            If TypeOf (dmk) Is IGPVariable Then
-                dmk = (dmm.UnpackGPValue(dmk))
+            gpParam = gpParams.Element(3)
+            m_ParamValue = gpParam.Value
+            If TypeOf (m_ParamValue) Is IGPVariable Then
+                m_ParamValue = (m_GPUtilities.UnpackGPValue(m_ParamValue))
             End If
 
             Dim cVs_list As Dictionary(Of String, String) = New Dictionary(Of String, String)
             Dim Str_tc_V_Str As String = String.Empty
-            Dim fieldGPVta2 As IGPValueTable = dmk
+            Dim fieldGPVta2 As IGPValueTable = m_ParamValue
             Dim alnGP, typeGP, matchGP As IGPValue
             Dim a_fld, typeText As String
             Dim Cv_Vlu As IField
@@ -708,7 +708,7 @@ Public Class LORBEVANCleanPseudo
 
             If pOutVal IsNot Nothing Then
                 message.AddWarning(outParam & ResourceLoader.GetString(153542))
-                dmm.Delete(pOutVal)
+                m_GPUtilities.Delete(pOutVal)
             End If
 
             Dim errText As String = ResourceLoader.GetString(155425)
