@@ -175,7 +175,7 @@ Public Class LORBEVANSquareGridsInPolygons
                 pParam.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
                 'add codelist to this
                 pCodedValueDomainUnits = New GPCodedValueDomain
-                ' The chosen text is passed unchanged to the grid factory as acsou.
+                ' The chosen text is passed unchanged to the grid factory as sUnits.
                 pCodedValueDomainUnits.AddStringCode("Miles", "Miles")
                 pCodedValueDomainUnits.AddStringCode("Feet", "Feet")
                 pCodedValueDomainUnits.AddStringCode("Meters", "Meters")
@@ -471,9 +471,9 @@ Public Class LORBEVANSquareGridsInPolygons
 
             End If
 
-            Dim acsou As String
+            Dim sUnits As String
 
-            acsou = pGPValues.GetAsText
+            sUnits = pGPValues.GetAsText
 
             pParam = pGPParameters.Element(5)
             pGPValues = pParam.Value
@@ -551,7 +551,7 @@ Public Class LORBEVANSquareGridsInPolygons
 
             ' The grid ID field, size value, units, width value and width field go as read above; only
             ' the width pair is reduced to one source.
-            outFeatureClass = FeatureClassFactory.CreateSquareGridFromPolygon(InputFeatures, outFc, gfieldname, gWidth1, acsou, gWidth2, gfieldname2, isCreateRotatedRec)
+            outFeatureClass = FeatureClassFactory.CreateSquareGridFromPolygon(InputFeatures, outFc, gfieldname, gWidth1, sUnits, gWidth2, gfieldname2, isCreateRotatedRec)
 
 
             ' Nothing from the factory means creation failed. An error is added and the status is
