@@ -356,14 +356,14 @@ Public Class LORBEVANLinesFromPointDirDist
 
         Dim bProgressOpen As Boolean = False
         Try
-            Dim pyrdo As IGPParameter
+            Dim gpParam As IGPParameter
             Dim outputFeatureClass As IFeatureClass
 
             ' From here on, a local m_Parameters holds the runtime values; the field keeps the
             ' definitions that Validate cached.
             Dim m_Parameters As IArray = paramvalues
-            pyrdo = m_Parameters.Element(0)
-            m_ValueTable = pyrdo.Value
+            gpParam = m_Parameters.Element(0)
+            m_ValueTable = gpParam.Value
             ' A value can be a GP variable, for example inside a model. It is unpacked to reach
             ' the real value. Each parameter read below repeats this step.
             If (TypeOf m_ValueTable Is IGPVariable) Then
@@ -372,8 +372,8 @@ Public Class LORBEVANLinesFromPointDirDist
             Dim queryFilter As IQueryFilter = Nothing
             ' DecodeFeatureLayer fills inputFeatureClass and queryFilter by reference.
             m_GPUtilities.DecodeFeatureLayer(m_ValueTable, inputFeatureClass, queryFilter)
-            pyrdo = m_Parameters.Element(1)
-            m_ValueTable = pyrdo.Value
+            gpParam = m_Parameters.Element(1)
+            m_ValueTable = gpParam.Value
             If (TypeOf m_ValueTable Is IGPVariable) Then
                 m_ValueTable = m_GPUtilities.UnpackGPValue(m_ValueTable)
             End If
@@ -395,29 +395,29 @@ Public Class LORBEVANLinesFromPointDirDist
                 End If
             End If
 
-            pyrdo = m_Parameters.Element(2)
-            m_ValueTable = pyrdo.Value
+            gpParam = m_Parameters.Element(2)
+            m_ValueTable = gpParam.Value
             If (TypeOf m_ValueTable Is IGPVariable) Then
                 m_ValueTable = m_GPUtilities.UnpackGPValue(m_ValueTable)
             End If
             Dim sInputAngle As String = m_ValueTable.GetAsText()
 
-            pyrdo = m_Parameters.Element(3)
-            m_ValueTable = pyrdo.Value
+            gpParam = m_Parameters.Element(3)
+            m_ValueTable = gpParam.Value
             If (TypeOf m_ValueTable Is IGPVariable) Then
                 m_ValueTable = m_GPUtilities.UnpackGPValue(m_ValueTable)
             End If
             Dim sInputDistance As String = m_ValueTable.GetAsText()
 
-            pyrdo = m_Parameters.Element(4)
-            m_ValueTable = pyrdo.Value
+            gpParam = m_Parameters.Element(4)
+            m_ValueTable = gpParam.Value
             If (TypeOf m_ValueTable Is IGPVariable) Then
                 m_ValueTable = m_GPUtilities.UnpackGPValue(m_ValueTable)
             End If
             Dim sInputUnits As String = m_ValueTable.GetAsText()
 
-            pyrdo = m_Parameters.Element(5)
-            m_ValueTable = pyrdo.Value
+            gpParam = m_Parameters.Element(5)
+            m_ValueTable = gpParam.Value
             If (TypeOf m_ValueTable Is IGPVariable) Then
                 m_ValueTable = m_GPUtilities.UnpackGPValue(m_ValueTable)
             End If
