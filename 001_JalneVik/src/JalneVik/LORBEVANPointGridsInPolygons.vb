@@ -444,12 +444,12 @@ fine:
 
             Dim ssg As String
             ssg = ResourceLoader.GetString(155425)
-            Dim SHy As String
-            SHy = DisplayName
-            Dim hidee As String = ResourceLoader.GetString(155480)
+            Dim toolTitle As String
+            toolTitle = DisplayName
+            Dim statusText As String = ResourceLoader.GetString(155480)
             Dim bmp As Boolean = True
             ' Progress text is shown before the grid is built.
-            DialogHelper.SetTextShow(hidee, SHy, bmp)
+            DialogHelper.SetTextShow(statusText, toolTitle, bmp)
             bProgressOpen = True
 
             ' The arguments keep the parameter order: input class, output path, input ID field,
@@ -459,27 +459,27 @@ fine:
             ' Nothing signals failure. The error is logged and the same two dialog calls as on
             ' success are made, the last one with an empty title and False.
             If pFclassoutput Is Nothing Then
-                message.AddError(2, ResourceLoader.GetString(153836) & SHy & ssg)
-                hidee = ResourceLoader.GetString(54021)
+                message.AddError(2, ResourceLoader.GetString(153836) & toolTitle & ssg)
+                statusText = ResourceLoader.GetString(54021)
                 bmp = True
-                DialogHelper.SetTextShow(hidee, SHy, bmp)
-                hidee = ResourceLoader.GetString(54036)
-                SHy = ""
+                DialogHelper.SetTextShow(statusText, toolTitle, bmp)
+                statusText = ResourceLoader.GetString(54036)
+                toolTitle = ""
                 bmp = False
-                Dim ok3 As Boolean = DialogHelper.SetTextShow(hidee, SHy, bmp)
+                Dim ok3 As Boolean = DialogHelper.SetTextShow(statusText, toolTitle, bmp)
                 Exit Sub
             End If
 
-            hidee = ResourceLoader.GetString(54127)
+            statusText = ResourceLoader.GetString(54127)
             bmp = True
-            Dim ok2 As Boolean = DialogHelper.SetTextShow(hidee, SHy, bmp)
+            Dim ok2 As Boolean = DialogHelper.SetTextShow(statusText, toolTitle, bmp)
 
             ' Both exit paths end with this call using an empty title and False, so keep them
             ' paired with the earlier True call.
-            hidee = ResourceLoader.GetString(54036)
-            SHy = ""
+            statusText = ResourceLoader.GetString(54036)
+            toolTitle = ""
             bmp = False
-            Dim ok4 As Boolean = DialogHelper.SetTextShow(hidee, SHy, bmp)
+            Dim ok4 As Boolean = DialogHelper.SetTextShow(statusText, toolTitle, bmp)
 
 
         Catch ex As Exception
