@@ -371,9 +371,9 @@ Public Class LORBEVANFeaturesToRectangles
             End If
 
             Dim sid As String = App.ResourceLoader.ane(155425)
-            Dim dna As String = DisplayName
+            Dim toolTitle As String = DisplayName
 
-            Dim done As Boolean = App.DialogHelper.xo(App.ResourceLoader.ane(155480), dna, True)
+            Dim done As Boolean = App.DialogHelper.xo(App.ResourceLoader.ane(155480), toolTitle, True)
             statusOpen = True
 
             ' Builds the rectangle output from the input features using the chosen field list.
@@ -383,14 +383,14 @@ Public Class LORBEVANFeaturesToRectangles
             ' On failure, the error message is added before the status calls and the routine exits
             ' early.
             If pOutGEO Is Nothing Then
-                message.AddError(2, App.ResourceLoader.ane(153836) & dna & sid)
-                done = App.DialogHelper.xo(App.ResourceLoader.ane(54021), dna, True)
+                message.AddError(2, App.ResourceLoader.ane(153836) & toolTitle & sid)
+                done = App.DialogHelper.xo(App.ResourceLoader.ane(54021), toolTitle, True)
                 ' The call with an empty text and False is made on both the failure and success
                 ' paths, so each exit must keep it.
                 done = App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
                 Exit Sub
             Else
-                done = App.DialogHelper.xo(App.ResourceLoader.ane(54127), dna, True)
+                done = App.DialogHelper.xo(App.ResourceLoader.ane(54127), toolTitle, True)
             End If
 
             done = App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
