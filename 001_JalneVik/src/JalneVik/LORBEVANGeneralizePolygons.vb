@@ -154,7 +154,7 @@ Public Class LORBEVANGeneralizePolygons
         Dim featureClass As IFeatureClass = Nothing
         Dim dataType As IGPDataType
         Dim domain As IGPDomain
-        Dim tung As String
+        Dim sPath As String
         Try
             NativeMethods.Postet()
 
@@ -166,17 +166,17 @@ Public Class LORBEVANGeneralizePolygons
 
             '^ make the variant validation and update ability in a central place for all tools
             msgs = pGPUtilities.InternalValidate(pParameters, paramvalues, updateValues, True, envMgr)
-            Dim tason As IGPParameter
+            Dim paramDef As IGPParameter
             For i As Integer = 0 To pParameters.Count - 1
-                tason = pParameters.Element(i)
-                dataType = tason.DataType
-                domain = tason.Domain
+                paramDef = pParameters.Element(i)
+                dataType = paramDef.DataType
+                domain = paramDef.Domain
                 ' paramvalues holds the user's current values. pParameters only holds the
                 ' definitions, so values are always read from paramvalues at the same index.
-                Dim tbas As IGPParameter = paramvalues.Element(i)
+                Dim paramValue As IGPParameter = paramvalues.Element(i)
                 ' pValue is a class field that is overwritten on every pass and again by Execute.
                 ' It carries no state between calls.
-                pValue = pGPUtilities.UnpackGPValue(tbas)
+                pValue = pGPUtilities.UnpackGPValue(paramValue)
                 ' InternalValidate returns one message per parameter, so index i addresses the
                 ' message of parameter i. ReplaceError below relies on this.
                 Dim msg As IGPMessage = msgs.GetMessage(i)
@@ -185,9 +185,9 @@ Public Class LORBEVANGeneralizePolygons
                     If i = 0 Then
                         'check whether the value contains the temporary strings
                         If (pGPUtilities.Exists(pValue)) Then
-                            tung = pValue.GetAsText
-                            If tung.Contains(ResourceLoader.PermanentStrings(53818)) Then
-                                tung = PathNormalizer.LookForTempString(tung)
+                            sPath = pValue.GetAsText
+                            If sPath.Contains(ResourceLoader.PermanentStrings(53818)) Then
+                                sPath = PathNormalizer.LookForTempString(sPath)
                             End If
                         End If
                     ElseIf i = 1 Then
@@ -231,13 +231,13 @@ Public Class LORBEVANGeneralizePolygons
                                 ' runs.
                                 If FieldHelper.FeatureClassHasFields(fNamComputer, success) Then
                                     If Not success Then
-                                        msgs.ReplaceError(i, 2, tason.DisplayName & ResourceLoader.PermanentStrings(155214))
+                                        msgs.ReplaceError(i, 2, paramDef.DisplayName & ResourceLoader.PermanentStrings(155214))
                                         Exit For
                                     End If
                                 End If
                                 pFldChk = FieldHelper.CreateFieldsforGeneratePointsForCentroids(CType(pFieldsEdit, IFields))
                             Else
-                                msgs.ReplaceError(i, 2, tason.DisplayName & ResourceLoader.PermanentStrings(155366))
+                                msgs.ReplaceError(i, 2, paramDef.DisplayName & ResourceLoader.PermanentStrings(155366))
                                 Exit For
                             End If
                             ' A builder may return Nothing. In that case the unmodified clone is
@@ -268,14 +268,14 @@ Public Class LORBEVANGeneralizePolygons
                             clonedElement = outputDeTable
 
                             'asign the new value to the second parameter
-                            pGPUtilities.PackGPValue(clonedElement, tbas)
+                            pGPUtilities.PackGPValue(clonedElement, paramValue)
 
                         End If
                     ElseIf i = 2 Then
 
                         ' Only negative tolerances are rejected, so zero passes validation.
                         If pValue.GetAsText < 0 Then
-                            msgs.ReplaceError(i, 2, tason.DisplayName & ResourceLoader.PermanentStrings(153445))
+                            msgs.ReplaceError(i, 2, paramDef.DisplayName & ResourceLoader.PermanentStrings(153445))
                         End If
 
                     End If
