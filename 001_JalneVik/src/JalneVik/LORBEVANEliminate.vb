@@ -543,10 +543,10 @@ getout:
             Dim gwname As String = Me.IGPFunction_DisplayName
             Dim tstring As String = ResourceLoader.GetString(155480)
 
-            Dim tboo As Boolean = True
+            Dim titled As Boolean = True
 
             ' Progress is shown before Eliminate, which does the actual work.
-            DialogHelper.UpdateProgress(tstring, gwname, tboo)
+            DialogHelper.UpdateProgress(tstring, gwname, titled)
             bProgressShown = True
 
             ' Arguments in order: input layer, output path, method, threshold, merge type,
@@ -560,10 +560,10 @@ getout:
                 message.AddError(2, ResourceLoader.GetString(153836) + gwname + gcname)
 
                 tstring = ResourceLoader.GetString(54021)
-                tboo = True
-                DialogHelper.UpdateProgress(tstring, gwname, tboo)
+                titled = True
+                DialogHelper.UpdateProgress(tstring, gwname, titled)
                 tstring = ""
-                tboo = False
+                titled = False
                 ' Both the failure and success paths end with this call using False.
                 DialogHelper.UpdateProgress(ResourceLoader.GetString(54036), tstring, False)
 
@@ -571,8 +571,8 @@ getout:
             End If
 
             tstring = ResourceLoader.GetString(54127)
-            tboo = True
-            DialogHelper.UpdateProgress(tstring, gwname, tboo)
+            titled = True
+            DialogHelper.UpdateProgress(tstring, gwname, titled)
             DialogHelper.UpdateProgress(ResourceLoader.GetString(54036), "", False)
 
         Catch ex As Exception
