@@ -350,8 +350,8 @@ Public Class LORBEVANScaleShapes
             ' other parameters are read.
             Dim pOutVal As ESRI.ArcGIS.Geodatabase.IGPValue = Nothing
             If m_GPUtilities.Exists(pval) = True Then
-                Dim tyme As Boolean = gpUtilities2.OverwriteOutput
-                If tyme Then
+                Dim bOverwrite As Boolean = gpUtilities2.OverwriteOutput
+                If bOverwrite Then
                     pOutVal = pval
                 Else
                     message.AddError(2, recFeatClassName & App.ResourceLoader.GetString(153605))
