@@ -300,7 +300,7 @@ Namespace JalneVik
 
 
                             Dim tempFeatClass As IDEFeatureClass
-                            Dim neww As IFields = Nothing
+                            Dim newFields As IFields = Nothing
                             ' The output kind decides how the fields are turned into the output
                             ' schema: the first name is treated as a table, the other two as
                             ' feature classes.
@@ -309,12 +309,12 @@ Namespace JalneVik
                                 Dim tempFields As IFields = filteredFields
                                 Dim tempFieldsEdit As Dictionary(Of String, String) = Nothing
 
-                                neww = FieldHelper.EditTable(tempFields, tempFieldsEdit)
+                                newFields = FieldHelper.EditTable(tempFields, tempFieldsEdit)
 
                             ElseIf outName = ResourceLoader.GetString(66182) Or outName = ResourceLoader.GetString(62112) Then
 
                                 Dim tempFields As IFields = filteredFields
-                                neww = FieldHelper.EditFeatureClass(tempFields)
+                                newFields = FieldHelper.EditFeatureClass(tempFields)
 
                             Else
 
@@ -325,8 +325,8 @@ Namespace JalneVik
                             End If
 
 
-                            If Not neww Is Nothing Then
-                                fields = neww
+                            If Not newFields Is Nothing Then
+                                fields = newFields
                             End If
 
 
