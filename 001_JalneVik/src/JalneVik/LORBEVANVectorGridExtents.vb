@@ -482,11 +482,11 @@ Public Class LORBEVANVectorGridExtents
             bStatusShown = True
 
             ' create the grid
-            Dim ozout As IFeatureClass = FeatureClassFactory.CreateGrid(gpFCToFIX, m_ClipBox, m_WorkingSR, gptext, cellx, buf)
+            Dim outFC As IFeatureClass = FeatureClassFactory.CreateGrid(gpFCToFIX, m_ClipBox, m_WorkingSR, gptext, cellx, buf)
 
             ' A Nothing result means no grid was written. An error is added, the failure status is
             ' shown and the status is closed before leaving.
-            If ozout Is Nothing Then
+            If outFC Is Nothing Then
                 message.AddError(2, ResourceLoader.GetString(153836) & toolName & totalMsg)
                 Dim TextHandleName1 As String = ResourceLoader.GetString(54021)
                 Dim Visible1 As Boolean = True
