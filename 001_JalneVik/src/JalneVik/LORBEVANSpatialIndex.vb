@@ -236,10 +236,10 @@ Public Class LORBEVANSpatialIndex
                 NativeMethods.WarnStatus(ResourceLoader.GetString(148))
                 Exit Sub
             End If
-            Dim su As String = String.Empty
-            ' On failure, su holds the reason, which is appended to the error.
-            If FieldHelper.AttachSpatialIndex(ifeatcl, su) = False Then
-                message.AddError(2, ResourceLoader.GetString(169858) & su)
+            Dim sReason As String = String.Empty
+            ' On failure, sReason holds the reason, which is appended to the error.
+            If FieldHelper.AttachSpatialIndex(ifeatcl, sReason) = False Then
+                message.AddError(2, ResourceLoader.GetString(169858) & sReason)
                 Exit Sub
             End If
         Catch
