@@ -494,8 +494,7 @@ Namespace JalneVik
                 DialogHelper.AddGenMessage("Invalid output type. Only File Geodatabase, Shapefile and ArcInfo Coverage supported.", sProcName, True)
                 Return ""
             End If
-            Dim sTempFCName As String = FieldHelper.GetTempFCName(sOutType, "")
-            Return sTempFCName
+            Return FieldHelper.GetTempFCName(sOutType, "")
         End Function
 
         Function GetDefaultFuzzy(ByVal pInFC As ESRI.ArcGIS.Geodatabase.IFeatureClass) As Double

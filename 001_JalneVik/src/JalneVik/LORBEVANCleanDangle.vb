@@ -61,8 +61,7 @@ Public Class LORBEVANCleanDangle
 
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Dim pName As IName = CType(NameFactory.FunctionName(9), IName)
-            Return pName
+            Return CType(NameFactory.FunctionName(9), IName)
         End Get
     End Property
 

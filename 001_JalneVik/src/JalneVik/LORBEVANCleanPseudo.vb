@@ -31,8 +31,7 @@ Public Class LORBEVANCleanPseudo
     'Tools name in Model Builder
     Private ReadOnly Property Name() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Name
         Get
-            Dim nm As String = ResourceLoader.GetString(2381)
-            Return nm
+            Return ResourceLoader.GetString(2381)
         End Get
     End Property
     'Tools full name
@@ -51,8 +50,7 @@ Public Class LORBEVANCleanPseudo
     'Parameters Description File
     Private ReadOnly Property MetadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
         Get
-            Dim pstr As String = ResourceLoader.GetString(186570)
-            Return pstr
+            Return ResourceLoader.GetString(186570)
         End Get
     End Property
     'Help topic
@@ -64,8 +62,7 @@ Public Class LORBEVANCleanPseudo
     Private ReadOnly Property DialogCLSID() As UID Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DialogCLSID
         Get
             ' No custom dialog class is supplied.
-            Dim uid As UID = Nothing
-            Return uid
+            Return Nothing
         End Get
     End Property
     Private Function GetRenderer(ByVal pParam As IGPParameter) As Object Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.GetRenderer

@@ -18,8 +18,7 @@ Public Class LORBEVANExplodeMultiPart
         Get
             ' The framework's setting is ignored, so background execution depends only on the
             ' native runtime switch.
-            Dim dpg As Boolean = App.NativeMethods.ETRuntimeSwitch()
-            Return dpg
+            Return App.NativeMethods.ETRuntimeSwitch()
         End Get
 
         Set(ByVal value As Boolean)

@@ -74,8 +74,7 @@ Public Class LORBEVANLinesFromPointDirDist
     ''' Returning Nothing lets the framework use its default rendering.
     ''' </summary>
     Public Function GetRenderer(pParam As IGPParameter) As Object Implements IGPFunction.GetRenderer
-        Dim pVariant As Object = Nothing
-        Return pVariant
+        Return Nothing
     End Function
 
     Public Function IsLicensed() As Boolean Implements IGPFunction.IsLicensed

@@ -39,8 +39,7 @@ Namespace JalneVik
 
         Private ReadOnly Property DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
             Get
-                Dim pBuf As String = ResourceLoader.GetString(17276)
-                Return pBuf
+                Return ResourceLoader.GetString(17276)
             End Get
         End Property
 
@@ -62,15 +61,13 @@ Namespace JalneVik
 
         Private ReadOnly Property HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
             Get
-                Dim pBuf As String = AppServices.ApplicationInstance.Info.DirectoryPath & ResourceLoader.GetString(127195)
-                Return pBuf
+                Return AppServices.ApplicationInstance.Info.DirectoryPath & ResourceLoader.GetString(127195)
             End Get
         End Property
 
         Private ReadOnly Property MetadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
             Get
-                Dim pBuf As String = ResourceLoader.GetString(176895)
-                Return pBuf
+                Return ResourceLoader.GetString(176895)
             End Get
         End Property
 
@@ -85,8 +82,7 @@ Namespace JalneVik
         Private ReadOnly Property DialogCLSID() As ESRI.ArcGIS.esriSystem.UID Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DialogCLSID
             Get
                 ' Returning Nothing leaves the tool on the standard geoprocessing dialog.
-                Dim pUID As UID = Nothing
-                Return pUID
+                Return Nothing
             End Get
         End Property
 

@@ -80,8 +80,7 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
         IGPFunction_GetRenderer(ByVal pParam As ESRI.ArcGIS.Geoprocessing.IGPParameter) As Object _
         Implements IGPFunction.GetRenderer
         ' No custom renderer is supplied for any parameter.
-        Dim pObj As Object = Nothing
-        Return pObj
+        Return Nothing
     End Function
 
     'Is licensed

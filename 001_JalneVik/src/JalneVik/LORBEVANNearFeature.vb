@@ -78,8 +78,7 @@ Public Class LORBEVANNearFeature
     Private ReadOnly Property DialogCLSID() As ESRI.ArcGIS.esriSystem.UID Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DialogCLSID
         Get
             ' Returning Nothing makes the standard tool dialog get used.
-            Dim dialogUid As ESRI.ArcGIS.esriSystem.UID = Nothing
-            Return dialogUid
+            Return Nothing
         End Get
     End Property
 

@@ -130,8 +130,7 @@ Namespace JalneVik
         Public ReadOnly Property DialogCLSID() As ESRI.ArcGIS.esriSystem.UID Implements IGPFunction.DialogCLSID
             Get
                 ' Returning Nothing supplies no custom dialog class.
-                Dim uid As UID = Nothing
-                Return uid
+                Return Nothing
             End Get
         End Property
 
@@ -143,8 +142,7 @@ Namespace JalneVik
         ''' <remarks></remarks>
         Public Function GetRenderer(ByVal pParam As ESRI.ArcGIS.Geoprocessing.IGPParameter) As Object Implements IGPFunction.GetRenderer
             ' Returning Nothing supplies no custom renderer for any parameter.
-            Dim o As Object = Nothing
-            Return o
+            Return Nothing
         End Function
 
         ''' <summary>

@@ -78,8 +78,7 @@ Namespace JalneVik
         End Property
 
         Public Function GetRenderer(ByVal pParam As IGPParameter) As Object Implements IGPFunction.GetRenderer
-            Dim ipRenderer As Object = Nothing
-            Return ipRenderer
+            Return Nothing
         End Function
 
         Public Function IsLicensed() As Boolean Implements IGPFunction.IsLicensed

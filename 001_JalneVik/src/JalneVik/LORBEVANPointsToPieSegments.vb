@@ -47,8 +47,7 @@ Public Class LORBEVANPointsToPieSegments
 
    Public ReadOnly Property FullName() As IName Implements IGPFunction.FullName
       Get
-         Dim lTmpFullName As IName = NameFactory.GetFunctionFullName(101)
-         Return lTmpFullName
+         Return NameFactory.GetFunctionFullName(101)
       End Get
    End Property
 
@@ -89,8 +88,7 @@ Public Class LORBEVANPointsToPieSegments
 
 
    Public Function GetRenderer(ByVal pParam As IGPParameter) As Object Implements IGPFunction.GetRenderer
-      Dim lTmpRenderer As Object = Nothing
-      Return lTmpRenderer
+      Return Nothing
    End Function
 
 

@@ -32,8 +32,7 @@ Namespace JalneVik
 
         Public ReadOnly Property DisplayName As String Implements IGPFunction.DisplayName
             Get
-                Dim name As String = ResourceLoader.GetString(12824)
-                Return name
+                Return ResourceLoader.GetString(12824)
             End Get
         End Property
 
@@ -56,15 +55,13 @@ Namespace JalneVik
             Get
                 ' The help file path is the application directory followed by a name from
                 ' resources.
-                Dim help As String = AppServices.ApplicationInstance.Info.DirectoryPath + ResourceLoader.GetString(127195)
-                Return help
+                Return AppServices.ApplicationInstance.Info.DirectoryPath + ResourceLoader.GetString(127195)
             End Get
         End Property
 
         Public ReadOnly Property MetadataFile As String Implements IGPFunction.MetadataFile
             Get
-                Dim file As String = ResourceLoader.GetString(162589)
-                Return file
+                Return ResourceLoader.GetString(162589)
             End Get
         End Property
 
@@ -79,8 +76,7 @@ Namespace JalneVik
             Get
                 ' Returning Nothing makes the geoprocessing framework use its standard tool
                 ' dialog.
-                Dim res As UID = Nothing
-                Return res
+                Return Nothing
             End Get
         End Property
 

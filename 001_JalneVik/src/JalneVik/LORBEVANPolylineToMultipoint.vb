@@ -27,8 +27,7 @@ Public Class LORBEVANPolylineToMultipoint
 
     Private ReadOnly Property IGPFunction_DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
         Get
-            Dim res As String = "Polylines to Multipoint"
-            Return res
+            Return "Polylines to Multipoint"
         End Get
     End Property
 
@@ -69,8 +68,7 @@ Public Class LORBEVANPolylineToMultipoint
     End Property
 
     Private Function IGPFunction_GetRenderer(pParam As IGPParameter) As Object Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.GetRenderer
-        Dim res As Object = Nothing
-        Return res
+        Return Nothing
     End Function
 
     Private Function IGPFunction_IsLicensed() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.IsLicensed

@@ -56,8 +56,7 @@ Namespace JalneVik
 
         Private ReadOnly Property IGPFunction_HelpContext() As Integer Implements IGPFunction.HelpContext
             Get
-                Dim iHelpContext As Integer = 1109
-                Return iHelpContext
+                Return 1109
             End Get
         End Property
 
@@ -72,15 +71,13 @@ Namespace JalneVik
 
         Private ReadOnly Property IGPFunction_MetadataFile() As String Implements IGPFunction.MetadataFile
             Get
-                Dim strMetadataFile As String = ResourceLoader.ane(168871)
-                Return strMetadataFile
+                Return ResourceLoader.ane(168871)
             End Get
         End Property
 
         Private ReadOnly Property IGPFunction_Name() As String Implements IGPFunction.Name
             Get
-                Dim strName As String = ResourceLoader.ane(7088)
-                Return strName
+                Return ResourceLoader.ane(7088)
             End Get
         End Property
 

@@ -396,8 +396,7 @@ Public Class LORBEVANRenameField
 
     Public Property CanRunInBackground() As Boolean Implements IGPToolBackground.CanRunInBackground
         Get
-            Dim t As Boolean = NativeMethods.CanRunInBackground()
-            Return t
+            Return NativeMethods.CanRunInBackground()
         End Get
         Set(value As Boolean)
 

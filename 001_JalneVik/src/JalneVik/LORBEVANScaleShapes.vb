@@ -15,8 +15,7 @@ Public Class LORBEVANScaleShapes
         Get
             ' The setter ignores its value, so only IsBackgroundAllowed decides background
             ' execution.
-            Dim return_CanRunInBackgroundAs As Boolean = App.NativeMethods.IsBackgroundAllowed()
-            Return return_CanRunInBackgroundAs
+            Return App.NativeMethods.IsBackgroundAllowed()
         End Get
         Set(ByVal value As Boolean)
         End Set
@@ -24,8 +23,7 @@ Public Class LORBEVANScaleShapes
 
     Private ReadOnly Property IGPFunction_DisplayName() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DisplayName
         Get
-            Dim return_DisplayNameAs As String = App.ResourceLoader.GetString(49706)
-            Return return_DisplayNameAs
+            Return App.ResourceLoader.GetString(49706)
         End Get
     End Property
 
@@ -39,42 +37,36 @@ Public Class LORBEVANScaleShapes
 
     Private ReadOnly Property IGPFunction_HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext
         Get
-            Dim return_HelpContextAs As Integer = 1114
-            Return return_HelpContextAs
+            Return 1114
         End Get
     End Property
 
     Private ReadOnly Property IGPFunction_HelpFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpFile
         Get
-            Dim return_HelpFileAs As String = App.AppServices.ApplicationInstance.Info.DirectoryPath & App.ResourceLoader.GetString(127195)
-            Return return_HelpFileAs
+            Return App.AppServices.ApplicationInstance.Info.DirectoryPath & App.ResourceLoader.GetString(127195)
         End Get
     End Property
 
     Private ReadOnly Property IGPFunction_MetadataFile() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.MetadataFile
         Get
-            Dim return_MetadataFileAs As String = App.ResourceLoader.GetString(159794)
-            Return return_MetadataFileAs
+            Return App.ResourceLoader.GetString(159794)
         End Get
     End Property
 
     Private ReadOnly Property IGPFunction_Name() As String Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Name
         Get
-            Dim return_NameAs As String = App.ResourceLoader.GetString(7055)
-            Return return_NameAs
+            Return App.ResourceLoader.GetString(7055)
         End Get
     End Property
 
     Private ReadOnly Property IGPFunction_DialogCLSID() As ESRI.ArcGIS.esriSystem.UID Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.DialogCLSID
         Get
-            Dim return_DialogCLSIDAs As ESRI.ArcGIS.esriSystem.UID = Nothing
-            Return return_DialogCLSIDAs
+            Return Nothing
         End Get
     End Property
 
     Private Function IGPFunction_GetRenderer(ByVal pParam As ESRI.ArcGIS.Geoprocessing.IGPParameter) As Object Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.GetRenderer
-        Dim return_GetRendererAs As Object = Nothing
-        Return return_GetRendererAs
+        Return Nothing
     End Function
 
     Private Function IGPFunction_IsLicensed() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.IsLicensed

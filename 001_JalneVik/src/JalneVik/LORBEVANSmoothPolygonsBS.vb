@@ -52,8 +52,7 @@ Public Class LORBEVANSmoothPolygonsBS
 
     Private ReadOnly Property HelpContext() As Integer Implements IGPFunction.HelpContext
         Get
-            Dim intid As Integer = 1116
-            Return intid
+            Return 1116
         End Get
     End Property
 
