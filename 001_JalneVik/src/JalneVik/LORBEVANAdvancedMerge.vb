@@ -417,7 +417,7 @@ Implements IGPFunction, IGPToolBackground
             If TypeOf m_valueTable Is IGPVariable Then   ' If it came from the toolbox, then is an IGPVariable
                 m_valueTable = m_gp.UnpackGPValue(m_valueTable)
             End If
-            pMag = CStr(m_valueTable.GetAsText)
+            pMag = m_valueTable.GetAsText
 
             pVRPar = m_paramvalues_Renamed.Element(4)
             m_valueTable = pVRPar.Value

@@ -480,7 +480,7 @@ Public Class LORBEVANCalculateArea
             If TypeOf pInputFeatures Is IGPVariable Then
                 pInputFeatures = gpUtilities.UnpackGPValue(pInputFeatures)
             End If
-            sFieldEnter = CStr(pInputFeatures.GetAsText)
+            sFieldEnter = pInputFeatures.GetAsText
             If Len(sFieldEnter) = 0 Then
                 ' A blank Units value defaults to Square Feet, which is the same as the empty
                 ' entry in the coded domain.
@@ -496,7 +496,7 @@ Public Class LORBEVANCalculateArea
             If TypeOf pInputFeatures Is IGPVariable Then
                 pInputFeatures = gpUtilities.UnpackGPValue(pInputFeatures)
             End If
-            Dim sFieldArea As String = CStr(pInputFeatures.GetAsText)
+            Dim sFieldArea As String = pInputFeatures.GetAsText
             If Len(sFieldArea) = 0 Then
                 ' Same default as Validate, so that the field added to the derived schema is the
                 ' one that gets written.

@@ -228,7 +228,7 @@ Public Class LORBEVANPointGridExtents
                 Out_param = CType(vars.Element(i), IGPParameter)
                 In_param = CType(paramvalues.Element(i), IGPParameter)
                 m_value = gpUtil.UnpackGPValue(In_param)
-                gpMessage = CType(emptyMessages.GetMessage(i), IGPMessage)
+                gpMessage = emptyMessages.GetMessage(i)
 
                 ' Blank optional parameters are skipped, so they get no per-parameter checks.
                 If Not m_value.IsEmpty Then
