@@ -235,8 +235,8 @@ Public Class LORBEVANThinPoints
                             If DE Is Nothing Then
                                 Return returnMessage
                             End If
-                            Dim dep As IDEFeatureClass
-                            dep = DE
+                            Dim inDEFeatureClass As IDEFeatureClass
+                            inDEFeatureClass = DE
                             Dim EditFields As IFieldsEdit
                             Dim modifyfiedls As IFieldsEdit
                             Dim newfields As IFields
@@ -284,11 +284,11 @@ Public Class LORBEVANThinPoints
                             ' new fields, then packed back. This lets the output parameter
                             ' describe its schema before the tool runs.
                             NewValue1 = CType(gpValue, IClone).Clone
-                            Dim dep1 As IDEFeatureClass
-                            dep1 = NewValue1
+                            Dim outDEFeatureClass As IDEFeatureClass
+                            outDEFeatureClass = NewValue1
 
-                            dep1.ShapeType = dep.ShapeType
-                            DE = dep1
+                            outDEFeatureClass.ShapeType = inDEFeatureClass.ShapeType
+                            DE = outDEFeatureClass
                             DE.Fields = modifyfiedls
                             NewValue1 = DE
                             m_gp.PackGPValue(NewValue1, ValuePara)
