@@ -247,13 +247,13 @@ Public Class LORBEVANPointGridsInPolygons
                             If ptblVal.Contains(ResourceLoader.GetString(53818)) Then ptblVal = PathNormalizer.NormalizePath(ptblVal)
                         End If
                     ElseIf iIndex = 1 Then
-                        Dim sObpPath As String = pDTValue.GetAsText
+                        Dim sOutPath As String = pDTValue.GetAsText
                         ' The path is normalized before checkpath classifies the output location.
-                        If sObpPath.Contains(ResourceLoader.GetString(53818)) Then sObpPath = PathNormalizer.NormalizePath(sObpPath)
-                        Dim sObp As String = FieldHelper.checkpath(sObpPath)
+                        If sOutPath.Contains(ResourceLoader.GetString(53818)) Then sOutPath = PathNormalizer.NormalizePath(sOutPath)
+                        Dim sOutWorkspaceType As String = FieldHelper.checkpath(sOutPath)
                         ' An empty result from checkpath means the output location was not
                         ' recognized, and no schema is described.
-                        If sObp <> String.Empty Then
+                        If sOutWorkspaceType <> String.Empty Then
                             Dim pInVal As IGPValue = pGPUtilities2.UnpackGPValue(paramvalues.Element(0))
                             Dim pDETable As IDETable = pGPUtilities2.DecodeDETable(pInVal)
                             ' If the input cannot be decoded, the loop ends and the messages from
@@ -268,11 +268,11 @@ Public Class LORBEVANPointGridsInPolygons
 
 
                             Dim pFields As IFields = Nothing
-                            If sObp = ResourceLoader.GetString(62093) Then
+                            If sOutWorkspaceType = ResourceLoader.GetString(62093) Then
                                 pFields = FieldHelper.excludeOutputfields(cloneFieldsEdit, Nothing)
-                            ElseIf sObp = ResourceLoader.GetString(66182) Or sObp = ResourceLoader.GetString(62112) Then
+                            ElseIf sOutWorkspaceType = ResourceLoader.GetString(66182) Or sOutWorkspaceType = ResourceLoader.GetString(62112) Then
                                 Dim bNeedTest As Boolean = True
-                                Dim ok As Boolean = FieldHelper.IsShapeFileWritable(sObpPath, bNeedTest)
+                                Dim ok As Boolean = FieldHelper.IsShapeFileWritable(sOutPath, bNeedTest)
                                 If ok Then
                                     ' The error is raised only when the writability check returns
                                     ' True and also clears bNeedTest.
