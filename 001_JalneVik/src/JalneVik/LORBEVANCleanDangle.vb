@@ -219,23 +219,23 @@ Public Class LORBEVANCleanDangle
             gMsgs = gpUtil.InternalValidate(gParam, paramvalues, updateValues, True, envMgr)
 
             'Check each of the parameters for basic warnings/errors
-            Dim gi As System.Int32
-            For gi = 0 To gParam.Count - 1
+            Dim paramIndex As System.Int32
+            For paramIndex = 0 To gParam.Count - 1
                 Dim pGPDataType As IGPDataType
                 Dim pDomain As IGPDomain
 
-                pParamInfo = gParam.Element(gi)
+                pParamInfo = gParam.Element(paramIndex)
                 pGPDataType = pParamInfo.DataType
                 pDomain = pParamInfo.Domain
-                pGPParam = paramvalues.Element(gi)
+                pGPParam = paramvalues.Element(paramIndex)
                 gv = gpUtil.UnpackGPValue(pGPParam)
-                gMsg = gMsgs.GetMessage(gi)
+                gMsg = gMsgs.GetMessage(paramIndex)
 
                 ' Empty values get no checks here, so optional parameters left blank raise no
                 ' messages.
                 If Not gv.IsEmpty() Then
                     'Input Feature Class 
-                    If gi = 0 Then
+                    If paramIndex = 0 Then
                         ' Check for the type of shapefile only if it exists
                         'Proceed if feature layer can be decoded.
                         If gpUtil.Exists(gv) Then
@@ -261,7 +261,7 @@ Public Class LORBEVANCleanDangle
 
                         End If
                         'Out Feature Class
-                    ElseIf gi = 1 Then
+                    ElseIf paramIndex = 1 Then
                         Dim unSplitLine As String
                         unSplitLine = gv.GetAsText()
                         If unSplitLine.Contains(ResourceLoader.GetString(53818)) Then unSplitLine = PathNormalizer.StringBefore(unSplitLine)
@@ -294,7 +294,7 @@ Public Class LORBEVANCleanDangle
                                     Dim noLeading As Boolean = True
                                     If FieldHelper.IsStringNullOrEmpty(unSplitLine, noLeading) Then
                                         If Not noLeading Then
-                                            gMsgs.ReplaceError(gi, 2, pParamInfo.DisplayName & ResourceLoader.GetString(155214))
+                                            gMsgs.ReplaceError(paramIndex, 2, pParamInfo.DisplayName & ResourceLoader.GetString(155214))
                                             Return gMsgs
                                         End If
                                     End If
@@ -302,7 +302,7 @@ Public Class LORBEVANCleanDangle
                                 Case Else
                                     ' Any output text that matches none of the known cases is an
                                     ' error, and validation stops.
-                                    gMsgs.ReplaceError(gi, 2, pParamInfo.DisplayName & ResourceLoader.GetString(155366))
+                                    gMsgs.ReplaceError(paramIndex, 2, pParamInfo.DisplayName & ResourceLoader.GetString(155366))
                                     Return gMsgs
                             End Select
                             If allFields Is Nothing = False Then workingFields = CType(allFields, IFieldsEdit)
@@ -321,30 +321,30 @@ Public Class LORBEVANCleanDangle
                             ' parameter before the tool runs.
                             gpUtil.PackGPValue(pOutFeatureLayer, pGPParam)
                         End If
-                    ElseIf gi = 2 Then
+                    ElseIf paramIndex = 2 Then
                         ' Only negative lengths are rejected. A length of 0 passes.
                         If CDbl(gv.GetAsText) < 0 Then
-                            gMsgs.ReplaceError(gi, 2, pParamInfo.DisplayName & ResourceLoader.GetString(153445))
+                            gMsgs.ReplaceError(paramIndex, 2, pParamInfo.DisplayName & ResourceLoader.GetString(153445))
                         End If
-                    ElseIf gi = 3 Then
+                    ElseIf paramIndex = 3 Then
                         'Alternative Third way (boolean)
-                    ElseIf gi = 4 Then
+                    ElseIf paramIndex = 4 Then
                         'create polygon locations
-                    ElseIf gi = 5 Then
+                    ElseIf paramIndex = 5 Then
                         If CDbl(gv.GetAsText) < 0 Then
-                            gMsgs.ReplaceError(gi, 2, pParamInfo.DisplayName & ResourceLoader.GetString(153445))
+                            gMsgs.ReplaceError(paramIndex, 2, pParamInfo.DisplayName & ResourceLoader.GetString(153445))
                         ElseIf CDbl(gv.GetAsText) = 0 Then
-                            gMsgs.ReplaceWarning(gi, ResourceLoader.GetString(176155))
+                            gMsgs.ReplaceWarning(paramIndex, ResourceLoader.GetString(176155))
                         ElseIf CDbl(gv.GetAsText) > XYTolerance * 100000 And XYTolerance <> 0 Then
-                            gMsgs.ReplaceWarning(gi, ResourceLoader.GetString(176282))
+                            gMsgs.ReplaceWarning(paramIndex, ResourceLoader.GetString(176282))
                         ElseIf CDbl(gv.GetAsText) < XYTolerance / 100 And XYTolerance <> 0 Then
-                            gMsgs.ReplaceWarning(gi, ResourceLoader.GetString(176444))
+                            gMsgs.ReplaceWarning(paramIndex, ResourceLoader.GetString(176444))
                         ElseIf CDbl(gv.GetAsText) > XYTolerance * 1000 And XYTolerance <> 0 Then
-                            gMsgs.ReplaceWarning(gi, ResourceLoader.GetString(176602))
+                            gMsgs.ReplaceWarning(paramIndex, ResourceLoader.GetString(176602))
                         End If
                     End If
                 End If
-            Next gi
+            Next paramIndex
 
             Return gMsgs
 
