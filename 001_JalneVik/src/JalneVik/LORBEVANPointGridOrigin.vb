@@ -243,19 +243,19 @@ Public Class LORBEVANPointGridOrigin
             Dim inputParam As IGPParameter
             Dim paramMessage As IGPMessage
 
-            Dim ipc As Integer = 0
-            While ipc < m_paramvalues.Count
-                currentParam = m_paramvalues.Element(ipc)
-                inputParam = paramvalues.Element(ipc)
+            Dim paramIndex As Integer = 0
+            While paramIndex < m_paramvalues.Count
+                currentParam = m_paramvalues.Element(paramIndex)
+                inputParam = paramvalues.Element(paramIndex)
                 Dim newValue As IGPValue = gputilities.UnpackGPValue(inputParam)
                 ' This holds the last parameter value visited. After the loop it is the value at
                 ' the highest index.
                 m_inputValue = newValue
                 ' Reading the message by parameter index relies on InternalValidate returning one
                 ' message per parameter, in parameter order.
-                paramMessage = gpMessages.GetMessage(ipc)
+                paramMessage = gpMessages.GetMessage(paramIndex)
                 If Not newValue.IsEmpty Then
-                    Select Case ipc
+                    Select Case paramIndex
                         Case 0 'Output table
                             'Replacing vars to avoid error 000732 when build is var and paths are put in quotes
                             Dim outName As String = newValue.GetAsText
@@ -324,11 +324,11 @@ Public Class LORBEVANPointGridOrigin
                             ' replacing the message InternalValidate left at that index. Text CDbl
                             ' cannot parse throws and is reported by the Catch below.
                             If CDbl(newValue.GetAsText) < 0 Then
-                                gpMessages.ReplaceError(ipc, 2, currentParam.DisplayName & ResourceLoader.GetString(153445))
+                                gpMessages.ReplaceError(paramIndex, 2, currentParam.DisplayName & ResourceLoader.GetString(153445))
                             End If
                     End Select
                 End If
-                ipc = ipc + 1
+                paramIndex = paramIndex + 1
             End While
             Validate = gpMessages
         Catch
