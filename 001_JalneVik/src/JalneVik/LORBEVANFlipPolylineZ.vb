@@ -261,17 +261,17 @@ Public Class LORBEVANFlipPolylineZ
                                 End If
                                 ' Both fields are added only when missing, so repeated Validate
                                 ' calls on the same values do not add them twice.
-                                Dim ijfield As Long = 0
-                                ijfield = FieldsClone.FindField(ResourceLoader.GetString(64580))
-                                If ijfield = -1 Then
+                                Dim fieldIndex As Long = 0
+                                fieldIndex = FieldsClone.FindField(ResourceLoader.GetString(64580))
+                                If fieldIndex = -1 Then
                                     Dim finalfield As IFieldEdit
                                     finalfield = New Field
                                     finalfield.Name = ResourceLoader.GetString(64580)
                                     finalfield.Type = esriFieldType.esriFieldTypeInteger
                                     FieldsClone.AddField(finalfield)
                                 End If
-                                ijfield = FieldsClone.FindField(ResourceLoader.GetString(104897))
-                                If ijfield = -1 Then
+                                fieldIndex = FieldsClone.FindField(ResourceLoader.GetString(104897))
+                                If fieldIndex = -1 Then
                                     Dim finalfield As IFieldEdit = New Field
                                     finalfield.Name = ResourceLoader.GetString(104897)
                                     finalfield.Type = esriFieldType.esriFieldTypeString
