@@ -260,10 +260,10 @@ Public Class LORBEVANSmoothPolygonsBS
                             ' then appended, so the output always carries it.
                             Dim millpos As Long = fieldedit.FindField(ResourceLoader.GetString(64580))
                             If millpos = -1 Then
-                                Dim aztfield As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field()
-                                aztfield.Name = ResourceLoader.GetString(64580)
-                                aztfield.Type = esriFieldType.esriFieldTypeInteger
-                                fieldedit.AddField(aztfield)
+                                Dim newField As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field()
+                                newField.Name = ResourceLoader.GetString(64580)
+                                newField.Type = esriFieldType.esriFieldTypeInteger
+                                fieldedit.AddField(newField)
                             End If
 
                             ' The output value is cloned, forced to polygon shape, given the
