@@ -347,9 +347,9 @@ Public Class LORBEVANUniformPointsInPolygons
                             Dim pTable As IDETable
                             pTable = ipGpUtilities.DecodeDETable(pGPValue)
                             If pTable Is Nothing Then Exit For
-                            Dim nCit As Integer = pTable.Fields.FindField(InField)
-                            If nCit <> -1 Then
-                                Dim pField As IField = pTable.Fields.Field(nCit)
+                            Dim fieldIndex As Integer = pTable.Fields.FindField(InField)
+                            If fieldIndex <> -1 Then
+                                Dim pField As IField = pTable.Fields.Field(fieldIndex)
                                 ' esriFieldType counts SmallInteger, Integer, Single, Double as 0
                                 ' to 3, so any type after Double, such as String or Date, is
                                 ' rejected as non-numeric.
