@@ -190,7 +190,7 @@ Implements IGPFunction, IGPToolBackground
 
             ' Standard checks run first. The custom checks below then replace the message at index
             ' j, so message indices match parameter indices.
-            messages = DirectCast(pGPUtilities, IGPUtilities).InternalValidate(pArr, paramvalues, updateValues, True, envMgr)
+            messages = pGPUtilities.InternalValidate(pArr, paramvalues, updateValues, True, envMgr)
 
             Dim pFC As IFeatureClass = Nothing
             Dim pFCLayer As IFeatureClass = Nothing

@@ -199,7 +199,7 @@ Namespace JalneVik
                 ' The standard checks (required values, types, domains) run first; the loop below
                 ' only replaces messages for single parameters. Messages share the parameter
                 ' index.
-                gpMessages = DirectCast(pGPUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).InternalValidate(pParameters, paramvalues, updateValues, True, envMgr)
+                gpMessages = pGPUtilities.InternalValidate(pParameters, paramvalues, updateValues, True, envMgr)
 
                 Dim i As Integer
                 Dim sText As String

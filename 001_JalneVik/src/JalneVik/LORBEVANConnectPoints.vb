@@ -200,7 +200,7 @@ Public Class LORBEVANConnectPoints
                 gpParameters = IGPFunction_ParameterInfo
             End If
             'Call the utility validation to set default values and data types
-            pGPMessages = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).InternalValidate(gpParameters, paramvalues, updateValues, True, envMgr)
+            pGPMessages = gpUtilities.InternalValidate(gpParameters, paramvalues, updateValues, True, envMgr)
             Dim iCount As Integer
             For iCount = 0 To gpParameters.Count - 1
                 Dim pParam, pFieldMapsParam As IGPParameter
@@ -211,13 +211,13 @@ Public Class LORBEVANConnectPoints
                 pParam = gpParameters.Element(iCount)
                 pFieldMapsParam = paramvalues.Element(iCount)
 
-                pGPParams = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).UnpackGPValue(pFieldMapsParam)
+                pGPParams = gpUtilities.UnpackGPValue(pFieldMapsParam)
                 pGPMessage = pGPMessages.GetMessage(iCount)
                 ' Empty values are skipped, so a blank optional distance is never range-checked.
                 ' Execute later treats it as 0.
                 If pGPParams.IsEmpty = False Then
                     If iCount = 0 Then
-                        If (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).Exists(pGPParams)) Then
+                        If (gpUtilities.Exists(pGPParams)) Then
                             pOutputName = pGPParams.GetAsText
                             If pOutputName.Contains(ResourceLoader.GetString(53818)) Then
                                 'This change made to validate points in FGDB rather than just shapefiles
@@ -237,9 +237,9 @@ Public Class LORBEVANConnectPoints
                         If pOutputType <> String.Empty Then
                             'Set output feature dataset data type with output feature class's data type assigned
                             Dim pInputParam As IGPParameter = CType(paramvalues.Element(0), IGPParameter)
-                            gpValue = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).UnpackGPValue(pInputParam)
+                            gpValue = gpUtilities.UnpackGPValue(pInputParam)
                             Dim pDETable As IDETable
-                            pDETable = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).DecodeDETable(gpValue)
+                            pDETable = gpUtilities.DecodeDETable(gpValue)
                             ' Returns from inside the loop, so the distance at index 2 is not
                             ' checked on this pass.
                             If pDETable Is Nothing Then
@@ -336,7 +336,7 @@ Public Class LORBEVANConnectPoints
                             ' Writes the derived schema back into the caller's value at index 1,
                             ' so the dialog and later tools see the output's fields before Execute
                             ' runs.
-                            Call DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).PackGPValue(pGPParamsClone, pFieldMapsParam)
+                            Call gpUtilities.PackGPValue(pGPParamsClone, pFieldMapsParam)
                         End If
                     ElseIf iCount = 2 Then
                         ' Only negatives are rejected, so 0 passes. Text that CDbl cannot convert
@@ -381,17 +381,17 @@ Public Class LORBEVANConnectPoints
 
             'get the input featureclass from the layer
             If TypeOf pGPParams Is IGPVariable Then
-                pGPParams = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).UnpackGPValue(pGPParams)
+                pGPParams = gpUtilities.UnpackGPValue(pGPParams)
             End If
 
             Dim pSpecifiedWhereClause As IQueryFilter = Nothing
-            DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).DecodeFeatureLayer(pGPParams, pFClass, pSpecifiedWhereClause)
+            gpUtilities.DecodeFeatureLayer(pGPParams, pFClass, pSpecifiedWhereClause)
 
             'get the output table
             pParam = gpParameters.Element(1)
             pGPParams = pParam.Value
             If TypeOf pGPParams Is IGPVariable Then
-                pGPParams = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).UnpackGPValue(pGPParams)
+                pGPParams = gpUtilities.UnpackGPValue(pGPParams)
             End If
             Dim OutputName As String = pGPParams.GetAsText
             'Overwrite check
@@ -399,7 +399,7 @@ Public Class LORBEVANConnectPoints
             ' When the output exists, overwrite deletes it with a warning. Otherwise the tool
             ' stops with an error before doing any work.
             Dim pOutVal As IGPValue = Nothing
-            If DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).Exists(pGPParams) Then
+            If gpUtilities.Exists(pGPParams) Then
                 If geoprocessorSettings.OverwriteOutput = True Then
                     pOutVal = pGPParams
                 Else
@@ -412,7 +412,7 @@ Public Class LORBEVANConnectPoints
             pParam = gpParameters.Element(2)
             pGPParams = pParam.Value
             If TypeOf pGPParams Is IGPVariable Then
-                pGPParams = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).UnpackGPValue(pGPParams)
+                pGPParams = gpUtilities.UnpackGPValue(pGPParams)
             End If
             Dim Dist As Double
             ' A blank or non-numeric distance falls back to 0.0.
@@ -426,7 +426,7 @@ Public Class LORBEVANConnectPoints
             pParam = gpParameters.Element(3)
             pGPParams = pParam.Value
             If TypeOf pGPParams Is IGPVariable Then
-                pGPParams = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).UnpackGPValue(pGPParams)
+                pGPParams = gpUtilities.UnpackGPValue(pGPParams)
             End If
             Dim SortOrd As Integer
             ' A blank or non-numeric sort order falls back to 1.
@@ -440,7 +440,7 @@ Public Class LORBEVANConnectPoints
             pParam = gpParameters.Element(4)
             pGPParams = pParam.Value
             If TypeOf pGPParams Is IGPVariable Then
-                pGPParams = (DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities)).UnpackGPValue(pGPParams)
+                pGPParams = gpUtilities.UnpackGPValue(pGPParams)
             End If
             Dim bSearchNearest As IGPBoolean
             ' If the value is not a GPBoolean, the cast throws and the catch reports it as an
@@ -463,7 +463,7 @@ Public Class LORBEVANConnectPoints
 
             If pOutVal IsNot Nothing Then
                 message.AddWarning(OutputName & ResourceLoader.GetString(153542))
-                DirectCast(gpUtilities, ESRI.ArcGIS.Geoprocessing.IGPUtilities).Delete(pOutVal)
+                gpUtilities.Delete(pOutVal)
             End If
 
             Dim pTitle, pMessage, pCaption As String

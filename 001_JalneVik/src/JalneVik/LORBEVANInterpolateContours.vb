@@ -180,7 +180,7 @@ Public Class LORBEVANInterpolateContours
             End If
             ' InternalValidate returns one message per parameter, so GetMessage(i) and
             ' ReplaceError(i, ...) address parameter i.
-            gpMessages = CType(m_gpUtilities, IGPUtilities).InternalValidate(m_parameters, paramvalues, updateValues, True, envMgr)
+            gpMessages = m_gpUtilities.InternalValidate(m_parameters, paramvalues, updateValues, True, envMgr)
 
             Dim strValue As String
             Dim gpMessage As IGPMessage
