@@ -964,7 +964,7 @@ Public Class LORBEVANExportToGoogleEarth
         End Try
     End Sub
 
-    Private Function bCreateKml(ByRef pFC As IFeatureClass, ByVal pName As String, ByRef tkml As NativeMethods.LayerSettings, ByVal smooth As Integer) As Boolean
+    Private Function bCreateKml(ByRef pFC As IFeatureClass, ByVal pName As String, ByRef kmlSettings As NativeMethods.LayerSettings, ByVal smooth As Integer) As Boolean
         Dim filePath As String = String.Empty
         Dim writer As XmlTextWriter = Nothing
         Try
@@ -1037,27 +1037,27 @@ Public Class LORBEVANExportToGoogleEarth
             writer.WriteElementString(LORBEVANGlobals88.kDescription, LORBEVANGlobals88.kCreatedByNorlaTros)
             'Add in the Styles
             Dim styles As Dictionary(Of String, String) = NativeMethods.CreateStyleTable()
-            NativeMethods.KmlStyles(tkml, writer, styles)
-            NativeMethods.KmlGroups(tkml, writer)
+            NativeMethods.KmlStyles(kmlSettings, writer, styles)
+            NativeMethods.KmlGroups(kmlSettings, writer)
             'create string vars & numbers to hold subgrpnm & heightoffset defaults.
             Dim sheight As Double = 0
             Dim heightoff As String = LORBEVANGlobals88.k0  ' default
             Dim tmpsnm As String = LORBEVANGlobals88.k0  'default
             Dim altSetting As String = String.Empty
-            If tkml.layerZFrom = LORBEVANGlobals88.kAbsoluteC_CV Then
-                sheight = CDbl(tkml.layerZValue)
+            If kmlSettings.layerZFrom = LORBEVANGlobals88.kAbsoluteC_CV Then
+                sheight = CDbl(kmlSettings.layerZValue)
             End If
             ' Ground-clamped layers and unrecognised altitude settings both fall back to
             ' kRelativeToSeaFloor.
-            If tkml.layerZFrom <> LORBEVANGlobals88.kGroundC_CV Then
-                If tkml.settingAltitude = LORBEVANGlobals88.kAbsolute_CV Then
+            If kmlSettings.layerZFrom <> LORBEVANGlobals88.kGroundC_CV Then
+                If kmlSettings.settingAltitude = LORBEVANGlobals88.kAbsolute_CV Then
                     altSetting = LORBEVANGlobals88.kAbsolute
-                    If tkml.bExtrude Then
+                    If kmlSettings.bExtrude Then
                         heightoff = LORBEVANGlobals88.kExtrudeTrue
                     End If
-                ElseIf tkml.settingAltitude = LORBEVANGlobals88.kRelativeToGround_CV Then
+                ElseIf kmlSettings.settingAltitude = LORBEVANGlobals88.kRelativeToGround_CV Then
                     altSetting = LORBEVANGlobals88.kRelativeToGround
-                    If tkml.bExtrude Then
+                    If kmlSettings.bExtrude Then
                         heightoff = LORBEVANGlobals88.kExtrudeTrue
                     End If
                 Else
@@ -1074,7 +1074,7 @@ Public Class LORBEVANExportToGoogleEarth
             ' A non-recycling cursor returns a separate feature object on each NextFeature call.
             ipFeatCursor = pFC.Search(Nothing, False)
             writer.WriteStartElement(LORBEVANGlobals88.kpmT)
-            writer.WriteElementString(LORBEVANGlobals88.kName1, tkml.layerName)
+            writer.WriteElementString(LORBEVANGlobals88.kName1, kmlSettings.layerName)
             writer.WriteElementString(LORBEVANGlobals88.kOpen, LORBEVANGlobals88.k0)
             ' Counting with no filter matches the unfiltered Search, so the progress bar reaches
             ' its maximum on the last feature.
@@ -1085,7 +1085,7 @@ Public Class LORBEVANExportToGoogleEarth
             pStep.MaxRange = kmlFeatNum
             pStep.StepValue = 1
             ' Each placemark is named by its feature's value of the chosen name field; without one, by the layer.
-            Dim fName As String = pFC.AliasName, iNameField As Integer = pFC.FindField(If(tkml.layerNameField, ""))
+            Dim fName As String = pFC.AliasName, iNameField As Integer = pFC.FindField(If(kmlSettings.layerNameField, ""))
             Dim pInGeofeat As IFeature = ipFeatCursor.NextFeature
             Do Until pInGeofeat Is Nothing
                 'Update dialog
@@ -1095,7 +1095,7 @@ Public Class LORBEVANExportToGoogleEarth
                 pStep.Step()
                 If Not bSuccess Then Exit Do
 
-                NativeMethods.Placemark(pInGeofeat, tkml, writer, smooth, _
+                NativeMethods.Placemark(pInGeofeat, kmlSettings, writer, smooth, _
                       sheight, altSetting, heightoff, tmpsnm, If(iNameField >= 0, Convert.ToString(pInGeofeat.Value(iNameField)), fName), pSpRf2)
                 pInGeofeat = ipFeatCursor.NextFeature
                 icount += 1
