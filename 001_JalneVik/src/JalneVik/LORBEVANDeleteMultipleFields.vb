@@ -18,7 +18,7 @@ Public Class LORBEVANDeleteMultipleFields
     ''' Shared by Validate and Execute and overwritten for every parameter in the Validate loop.
     ''' Inside the branch for index 2 it holds that parameter's value table, not the input table.
     ''' </summary>
-    Dim Insprut_Table As IGPValue
+    Dim m_ParamValue As IGPValue
     ''' <summary>
     ''' Built once from ParameterInfo on the first Validate. Execute reads the array of values
     ''' passed to the run from a local array.
@@ -221,24 +221,24 @@ Public Class LORBEVANDeleteMultipleFields
 
                 Dim thisparamvalue As IGPParameter = paramvalues.Element(intcount)
 
-                Insprut_Table = gpUtility.UnpackGPValue(thisparamvalue)
+                m_ParamValue = gpUtility.UnpackGPValue(thisparamvalue)
 
                 Dim errormessage As IGPMessage = ReturnMessages.GetMessage(intcount)
 
                 ' Parameters with no value are skipped, so an empty output (it is optional) gets
                 ' no path or schema checks.
-                If Not Insprut_Table.IsEmpty Then
+                If Not m_ParamValue.IsEmpty Then
                     'INPUT_TABLE VALIDATION CHECKER
                     If intcount = 0 Then
-                        If gpUtility.Exists(Insprut_Table) = True Then
-                            Dim TableName As String = Insprut_Table.GetAsText()
+                        If gpUtility.Exists(m_ParamValue) = True Then
+                            Dim TableName As String = m_ParamValue.GetAsText()
                             If TableName.Contains(NameConste.SGBR_Begin) Then
                                 TableName = PathNormalizer.RemoveAccoladesFromUIDWorkspaceName(TableName)
                             End If
 
                         End If
                     ElseIf intcount = 1 Then
-                        Dim OutputTable As String = Insprut_Table.GetAsText()
+                        Dim OutputTable As String = m_ParamValue.GetAsText()
 
                         If OutputTable.Contains(NameConste.SGBR_Begin) Then
                             OutputTable = PathNormalizer.RemoveAccoladesFromUIDWorkspaceName(OutputTable)
@@ -313,7 +313,7 @@ Public Class LORBEVANDeleteMultipleFields
                             ' The output value is cloned and given the input's shape type and the
                             ' edited fields. It is then packed back into the parameter so the
                             ' output carries the expected schema.
-                            Dim newClsid As IClone = Insprut_Table
+                            Dim newClsid As IClone = m_ParamValue
                             Dim OutputVariantParam As IGPValue = newClsid.Clone
                             Dim Ol As IDEFeatureClass = OutputVariantParam
 
@@ -355,7 +355,7 @@ Public Class LORBEVANDeleteMultipleFields
                         Dim Field_FeatureClass_Copy As IFieldsEdit = inputClone.Clone
 
                         ' Rows of the chosen-field table are checked against the input's fields.
-                        Dim myGPTable As IGPValueTable = Insprut_Table
+                        Dim myGPTable As IGPValueTable = m_ParamValue
 
                         ' At most one row is removed per call. Removing a row shifts the row
                         ' indexes and RecordCount, so the loop stops there. Any other invalid rows
@@ -417,19 +417,19 @@ Public Class LORBEVANDeleteMultipleFields
             Dim paramvars As IArray = paramvalues
             Dim Param_Delete As IGPParameter = paramvars.Element(0)
 
-            Insprut_Table = Param_Delete.Value
+            m_ParamValue = Param_Delete.Value
 
             ' Values from model variables arrive wrapped and must be unpacked before they are
             ' decoded.
-            If TypeOf (Insprut_Table) Is IGPVariable Then
-                Insprut_Table = gpUtility.UnpackGPValue(Insprut_Table)
+            If TypeOf (m_ParamValue) Is IGPVariable Then
+                m_ParamValue = gpUtility.UnpackGPValue(m_ParamValue)
             End If
 
             Dim InputQueryFilter As IQueryFilter = Nothing
             ' Fills InputDeleteFeatureClass and InputQueryFilter by reference.
-            gpUtility.DecodeFeatureLayer(Insprut_Table, InputDeleteFeatureClass, InputQueryFilter)
+            gpUtility.DecodeFeatureLayer(m_ParamValue, InputDeleteFeatureClass, InputQueryFilter)
 
-            Dim inputFeatureClassPath As String = Insprut_Table.GetAsText()
+            Dim inputFeatureClassPath As String = m_ParamValue.GetAsText()
 
             '---- Parameter 1 : Output Feature Class (Param Variable) ----
             Dim Param_Output As IGPParameter = paramvars.Element(1)
