@@ -14,7 +14,7 @@ Namespace JalneVik
 Public Class LORBEVANAttributeIndex
     Implements IGPFunction, IGPToolBackground
 
-    Private pvRasterLayerValue As IGPValue
+    Private m_ParamValue As IGPValue
     Private m_Parameters As IArray
     Private m_gpUtilities As IGPUtilities
 
@@ -194,17 +194,17 @@ Public Class LORBEVANAttributeIndex
 
                 ' This member is reused for every parameter in turn. After the loop it holds only
                 ' the last unpacked value.
-                pvRasterLayerValue = m_gpUtilities.UnpackGPValue(pParam)
+                m_ParamValue = m_gpUtilities.UnpackGPValue(pParam)
 
                 msg = outputMessages.GetMessage(i)
 
                 'Ignore messages about empty variables.
-                If (Not pvRasterLayerValue.IsEmpty) Then
+                If (Not m_ParamValue.IsEmpty) Then
 
                     If i = 0 Then    'Input Layer
-                        If m_gpUtilities.Exists(pvRasterLayerValue) Then
+                        If m_gpUtilities.Exists(m_ParamValue) Then
 
-                            Dim sTemp As String = pvRasterLayerValue.GetAsText
+                            Dim sTemp As String = m_ParamValue.GetAsText
 
                             If sTemp.Contains(ResourceLoader.getJust(53818)) Then
 
@@ -214,9 +214,9 @@ Public Class LORBEVANAttributeIndex
 
                             'Test for valid Input Feature Class
                             Dim pQueryFilter As IQueryFilter = Nothing
-                            m_gpUtilities.DecodeFeatureLayer(pvRasterLayerValue, pFeatureClass, pQueryFilter)
+                            m_gpUtilities.DecodeFeatureLayer(m_ParamValue, pFeatureClass, pQueryFilter)
 
-                            Dim cloneValue As IClone = pvRasterLayerValue
+                            Dim cloneValue As IClone = m_ParamValue
                             Dim gpValue As IGPValue = cloneValue.Clone
 
                             Dim pDETable As IDETable = m_gpUtilities.DecodeDETable(gpValue)
@@ -235,7 +235,7 @@ Public Class LORBEVANAttributeIndex
                     ElseIf i = 1 Then
                         'Input Field
 
-                        sTableName = pvRasterLayerValue.GetAsText
+                        sTableName = m_ParamValue.GetAsText
 
                         ' The loop runs parameter 0 before parameter 1. pFeatureClass is only set
                         ' when the input layer is non-empty and exists, so the field checks are
@@ -297,53 +297,53 @@ Public Class LORBEVANAttributeIndex
             Dim m_Parameters As IArray = paramvalues
 
             Dim pParameter As IGPParameter = m_Parameters.Element(0)
-            pvRasterLayerValue = pParameter.Value
+            m_ParamValue = pParameter.Value
 
             ' A value can arrive as a variable, for example from a model. Unpacking yields the
             ' underlying value before it is decoded.
-            If TypeOf pvRasterLayerValue Is IGPVariable Then
-                pvRasterLayerValue = m_gpUtilities.UnpackGPValue(pvRasterLayerValue)
+            If TypeOf m_ParamValue Is IGPVariable Then
+                m_ParamValue = m_gpUtilities.UnpackGPValue(m_ParamValue)
             End If
 
             'The input value
-            m_gpUtilities.DecodeFeatureLayer(pvRasterLayerValue, pFeatureClass, pQueryFilter)
+            m_gpUtilities.DecodeFeatureLayer(m_ParamValue, pFeatureClass, pQueryFilter)
 
             ' Parameters are read by fixed position: 0 layer, 1 field, 2 overwrite, 3 unique.
             pParameter = m_Parameters.Element(1)
-            pvRasterLayerValue = pParameter.Value
+            m_ParamValue = pParameter.Value
 
-            If TypeOf pvRasterLayerValue Is IGPVariable Then
-                pvRasterLayerValue = m_gpUtilities.UnpackGPValue(pvRasterLayerValue)
+            If TypeOf m_ParamValue Is IGPVariable Then
+                m_ParamValue = m_gpUtilities.UnpackGPValue(m_ParamValue)
             End If
 
-            Dim sFieldName As String = pvRasterLayerValue.GetAsText
+            Dim sFieldName As String = m_ParamValue.GetAsText
 
 
 
             pParameter = m_Parameters.Element(2)
 
 
-            pvRasterLayerValue = pParameter.Value
+            m_ParamValue = pParameter.Value
 
-            If TypeOf pvRasterLayerValue Is IGPVariable Then
-                pvRasterLayerValue = m_gpUtilities.UnpackGPValue(pvRasterLayerValue)
+            If TypeOf m_ParamValue Is IGPVariable Then
+                m_ParamValue = m_gpUtilities.UnpackGPValue(m_ParamValue)
             End If
 
             ' The cast assumes a boolean value. Anything else throws here and is reported by the
             ' Catch at the end of Execute.
-            Dim pGPVal2 As IGPBoolean = pvRasterLayerValue
+            Dim pGPVal2 As IGPBoolean = m_ParamValue
 
             Dim bOverwriteFieldValues As Boolean = pGPVal2.Value
 
             pParameter = m_Parameters.Element(3)
 
-            pvRasterLayerValue = pParameter.Value
+            m_ParamValue = pParameter.Value
 
-            If TypeOf pvRasterLayerValue Is IGPVariable Then
-                pvRasterLayerValue = m_gpUtilities.UnpackGPValue(pvRasterLayerValue)
+            If TypeOf m_ParamValue Is IGPVariable Then
+                m_ParamValue = m_gpUtilities.UnpackGPValue(m_ParamValue)
             End If
 
-            Dim pGPVal3 As IGPBoolean = pvRasterLayerValue
+            Dim pGPVal3 As IGPBoolean = m_ParamValue
 
             Dim bMakeUnique As Boolean = pGPVal3.Value
 
