@@ -13,7 +13,7 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
     Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground
     'Initialise new GPUtilities instance
     Dim pvalx As ESRI.ArcGIS.Geodatabase.IGPValue
-    Dim plistx As ESRI.ArcGIS.esriSystem.IArray
+    Dim m_ParamTemplate As ESRI.ArcGIS.esriSystem.IArray
     Dim pLORBEVANUtils As ESRI.ArcGIS.Geoprocessing.GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilitiesClass
 
     'GP functions & tools are expected to implement the IGPToolBackground interface. 
@@ -158,13 +158,13 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
         Try
             NativeMethods.Initialize()
 
-            ' plistx holds the parameter definitions; Execute reads the runtime values from a local
+            ' m_ParamTemplate holds the parameter definitions; Execute reads the runtime values from a local
             ' array. Validate only builds the definitions when the field is still Nothing.
-            If plistx Is Nothing Then
-                plistx = IGPFunction_ParameterInfo
+            If m_ParamTemplate Is Nothing Then
+                m_ParamTemplate = IGPFunction_ParameterInfo
             End If
             'Call the default behaviour to get a sense of the errors in this function
-            pMessages = pLORBEVANUtils.InternalValidate(plistx, paramvalues, updateValues, True, envMgr)
+            pMessages = pLORBEVANUtils.InternalValidate(m_ParamTemplate, paramvalues, updateValues, True, envMgr)
 
             ' Element 2 is the optional keep-Z/M flag. It is read once before the loop because the
             ' output branch (i = 1) needs it to set HasZ and HasM on the derived schema.
@@ -174,8 +174,8 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
             Dim pretain_z_m As Boolean = pInputGRP.Value
 
             Dim i As Integer
-            For i = 0 To plistx.Count - 1
-                Dim pParam As ESRI.ArcGIS.Geoprocessing.IGPParameter = plistx.Element(i)
+            For i = 0 To m_ParamTemplate.Count - 1
+                Dim pParam As ESRI.ArcGIS.Geoprocessing.IGPParameter = m_ParamTemplate.Element(i)
                 Dim targetParamx As ESRI.ArcGIS.Geoprocessing.IGPParameter = paramvalues.Element(i)
                 pvalx = pLORBEVANUtils.UnpackGPValue(targetParamx)
                 ' Message index i lines up with parameter index i, so ReplaceError(i, ...) below
@@ -341,9 +341,9 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
 
         Dim bProgressOpen As Boolean = False
         Try
-            Dim plistx As ESRI.ArcGIS.esriSystem.IArray = paramvalues
+            Dim gpParams As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             'Get the input
-            Dim pTargetValue As ESRI.ArcGIS.Geoprocessing.IGPParameter = plistx.Element(0)
+            Dim pTargetValue As ESRI.ArcGIS.Geoprocessing.IGPParameter = gpParams.Element(0)
             pvalx = pTargetValue.Value
             ' Values can arrive wrapped in a GP variable, for example in a model. They are
             ' unwrapped before decoding.
@@ -355,7 +355,7 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
             ' starts as Nothing.
             pLORBEVANUtils.DecodeFeatureLayer(pvalx, pFCInput, pQueryFilter)
 
-            Dim pTargetVal As ESRI.ArcGIS.Geoprocessing.IGPParameter = plistx.Element(1)
+            Dim pTargetVal As ESRI.ArcGIS.Geoprocessing.IGPParameter = gpParams.Element(1)
             pvalx = pTargetVal.Value
 
             If TypeOf pvalx Is IGPVariable Then
@@ -379,7 +379,7 @@ Public Class LORBEVANMultipointsToPoints : Implements ESRI.ArcGIS.Geoprocessing.
 
             End If
 
-            Dim targetParamx As ESRI.ArcGIS.Geoprocessing.IGPParameter = plistx.Element(2)
+            Dim targetParamx As ESRI.ArcGIS.Geoprocessing.IGPParameter = gpParams.Element(2)
             pvalx = targetParamx.Value
             If TypeOf pvalx Is IGPVariable Then
                 pvalx = pLORBEVANUtils.UnpackGPValue(pvalx)
