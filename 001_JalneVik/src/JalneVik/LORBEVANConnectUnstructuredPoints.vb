@@ -9,7 +9,7 @@ Public Class LORBEVANConnectUnstructuredPoints
     Implements ESRI.ArcGIS.Geoprocessing.IGPFunction
     Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground
     Private gpGlobCurrentParam As ESRI.ArcGIS.Geodatabase.IGPValue
-    Private gpParampv_G As ESRI.ArcGIS.esriSystem.IArray
+    Private m_ParamTemplate As ESRI.ArcGIS.esriSystem.IArray
     Private gputilConnUnstructPts As ESRI.ArcGIS.Geoprocessing.GPUtilities = New ESRI.ArcGIS.Geoprocessing.GPUtilitiesClass
     Public Property CanRunInBackground() As Boolean Implements ESRI.ArcGIS.Geoprocessing.IGPToolBackground.CanRunInBackground
         Get
@@ -137,12 +137,12 @@ Public Class LORBEVANConnectUnstructuredPoints
         Try
             NativeMethods.releaseETDLL()
             ' The parameter template is built on the first Validate call and reused after that.
-            If gpParampv_G Is Nothing Then gpParampv_G = ParameterInfo
-            GpMessages = gputilConnUnstructPts.InternalValidate(gpParampv_G, paramvalues, updateValues, True, envMgr)
+            If m_ParamTemplate Is Nothing Then m_ParamTemplate = ParameterInfo
+            GpMessages = gputilConnUnstructPts.InternalValidate(m_ParamTemplate, paramvalues, updateValues, True, envMgr)
             ' Indexes 0 to 3 follow the order parameters are added in ParameterInfo. paramvalues
             ' is read with the same index, so both arrays must keep that order and count.
-            For i As Integer = 0 To gpParampv_G.Count - 1
-                pGPParam = CType(gpParampv_G.Element(i), ESRI.ArcGIS.Geoprocessing.IGPParameter)
+            For i As Integer = 0 To m_ParamTemplate.Count - 1
+                pGPParam = CType(m_ParamTemplate.Element(i), ESRI.ArcGIS.Geoprocessing.IGPParameter)
                 pOtherParam = CType(paramvalues.Element(i), ESRI.ArcGIS.Geoprocessing.IGPParameter)
                 gpGlobCurrentParam = gputilConnUnstructPts.UnpackGPValue(CObj(pOtherParam)) 'value of the param
                 Dim mes As ESRI.ArcGIS.Geodatabase.IGPMessage = GpMessages.GetMessage(i)
@@ -226,9 +226,9 @@ Public Class LORBEVANConnectUnstructuredPoints
         Try
             ' A local array holds the runtime values, so any later Validate call in this
             ' instance still compares against the cached definitions.
-            Dim gpParampv_G As ESRI.ArcGIS.esriSystem.IArray = paramvalues
+            Dim gpParams As ESRI.ArcGIS.esriSystem.IArray = paramvalues
             Dim outFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass
-            Dim pParamtoReadfromGui As ESRI.ArcGIS.Geoprocessing.IGPParameter = gpParampv_G.Element(0)
+            Dim pParamtoReadfromGui As ESRI.ArcGIS.Geoprocessing.IGPParameter = gpParams.Element(0)
             gpGlobCurrentParam = pParamtoReadfromGui.Value
             ' Values can arrive as variables, for example from a model, and must be unpacked
             ' before use. The same step repeats for each parameter.
@@ -236,7 +236,7 @@ Public Class LORBEVANConnectUnstructuredPoints
             Dim qf As ESRI.ArcGIS.Geodatabase.IQueryFilter = Nothing
             ' This fills fClassIn, the point class passed to the connect step below.
             gputilConnUnstructPts.DecodeFeatureLayer(gpGlobCurrentParam, fClassIn, qf)
-            pParamtoReadfromGui = gpParampv_G.Element(1)
+            pParamtoReadfromGui = gpParams.Element(1)
             gpGlobCurrentParam = pParamtoReadfromGui.Value
             If TypeOf (gpGlobCurrentParam) Is ESRI.ArcGIS.Geodatabase.IGPVariable Then gpGlobCurrentParam = gputilConnUnstructPts.UnpackGPValue(gpGlobCurrentParam)
             ' The output path is read before the overwrite check and is later passed to the
@@ -254,13 +254,13 @@ Public Class LORBEVANConnectUnstructuredPoints
                     Exit Sub
                 End If
             End If
-            pParamtoReadfromGui = gpParampv_G.Element(2)
+            pParamtoReadfromGui = gpParams.Element(2)
             gpGlobCurrentParam = pParamtoReadfromGui.Value
             If TypeOf (gpGlobCurrentParam) Is ESRI.ArcGIS.Geodatabase.IGPVariable Then gpGlobCurrentParam = gputilConnUnstructPts.UnpackGPValue(gpGlobCurrentParam)
             ' This parses text again with the current culture. A tolerance like "1.5" relies on
             ' "." being the decimal separator.
             Dim tolDistance As Double = CDbl(gpGlobCurrentParam.GetAsText)
-            pParamtoReadfromGui = gpParampv_G.Element(3)
+            pParamtoReadfromGui = gpParams.Element(3)
             gpGlobCurrentParam = pParamtoReadfromGui.Value
             If TypeOf (gpGlobCurrentParam) Is ESRI.ArcGIS.Geodatabase.IGPVariable Then gpGlobCurrentParam = gputilConnUnstructPts.UnpackGPValue(gpGlobCurrentParam)
             Dim gpbool As ESRI.ArcGIS.Geoprocessing.IGPBoolean = gpGlobCurrentParam
