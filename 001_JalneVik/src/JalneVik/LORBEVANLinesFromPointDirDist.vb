@@ -23,9 +23,7 @@ Public Class LORBEVANLinesFromPointDirDist
     ''' </summary>
     Public Property CanRunInBackground() As Boolean Implements IGPToolBackground.CanRunInBackground
         Get
-            Dim b As Boolean
-            b = NativeMethods.IsBackgroundEnabled()
-            Return b
+            Return NativeMethods.IsBackgroundEnabled()
         End Get
         Set(value As Boolean)
         End Set

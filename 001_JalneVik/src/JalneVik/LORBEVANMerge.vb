@@ -45,17 +45,13 @@ Namespace JalneVik
 
         Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
             Get
-                Dim pNm As ESRI.ArcGIS.esriSystem.IName
-                pNm = NameFactory.CreateName(39)
-                Return pNm
+                Return NameFactory.CreateName(39)
             End Get
         End Property
 
         Private ReadOnly Property HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext
             Get
-                Dim pBuf As Integer
-                pBuf = 1086
-                Return pBuf
+                Return 1086
             End Get
         End Property
 

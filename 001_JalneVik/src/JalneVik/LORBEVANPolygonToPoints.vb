@@ -39,9 +39,7 @@ Namespace JalneVik
 
         Public ReadOnly Property FullName As ESRI.ArcGIS.esriSystem.IName Implements IGPFunction.FullName
             Get
-                Dim name As IName
-                name = CType(NameFactory.GetFunctionName(16), IName)
-                Return name
+                Return CType(NameFactory.GetFunctionName(16), IName)
             End Get
         End Property
 

@@ -47,9 +47,7 @@ Namespace JalneVik
             Get
 
                 Dim iNumber As Integer = 131
-                Dim theName As ESRI.ArcGIS.esriSystem.IName
-                theName = NameFactory.dh(iNumber)
-                Return theName
+                Return NameFactory.dh(iNumber)
 
             End Get
         End Property

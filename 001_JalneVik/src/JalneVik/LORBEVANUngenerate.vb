@@ -28,9 +28,7 @@ Public Class LORBEVANUngenerate
 	End Property
 	Private ReadOnly Property IGPFunction_FullName() As IName Implements IGPFunction.FullName
 		Get
-			Dim FullName As IName
-			FullName = CType(NameFactory.CreateName(83), IName)
-			Return FullName
+			Return CType(NameFactory.CreateName(83), IName)
 		End Get
 	End Property
 	Private ReadOnly Property IGPFunction_HelpContext() As Integer Implements IGPFunction.HelpContext
