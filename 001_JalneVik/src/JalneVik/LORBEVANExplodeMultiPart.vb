@@ -503,19 +503,19 @@ Public Class LORBEVANExplodeMultiPart
 
                 statusText = JalneVik.ModuleConstantEnv.ETFNEnv(3)("end")
                 titled = True
-                Dim fzx1 As Boolean = App.DialogHelper.ETBeatTheClock(statusText, toolTitle, titled)
+                App.DialogHelper.ETBeatTheClock(statusText, toolTitle, titled)
                 statusText = App.ResourceLoader.GetString(54036)
                 titled = False
-                Dim fzx4 As Boolean = App.DialogHelper.ETBeatTheClock(statusText, "", titled)
+                App.DialogHelper.ETBeatTheClock(statusText, "", titled)
 
                 Exit Sub
             End If
             statusText = JalneVik.ModuleConstantEnv.ETFNEnv(2)("done")
             titled = True
-            Dim fzx2 As Boolean = App.DialogHelper.ETBeatTheClock(statusText, toolTitle, titled)
+            App.DialogHelper.ETBeatTheClock(statusText, toolTitle, titled)
             statusText = App.ResourceLoader.GetString(54036)
             titled = False
-            Dim fzx3 As Boolean = App.DialogHelper.ETBeatTheClock(statusText, "", titled)
+            App.DialogHelper.ETBeatTheClock(statusText, "", titled)
 
 
 

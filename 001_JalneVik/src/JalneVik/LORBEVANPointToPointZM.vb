@@ -421,18 +421,18 @@ Public Class LORBEVANPointToPointZM
             Dim pMessage As String = App.ResourceLoader.GetString(155425)
             Dim Dname As String = Me.DisplayName
             ' The status dialog is updated before the build starts.
-            Dim QErr As String = App.ResourceLoader.GetString(155480) : Dim dsjj As Boolean = App.DialogHelper.ReportStatus(QErr, Dname, True)
+            Dim QErr As String = App.ResourceLoader.GetString(155480) : App.DialogHelper.ReportStatus(QErr, Dname, True)
             bProgressOpen = True
             Dim pFClass = App.FeatureClassBuilder2.CreatePointToPointZ(inputFC, ePath, Unique_ID_Field_Identifier, Unique_ID_Field_Connector)
             ' Nothing from the builder means failure. An error is added, and two status calls end
             ' this path before leaving.
             If pFClass Is Nothing Then
                 message.AddError(2, App.ResourceLoader.GetString(153836) & Dname & pMessage)
-                QErr = App.ResourceLoader.GetString(54021) : Dim sdkjjfg As Boolean = App.DialogHelper.ReportStatus(QErr, Dname, True)
-                QErr = App.ResourceLoader.GetString(54036) : Dim sdkjjfh As Boolean = App.DialogHelper.ReportStatus(QErr, "", False)
+                QErr = App.ResourceLoader.GetString(54021) : App.DialogHelper.ReportStatus(QErr, Dname, True)
+                QErr = App.ResourceLoader.GetString(54036) : App.DialogHelper.ReportStatus(QErr, "", False)
                 Exit Sub
             Else
-                QErr = App.ResourceLoader.GetString(54127) : Dim sdkjjfa As Boolean = App.DialogHelper.ReportStatus(QErr, Dname, True)
+                QErr = App.ResourceLoader.GetString(54127) : App.DialogHelper.ReportStatus(QErr, Dname, True)
             End If
 
             ' Only the success path reaches this final status call.
