@@ -483,7 +483,7 @@ Public Class LORBEVANExplodeMultiPart
             End If
 
             ' This dictionary is passed to the exporter empty.
-            Dim fztDEParams As New System.Collections.Generic.Dictionary(Of String, String)
+            Dim newFields As New System.Collections.Generic.Dictionary(Of String, String)
             Dim explodeText As String = JalneVik.ModuleConstantEnv.ETFNEnv(9)("Explode")
             Dim toolTitle As String = DisplayName
             Dim sectionText As String = JalneVik.ModuleConstantEnv.ETFNEnv(10)("section")
@@ -492,7 +492,7 @@ Public Class LORBEVANExplodeMultiPart
 
             ' fieldRules maps each editable field name to its merge rule. The exporter returns Nothing
             ' on failure, and that case is handled below.
-            Dim outFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = App.FeatureExporter.ETCSExplodeMultiPart(inputFC, outputName, JalneVik.ModuleConstantEnv.ETFNEnv(12)("ExplodeMultiPart"), JalneVik.ModuleConstantEnv.ETFNEnv(1)("et_geometry"), fieldRules, fztDEParams, JalneVik.ModuleConstantEnv.ETFNEnv(9)("addSUM"), False, Nothing, False, False)
+            Dim outFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = App.FeatureExporter.ETCSExplodeMultiPart(inputFC, outputName, JalneVik.ModuleConstantEnv.ETFNEnv(12)("ExplodeMultiPart"), JalneVik.ModuleConstantEnv.ETFNEnv(1)("et_geometry"), fieldRules, newFields, JalneVik.ModuleConstantEnv.ETFNEnv(9)("addSUM"), False, Nothing, False, False)
 
             Dim statusText As String
             Dim titled As Boolean
