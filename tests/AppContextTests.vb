@@ -74,11 +74,11 @@ Public Class AppContextTests
         ShowClass("roads", ShapeType.PolyLine, "LINESTRING(0 0, 10 10)")
         NewClass("old", ShapeType.PolyLine, "LINESTRING(0 5, 10 5)")
 
-        Assert.False(AppContext.bau(m_Folder, "roads", ""))
+        Assert.False(AppContext.DeleteExistingClass(m_Folder, "roads", ""))
         Assert.True(File.Exists(Path.Combine(m_Folder, "roads.shp")))
-        Assert.True(AppContext.bau(m_Folder, "old", ""))
+        Assert.True(AppContext.DeleteExistingClass(m_Folder, "old", ""))
         Assert.False(File.Exists(Path.Combine(m_Folder, "old.shp")))
-        Assert.True(AppContext.bau(m_Folder, "never", ""))
+        Assert.True(AppContext.DeleteExistingClass(m_Folder, "never", ""))
     End Sub
 
     <Fact>

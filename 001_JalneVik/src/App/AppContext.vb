@@ -181,9 +181,6 @@ Module AppContext
     Public Function BasicCheckResultName(ByVal sPath As String, ByVal sName As String, ByVal sCategory As String) As Boolean
         Return DeleteExistingClass(sPath, sName, sCategory)
     End Function
-    Public Function bau(ByVal sPath As String, ByVal sName As String, ByVal sCategory As String) As Boolean
-        Return DeleteExistingClass(sPath, sName, sCategory)
-    End Function
     Public Function bIsNull(ByVal sPath As String, ByVal sName As String, ByVal sCategory As String) As Boolean
         Return DeleteExistingClass(sPath, sName, sCategory)
     End Function

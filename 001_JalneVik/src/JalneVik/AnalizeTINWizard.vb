@@ -91,10 +91,10 @@ Public Class AnalizeTINWizard
             Dim sourceLayerName As String = LayerComboBox.Text
             Dim outputName As String = outputTarget.fullName
             Dim classReplace As Boolean = outputTarget.classReplace
-            ' When the output replaces an existing class, bau must succeed first. On failure the
+            ' When the output replaces an existing class, DeleteExistingClass must succeed first. On failure the
             ' description turns red, the output path is cleared and the wizard stays open.
             If classReplace Then
-                If Not App.AppContext.bau(outputTarget.locationPath, outputTarget.baseName, outputTarget.locationCategory) Then
+                If Not App.AppContext.DeleteExistingClass(outputTarget.locationPath, outputTarget.baseName, outputTarget.locationCategory) Then
                     MainWizard.labDescription.Text = App.ResourceLoader.ane(203465) & outputTarget.fullName & App.ResourceLoader.ane(203500)
                     MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     txtResult.Text = ""

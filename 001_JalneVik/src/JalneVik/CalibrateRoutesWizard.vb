@@ -115,10 +115,10 @@ Public Class CalibrateRoutesWizard
             inputIdField = cmbIdField.Text
             outputFullName = psfField.fullName
 
-            ' When classReplace is set, bau must return True before anything is written. Otherwise
+            ' When classReplace is set, DeleteExistingClass must return True before anything is written. Otherwise
             ' the red message is shown and Finish stops.
             If psfField.classReplace Then
-                If App.AppContext.bau(psfField.locationPath, psfField.baseName, psfField.locationCategory) Then
+                If App.AppContext.DeleteExistingClass(psfField.locationPath, psfField.baseName, psfField.locationCategory) Then
                 Else
                     MainWizard.labDescription.Text = ResourceLoader.ane(203465) & psfField.fullName & ResourceLoader.ane(203500)
                     MainWizard.labDescription.ForeColor = Color.Red

@@ -163,10 +163,10 @@ Public Class CleanPseudoWizard
             Dim pOrgLayerName As String = cmbLay.Text
             Dim pResultName As String = txtResult.Text
 
-            ' With classReplace set, a False from bau stops the run before anything is written. It
+            ' With classReplace set, a False from DeleteExistingClass stops the run before anything is written. It
             ' also clears the output name, so a new output must be chosen.
             If pLayerDescriptor.classReplace Then
-                If Not AppContext.bau(pLayerDescriptor.locationPath, pLayerDescriptor.baseName, pLayerDescriptor.locationCategory) Then
+                If Not AppContext.DeleteExistingClass(pLayerDescriptor.locationPath, pLayerDescriptor.baseName, pLayerDescriptor.locationCategory) Then
                     MainWizard.labDescription.Text = ResourceLoader.ane(203465) + pLayerDescriptor.fullName + ResourceLoader.ane(203500)
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""

@@ -102,7 +102,7 @@ Public Class CreateConcaveHullWizard
             ' again.
             If m_ResultShape.classReplace Then
                 '"Check if exists...
-                If Not App.AppContext.bau(m_ResultShape.locationPath, m_ResultShape.baseName, m_ResultShape.locationCategory) Then
+                If Not App.AppContext.DeleteExistingClass(m_ResultShape.locationPath, m_ResultShape.baseName, m_ResultShape.locationCategory) Then
                     Me.MainWizard.labDescription.Text = App.ResourceLoader.ane(203465) + m_ResultShape.fullName + App.ResourceLoader.ane(203500)
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""

@@ -103,7 +103,7 @@ Public Class CreateRoutesWizard
       ' When the user chose to replace an existing class, it must be removed first. On failure
       ' txtResult is cleared so CheckWizard keeps Next disabled until a new output is picked.
       If pFC2CFC.classReplace Then
-        If Not App.AppContext.bau(pFC2CFC.locationPath, pFC2CFC.baseName, pFC2CFC.locationCategory) Then
+        If Not App.AppContext.DeleteExistingClass(pFC2CFC.locationPath, pFC2CFC.baseName, pFC2CFC.locationCategory) Then
           MainWizard.labDescription.Text = App.ResourceLoader.ane(203465) + pFC2CFC.fullName + App.ResourceLoader.ane(203500)
           MainWizard.labDescription.ForeColor = Color.Red
           txtResult.Text = ""

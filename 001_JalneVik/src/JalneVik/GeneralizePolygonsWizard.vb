@@ -101,7 +101,7 @@ Public Class GeneralizePolygonsWizard
                 ' The name check runs only when classReplace is True. On False the wizard stays
                 ' open with a red message and an empty output box, so the user can choose another
                 ' name.
-                If App.AppContext.bau(locationPresent_para.locationPath, locationPresent_para.baseName, locationPresent_para.locationCategory) = False Then
+                If App.AppContext.DeleteExistingClass(locationPresent_para.locationPath, locationPresent_para.baseName, locationPresent_para.locationCategory) = False Then
                     MainWizard.labDescription.Text = "Change the name of the file. A file with name " & locationPresent_para.fullName & " already exists."
                     MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     Me.txtResult.Text = ""

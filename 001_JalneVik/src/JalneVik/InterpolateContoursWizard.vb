@@ -104,7 +104,7 @@ Public Class InterpolateContoursWizard
             If passedValue.classReplace = True Then
                 ' Only reached when classReplace is set. A False result stops Finish with the
                 ' wizard still open so another name can be picked.
-                If Not AppContext.bau(passedValue.locationPath, passedValue.baseName, passedValue.locationCategory) Then
+                If Not AppContext.DeleteExistingClass(passedValue.locationPath, passedValue.baseName, passedValue.locationCategory) Then
                     MainWizard.labDescription.Text = "Copying " & passedValue.fullName & " will overwrite an existing feature class." & _
                     " Specify a new feature class."
                     MainWizard.labDescription.ForeColor = Color.Red

@@ -93,11 +93,11 @@ Public Class InterpolateZforPointsWizard
             sOut = ResultLayer.fullName
 
 
-            ' When the output would replace an existing class, AppContext.bau must succeed first.
+            ' When the output would replace an existing class, AppContext.DeleteExistingClass must succeed first.
             ' Otherwise the error is shown in red, the output path is cleared, and the dialog
             ' stays open.
             If ResultLayer.classReplace = True Then
-                If Not AppContext.bau(ResultLayer.locationPath, ResultLayer.baseName, ResultLayer.locationCategory) Then
+                If Not AppContext.DeleteExistingClass(ResultLayer.locationPath, ResultLayer.baseName, ResultLayer.locationCategory) Then
                     Me.MainWizard.labDescription.Text = ResourceLoader.ane(203465) & ResultLayer.fullName & ResourceLoader.ane(203500)
                     Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     txtResult.Text = ""

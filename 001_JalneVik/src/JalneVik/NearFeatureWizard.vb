@@ -133,7 +133,7 @@ Public Class NearFeatureWizard
         ' Finish is pressed. If it doesn't, the output name is cleared and a red message asks for
         ' a new file. The wizard stays open.
         If resultFC.classReplace Then
-            If Not App.AppContext.bau(resultFC.locationPath, resultFC.baseName, resultFC.locationCategory) Then
+            If Not App.AppContext.DeleteExistingClass(resultFC.locationPath, resultFC.baseName, resultFC.locationCategory) Then
                 MainWizard.labDescription.Text = "Result file, " & resultFC.fullName & ", no more exist. Select new shape file."
                 MainWizard.labDescription.ForeColor = Color.Red
                 txtResult.Text = ""

@@ -104,11 +104,11 @@ Public Class PointAngleAndPositionWizard
             ' message.
             toler = Convert.ToDouble(ToleranceTextBox.Text)
             result_shape = fc_name.fullName
-            ' Only when classReplace is set must bau return True. Otherwise the error is shown in
+            ' Only when classReplace is set must DeleteExistingClass return True. Otherwise the error is shown in
             ' red in the wizard description and the form stays open so the user can choose again.
             If fc_name.classReplace = True Then
                 'check path exists
-                If App.AppContext.bau(fc_name.locationPath, _
+                If App.AppContext.DeleteExistingClass(fc_name.locationPath, _
                     fc_name.baseName, fc_name.locationCategory) = False Then
                     MainWizard.labDescription.Text = ResourceLoader.ane(203465) & _
                         fc_name.fullName & ResourceLoader.ane(203500)

@@ -113,7 +113,7 @@ Public Class PointIntersectionWizard
             ' With classReplace set, the target class must already exist at its location.
             ' Otherwise nothing runs, the path box is cleared and the wizard stays open.
             If resultpath.classReplace = True Then
-                If AppContext.bau(resultpath.locationPath, resultpath.baseName, resultpath.locationCategory) = False Then
+                If AppContext.DeleteExistingClass(resultpath.locationPath, resultpath.baseName, resultpath.locationCategory) = False Then
                     MainWizard.labDescription.Text = "Feature Layer(s) not found in database : " & resultpath.fullName & " , Please create schema for this GEOWIZARD by running Create Schema GeoWizard "
                     MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""

@@ -108,9 +108,9 @@ Public Class PointsOnPolylinesWizard
 
             'Check whether feature class exists
             If outputClassInfo.classReplace = True Then
-                ' When an existing class is to be replaced and bau returns False, the run stops
+                ' When an existing class is to be replaced and DeleteExistingClass returns False, the run stops
                 ' and the wizard stays open, with the message shown in red in its description.
-                If Not AppContext.bau(outputClassInfo.locationPath, outputClassInfo.baseName, outputClassInfo.locationCategory) Then
+                If Not AppContext.DeleteExistingClass(outputClassInfo.locationPath, outputClassInfo.baseName, outputClassInfo.locationCategory) Then
                     MainWizard.labDescription.Text = ResourceLoader.ane(203465) + outputClassInfo.fullName + ResourceLoader.ane(203500)
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""

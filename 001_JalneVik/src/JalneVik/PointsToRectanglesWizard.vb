@@ -126,7 +126,7 @@ Public Class PointsToRectanglesWizard
             If currentResultItem.classReplace Then
                 ' When classReplace is set, the target location must already exist. Otherwise the
                 ' message is shown in red and the wizard stays open with the result box cleared.
-                If Not AppContext.bau(currentResultItem.locationPath, currentResultItem.baseName, currentResultItem.locationCategory) Then
+                If Not AppContext.DeleteExistingClass(currentResultItem.locationPath, currentResultItem.baseName, currentResultItem.locationCategory) Then
                     Me.MainWizard.labDescription.Text = "Workspace '" & currentResultItem.fullName & "' doesnt exists"
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""

@@ -103,7 +103,7 @@ Public Class PointsToRegularPolygonsWizard
             ' wizard open with a red description and an empty result path, so Next is disabled
             ' again.
             If resultFileInfo.classReplace Then
-                oInputDisIsValid = App.AppContext.bau(resultFileInfo.locationPath, resultFileInfo.baseName, resultFileInfo.locationCategory)
+                oInputDisIsValid = App.AppContext.DeleteExistingClass(resultFileInfo.locationPath, resultFileInfo.baseName, resultFileInfo.locationCategory)
 
                 If oInputDisIsValid = False Then
                     WizardControl.labDescription.Text = "Result Shapefile: " & resultFileInfo.fullName & " already exists"

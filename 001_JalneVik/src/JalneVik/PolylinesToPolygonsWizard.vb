@@ -115,7 +115,7 @@ Public Class PolylinesToPolygonsWizard
             ' goes to ke unchecked.
             If _featClass.classReplace Then
                 'check if the path is writable
-                If Not App.AppContext.bau(_featClass.locationPath, _featClass.baseName, _featClass.locationCategory) Then
+                If Not App.AppContext.DeleteExistingClass(_featClass.locationPath, _featClass.baseName, _featClass.locationCategory) Then
                     Me.MainWizard.labDescription.Text = App.ResourceLoader.ane(203465) & _featClass.fullName & App.ResourceLoader.ane(203500)
                     Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     Me.txtResult.Text = ""

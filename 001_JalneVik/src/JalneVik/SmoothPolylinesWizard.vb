@@ -111,11 +111,11 @@ Public Class SmoothPolylinesWizard
             layName = cmbLay.Text
             Dim prefix As String = pVarName.fullName
 
-            ' When the chosen output replaces an existing class, a false result from bau keeps the
+            ' When the chosen output replaces an existing class, a false result from DeleteExistingClass keeps the
             ' wizard open with a red message. It also clears the output name, so it has to be
             ' chosen again.
             If pVarName.classReplace Then
-                If Not App.AppContext.bau(pVarName.locationPath, pVarName.baseName, pVarName.locationCategory) Then
+                If Not App.AppContext.DeleteExistingClass(pVarName.locationPath, pVarName.baseName, pVarName.locationCategory) Then
                     Me.MainWizard.labDescription.Text = App.ResourceLoader.ane(203465) + pVarName.fullName + App.ResourceLoader.ane(203500)
                     Me.MainWizard.labDescription.ForeColor = Drawing.Color.Red
                     txtResult.Text = ""

@@ -128,10 +128,10 @@ Public Class SnapPointsWizard
             sOutput = fOutput.fullName
             replaceResult = fOutput.classReplace
 
-            ' When the output is to be replaced, bau must succeed first. On failure the wizard
+            ' When the output is to be replaced, DeleteExistingClass must succeed first. On failure the wizard
             ' stays open with the error shown in red, so another output can be chosen.
             If replaceResult = True Then
-                If App.AppContext.bau(fOutput.locationPath, fOutput.baseName, fOutput.locationCategory) = False Then
+                If App.AppContext.DeleteExistingClass(fOutput.locationPath, fOutput.baseName, fOutput.locationCategory) = False Then
                     MainWizard.labDescription.Text = App.ResourceLoader.ane(203465) + fOutput.fullName + App.ResourceLoader.ane(203500)
                     MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     txtResult.Text = ""

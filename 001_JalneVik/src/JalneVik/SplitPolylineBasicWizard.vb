@@ -137,7 +137,7 @@ Public Class SplitPolylineBasicWizard
             ' When the output replaces an existing class, that target must still exist. Otherwise
             ' the wizard stays open with a red message.
             If pFLayerpaired.classReplace Then
-                If Not App.AppContext.bau(pFLayerpaired.locationPath, pFLayerpaired.baseName, pFLayerpaired.locationCategory) Then
+                If Not App.AppContext.DeleteExistingClass(pFLayerpaired.locationPath, pFLayerpaired.baseName, pFLayerpaired.locationCategory) Then
                     MainWizard.labDescription.Text = rm.GetString("security_warning_targetnotexists_start") + pFLayerpaired.fullName + rm.GetString("security_warning_targetlocation_end")
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
