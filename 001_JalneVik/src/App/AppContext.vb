@@ -371,9 +371,6 @@ Module AppContext
 
     ' The wizards ask for their output class under these names as well; each gives SelectOutputClass.
 #Region "Names of SelectOutputClass"
-    Public Function bar(ByVal sTitle As String, ByRef info As DatasetNameInfo, ByVal owner As Object) As Boolean
-        Return SelectOutputClass(sTitle, info, owner)
-    End Function
     Public Function BrowseForGeodatabaseClass_Method(ByVal sTitle As String, ByRef info As DatasetNameInfo, ByVal owner As Object) As Boolean
         Return SelectOutputClass(sTitle, info, owner)
     End Function

@@ -238,7 +238,7 @@ Public Class AnalizeTINWizard
         Dim prompt As String = App.ResourceLoader.ane(203880)
         ' FinishClick reads outputTarget, which this button is the only shown code to fill. A
         ' cancelled choice empties the path so Next stays disabled.
-        If App.AppContext.bar(prompt, outputTarget, Me) Then
+        If App.AppContext.SelectOutputClass(prompt, outputTarget, Me) Then
             txtResult.Text = outputTarget.fullName
         Else
             txtResult.Text = String.Empty

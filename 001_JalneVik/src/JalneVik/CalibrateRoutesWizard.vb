@@ -12,8 +12,8 @@ Namespace JalneVik
 Public Class CalibrateRoutesWizard
 
     ''' <summary>
-    ''' fullName is shown in txtResult only when bar returns True. Because Next needs txtResult to
-    ''' be non-empty, Finish reads fullName after a successful bar.
+    ''' fullName is shown in txtResult only when SelectOutputClass returns True. Because Next needs txtResult to
+    ''' be non-empty, Finish reads fullName after a successful SelectOutputClass.
     ''' </summary>
     Private psfField As App.AppContext.DatasetNameInfo
     Private sr As ISpatialReference
@@ -282,7 +282,7 @@ Public Class CalibrateRoutesWizard
 
         s = ResourceLoader.ane(203880)
 
-        If App.AppContext.bar(s, psfField, Me) Then
+        If App.AppContext.SelectOutputClass(s, psfField, Me) Then
             txtResult.Text = psfField.fullName
         Else
             txtResult.Text = String.Empty

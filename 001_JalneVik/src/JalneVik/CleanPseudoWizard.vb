@@ -340,7 +340,7 @@ Public Class CleanPseudoWizard
         'Set value
         Dim pSuggestion As String = ResourceLoader.ane(203880)
         ' pLayerDescriptor is read again in Wizfinish to check and name the output.
-        If AppContext.bar(pSuggestion, pLayerDescriptor, Me) Then
+        If AppContext.SelectOutputClass(pSuggestion, pLayerDescriptor, Me) Then
             txtResult.Text = pLayerDescriptor.fullName
         Else
             txtResult.Text = String.Empty

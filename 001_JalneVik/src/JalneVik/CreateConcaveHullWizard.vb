@@ -236,7 +236,7 @@ Public Class CreateConcaveHullWizard
             Exit Sub
         End If
         Dim doResult As Boolean
-        doResult = App.AppContext.bar(App.ResourceLoader.ane(203880), m_ResultShape, Me)
+        doResult = App.AppContext.SelectOutputClass(App.ResourceLoader.ane(203880), m_ResultShape, Me)
         ' A cancelled or failed choice clears the box, which turns Next off again.
         If doResult Then
             txtResult.Text = m_ResultShape.fullName

@@ -260,7 +260,7 @@ Public Class CreateRoutesWizard
       Exit Sub
     End If
 
-    If App.AppContext.bar(App.ResourceLoader.ane(203880), pFC2CFC, Me) Then
+    If App.AppContext.SelectOutputClass(App.ResourceLoader.ane(203880), pFC2CFC, Me) Then
       txtResult.Text = pFC2CFC.fullName
     Else
       txtResult.Text = String.Empty

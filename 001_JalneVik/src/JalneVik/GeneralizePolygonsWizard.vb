@@ -237,10 +237,10 @@ Public Class GeneralizePolygonsWizard
         Dim retValue As Boolean
         Dim dsName As String = "Intersect"
 
-        ' bar fills locationPresent_para. Finish later reads its fullName, classReplace,
+        ' SelectOutputClass fills locationPresent_para. Finish later reads its fullName, classReplace,
         ' locationPath, baseName and locationCategory, so Finish relies on this call having
         ' returned True.
-        retValue = App.AppContext.bar(dsName, locationPresent_para, Me)
+        retValue = App.AppContext.SelectOutputClass(dsName, locationPresent_para, Me)
 
         If retValue = True Then
             Me.txtResult.Text = locationPresent_para.fullName

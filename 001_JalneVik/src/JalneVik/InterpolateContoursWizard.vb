@@ -243,7 +243,7 @@ Public Class InterpolateContoursWizard
             Return
         End If
 
-        If AppContext.bar("Output Line File", Me.passedValue, Me) Then
+        If AppContext.SelectOutputClass("Output Line File", Me.passedValue, Me) Then
             Me.txtResult.Text = passedValue.fullName
         Else
             Me.txtResult.Text = String.Empty

@@ -61,7 +61,7 @@ Public Class InterpolateZforPointsWizard
     End Sub
 
     ''' <summary>
-    ''' Filled by AppContext.bar in cmdResultShape_Click. Finish stays disabled until txtResult
+    ''' Filled by AppContext.SelectOutputClass in cmdResultShape_Click. Finish stays disabled until txtResult
     ''' holds its fullName, so FinishClick only runs after it is set.
     ''' </summary>
     Dim ResultLayer As AppContext.DatasetNameInfo
@@ -258,7 +258,7 @@ Public Class InterpolateZforPointsWizard
         End If
 
         Dim msg As String = ResourceLoader.ane(203880)
-        If AppContext.bar(msg, ResultLayer, Me) = True Then
+        If AppContext.SelectOutputClass(msg, ResultLayer, Me) = True Then
             Me.txtResult.Text = ResultLayer.fullName
         Else
             Me.txtResult.Text = String.Empty

@@ -239,7 +239,7 @@ Public Class NearFeatureWizard
 
         stSavFile = "Choose a path and name for the new layer."
         ' A cancelled save dialog clears the output name, which disables Next.
-        If App.AppContext.bar(stSavFile, resultFC, Me) Then
+        If App.AppContext.SelectOutputClass(stSavFile, resultFC, Me) Then
             txtResult.Text = resultFC.fullName
         Else
             txtResult.Text = String.Empty

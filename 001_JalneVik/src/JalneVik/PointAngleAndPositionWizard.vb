@@ -206,7 +206,7 @@ Public Class PointAngleAndPositionWizard
     End Sub
 
     ''' <summary>
-    ''' This is filled by bar in cmdResultShape_Click. Next is only enabled while txtResult holds
+    ''' This is filled by SelectOutputClass in cmdResultShape_Click. Next is only enabled while txtResult holds
     ''' its fullName, so Finish reads a chosen name.
     ''' </summary>
     Private fc_name As App.AppContext.DatasetNameInfo
@@ -215,7 +215,7 @@ Public Class PointAngleAndPositionWizard
             MsgBox(ResourceLoader.ane(205145), MsgBoxStyle.OkOnly, ResourceLoader.ane(148))
             Exit Sub
         End If
-        If App.AppContext.bar(ResourceLoader.ane(203880), fc_name, Me) = True Then
+        If App.AppContext.SelectOutputClass(ResourceLoader.ane(203880), fc_name, Me) = True Then
             txtResult.Text = fc_name.fullName
         Else
             txtResult.Text = String.Empty

@@ -287,7 +287,7 @@ Public Class PointIntersectionWizard
 
         ' On success the chosen path is shown. On any other outcome the box is cleared, which
         ' keeps Finish disabled.
-        If AppContext.bar("pLayer", Me.resultpath, Me) = True Then
+        If AppContext.SelectOutputClass("pLayer", Me.resultpath, Me) = True Then
             Me.txtResult.Text = resultpath.fullName
         Else
             Me.txtResult.Text = String.Empty

@@ -8,7 +8,7 @@ Namespace JalneVik
 Public Class PointsOnPolylinesWizard
 
     ''' <summary>
-    ''' This is filled by bar when the output is browsed, and read at finish for the replace check
+    ''' This is filled by SelectOutputClass when the output is browsed, and read at finish for the replace check
     ''' and the output name.
     ''' </summary>
     Private outputClassInfo As AppContext.DatasetNameInfo
@@ -244,9 +244,9 @@ Public Class PointsOnPolylinesWizard
             Exit Sub
         End If
 
-        ' txtResult mirrors the chosen output. It is cleared when bar fails, which keeps Next
+        ' txtResult mirrors the chosen output. It is cleared when SelectOutputClass fails, which keeps Next
         ' disabled.
-        If AppContext.bar(ResourceLoader.ane(203880), outputClassInfo, Me) Then
+        If AppContext.SelectOutputClass(ResourceLoader.ane(203880), outputClassInfo, Me) Then
             txtResult.Text = outputClassInfo.fullName
         Else
             txtResult.Text = String.Empty

@@ -320,7 +320,7 @@ Public Class PointsToRectanglesWizard
 
         ' If the output dialog returns False, the result text is emptied, which keeps Next
         ' disabled.
-        If AppContext.bar("Recentered point feature class name", currentResultItem, Me) Then
+        If AppContext.SelectOutputClass("Recentered point feature class name", currentResultItem, Me) Then
             txtResult.Text = currentResultItem.fullName
         Else
             txtResult.Text = String.Empty

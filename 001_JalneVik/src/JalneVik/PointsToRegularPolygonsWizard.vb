@@ -308,9 +308,9 @@ Public Class PointsToRegularPolygonsWizard
             Exit Sub
         End If
 
-        ' bar fills resultFileInfo on success. Otherwise the path is cleared so runControl keeps
+        ' SelectOutputClass fills resultFileInfo on success. Otherwise the path is cleared so runControl keeps
         ' Next disabled.
-        If App.AppContext.bar(strName_Result, resultFileInfo, Me) Then
+        If App.AppContext.SelectOutputClass(strName_Result, resultFileInfo, Me) Then
             Me.txtResult.Text = resultFileInfo.fullName
         Else
             Me.txtResult.Text = String.Empty

@@ -238,7 +238,7 @@ Public Class PolylinesToPolygonsWizard
         Dim success As Boolean
         ' On success txtResult shows _featClass.fullName. On failure it is cleared so Next stays
         ' disabled.
-        success = App.AppContext.bar(dialogTitle, _featClass, Me)
+        success = App.AppContext.SelectOutputClass(dialogTitle, _featClass, Me)
         If success = True Then
             Me.txtResult.Text = _featClass.fullName
         Else

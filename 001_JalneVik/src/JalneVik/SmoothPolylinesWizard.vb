@@ -8,7 +8,7 @@ Imports ESRI.ArcGIS.Geometry
 Namespace JalneVik
 Public Class SmoothPolylinesWizard
     ''' <summary>
-    ''' pVarName is filled by App.AppContext.bar when the output button is clicked. FinishClick
+    ''' pVarName is filled by App.AppContext.SelectOutputClass when the output button is clicked. FinishClick
     ''' reads its fullName, classReplace and location fields.
     ''' </summary>
     Dim pVarName As App.AppContext.DatasetNameInfo, pBezierVarName As App.AppContext.DatasetNameInfo
@@ -291,7 +291,7 @@ Public Class SmoothPolylinesWizard
     End Sub
 
     ''' <summary>
-    ''' The output name cannot be chosen before a layer is selected. If bar returns False the name
+    ''' The output name cannot be chosen before a layer is selected. If SelectOutputClass returns False the name
     ''' is cleared, which disables Next.
     ''' </summary>
     Private Sub cmdResultShape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResultShape.Click
@@ -301,7 +301,7 @@ Public Class SmoothPolylinesWizard
         End If
         Dim sT As String
         sT = App.ResourceLoader.ane(203880)
-        If App.AppContext.bar(sT, pVarName, Me) Then
+        If App.AppContext.SelectOutputClass(sT, pVarName, Me) Then
             txtResult.Text = pVarName.fullName
         Else
             txtResult.Text = String.Empty

@@ -9,7 +9,7 @@ Public Class SnapPointsWizard
 
     ''' <summary>
     ''' Holds the output chosen in cmdResultShape_Click. txtResult is disabled for typing and only
-    ''' gets a name when bar returns True, so a non-empty txtResult means fOutput has been filled.
+    ''' gets a name when SelectOutputClass returns True, so a non-empty txtResult means fOutput has been filled.
     ''' </summary>
     Private fOutput As App.AppContext.DatasetNameInfo
 
@@ -306,7 +306,7 @@ Public Class SnapPointsWizard
             Exit Sub
         End If
         cTitle = App.ResourceLoader.ane(203880)
-        If App.AppContext.bar(cTitle, fOutput, Me) = True Then
+        If App.AppContext.SelectOutputClass(cTitle, fOutput, Me) = True Then
             txtResult.Text = fOutput.fullName
         Else
             txtResult.Text = String.Empty

@@ -302,7 +302,7 @@ Public Class SplitPolylineBasicWizard
         End If
         ' On success the dialog fills pFLayerpaired. On cancel the output name is cleared, and
         ' FillFieldGrid then keeps Next disabled.
-        If App.AppContext.bar(rm.GetString("LayerDensity_Split_by_paired_label"), pFLayerpaired, Me) = True Then
+        If App.AppContext.SelectOutputClass(rm.GetString("LayerDensity_Split_by_paired_label"), pFLayerpaired, Me) = True Then
             txtResult.Text = pFLayerpaired.fullName
         Else
             txtResult.Text = String.Empty
