@@ -573,9 +573,6 @@ Module AppContext
 
     ' The wizards check their tolerance under these names as well; each gives ValidateTolerance.
 #Region "Names of ValidateTolerance"
-    Public Function bav(ByVal sLayer As String, ByVal sValue As String, ByRef sMessage As String) As Boolean
-        Return ValidateTolerance(sLayer, sValue, sMessage)
-    End Function
     Public Function BoundaryCheckNumerical(ByVal sLayer As String, ByVal sValue As String, ByRef sMessage As String) As Boolean
         Return ValidateTolerance(sLayer, sValue, sMessage)
     End Function

@@ -335,7 +335,7 @@ Public Class PointIntersectionWizard
 
         ' True with a message is a warning shown in red, and Finish stays enabled. False shows the
         ' message and disables Finish.
-        Dim reStr126 As Boolean = AppContext.bav(Me.cmbLay.Text, Me.FuzzyTextBox.Text, msg)
+        Dim reStr126 As Boolean = AppContext.ValidateTolerance(Me.cmbLay.Text, Me.FuzzyTextBox.Text, msg)
         If reStr126 = True Then
             If msg.Length > 0 Then
                 Me.MainWizard.labDescription.Text = msg
