@@ -49,9 +49,6 @@ Module AppPaths
     Public Function InitProgressor(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel, ByVal iMax As Integer, ByVal iStep As Integer, ByVal sTitle As String, ByVal sMessage As String, ByVal bCancel As Boolean) As Boolean
         Return ShowProgressDialog(pProgD, pStepPr, pTrkC, iMax, iStep, sTitle, sMessage, bCancel)
     End Function
-    Public Function ix(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel, ByVal iMax As Integer, ByVal iStep As Integer, ByVal sTitle As String, ByVal sMessage As String, ByVal bCancel As Boolean) As Boolean
-        Return ShowProgressDialog(pProgD, pStepPr, pTrkC, iMax, iStep, sTitle, sMessage, bCancel)
-    End Function
 
     ''' <summary>Hides the dialog and lets go of the three objects. True when there was a dialog.</summary>
     Public Function CloseProgressDialog(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel) As Boolean
@@ -64,9 +61,6 @@ Module AppPaths
         Return bWas
     End Function
     Public Function ShutProgressor(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel) As Boolean
-        Return CloseProgressDialog(pProgD, pStepPr, pTrkC)
-    End Function
-    Public Function iy(ByRef pProgD As IProgressDialog2, ByRef pStepPr As IStepProgressor, ByRef pTrkC As ITrackCancel) As Boolean
         Return CloseProgressDialog(pProgD, pStepPr, pTrkC)
     End Function
 #End Region

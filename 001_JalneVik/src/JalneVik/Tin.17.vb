@@ -48,7 +48,7 @@ Partial Public Class Tin
             iMax = _vList.Count
             iReport = NativeMethods.GetProgressStep(iMax)
 
-            bStatus = AppPaths.ix(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199298), ResourceLoader.ane(199357), True)
+            bStatus = AppPaths.ShowProgressDialog(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199298), ResourceLoader.ane(199357), True)
             iCounter = 0
             Dim v As clsVertex
             ' Vertices 0 to 3 are never visited by the vertex passes.
@@ -182,7 +182,7 @@ get_out:
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
             Return False
         Finally
-            bStatus = AppPaths.iy(pProgDialog, pStepProg, pTrackCancel)
+            bStatus = AppPaths.CloseProgressDialog(pProgDialog, pStepProg, pTrackCancel)
         End Try
 
     End Function
@@ -213,7 +213,7 @@ get_out:
             iMax = _vList.Count
             iReport = NativeMethods.GetProgressStep(iMax)
 
-            bStatus = AppPaths.ix(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199491), ResourceLoader.ane(199556), True)
+            bStatus = AppPaths.ShowProgressDialog(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199491), ResourceLoader.ane(199556), True)
 
             iCounter = 0
             For l = 4 To _vList.Count - 1
@@ -318,7 +318,7 @@ get_out:
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
             rtnclGoodEdges = Nothing
         Finally
-            bStatus = AppPaths.iy(pProgDialog, pStepProg, pTrackCancel)
+            bStatus = AppPaths.CloseProgressDialog(pProgDialog, pStepProg, pTrackCancel)
         End Try
         Return rtnclGoodEdges
 
@@ -350,7 +350,7 @@ get_out:
             iMax = _vList.Count
             iReport = NativeMethods.GetProgressStep(iMax)
 
-            bStatus = AppPaths.ix(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199610), ResourceLoader.ane(199671), True)
+            bStatus = AppPaths.ShowProgressDialog(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199610), ResourceLoader.ane(199671), True)
             iCount = 0
             For l = 4 To _vList.Count - 1
                 If iCount Mod iReport = 0 Then
@@ -503,7 +503,7 @@ loop_out:
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
             Return False
         Finally
-            bStatus = AppPaths.iy(pProgDialog, pStepProg, pTrackCancel)
+            bStatus = AppPaths.CloseProgressDialog(pProgDialog, pStepProg, pTrackCancel)
         End Try
 
     End Function
@@ -529,7 +529,7 @@ loop_out:
             iMax = _tList.Count
             iReport = NativeMethods.GetProgressStep(iMax)
 
-            bStatus = AppPaths.ix(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199741), ResourceLoader.ane(199671), True)
+            bStatus = AppPaths.ShowProgressDialog(pProgDialog, pStepProg, pTrackCancel, iMax, iReport, ResourceLoader.ane(199741), ResourceLoader.ane(199671), True)
             iCount = 0
             ' Unlike the vertex passes, this visits every triangle from index 0, with progress
             ' counted against _tList.Count.
@@ -618,7 +618,7 @@ NextL:
             DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
             Return False
         Finally
-            bStatus = AppPaths.iy(pProgDialog, pStepProg, pTrackCancel)
+            bStatus = AppPaths.CloseProgressDialog(pProgDialog, pStepProg, pTrackCancel)
         End Try
     End Function
     ''' <summary>

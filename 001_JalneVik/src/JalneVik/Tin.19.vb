@@ -53,7 +53,7 @@ Partial Public Class Tin
             stepSize = NativeMethods.GetProgressStep(vertexCount)
             dialogTitle = ResourceLoader.ane(199610)
             dialogMessage = ResourceLoader.ane(199671)
-            isContinuing = AppPaths.ix(swProgress, pStepProg, pTrackCancel, vertexCount, stepSize, dialogTitle, dialogMessage, True)
+            isContinuing = AppPaths.ShowProgressDialog(swProgress, pStepProg, pTrackCancel, vertexCount, stepSize, dialogTitle, dialogMessage, True)
 
             checkedCount = 0
             ' Vertices 0 to 3 are never visited, in this method or in GetCollapsibleEdges.
@@ -160,7 +160,7 @@ Partial Public Class Tin
         Finally
             ' Runs on success, cancel and error alike, so the progress dialog is always handed
             ' back.
-            isContinuing = AppPaths.iy(swProgress, pStepProg, pTrackCancel)
+            isContinuing = AppPaths.CloseProgressDialog(swProgress, pStepProg, pTrackCancel)
         End Try
 
         SelectShortEdges = result
@@ -209,7 +209,7 @@ Partial Public Class Tin
             stepSize = NativeMethods.GetProgressStep(vertexCount)
             dialogTitle = ResourceLoader.ane(199491)
             dialogMessage = ResourceLoader.ane(199556)
-            isContinuing = AppPaths.ix(swProgress, pStepProg, pTrackCancel, vertexCount, stepSize, dialogTitle, dialogMessage, True)
+            isContinuing = AppPaths.ShowProgressDialog(swProgress, pStepProg, pTrackCancel, vertexCount, stepSize, dialogTitle, dialogMessage, True)
 
             checkedCount = 0
             For vertexIndex = 4 To _vList.Count - 1
@@ -337,7 +337,7 @@ AddEdges:
             DialogHelper.xo(text2, text1, optionFlag)
             result = Nothing
         Finally
-            isContinuing = AppPaths.iy(swProgress, pStepProg, pTrackCancel)
+            isContinuing = AppPaths.CloseProgressDialog(swProgress, pStepProg, pTrackCancel)
         End Try
 
         GetCollapsibleEdges = result
