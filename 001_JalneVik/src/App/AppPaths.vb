@@ -550,9 +550,6 @@ Module AppPaths
     Public Function CreateConcaveHull(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByRef sMsg As String) As IFeatureClass
         Return ShapesOfJob(pInFC, sOutFName, Function(i, o, f) runTIN.tiCreateConcaveHull(i, o, f, dDist, False, 0), sMsg, bPoints:=True)
     End Function
-    Public Function ik(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dDist As Double, ByRef sMsg As String) As IFeatureClass
-        Return CreateConcaveHull(pInFC, sOutFName, dDist, sMsg)
-    End Function
 
     ''' <summary>
     ''' The polygons around the clusters of points of pInFC closer than dDist (tiCreateClusterPolygons);

@@ -153,9 +153,9 @@ Public Class CreateConcaveHullWizard
             '*************************************************************************************************
             'Create the Concave Hull
             '*************************************************************************************************
-            Dim lBufferFC As IFeatureClass = App.AppPaths.ik(lFeatureClass, BufOutName, lTol, lMessage)
+            Dim lBufferFC As IFeatureClass = App.AppPaths.CreateConcaveHull(lFeatureClass, BufOutName, lTol, lMessage)
 
-            ' Nothing means the hull was not built. If ik left lMessage empty, a generic text is
+            ' Nothing means the hull was not built. If CreateConcaveHull left lMessage empty, a generic text is
             ' shown instead.
             If lBufferFC IsNot Nothing Then
                 'add the output to the map
