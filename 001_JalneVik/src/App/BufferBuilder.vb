@@ -165,9 +165,6 @@ Friend Module BufferBuilder
                                                                                                                                                   Return New Object() {f.ShapeCopy, f, If(n Is Nothing, -1, n.OID), If(n Is Nothing, 0, d)}
                                                                                                                                               End Function))
     End Function
-    Public Function lr(ByVal pInFC As IFeatureClass, ByVal pNearFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
-        Return NearFeature(pInFC, pNearFC, sOutFName, dTol)
-    End Function
     Public Function ClosestFeatureDistance(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return NearFeature(pInFC, pInFC, sOutFName, dTol)
     End Function

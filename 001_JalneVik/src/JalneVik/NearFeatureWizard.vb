@@ -184,7 +184,7 @@ Public Class NearFeatureWizard
         End If
 
         ' A Nothing result is reported as cancelled unless strErr holds a message.
-        pFCResult = App.BufferBuilder.lr(pFCBase, pHelopFC, ResName, dblTolerance)
+        pFCResult = App.BufferBuilder.NearFeature(pFCBase, pHelopFC, ResName, dblTolerance)
         If Not pFCResult Is Nothing Then
             App.LayerLookup.bgz(pFCResult, pMap)
             pProDlg.ResultLabel.Text = "Near Features Creation Successfull"
