@@ -311,9 +311,6 @@ Friend Module BufferBuilder
     Public Function SplitByAttribute(ByVal vIn As Object, ByVal sWs As String, ByVal sPrefix As String, ByVal sField As String, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
         Return SplitByAttributes(vIn, sWs, sPrefix, sField, bLoad, pMap)
     End Function
-    Public Function ma(ByVal vIn As Object, ByVal sWs As String, ByVal sPrefix As String, ByVal sField As String, ByVal bLoad As Boolean, ByVal pMap As Object) As Boolean
-        Return SplitByAttributes(vIn, sWs, sPrefix, sField, bLoad, pMap)
-    End Function
 
     ''' <summary>
     ''' One new class in sWs for every feature of the split class: the input's features within

@@ -319,7 +319,7 @@ Public Class LORBEVANSplitByAttributes
 
          ' Argument order is workspace, prefix, then field name. This differs from the parameter
          ' order, so keep it when editing.
-         bResults = App.BufferBuilder.ma(iFeatClss, iDeleteSingleColumn, iPrefix, _
+         bResults = App.BufferBuilder.SplitByAttributes(iFeatClss, iDeleteSingleColumn, iPrefix, _
          iSplitFieldName, False, (Nothing))
 
          If bResults = False Then
