@@ -20,8 +20,5 @@ Friend Module DuplicateFinder
                                                                               Return New Object() {If(bID, first(sKey), 1)}
                                                                           End Function)
     End Function
-    Public Function dt(ByVal pFC As IFeatureClass, ByVal sField As String, ByVal bID As Boolean, ByVal sMarkField As String) As Boolean
-        Return MarkDuplicates(pFC, sField, bID, sMarkField)
-    End Function
 End Module
 End Namespace

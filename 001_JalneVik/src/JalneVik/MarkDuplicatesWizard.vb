@@ -128,7 +128,7 @@ Public Class MarkDuplicatesWizard
 
             ' IdOption.Checked picks ID mode; otherwise the count mode is used. Both radio buttons
             ' sit on OptionsPage, so exactly one is checked, and CountOption starts checked.
-            Success = DuplicateFinder.dt(pFC, MarkIDValue, Me.IdOption.Checked, ResourceLoader.ane(62355))
+            Success = DuplicateFinder.MarkDuplicates(pFC, MarkIDValue, Me.IdOption.Checked, ResourceLoader.ane(62355))
             If Success Then
                 messform.ResultLabel.Text = ResourceLoader.ane(137087)
                 Message = ResourceLoader.ane(54127)
