@@ -512,9 +512,6 @@ Module DialogHelper
     Public Function WriteWizardLog(ByVal m As String, ByVal t As String, ByVal f As Boolean) As Boolean
         Return ShowMessage(m, t, f)
     End Function
-    Public Function xo(ByVal m As String, ByVal t As String, ByVal f As Boolean) As Boolean
-        Return ShowMessage(m, t, f)
-    End Function
     Public Function xReturnErrorDialog(ByVal m As String, ByVal t As String, ByVal f As Boolean) As Boolean
         Return ShowMessage(m, t, f)
     End Function

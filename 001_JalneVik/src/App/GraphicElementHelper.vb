@@ -49,7 +49,7 @@ Module GraphicElementHelper
     Catch ex As Exception
       ' The error is shown to the user and not rethrown, so the caller cannot tell that drawing
       ' failed.
-      DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Draw polyline graphic", False)
+      DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Draw polyline graphic", False)
     Finally
       ' The document and map references are shared with the host and are left for it to manage.
       pDisplay = Nothing
@@ -89,7 +89,7 @@ Module GraphicElementHelper
       End If
 
     Catch ex As Exception
-      Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Draw polygon graphic", False)
+      Dim bRet As Boolean = DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Draw polygon graphic", False)
     Finally
       ' The document and map references are shared with the host and are left for it to manage.
       pDisplay = Nothing
@@ -131,7 +131,7 @@ Module GraphicElementHelper
       End If
 
     Catch ex As Exception
-      DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Draw point graphic", False)
+      DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Draw point graphic", False)
     Finally
       ' The document and map references are shared with the host and are left for it to manage.
       pActview = Nothing
@@ -202,7 +202,7 @@ Module GraphicElementHelper
       End If
 
     Catch ex As Exception
-      Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Delete graphic elements", False)
+      Dim bRet As Boolean = DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Delete graphic elements", False)
     Finally
       ' The document and map references are shared with the host and are left for it to manage.
       pActiveView = Nothing
@@ -308,7 +308,7 @@ Module GraphicElementHelper
 
       End If
     Catch ex As Exception
-      DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Is suitable all?", False)
+      DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Is suitable all?", False)
       ET_IsSuitableAll = False
 
     Finally
@@ -350,7 +350,7 @@ Module GraphicElementHelper
       pGroupEl.AddElement(pElement)
 
     Catch ex As Exception
-      Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Draw text", False)
+      Dim bRet As Boolean = DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Draw text", False)
     Finally
       ' The document and map references are shared with the host and are left for it to manage.
       pActview = Nothing
@@ -405,7 +405,7 @@ Module GraphicElementHelper
       pActiveView.PartialRefresh(esriViewDrawPhase.esriViewGraphics, Nothing, pEnv)
 
     Catch ex As Exception
-      Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Group graphics by name", False)
+      Dim bRet As Boolean = DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Group graphics by name", False)
     Finally
       ' The document and map references are shared with the host and are left for it to manage.
       pActiveView = Nothing
@@ -436,7 +436,7 @@ Module GraphicElementHelper
       End Select
       Return pSym
     Catch ex As Exception
-      Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Default symbol", False)
+      Dim bRet As Boolean = DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Default symbol", False)
       Return Nothing
     Finally
       pMxDoc = Nothing
@@ -490,7 +490,7 @@ Module GraphicElementHelper
       ET_GroupSelectedGraphics = True
 
     Catch ex As Exception
-      Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Group selected graphics", False)
+      Dim bRet As Boolean = DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Group selected graphics", False)
       ET_GroupSelectedGraphics = False
 
     Finally
@@ -542,7 +542,7 @@ Module GraphicElementHelper
       ET_DeleteSelectedGraphics = True
 
     Catch ex As Exception
-      Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Delete selected graphics", False)
+      Dim bRet As Boolean = DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Delete selected graphics", False)
       ET_DeleteSelectedGraphics = False
 
     Finally
@@ -697,7 +697,7 @@ Module GraphicElementHelper
       ' selected earlier count too unless the new-selection option cleared them.
       ET_SelectGraphicsByName = nElCt
     Catch ex As Exception
-      Dim bRet As Boolean = DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Select graphics by name", False)
+      Dim bRet As Boolean = DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Select graphics by name", False)
       ET_SelectGraphicsByName = 0
 
     Finally
@@ -729,7 +729,7 @@ Module GraphicElementHelper
       ET_CountSelectedGraphics = nElCt
 
     Catch ex As Exception
-      DialogHelper.xo(ex.Message & NativeMethods.GetNewLine(), "Count selected graphics", False)
+      DialogHelper.ShowMessage(ex.Message & NativeMethods.GetNewLine(), "Count selected graphics", False)
       ET_CountSelectedGraphics = 0
 
     Finally

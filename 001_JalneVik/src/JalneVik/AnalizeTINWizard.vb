@@ -140,7 +140,7 @@ Public Class AnalizeTINWizard
             Else
                 Dim statusKey As String = App.ResourceLoader.ane(155480)
                 Dim flagValue As Boolean = True
-                If App.DialogHelper.xo(statusKey, wizardName, flagValue) Then
+                If App.DialogHelper.ShowMessage(statusKey, wizardName, flagValue) Then
                 End If
 
                 ' When gc fails, ht runs and the wizard closes without showing the result dialog.
@@ -148,9 +148,9 @@ Public Class AnalizeTINWizard
                     Dim stopResult As Boolean = App.NativeMethods.ht(wizardName)
                     statusKey = App.ResourceLoader.ane(54127)
                     flagValue = True
-                    If App.DialogHelper.xo(statusKey, wizardName, flagValue) Then
+                    If App.DialogHelper.ShowMessage(statusKey, wizardName, flagValue) Then
                     End If
-                    App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                    App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
 
                     resultForm.Dispose()
                     Me.Close()
@@ -167,13 +167,13 @@ Public Class AnalizeTINWizard
                     resultForm.ResultLabel.Text = App.ResourceLoader.ane(137087)
                     statusKey = App.ResourceLoader.ane(54127)
                     flagValue = True
-                    If App.DialogHelper.xo(statusKey, wizardName, flagValue) Then
+                    If App.DialogHelper.ShowMessage(statusKey, wizardName, flagValue) Then
                     End If
 
                     statusKey = App.ResourceLoader.ane(54036)
                     Dim logFilePath As String = ""
                     flagValue = False
-                    If App.DialogHelper.xo(statusKey, logFilePath, flagValue) Then
+                    If App.DialogHelper.ShowMessage(statusKey, logFilePath, flagValue) Then
                     End If
 
                 Else ' Error in model
@@ -187,13 +187,13 @@ Public Class AnalizeTINWizard
 
                     statusKey = App.ResourceLoader.ane(54021)
                     flagValue = True
-                    If App.DialogHelper.xo(statusKey, wizardName, flagValue) Then
+                    If App.DialogHelper.ShowMessage(statusKey, wizardName, flagValue) Then
                     End If
 
                     statusKey = App.ResourceLoader.ane(54036)
                     Dim logFilePath As String = ""
                     flagValue = False
-                    App.DialogHelper.xo(statusKey, logFilePath, flagValue)
+                    App.DialogHelper.ShowMessage(statusKey, logFilePath, flagValue)
                 End If
 
                 resultForm.StartPosition = System.Windows.Forms.FormStartPosition.Manual

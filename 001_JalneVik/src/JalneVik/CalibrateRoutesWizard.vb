@@ -184,7 +184,7 @@ Public Class CalibrateRoutesWizard
 
             Dim specstr As String = ResourceLoader.ane(155480)
 
-            Call DialogHelper.xo(specstr, sefText, True)
+            Call DialogHelper.ShowMessage(specstr, sefText, True)
 
             ' Ejecutando método directamente:
             pfcResultLayer = RouteBuilder.kq(pFClassLine, pFClassEvents, outputFullName, inputIdField, inputEventId, _
@@ -196,8 +196,8 @@ Public Class CalibrateRoutesWizard
                 Call LayerLookup.bgz(pfcResultLayer, pMap)
 
                 fMain.ResultLabel.Text = ResourceLoader.ane(137087)
-                Call DialogHelper.xo(ResourceLoader.ane(54127), sefText, True)
-                Call DialogHelper.xo(ResourceLoader.ane(54036), String.Empty, False)
+                Call DialogHelper.ShowMessage(ResourceLoader.ane(54127), sefText, True)
+                Call DialogHelper.ShowMessage(ResourceLoader.ane(54036), String.Empty, False)
             Else
                 If pErrMsg = String.Empty Then
                     fMain.ResultLabel.Text = ResourceLoader.ane(203690)
@@ -205,8 +205,8 @@ Public Class CalibrateRoutesWizard
                     fMain.ResultLabel.Text = pErrMsg
                 End If
 
-                Call DialogHelper.xo(ResourceLoader.ane(54021), sefText, True)
-                Call DialogHelper.xo(ResourceLoader.ane(54036), String.Empty, False)
+                Call DialogHelper.ShowMessage(ResourceLoader.ane(54021), sefText, True)
+                Call DialogHelper.ShowMessage(ResourceLoader.ane(54036), String.Empty, False)
             End If
 
             ' The result form opens at the wizard's position and shares its owner.
@@ -219,7 +219,7 @@ Public Class CalibrateRoutesWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
-            Call DialogHelper.xo(ResourceLoader.ane(54036), String.Empty, False)
+            Call DialogHelper.ShowMessage(ResourceLoader.ane(54036), String.Empty, False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.

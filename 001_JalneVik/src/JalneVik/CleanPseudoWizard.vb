@@ -249,7 +249,7 @@ Public Class CleanPseudoWizard
             'Do Goodness test
             Dim pMess As String = ResourceLoader.ane(155480)
             Dim pAppendToMessage As Boolean = True
-            DialogHelper.xo(pMess, pTitle, pAppendToMessage)
+            DialogHelper.ShowMessage(pMess, pTitle, pAppendToMessage)
 
             ' If gc rejects, the log is finished and the wizard closes without creating an output
             ' class.
@@ -258,8 +258,8 @@ Public Class CleanPseudoWizard
 
                 pNoDeleteError = NativeMethods.ht(pTitle)
                 pMess = ResourceLoader.ane(54127)
-                DialogHelper.xo(pMess, pTitle, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(pMess, pTitle, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 frm.Dispose()
                 Me.Close()
                 Me.Finalize()
@@ -276,9 +276,9 @@ Public Class CleanPseudoWizard
                 LayerLookup.bgz(pNewFClass, pMap)
                 frm.ResultLabel.Text = ResourceLoader.ane(137087)
                 pMess = ResourceLoader.ane(54127)
-                DialogHelper.xo(pMess, pTitle, True)
+                DialogHelper.ShowMessage(pMess, pTitle, True)
                 pMess = ResourceLoader.ane(54036)
-                DialogHelper.xo(pMess, "", False)
+                DialogHelper.ShowMessage(pMess, "", False)
             Else
 
                 'What's the name of the file
@@ -289,9 +289,9 @@ Public Class CleanPseudoWizard
                 End If
 
                 pMess = ResourceLoader.ane(54021)
-                DialogHelper.xo(pMess, pTitle, True)
+                DialogHelper.ShowMessage(pMess, pTitle, True)
                 pMess = ResourceLoader.ane(54036)
-                DialogHelper.xo(pMess, "", False)
+                DialogHelper.ShowMessage(pMess, "", False)
             End If
 
             'Dialog's starting position 'frm.Location -> argument error

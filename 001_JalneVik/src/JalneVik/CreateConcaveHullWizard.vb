@@ -134,7 +134,7 @@ Public Class CreateConcaveHullWizard
 
             ' The start entry is appended to the log before the feature count check, so a run
             ' stopped by that check still leaves its start entry.
-            App.DialogHelper.xo(type, frmTitle, append)
+            App.DialogHelper.ShowMessage(type, frmTitle, append)
             '*************************************************************************************************
             'check number of features not too high
             '*************************************************************************************************
@@ -143,8 +143,8 @@ Public Class CreateConcaveHullWizard
                 'add to log
                 type = App.ResourceLoader.ane(54127)
                 append = True
-                Dim lContinue As Boolean = App.DialogHelper.xo(type, frmTitle, append)
-                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                Dim lContinue As Boolean = App.DialogHelper.ShowMessage(type, frmTitle, append)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -165,14 +165,14 @@ Public Class CreateConcaveHullWizard
                 'add to log
                 type = App.ResourceLoader.ane(54127)
                 append = True
-                Dim lContinue As Boolean = App.DialogHelper.xo(type, frmTitle, append)
+                Dim lContinue As Boolean = App.DialogHelper.ShowMessage(type, frmTitle, append)
 
                 ' This second call runs after the entry above, with append set to False and an
                 ' empty message.
                 type = App.ResourceLoader.ane(54036)
                 append = False
                 Dim mMessage As String = ""
-                lContinue = App.DialogHelper.xo(type, mMessage, append)
+                lContinue = App.DialogHelper.ShowMessage(type, mMessage, append)
             Else
                 If lMessage = String.Empty Then
                     frm.ResultLabel.Text = App.ResourceLoader.ane(203690)
@@ -182,12 +182,12 @@ Public Class CreateConcaveHullWizard
                 'add to log
                 type = App.ResourceLoader.ane(54021)
                 append = True
-                Dim lContinue As Boolean = App.DialogHelper.xo(type, frmTitle, append)
+                Dim lContinue As Boolean = App.DialogHelper.ShowMessage(type, frmTitle, append)
 
                 type = App.ResourceLoader.ane(54036)
                 append = False
                 Dim sMessage As String = ""
-                lContinue = App.DialogHelper.xo(type, sMessage, append)
+                lContinue = App.DialogHelper.ShowMessage(type, sMessage, append)
             End If
             ' The result form is placed at the wizard's top-left corner and shares its owner, so
             ' it is shown even when the run failed.
@@ -202,8 +202,8 @@ Public Class CreateConcaveHullWizard
             Me.Finalize()
         Catch ex As Exception
             'show the error and get out
-            App.DialogHelper.xo(App.ResourceLoader.ane(54021), Me.Text, True)
-            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54021), Me.Text, True)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' Finally also runs on every Exit Sub above, so these calls are made on each path out

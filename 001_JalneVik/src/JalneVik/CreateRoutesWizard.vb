@@ -156,12 +156,12 @@ Public Class CreateRoutesWizard
         Exit Sub
       End If
 
-      App.DialogHelper.xo(App.ResourceLoader.ane(155480), fcOut, True)
+      App.DialogHelper.ShowMessage(App.ResourceLoader.ane(155480), fcOut, True)
 
       If Not App.KeyTable.gc(App.KeyTable.fc(100, fc.FeatureCount(Nothing))) Then
         Dim idel As Boolean = App.NativeMethods.ht(fcOut)
-        App.DialogHelper.xo(App.ResourceLoader.ane(54127), fcOut, True)
-        App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+        App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), fcOut, True)
+        App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
         oFrm.Dispose()
         Me.Close()
         Me.Finalize()
@@ -188,16 +188,16 @@ Public Class CreateRoutesWizard
 
         App.LayerLookup.bgz(fc2, pMap)
         oFrm.ResultLabel.Text = App.ResourceLoader.ane(137087)
-        App.DialogHelper.xo(App.ResourceLoader.ane(54127), fcOut, True)
-        App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+        App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), fcOut, True)
+        App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
       Else
         If err = String.Empty Then
           oFrm.ResultLabel.Text = App.ResourceLoader.ane(203690)
         Else
           oFrm.ResultLabel.Text = err
         End If
-        App.DialogHelper.xo(App.ResourceLoader.ane(54021), fcOut, True)
-        App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+        App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54021), fcOut, True)
+        App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
       End If
 
       oFrm.StartPosition = FormStartPosition.Manual
@@ -211,8 +211,8 @@ Public Class CreateRoutesWizard
       Me.Finalize()
 
     Catch ex As Exception
-      App.DialogHelper.xo(App.ResourceLoader.ane(54021), MyBase.Text, True)
-      App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+      App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54021), MyBase.Text, True)
+      App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
       MsgBox(ex.Message, MsgBoxStyle.OkOnly, MyBase.Text)
     Finally
       ' The document and map references are shared with the host and are left for it to manage.

@@ -252,7 +252,7 @@ Public Class ExportToGoogleWizard
             Dim logged As Boolean
             opDlg.Text = dlgText
 
-            logged = DialogHelper.xo(ResourceLoader.ane(155480), dlgText, True)
+            logged = DialogHelper.ShowMessage(ResourceLoader.ane(155480), dlgText, True)
 
             ' LayerInformation is passed by reference, so exportToGoogle's Remove and Add calls on
             ' LayerInfoColn and on Me.LayerInformation act on this same collection.
@@ -260,12 +260,12 @@ Public Class ExportToGoogleWizard
 
             If opSuccess Then
                 opDlg.ResultLabel.Text = ResourceLoader.ane(137087)
-                logged = DialogHelper.xo(ResourceLoader.ane(54127), dlgText, True)
-                logged = DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                logged = DialogHelper.ShowMessage(ResourceLoader.ane(54127), dlgText, True)
+                logged = DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             Else
                 opDlg.ResultLabel.Text = ResourceLoader.ane(203690)
-                DialogHelper.xo(ResourceLoader.ane(54021), dlgText, True)
-                logged = DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54021), dlgText, True)
+                logged = DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             End If
             opDlg.StartPosition = FormStartPosition.Manual
             opDlg.Left = Me.Left
@@ -278,8 +278,8 @@ Public Class ExportToGoogleWizard
 
         Catch ex As Exception
             ' Any failure shows a message and leaves the wizard open. The Finally block still runs.
-            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
-            DialogHelper.xo(ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine(), Me.Text, False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine(), Me.Text, False)
             Exit Sub
         Finally
             ' The document and map references are shared with the host and are left for it to manage.
@@ -770,7 +770,7 @@ Public Class ExportToGoogleWizard
                 If lngFeatCnt = 0 Then
                     Dim msg As String = ResourceLoader.ane(237423)
                     Dim Info As String = ResourceLoader.ane(237490)
-                    DialogHelper.xo(msg, Info, False)
+                    DialogHelper.ShowMessage(msg, Info, False)
                 Else
                     'Depending on the renderer type, a plain or a sorted cursor is used.
                     Dim pFCursor As ESRI.ArcGIS.Geodatabase.IFeatureCursor = Nothing
@@ -885,7 +885,7 @@ Public Class ExportToGoogleWizard
         Catch ex As Exception
             Dim zipStatus As String = ResourceLoader.ane(54021) & ex.Message
             Dim locName As String = Me.Name
-            DialogHelper.xo(zipStatus, locName, True)
+            DialogHelper.ShowMessage(zipStatus, locName, True)
             Me.Name = locName
             Return False
         Finally
@@ -929,7 +929,7 @@ Public Class ExportToGoogleWizard
                     pUniqRenderer = Nothing
                     Dim msg As String = ResourceLoader.ane(237594)
                     Dim Info As String = ResourceLoader.ane(237665)
-                    Dim logged As Boolean = DialogHelper.xo(msg, Info, False)
+                    Dim logged As Boolean = DialogHelper.ShowMessage(msg, Info, False)
                 Else
                     'create the label
                     '   first the attribute
@@ -1158,7 +1158,7 @@ Public Class ExportToGoogleWizard
         Catch ex As Exception
             Dim Msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.GetNewLine()
             Dim Info As String = ResourceLoader.ane(237784)
-            Dim logged As Boolean = DialogHelper.xo(Msg, Info, False)
+            Dim logged As Boolean = DialogHelper.ShowMessage(Msg, Info, False)
             ' Callers get Nothing instead of a dictionary when any symbol read or cast fails, for
             ' example a symbol that is not of the kind the layer type expects.
             Return Nothing
@@ -1297,7 +1297,7 @@ Public Class ExportToGoogleWizard
             Dim Msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.GetNewLine()
 
             Dim Info As String = ResourceLoader.ane(237829)
-            Dim logged As Boolean = DialogHelper.xo(Msg, Info, False)
+            Dim logged As Boolean = DialogHelper.ShowMessage(Msg, Info, False)
             Return String.Empty
         End Try
 
@@ -1330,7 +1330,7 @@ Public Class ExportToGoogleWizard
         Catch
             Dim msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.GetNewLine()
             Dim Info As String = ResourceLoader.ane(237864)
-            Dim logged As Boolean = DialogHelper.xo(msg, Info, False)
+            Dim logged As Boolean = DialogHelper.ShowMessage(msg, Info, False)
             Return String.Empty
         End Try
     End Function
@@ -1378,7 +1378,7 @@ Public Class ExportToGoogleWizard
         Catch
             Dim msg As String = ResourceLoader.ane(62936) & Err.Description & NativeMethods.GetNewLine()
             Dim Info As String = ResourceLoader.ane(237907)
-            DialogHelper.xo(msg, Info, False)
+            DialogHelper.ShowMessage(msg, Info, False)
             Return Nothing
         End Try
 
@@ -1847,7 +1847,7 @@ Public Class ExportToGoogleWizard
                         If bSuppressMSGs = False Then
                             Dim locMsg As String = ResourceLoader.ane(242350)
                             Dim locInfo As String = ResourceLoader.ane(242662)
-                            Dim locUserResp As Boolean = DialogHelper.xo(locMsg, locInfo, False)
+                            Dim locUserResp As Boolean = DialogHelper.ShowMessage(locMsg, locInfo, False)
                             bSuppressMSGs = True
                         End If
                         Exit While

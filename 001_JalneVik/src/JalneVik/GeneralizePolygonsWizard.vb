@@ -144,14 +144,14 @@ Public Class GeneralizePolygonsWizard
                 Exit Sub
             End If
 
-            App.DialogHelper.xo(App.ResourceLoader.ane(155480), titleString, True)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(155480), titleString, True)
 
             ' When gc returns False the run stops before either output routine is called.
             If App.KeyTable.gc(App.KeyTable.fc(100, pFeatureClass.FeatureCount(Nothing))) = False Then
                 Dim relz As Boolean = App.NativeMethods.ht(titleString)
 
-                App.DialogHelper.xo(App.ResourceLoader.ane(54127), titleString, True)
-                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), titleString, True)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 MyBase.Finalize()
                 Exit Sub
@@ -169,9 +169,9 @@ Public Class GeneralizePolygonsWizard
             If Not outputData Is Nothing Then
                 App.LayerLookup.bgz(outputData, pMap)
                 dlg.ResultLabel.Text = "The generalized feature class sucessfully created"
-                App.DialogHelper.xo(App.ResourceLoader.ane(54127), titleString, True)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), titleString, True)
 
-                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
 
             Else
                 ' msg_para is only written by the ew call above, so a failed run shows that text
@@ -182,8 +182,8 @@ Public Class GeneralizePolygonsWizard
                     dlg.ResultLabel.Text = msg_para
                 End If
 
-                App.DialogHelper.xo(App.ResourceLoader.ane(54021), titleString, True)
-                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54021), titleString, True)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             End If
 
             dlg.StartPosition = FormStartPosition.Manual
@@ -194,7 +194,7 @@ Public Class GeneralizePolygonsWizard
             Me.Close()
             MyBase.Finalize()
         Catch ex As Exception
-            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly)
         Finally
             If dlg IsNot Nothing Then dlg.Dispose()

@@ -148,15 +148,15 @@ Public Class InterpolateContoursWizard
 
             'Tell the user to start the process and write into Output window.
             Dim outtext As String = "Interpolate contours layer started at "
-            DialogHelper.xo(outtext, msgHeading, True)
+            DialogHelper.ShowMessage(outtext, msgHeading, True)
 
             'Warning Users of Long Calculating Time.
             If Not KeyTable.gc(KeyTable.fc(100, pFeatureClassReal0.FeatureCount(Nothing))) Then
                 Dim tmpIsCancel As Boolean = NativeMethods.ht(msgHeading)
                 outtext = "Operation Completed Successfully"
                 Dim tmpIsWriteRTF As Boolean = True
-                Dim tmpWriteRTF As Boolean = DialogHelper.xo(outtext, msgHeading, tmpIsWriteRTF)
-                DialogHelper.xo("", "", False)
+                Dim tmpWriteRTF As Boolean = DialogHelper.ShowMessage(outtext, msgHeading, tmpIsWriteRTF)
+                DialogHelper.ShowMessage("", "", False)
                 pResultWindow.Dispose()
                 Me.Close()
                 Me.Finalize()
@@ -175,12 +175,12 @@ Public Class InterpolateContoursWizard
                 'Ouput information into ResultWindow.
                 outtext = "Operation Completed Successfully"
                 Dim tmpIsWriteRTF As Boolean = True
-                Dim tmpWriteRTF As Boolean = DialogHelper.xo(outtext, msgHeading, tmpIsWriteRTF)
+                Dim tmpWriteRTF As Boolean = DialogHelper.ShowMessage(outtext, msgHeading, tmpIsWriteRTF)
                 outtext = ""
                 Dim tmpHeading As String = ""
                 tmpIsWriteRTF = False
                 'Finish writing RTF.
-                DialogHelper.xo(outtext, tmpHeading, tmpIsWriteRTF)
+                DialogHelper.ShowMessage(outtext, tmpHeading, tmpIsWriteRTF)
             Else
                 ' OutPut is only filled if the earlier check wrote to it; otherwise a fixed
                 ' message is shown.
@@ -191,12 +191,12 @@ Public Class InterpolateContoursWizard
                 End If
                 outtext = "Operation Completed Successfully"
                 Dim tmpIsWriteRTF As Boolean = True
-                DialogHelper.xo(outtext, msgHeading, tmpIsWriteRTF)
+                DialogHelper.ShowMessage(outtext, msgHeading, tmpIsWriteRTF)
                 outtext = ""
                 Dim tmpHeading As String = ""
                 tmpIsWriteRTF = False
                 'Finish writing RTF.
-                Dim tmpWriteRTF1 As Boolean = DialogHelper.xo(outtext, tmpHeading, tmpIsWriteRTF)
+                Dim tmpWriteRTF1 As Boolean = DialogHelper.ShowMessage(outtext, tmpHeading, tmpIsWriteRTF)
             End If
 
             'Show ResultWindow and set user focus to main form.
@@ -211,7 +211,7 @@ Public Class InterpolateContoursWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
-            DialogHelper.xo("", "", False)
+            DialogHelper.ShowMessage("", "", False)
             MsgBox(ex.Message, MsgBoxStyle.Exclamation, Me.Text)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.

@@ -143,12 +143,12 @@ Public Class InterpolateZforPointsWizard
                 Exit Sub
             End If
 
-            res = DialogHelper.xo(ResourceLoader.ane(155480), sCaption, True)
+            res = DialogHelper.ShowMessage(ResourceLoader.ane(155480), sCaption, True)
             ' When KeyTable.gc fails, the wizard closes without running Interpolator.xm.
             If Not KeyTable.gc(KeyTable.fc(100, fcNormal.FeatureCount(Nothing))) Then
                 res = NativeMethods.ht(sCaption)
-                DialogHelper.xo(ResourceLoader.ane(54127), sCaption, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54127), sCaption, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 frmRes.Dispose()
                 Me.Close()
                 Me.Finalize()
@@ -163,8 +163,8 @@ Public Class InterpolateZforPointsWizard
                 LayerLookup.bgz(fcResult, pMap1)
                 frmRes.ResultLabel.Text = ResourceLoader.ane(137087)
 
-                res = DialogHelper.xo(ResourceLoader.ane(54127), sCaption, True)
-                res = DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                res = DialogHelper.ShowMessage(ResourceLoader.ane(54127), sCaption, True)
+                res = DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
 
                 frmRes.StartPosition = FormStartPosition.Manual
 
@@ -186,8 +186,8 @@ Public Class InterpolateZforPointsWizard
                 Else
                     frmRes.ResultLabel.Text = descrString
                 End If
-                res = DialogHelper.xo(ResourceLoader.ane(54021), sCaption, True)
-                res = DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                res = DialogHelper.ShowMessage(ResourceLoader.ane(54021), sCaption, True)
+                res = DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 frmRes.StartPosition = FormStartPosition.Manual
                 frmRes.Left = Me.Left
                 frmRes.Top = Me.Top
@@ -200,7 +200,7 @@ Public Class InterpolateZforPointsWizard
             End If
 
         Catch ex As Exception
-            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally

@@ -280,7 +280,7 @@ Public Class LORBEVANCopyFields
             End If
             Dim messageCaption As String = DisplayName
             Dim successFailed As String = ChrW(32) & ChrW(49440) & ChrW(54805) & ChrW(44284) & ChrW(32) & ChrW(49892) & ChrW(54060) & ChrW(54640)
-            DialogHelper.xo(ChrW(51312) & ChrW(51064) & ChrW(32) & ChrW(47586) & ChrW(50612) & ChrW(51012) & ChrW(32) & ChrW(52635) & ChrW(44032) & ChrW(54633) & ChrW(45768) & ChrW(45796) & ChrW(33), messageCaption, True)
+            DialogHelper.ShowMessage(ChrW(51312) & ChrW(51064) & ChrW(32) & ChrW(47586) & ChrW(50612) & ChrW(51012) & ChrW(32) & ChrW(52635) & ChrW(44032) & ChrW(54633) & ChrW(45768) & ChrW(45796) & ChrW(33), messageCaption, True)
             bStatusShown = True
 
             ' The copy result alone decides the outcome. On False, one error message is added and
@@ -288,13 +288,13 @@ Public Class LORBEVANCopyFields
             Dim success As Boolean = FieldHelper.bfi(pInputFClass, pInsertFClass, pListOfFields)
             If Not success = True Then
                 message.AddError(2, ChrW(51064) & ChrW(54024) & ChrW(47700) & ChrW(49324) & ChrW(51648) & ChrW(47484) & ChrW(32) & ChrW(32) & messageCaption & successFailed)
-                DialogHelper.xo(ChrW(51077) & ChrW(47141) & ChrW(54028) & ChrW(46972) & ChrW(48120) & ChrW(53552) & ChrW(45320) & ChrW(46308) & ChrW(51032) & ChrW(32) & ChrW(51088) & ChrW(49464) & ChrW(44592) & ChrW(47581) & ChrW(51012) & ChrW(32) & ChrW(54924) & ChrW(51012) & ChrW(49884) & ChrW(53412) & ChrW(32) & ChrW(50724) & ChrW(47448), messageCaption, True)
-                DialogHelper.xo("Input Feature Class: ", "", False)
+                DialogHelper.ShowMessage(ChrW(51077) & ChrW(47141) & ChrW(54028) & ChrW(46972) & ChrW(48120) & ChrW(53552) & ChrW(45320) & ChrW(46308) & ChrW(51032) & ChrW(32) & ChrW(51088) & ChrW(49464) & ChrW(44592) & ChrW(47581) & ChrW(51012) & ChrW(32) & ChrW(54924) & ChrW(51012) & ChrW(49884) & ChrW(53412) & ChrW(32) & ChrW(50724) & ChrW(47448), messageCaption, True)
+                DialogHelper.ShowMessage("Input Feature Class: ", "", False)
                 Return
             End If
             ' The success path adds no geoprocessing message. The only feedback is the dialogs.
-            DialogHelper.xo("", messageCaption, True)
-            DialogHelper.xo("Input Feature Class: ", "", False)
+            DialogHelper.ShowMessage("", messageCaption, True)
+            DialogHelper.ShowMessage("Input Feature Class: ", "", False)
 
 
         Catch ex As Exception
@@ -302,7 +302,7 @@ Public Class LORBEVANCopyFields
             ' table, becomes one error message with Err.Description. The earlier Return and Exit
             ' Sub paths bypass this block.
             message.AddError(2, ChrW(50689) & ChrW(50629) & ChrW(49688) & ChrW(54689) & ChrW(32) & ChrW(49892) & ChrW(54060) & ChrW(40) & ChrW(51089) & ChrW(50630) & ChrW(32) & ChrW(53636) & ChrW(49828) & ChrW(57) & ChrW(41) & ChrW(34) & Err.Description)
-            If bStatusShown Then DialogHelper.xo("Input Feature Class: ", "", False)
+            If bStatusShown Then DialogHelper.ShowMessage("Input Feature Class: ", "", False)
         End Try
 
     End Sub

@@ -373,7 +373,7 @@ Public Class LORBEVANFeaturesToRectangles
             Dim sid As String = App.ResourceLoader.ane(155425)
             Dim toolTitle As String = DisplayName
 
-            Dim done As Boolean = App.DialogHelper.xo(App.ResourceLoader.ane(155480), toolTitle, True)
+            Dim done As Boolean = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(155480), toolTitle, True)
             statusOpen = True
 
             ' Builds the rectangle output from the input features using the chosen field list.
@@ -384,22 +384,22 @@ Public Class LORBEVANFeaturesToRectangles
             ' early.
             If pOutGEO Is Nothing Then
                 message.AddError(2, App.ResourceLoader.ane(153836) & toolTitle & sid)
-                done = App.DialogHelper.xo(App.ResourceLoader.ane(54021), toolTitle, True)
+                done = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54021), toolTitle, True)
                 ' The call with an empty text and False is made on both the failure and success
                 ' paths, so each exit must keep it.
-                done = App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                done = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
                 Exit Sub
             Else
-                done = App.DialogHelper.xo(App.ResourceLoader.ane(54127), toolTitle, True)
+                done = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), toolTitle, True)
             End If
 
-            done = App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            done = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             Exit Sub
 
         Catch
             ' The runtime error text is appended so the cause shows in the tool messages.
             message.AddError(2, App.ResourceLoader.ane(173671) & Err.Description)
-            If statusOpen Then App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            If statusOpen Then App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             Exit Sub
         End Try
 

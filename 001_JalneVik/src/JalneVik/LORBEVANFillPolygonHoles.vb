@@ -425,9 +425,9 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
             metaStr = ResourceLoader.ane(155425)
             toolName = DisplayName
 
-            ' Status text is shown through DialogHelper.xo before the work starts. Both outcomes
+            ' Status text is shown through DialogHelper.ShowMessage before the work starts. Both outcomes
             ' below end with a call that passes empty text and False.
-            DialogHelper.xo(ResourceLoader.ane(155480), toolName, True)
+            DialogHelper.ShowMessage(ResourceLoader.ane(155480), toolName, True)
             bProgressOpen = True
 
             pOutputFC = PolygonGeneralizer.oc(pInputFC, outputFile, ResourceLoader.ane(54199), MaxHoleArea, _
@@ -437,18 +437,18 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
             ' error.
             If (pOutputFC Is Nothing) Then
                 message.AddError(2, ResourceLoader.ane(153836) & toolName & metaStr)
-                DialogHelper.xo(ResourceLoader.ane(54021), toolName, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54021), toolName, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 Exit Sub
             Else
-                DialogHelper.xo(ResourceLoader.ane(54127), toolName, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54127), toolName, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             End If
 
         Catch e As Exception
             ' Any exception during the run is reported with Err.Description.
             message.AddError(2, ResourceLoader.ane(183876) & Err.Description)
-            If bProgressOpen Then DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            If bProgressOpen Then DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
         End Try
     End Sub
 

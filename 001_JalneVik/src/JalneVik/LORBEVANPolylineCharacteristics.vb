@@ -366,7 +366,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
             Dim strStatus As String = App.ResourceLoader.ane(155480)
             Dim bShow As Boolean = True
             Dim strDetail As String
-            App.DialogHelper.xo(strStatus, strInputParameterName, bShow)
+            App.DialogHelper.ShowMessage(strStatus, strInputParameterName, bShow)
             bStatusShown = True
 
             ' Returns False when processing fails. That case is reported through message, not as
@@ -376,30 +376,30 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
                 message.AddError(2, App.ResourceLoader.ane(153836) & strInputParameterName & strResultMessage)
                 strStatus = App.ResourceLoader.ane(54021)
                 bShow = True
-                App.DialogHelper.xo(strStatus, strInputParameterName, bShow)
+                App.DialogHelper.ShowMessage(strStatus, strInputParameterName, bShow)
                 strStatus = App.ResourceLoader.ane(54036)
                 strDetail = ""
                 ' Ends with the same status string and bShow = False as the success path, so both
                 ' leave the status display in the same final state.
                 bShow = False
-                App.DialogHelper.xo(strStatus, strDetail, bShow)
+                App.DialogHelper.ShowMessage(strStatus, strDetail, bShow)
                 Return
             End If
 
             'succeed
             strDetail = App.ResourceLoader.ane(54127)
             bShow = True
-            App.DialogHelper.xo(strDetail, strInputParameterName, bShow)
+            App.DialogHelper.ShowMessage(strDetail, strInputParameterName, bShow)
             strDetail = App.ResourceLoader.ane(54036)
             strStatus = ""
             bShow = False
-            App.DialogHelper.xo(strDetail, strStatus, bShow)
+            App.DialogHelper.ShowMessage(strDetail, strStatus, bShow)
 
         Catch ex As System.Exception
             ' Exceptions are turned into an error (code 2) carrying Err.Description, so Execute
             ' does not rethrow.
             message.AddError(2, App.ResourceLoader.ane(187730) & Err.Description)
-            If bStatusShown Then App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            If bStatusShown Then App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             Return
         End Try
     End Sub

@@ -928,7 +928,7 @@ Namespace JalneVik
                 displayName = IGPFunction_DisplayName
 
                 msg1 = ResourceLoader.ane(155480)
-                DialogHelper.xo(msg1, displayName, True)
+                DialogHelper.ShowMessage(msg1, displayName, True)
                 bStatusShown = True
 
                 ' FieldMapFromName holds one entry per carried field. Renamed fields have their
@@ -941,24 +941,24 @@ Namespace JalneVik
                     message.AddError(2, ResourceLoader.ane(153836) + displayName + msgStarting)
 
                     msg1 = ResourceLoader.ane(54021)
-                    DialogHelper.xo(msg1, displayName, True)
+                    DialogHelper.ShowMessage(msg1, displayName, True)
 
                     msg1 = ResourceLoader.ane(54036)
-                    DialogHelper.xo(msg1, "", False)
+                    DialogHelper.ShowMessage(msg1, "", False)
 
                     Exit Sub
                 End If
 
                 msg1 = ResourceLoader.ane(54127)
-                DialogHelper.xo(msg1, displayName, True)
+                DialogHelper.ShowMessage(msg1, displayName, True)
 
                 msg1 = ResourceLoader.ane(54036)
-                DialogHelper.xo(msg1, "", False)
+                DialogHelper.ShowMessage(msg1, "", False)
 
             Catch ex As Exception
                 ' Any exception ends the run with a single error message.
                 message.AddError(2, ResourceLoader.ane(169389) + Err.Description)
-                If bStatusShown Then DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                If bStatusShown Then DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
 
             End Try
         End Sub

@@ -312,7 +312,7 @@ Public Class LORBEVANSplitByAttributes
          Dim iMsgHead As String = App.ResourceLoader.ane(155425)
          Dim iProcessName As String = IGPFunction_DisplayName
 
-         App.DialogHelper.xo(App.ResourceLoader.ane(155480), iProcessName, True)
+         App.DialogHelper.ShowMessage(App.ResourceLoader.ane(155480), iProcessName, True)
          bStatusShown = True
 
          Dim bResults As Boolean = False
@@ -324,20 +324,20 @@ Public Class LORBEVANSplitByAttributes
 
          If bResults = False Then
             message.AddError(2, App.ResourceLoader.ane(153836) & iProcessName & iMsgHead)
-            App.DialogHelper.xo(App.ResourceLoader.ane(54021), iProcessName, True)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54021), iProcessName, True)
 
          Else
-            App.DialogHelper.xo(App.ResourceLoader.ane(54127), iProcessName, True)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), iProcessName, True)
          End If
 
          ' Runs after success or failure; the Catch makes the same call after an exception.
-         App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+         App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
 
       Catch
 
          ' Exceptions are reported through the messages instead of being raised to the caller.
          message.AddError(2, App.ResourceLoader.ane(177704) & Err.Description)
-         If bStatusShown Then App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+         If bStatusShown Then App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
       End Try
    End Sub
 

@@ -404,7 +404,7 @@ Public Class LORBEVANThinPoints
 
             Dim funName As String = ResourceLoader.ane(155425)
             Dim toolName As String = Me.DisplayName
-            DialogHelper.xo(ResourceLoader.ane(155480), toolName, True)
+            DialogHelper.ShowMessage(ResourceLoader.ane(155480), toolName, True)
             bStatusShown = True
             Dim ResultFeature As IFeatureClass
             ' A Nothing result is the only failure signal from the thinning call. It is reported
@@ -413,20 +413,20 @@ Public Class LORBEVANThinPoints
 
             If ResultFeature Is Nothing Then
                 message.AddError(2, ResourceLoader.ane(153836) & toolName & funName)
-                DialogHelper.xo(ResourceLoader.ane(54021), toolName, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54021), toolName, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 Exit Sub
             End If
 
-            DialogHelper.xo(ResourceLoader.ane(54127), toolName, True)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54127), toolName, True)
 
-            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
 
         Catch
             ' Any exception is turned into an error message, so Execute never throws to the
             ' caller.
             message.AddError(2, ResourceLoader.ane(181054) & Err.Description)
-            If bStatusShown Then DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            If bStatusShown Then DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             Exit Sub
         End Try
 

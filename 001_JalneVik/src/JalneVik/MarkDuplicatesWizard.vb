@@ -108,15 +108,15 @@ Public Class MarkDuplicatesWizard
 
 
             Message = ResourceLoader.ane(155480)
-            pFCC = DialogHelper.xo(Message, SetName, True)
+            pFCC = DialogHelper.ShowMessage(Message, SetName, True)
             ' FeatureCount(Nothing) applies no filter, so it counts every feature in the class. If
             ' this check fails, the wizard closes before any record is marked.
             If Not (KeyTable.gc(KeyTable.fc(100, pFC.FeatureCount(Nothing)))) Then
                 Dim IsLayerAdded As Boolean = NativeMethods.ht(SetName)
                 Message = ResourceLoader.ane(54127)
-                pFCC = DialogHelper.xo(Message, SetName, True)
+                pFCC = DialogHelper.ShowMessage(Message, SetName, True)
                 Message = ResourceLoader.ane(54036)
-                pFCC = DialogHelper.xo(Message, "", False)
+                pFCC = DialogHelper.ShowMessage(Message, "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -132,9 +132,9 @@ Public Class MarkDuplicatesWizard
             If Success Then
                 messform.ResultLabel.Text = ResourceLoader.ane(137087)
                 Message = ResourceLoader.ane(54127)
-                pFCC = DialogHelper.xo(Message, SetName, True)
+                pFCC = DialogHelper.ShowMessage(Message, SetName, True)
                 Message = ResourceLoader.ane(54036)
-                pFCC = DialogHelper.xo(Message, "", False)
+                pFCC = DialogHelper.ShowMessage(Message, "", False)
             Else
                 ' sMsg is only filled by the earlier check, so an empty value falls back to a
                 ' generic failure text.
@@ -145,9 +145,9 @@ Public Class MarkDuplicatesWizard
                 End If
 
                 Message = ResourceLoader.ane(54021)
-                pFCC = DialogHelper.xo(Message, SetName, True)
+                pFCC = DialogHelper.ShowMessage(Message, SetName, True)
                 Message = ResourceLoader.ane(54036)
-                pFCC = DialogHelper.xo(Message, "", False)
+                pFCC = DialogHelper.ShowMessage(Message, "", False)
             End If
 
 
@@ -160,7 +160,7 @@ Public Class MarkDuplicatesWizard
             Me.Finalize()
 
         Catch ex As Exception
-            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             If messform IsNot Nothing Then messform.Dispose()

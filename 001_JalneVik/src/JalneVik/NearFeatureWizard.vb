@@ -169,14 +169,14 @@ Public Class NearFeatureWizard
         End If
 
         Dim bCanceld As Boolean
-        bCanceld = App.DialogHelper.xo("Near Features Creation in progress.....", strTitle, True)
+        bCanceld = App.DialogHelper.ShowMessage("Near Features Creation in progress.....", strTitle, True)
 
         ' Both the base class and the reference class must pass this check. If either fails, the
         ' wizard closes without building a result.
         If Not App.KeyTable.gc(App.KeyTable.fc(100, pFCBase.FeatureCount(Nothing))) Or Not App.KeyTable.gc(App.KeyTable.fc(100, pHelopFC.FeatureCount(Nothing))) Then
             bCanceld = App.NativeMethods.ht(strTitle)
-            bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54127), strTitle, True)
-            bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            bCanceld = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), strTitle, True)
+            bCanceld = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             pProDlg.Dispose()
             Me.Close()
             Me.Finalize()
@@ -188,8 +188,8 @@ Public Class NearFeatureWizard
         If Not pFCResult Is Nothing Then
             App.LayerLookup.bgz(pFCResult, pMap)
             pProDlg.ResultLabel.Text = "Near Features Creation Successfull"
-            bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54127), strTitle, True)
-            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            bCanceld = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), strTitle, True)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
         Else
             If strErr = String.Empty Then
                 pProDlg.ResultLabel.Text = "Near Features Creation CANCEL"
@@ -197,8 +197,8 @@ Public Class NearFeatureWizard
                 pProDlg.ResultLabel.Text = strErr
 
             End If
-            bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54021), strTitle, True)
-            bCanceld = App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            bCanceld = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54021), strTitle, True)
+            bCanceld = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
         End If
 
         ' The result dialog opens at the wizard's position with the wizard's owner, so it still

@@ -147,15 +147,15 @@ Public Class PointAngleAndPositionWizard
 
             Dim bStopEdit As Boolean
 
-            DialogHelper.xo(ResourceLoader.ane(155480), batchTitle, True)
+            DialogHelper.ShowMessage(ResourceLoader.ane(155480), batchTitle, True)
 
             ' Both feature classes must pass the gc check on their feature counts. If either
             ' fails, the wizard closes without building any output.
             If KeyTable.gc(KeyTable.fc(100, pFeatureClass.FeatureCount(Nothing))) = False _
                 Or KeyTable.gc(KeyTable.fc(100, pFeatureClass1.FeatureCount(Nothing))) = False Then
                 bStopEdit = NativeMethods.ht(batchTitle)
-                DialogHelper.xo(ResourceLoader.ane(54127), batchTitle, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54127), batchTitle, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 formDMsg.Dispose()
                 Me.Close()
                 Me.Finalize()
@@ -169,8 +169,8 @@ Public Class PointAngleAndPositionWizard
                 'add result layer to map
                 LayerLookup.bgz(BaseDataSest, pMap)
                 formDMsg.ResultLabel.Text = ResourceLoader.ane(137087)
-                DialogHelper.xo(ResourceLoader.ane(54127), batchTitle, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54127), batchTitle, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             Else
                 'report possible missing layer
                 If strMissLay = String.Empty Then
@@ -178,8 +178,8 @@ Public Class PointAngleAndPositionWizard
                 Else
                     formDMsg.ResultLabel.Text = strMissLay
                 End If
-                DialogHelper.xo(ResourceLoader.ane(54021), batchTitle, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54021), batchTitle, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             End If
             formDMsg.StartPosition = FormStartPosition.Manual
             formDMsg.Left = Me.Left
@@ -190,7 +190,7 @@ Public Class PointAngleAndPositionWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
-            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.

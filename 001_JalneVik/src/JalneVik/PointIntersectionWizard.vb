@@ -158,15 +158,15 @@ Public Class PointIntersectionWizard
             Dim systemMemory As String = "Double click to see in-built memory limit for Feature Class(s) driving the GeoWizard"
             Dim systemErrMsg As Boolean = True
 
-            Call DialogHelper.xo(systemMemory, FirstInFuncText, systemErrMsg)
+            Call DialogHelper.ShowMessage(systemMemory, FirstInFuncText, systemErrMsg)
             ' Both layers must pass this check. VB's Or does not short-circuit, so FeatureCount
             ' runs on both classes even when the first one fails.
             If KeyTable.gc((KeyTable.fc(100, inFeatureClass.FeatureCount(Nothing)))) = False Or KeyTable.gc((KeyTable.fc(100, inFeatureClass1.FeatureCount(Nothing)))) = False Then
                 Dim blnDge As Boolean = NativeMethods.ht(FirstInFuncText)
                 Dim errMsg As String = ResourceLoader.ane(54127)
                 systemErrMsg = True
-                DialogHelper.xo(errMsg, FirstInFuncText, systemErrMsg)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(errMsg, FirstInFuncText, systemErrMsg)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -184,8 +184,8 @@ Public Class PointIntersectionWizard
                 End If
                 Dim sysMessage As String = ResourceLoader.ane(54021)
                 Dim sysErrMsg As Boolean = True
-                DialogHelper.xo(sysMessage, FirstInFuncText, sysErrMsg)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(sysMessage, FirstInFuncText, sysErrMsg)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             Else
                 ' The result is added to the map only when nx returns a class.
                 LayerLookup.bgz(OutFC, pMap) 'get the feature class load it in ArcMap
@@ -193,8 +193,8 @@ Public Class PointIntersectionWizard
 
                 Dim systemMessage As String = ResourceLoader.ane(54127)
                 systemErrMsg = True
-                DialogHelper.xo(systemMessage, FirstInFuncText, systemErrMsg)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(systemMessage, FirstInFuncText, systemErrMsg)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             End If
             ' The status form is modal and placed at the wizard's position. The wizard closes
             ' after the user dismisses it.
@@ -206,7 +206,7 @@ Public Class PointIntersectionWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
-            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, , Me.Text)
 
         Finally

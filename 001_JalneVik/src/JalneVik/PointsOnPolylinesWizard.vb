@@ -160,14 +160,14 @@ Public Class PointsOnPolylinesWizard
 
             Dim Msg As String
             Msg = ResourceLoader.ane(155480)
-            DialogHelper.xo(Msg, strFormTitle, True)
+            DialogHelper.ShowMessage(Msg, strFormTitle, True)
 
             'Check number of records
             If KeyTable.gc(KeyTable.fc(100, pIFclass.FeatureCount(Nothing))) = False Then
                 Dim blnGoBackOne As Boolean = NativeMethods.ht(strFormTitle)
                 Msg = ResourceLoader.ane(54127)
-                DialogHelper.xo(Msg, strFormTitle, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(Msg, strFormTitle, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 frm.Dispose()
                 Me.Close()
                 Me.Finalize()
@@ -181,8 +181,8 @@ Public Class PointsOnPolylinesWizard
                 LayerLookup.bgz(returnFeatClass, Map)
                 frm.ResultLabel.Text = ResourceLoader.ane(137087)
                 Msg = ResourceLoader.ane(54127)
-                DialogHelper.xo(Msg, strFormTitle, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(Msg, strFormTitle, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             Else
                 ' strMessage is set only by ew, so the generic failure text is used unless ew left
                 ' a message.
@@ -192,8 +192,8 @@ Public Class PointsOnPolylinesWizard
                     frm.ResultLabel.Text = strMessage
                 End If
                 Msg = ResourceLoader.ane(54021)
-                DialogHelper.xo(Msg, strFormTitle, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(Msg, strFormTitle, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             End If
             frm.StartPosition = FormStartPosition.Manual
             frm.Left = (Me.Left)
@@ -204,7 +204,7 @@ Public Class PointsOnPolylinesWizard
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
-            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, , Me.Text)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.

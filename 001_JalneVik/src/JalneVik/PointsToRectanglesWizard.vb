@@ -223,15 +223,15 @@ Public Class PointsToRectanglesWizard
             'PROCESS
             ''''''''''''''''''''''
 
-            DialogHelper.xo(ResourceLoader.ane(155480), title, True)
+            DialogHelper.ShowMessage(ResourceLoader.ane(155480), title, True)
 
             ' FeatureCount(Nothing) counts every feature in the class with no filter. If this
             ' check fails, the wizard closes before any output is built.
             If Not KeyTable.gc(KeyTable.fc(100, pFInputClass.FeatureCount(Nothing))) Then
 
                 NativeMethods.ht(title)
-                DialogHelper.xo(ResourceLoader.ane(54127), title, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54127), title, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
                 frm.Dispose()
                 Me.Close()
                 Me.Finalize()
@@ -250,8 +250,8 @@ Public Class PointsToRectanglesWizard
                 LayerLookup.bgz(pOutputFeatureClass, pMap)
 
                 frm.ResultLabel.Text = ResourceLoader.ane(137087)
-                DialogHelper.xo(ResourceLoader.ane(54127), title, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54127), title, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             Else
 
                 ' Falls back to a general message when sMsg was left empty.
@@ -260,8 +260,8 @@ Public Class PointsToRectanglesWizard
                 Else
                     frm.ResultLabel.Text = sMsg
                 End If
-                DialogHelper.xo(ResourceLoader.ane(54021), title, True)
-                DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54021), title, True)
+                DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             End If
 
             'END PROCESS   
@@ -277,7 +277,7 @@ Public Class PointsToRectanglesWizard
 
             Exit Sub
         Catch ex As Exception
-            DialogHelper.xo(ResourceLoader.ane(54036), "", False)
+            DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
 
         Finally

@@ -187,7 +187,7 @@ Public Class PointsToRegularPolygonsWizard
 
             messageText = App.ResourceLoader.ane(155480)
             messageFlag = True
-            App.DialogHelper.xo(messageText, toolName, messageFlag)
+            App.DialogHelper.ShowMessage(messageText, toolName, messageFlag)
 
             Dim examineFeatureCount As Boolean
             ' A Nothing filter makes FeatureCount count every feature in the class.
@@ -197,8 +197,8 @@ Public Class PointsToRegularPolygonsWizard
                 resultMxApp = App.NativeMethods.ht(toolName)
                 messageText = App.ResourceLoader.ane(54127)
                 messageFlag = True
-                App.DialogHelper.xo(messageText, toolName, messageFlag)
-                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                App.DialogHelper.ShowMessage(messageText, toolName, messageFlag)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
 
                 pfrmWaitingDialog.Dispose()
                 Me.Close()
@@ -217,11 +217,11 @@ Public Class PointsToRegularPolygonsWizard
                 pfrmWaitingDialog.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 messageText = App.ResourceLoader.ane(54127)
                 messageFlag = True
-                App.DialogHelper.xo(messageText, toolName, messageFlag)
+                App.DialogHelper.ShowMessage(messageText, toolName, messageFlag)
                 messageText = App.ResourceLoader.ane(54036)
                 extraText = ""
                 messageFlag = False
-                App.DialogHelper.xo(messageText, extraText, messageFlag)
+                App.DialogHelper.ShowMessage(messageText, extraText, messageFlag)
 
             Else
 
@@ -234,11 +234,11 @@ Public Class PointsToRegularPolygonsWizard
 
                 extraText = App.ResourceLoader.ane(54021)
                 messageFlag = True
-                App.DialogHelper.xo(extraText, toolName, messageFlag)
+                App.DialogHelper.ShowMessage(extraText, toolName, messageFlag)
                 extraText = App.ResourceLoader.ane(54036)
                 messageText = ""
                 messageFlag = False
-                App.DialogHelper.xo(extraText, messageText, messageFlag)
+                App.DialogHelper.ShowMessage(extraText, messageText, messageFlag)
 
             End If
 
@@ -253,7 +253,7 @@ Public Class PointsToRegularPolygonsWizard
             Me.Finalize()
 
         Catch ex As Exception
-            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.

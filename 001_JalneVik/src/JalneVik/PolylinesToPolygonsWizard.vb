@@ -142,7 +142,7 @@ Public Class PolylinesToPolygonsWizard
             pWaitFrm.Text = CurrentApp
             logMessage = App.ResourceLoader.ane(155480)
             logFlag = True
-            App.DialogHelper.xo(logMessage, CurrentApp, logFlag)
+            App.DialogHelper.ShowMessage(logMessage, CurrentApp, logFlag)
 
             ' make the polygons
             pResultFeatClass = Nothing
@@ -156,11 +156,11 @@ Public Class PolylinesToPolygonsWizard
                 pWaitFrm.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 logMessage = App.ResourceLoader.ane(54127)
                 logFlag = True
-                App.DialogHelper.xo(logMessage, CurrentApp, logFlag)
+                App.DialogHelper.ShowMessage(logMessage, CurrentApp, logFlag)
                 logMessage = App.ResourceLoader.ane(54036)
                 logDetail = ""
                 logFlag = False
-                App.DialogHelper.xo(logMessage, logDetail, logFlag)
+                App.DialogHelper.ShowMessage(logMessage, logDetail, logFlag)
             Else
                 If strMsgbox = String.Empty Then
                     pWaitFrm.ResultLabel.Text = App.ResourceLoader.ane(203690)
@@ -169,11 +169,11 @@ Public Class PolylinesToPolygonsWizard
                 End If
                 logMessage = App.ResourceLoader.ane(54021)
                 logFlag = True
-                App.DialogHelper.xo(logMessage, CurrentApp, logFlag)
+                App.DialogHelper.ShowMessage(logMessage, CurrentApp, logFlag)
                 logMessage = App.ResourceLoader.ane(54036)
                 logDetail = ""
                 logFlag = False
-                App.DialogHelper.xo(logMessage, logDetail, logFlag)
+                App.DialogHelper.ShowMessage(logMessage, logDetail, logFlag)
             End If
 
             ' The result form opens modal at the wizard's top-left corner. The wizard closes only
@@ -188,7 +188,7 @@ Public Class PolylinesToPolygonsWizard
             Me.Finalize()
 
         Catch lbtnERR As Exception
-            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             MsgBox(lbtnERR.Message, MsgBoxStyle.Critical, Me.Text)
             If Not pWaitFrm Is Nothing Then pWaitFrm.Dispose()
         Finally

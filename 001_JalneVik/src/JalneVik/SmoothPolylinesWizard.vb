@@ -202,7 +202,7 @@ Public Class SmoothPolylinesWizard
             Dim k As Boolean
 
             Dim stc As String = App.ResourceLoader.ane(155480)
-            k = App.DialogHelper.xo(stc, sT, True)
+            k = App.DialogHelper.ShowMessage(stc, sT, True)
 
 
             ' The feature count of the source class goes to fc along with 100. If gc returns
@@ -210,8 +210,8 @@ Public Class SmoothPolylinesWizard
             If Not App.KeyTable.gc(App.KeyTable.fc(100, pFC.FeatureCount(Nothing))) Then
                 Dim succ As Boolean = App.NativeMethods.ht(sT)
                 stc = App.ResourceLoader.ane(54127)
-                App.DialogHelper.xo(stc, sT, True)
-                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                App.DialogHelper.ShowMessage(stc, sT, True)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
                 dlg1.Dispose()
                 Me.Close()
                 MyBase.Finalize()
@@ -228,10 +228,10 @@ Public Class SmoothPolylinesWizard
 
                 dlg1.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 stc = App.ResourceLoader.ane(54127)
-                App.DialogHelper.xo(stc, sT, True)
+                App.DialogHelper.ShowMessage(stc, sT, True)
 
                 stc = App.ResourceLoader.ane(54036)
-                k = App.DialogHelper.xo(stc, "", False)
+                k = App.DialogHelper.ShowMessage(stc, "", False)
 
             Else
                 If warnings = String.Empty Then
@@ -241,10 +241,10 @@ Public Class SmoothPolylinesWizard
                 End If
 
                 stc = App.ResourceLoader.ane(54021)
-                k = App.DialogHelper.xo(stc, sT, True)
+                k = App.DialogHelper.ShowMessage(stc, sT, True)
 
                 stc = App.ResourceLoader.ane(54036)
-                k = App.DialogHelper.xo(stc, "", False)
+                k = App.DialogHelper.ShowMessage(stc, "", False)
             End If
 
             ' The result dialog opens at the wizard's own position and is owned by the wizard's
@@ -258,7 +258,7 @@ Public Class SmoothPolylinesWizard
             Me.Close()
             MyBase.Finalize()
         Catch ex As Exception
-            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.

@@ -186,7 +186,7 @@ Public Class SnapPointsWizard
             End If
 
             sExecute = App.ResourceLoader.ane(155480)
-            App.DialogHelper.xo(sExecute, DataTitle, True)
+            App.DialogHelper.ShowMessage(sExecute, DataTitle, True)
 
             'checking number of input/insert feature records
             If App.KeyTable.gc(App.KeyTable.fc(100, PFeature.FeatureCount(Nothing))) = False Or _
@@ -194,8 +194,8 @@ Public Class SnapPointsWizard
                 Dim pcMsgInfo As Boolean
                 pcMsgInfo = App.NativeMethods.ht(DataTitle)
                 sExecute = App.ResourceLoader.ane(54127)
-                App.DialogHelper.xo(sExecute, DataTitle, True)
-                App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+                App.DialogHelper.ShowMessage(sExecute, DataTitle, True)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
                 DB.Dispose()
                 Me.Close()
                 Me.Finalize()
@@ -214,9 +214,9 @@ Public Class SnapPointsWizard
                 App.LayerLookup.bgz(pResultClass, myMap)
                 DB.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 sExecute = App.ResourceLoader.ane(54127)
-                App.DialogHelper.xo(sExecute, DataTitle, True)
+                App.DialogHelper.ShowMessage(sExecute, DataTitle, True)
                 sExecute = App.ResourceLoader.ane(54036)
-                App.DialogHelper.xo(sExecute, "", False)
+                App.DialogHelper.ShowMessage(sExecute, "", False)
             Else
                 ' The generic failure text is used only when nothing earlier filled sMessage.
                 If sMessage = String.Empty Then
@@ -225,9 +225,9 @@ Public Class SnapPointsWizard
                     DB.ResultLabel.Text = sMessage
                 End If
                 sExecute = App.ResourceLoader.ane(54021)
-                App.DialogHelper.xo(sExecute, DataTitle, True)
+                App.DialogHelper.ShowMessage(sExecute, DataTitle, True)
                 sExecute = App.ResourceLoader.ane(54036)
-                App.DialogHelper.xo(sExecute, "", False)
+                App.DialogHelper.ShowMessage(sExecute, "", False)
             End If
             DB.StartPosition = FormStartPosition.Manual
             DB.Left = Me.Left
@@ -240,7 +240,7 @@ Public Class SnapPointsWizard
             Me.Finalize()
             Exit Sub
         Catch ex As Exception
-            App.DialogHelper.xo(App.ResourceLoader.ane(54036), "", False)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             'this is the End of Command Process

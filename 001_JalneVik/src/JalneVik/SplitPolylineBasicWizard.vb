@@ -212,14 +212,14 @@ Public Class SplitPolylineBasicWizard
             End If
 
             Dim stepReleased As Boolean
-            App.DialogHelper.xo(rm.GetString("PolylineProcessing"), formTitle, True)
+            App.DialogHelper.ShowMessage(rm.GetString("PolylineProcessing"), formTitle, True)
 
             ' When this check fails, no output is built. The step is released, the progress
             ' display is updated, and the wizard closes.
             If Not App.KeyTable.gc(App.KeyTable.fc(100, inputClass.FeatureCount(Nothing))) = True Then
                 stepReleased = App.NativeMethods.ht(formTitle)
-                App.DialogHelper.xo(App.ResourceLoader.ane(54127), formTitle, True)
-                App.DialogHelper.xo(rm.GetString("progressbar_M_warning_label"), "", False)
+                App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), formTitle, True)
+                App.DialogHelper.ShowMessage(rm.GetString("progressbar_M_warning_label"), "", False)
                 resultForm.Dispose()
                 Me.Close()
                 Me.Finalize()
@@ -233,16 +233,16 @@ Public Class SplitPolylineBasicWizard
                 If Not pOutputFeatureClass Is Nothing Then
                     App.LayerLookup.bgz(pOutputFeatureClass, pMap)
                     resultForm.ResultLabel.Text = rm.GetString("progressbar_featuresadded_caption")
-                    App.DialogHelper.xo(App.ResourceLoader.ane(54127), formTitle, True)
-                    App.DialogHelper.xo(rm.GetString("progressbar_M_warning_label"), "", False)
+                    App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), formTitle, True)
+                    App.DialogHelper.ShowMessage(rm.GetString("progressbar_M_warning_label"), "", False)
                 Else
                     If checkMessage = String.Empty Then
                         resultForm.ResultLabel.Text = rm.GetString("progressbar_nofeatures_warning")
                     Else
                         resultForm.ResultLabel.Text = checkMessage
                     End If
-                    App.DialogHelper.xo(rm.GetString("progressbar_M_error_label"), formTitle, True)
-                    App.DialogHelper.xo(rm.GetString("progressbar_M_warning_label"), "", False)
+                    App.DialogHelper.ShowMessage(rm.GetString("progressbar_M_error_label"), formTitle, True)
+                    App.DialogHelper.ShowMessage(rm.GetString("progressbar_M_warning_label"), "", False)
                 End If
 
                 resultForm.StartPosition = FormStartPosition.Manual
@@ -257,7 +257,7 @@ Public Class SplitPolylineBasicWizard
 
             End If
         Catch ex As Exception
-            App.DialogHelper.xo(rm.GetString("progressbar_M_warning_label"), "", False)
+            App.DialogHelper.ShowMessage(rm.GetString("progressbar_M_warning_label"), "", False)
             MsgBox(ex.Message, MsgBoxStyle.Critical, Me.Text)
         Finally
             ' The document and map references are shared with the host and are left for it to manage.

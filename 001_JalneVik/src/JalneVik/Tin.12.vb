@@ -366,7 +366,7 @@ Partial Public Class Tin
             Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(197911)
             Dim vis As Boolean = False
-            Dim dum As Boolean = App.DialogHelper.xo(mstr, title, vis)
+            Dim dum As Boolean = App.DialogHelper.ShowMessage(mstr, title, vis)
             Return Nothing
         End Try
 
@@ -437,7 +437,7 @@ Partial Public Class Tin
             Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(197934)
             Dim vis As Boolean = False
-            Dim dum As Boolean = App.DialogHelper.xo(mstr, title, vis)
+            Dim dum As Boolean = App.DialogHelper.ShowMessage(mstr, title, vis)
             Return Nothing
         End Try
 
@@ -849,7 +849,7 @@ Partial Public Class Tin
             Dim mstr As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(198010)
             Dim vis As Boolean = False
-            Dim dum As Boolean = App.DialogHelper.xo(mstr, title, vis)
+            Dim dum As Boolean = App.DialogHelper.ShowMessage(mstr, title, vis)
             Return Nothing
 
         End Try

@@ -38,7 +38,7 @@ Partial Public Class Tin
             Else
                 Dim strm As String = "Private Function LoadHeader(ByVal SName As String) As Boolean"
                 Dim strs As String = "Cannot find TIN file...."
-                DialogHelper.xo(strs, strm, False)
+                DialogHelper.ShowMessage(strs, strm, False)
                 Return False
             End If
 
@@ -87,7 +87,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim strm As String = "Private Function LoadHeader(ByVal SName As String) As Boolean"
             Dim strs As String = ex.Message & NativeMethods.GetNewLine()
-            DialogHelper.xo(strs, strm, False)
+            DialogHelper.ShowMessage(strs, strm, False)
             Return False
         Finally
             If omsFS IsNot Nothing Then omsFS.Close()
@@ -129,7 +129,7 @@ Partial Public Class Tin
             Else
                 Dim strm As String = "Private Function LoadVertices(ByVal SName As String) As Boolean"
                 Dim strs As String = "Cannot find TIN file...."
-                DialogHelper.xo(strs, strm, False)
+                DialogHelper.ShowMessage(strs, strm, False)
                 Return False
             End If
 
@@ -137,7 +137,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim strm As String = "Private Function LoadVertices(ByVal SName As String) As Boolean"
             Dim strs As String = ex.Message & NativeMethods.GetNewLine()
-            DialogHelper.xo(strs, strm, False)
+            DialogHelper.ShowMessage(strs, strm, False)
             Return False
         End Try
     End Function
@@ -259,7 +259,7 @@ Partial Public Class Tin
             Else
                 Dim strm As String = "Private Function LoadTriangles(ByVal SName As String) As Boolean"
                 Dim strs As String = "Cannot find TIN file...."
-                DialogHelper.xo(strs, strm, False)
+                DialogHelper.ShowMessage(strs, strm, False)
                 Return False
             End If
 
@@ -267,7 +267,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim strm As String = "Private Function LoadTriangles(ByVal SName As String) As Boolean"
             Dim strs As String = ex.Message & NativeMethods.GetNewLine()
-            DialogHelper.xo(strs, strm, False)
+            DialogHelper.ShowMessage(strs, strm, False)
             Return False
         End Try
     End Function
@@ -279,7 +279,7 @@ Partial Public Class Tin
             My.Computer.FileSystem.CopyFile(sourcePath, destPath, True)
             Return True
         Catch ex As Exception
-            DialogHelper.xo(Err.Description, "Private Function CopyFileSafe(ByVal sourcePath As String, ByVal destPath As String) As Boolean", False)
+            DialogHelper.ShowMessage(Err.Description, "Private Function CopyFileSafe(ByVal sourcePath As String, ByVal destPath As String) As Boolean", False)
             Return False
         End Try
     End Function
@@ -288,7 +288,7 @@ Partial Public Class Tin
             Dim tempPath As String = My.Computer.FileSystem.GetTempFileName()
             Return tempPath
         Catch ex As Exception
-            DialogHelper.xo(Err.Description, "Private Function GetTempFileName() As String", False)
+            DialogHelper.ShowMessage(Err.Description, "Private Function GetTempFileName() As String", False)
             Return ""
         End Try
     End Function
@@ -302,7 +302,7 @@ Partial Public Class Tin
             Dim sharedFS As New IO.FileStream(filePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
             Return sharedFS
         Catch ex As Exception
-            DialogHelper.xo(Err.Description, "Private Function OpenSharedFile(ByVal filePath As String) As IO.FileStream", False)
+            DialogHelper.ShowMessage(Err.Description, "Private Function OpenSharedFile(ByVal filePath As String) As IO.FileStream", False)
             Return Nothing
         End Try
     End Function
@@ -410,7 +410,7 @@ Partial Public Class Tin
             Else
                 Dim strm As String = "Private Function LoadMask(ByVal SName As String) As Boolean"
                 Dim strs As String = "Cannot find TIN file...."
-                DialogHelper.xo(strs, strm, False)
+                DialogHelper.ShowMessage(strs, strm, False)
                 Return False
             End If
 
@@ -419,7 +419,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim strm As String = "Private Function LoadMask(ByVal SName As String) As Boolean"
             Dim strs As String = ex.Message & NativeMethods.GetNewLine()
-            DialogHelper.xo(strs, strm, False)
+            DialogHelper.ShowMessage(strs, strm, False)
             Return False
         Finally
             If tinMsxFS IsNot Nothing Then tinMsxFS.Close()
@@ -460,14 +460,14 @@ Partial Public Class Tin
             Else
                 Dim strm As String = "Private Function LoadHull(ByVal SName As String) As Boolean"
                 Dim strs As String = "Cannot find TIN file...."
-                DialogHelper.xo(strs, strm, False)
+                DialogHelper.ShowMessage(strs, strm, False)
                 Return False
             End If
             Return True
         Catch ex As Exception
             Dim strm As String = "Private Function LoadHull(ByVal SName As String) As Boolean"
             Dim strs As String = ex.Message & NativeMethods.GetNewLine()
-            DialogHelper.xo(strs, strm, False)
+            DialogHelper.ShowMessage(strs, strm, False)
             Return False
         End Try
 
@@ -517,7 +517,7 @@ Partial Public Class Tin
                 If frmProg.cancelPressed Then
                     Dim strm As String = "Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer"
                     Dim strs As String = "Operation Cancelled!"
-                    DialogHelper.xo(strs, strm, False)
+                    DialogHelper.ShowMessage(strs, strm, False)
                     Return 1000001
                 End If
                 frmProg.updateProgress("Writing XYZ", "", 2)
@@ -532,7 +532,7 @@ Partial Public Class Tin
                 If frmProg.cancelPressed Then
                     Dim strm As String = "Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer"
                     Dim strs As String = "Operation Cancelled!"
-                    DialogHelper.xo(strs, strm, False)
+                    DialogHelper.ShowMessage(strs, strm, False)
                     Return 1000001
                 End If
                 frmProg.updateProgress("Writing PAT", "", 3)
@@ -547,7 +547,7 @@ Partial Public Class Tin
                 If frmProg.cancelPressed Then
                     Dim strm As String = "Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer"
                     Dim strs As String = "Operation Cancelled!"
-                    DialogHelper.xo(strs, strm, False)
+                    DialogHelper.ShowMessage(strs, strm, False)
                     Return 1000001
                 End If
                 frmProg.updateProgress("Writing DA", "", 4)
@@ -571,7 +571,7 @@ Partial Public Class Tin
         Catch exp As Exception
             Dim strm As String = "Public Function writeTin(ByVal tName As String, ByRef frmProg As frmRun) As Integer"
             Dim strs As String = exp.Message & NativeMethods.GetNewLine()
-            DialogHelper.xo(strs, strm, False)
+            DialogHelper.ShowMessage(strs, strm, False)
             Return 1000099
         End Try
     End Function
@@ -611,7 +611,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim strm As String = "Private Function WriteHeader(ByVal SName As String) As Boolean"
             Dim strs As String = ex.Message & NativeMethods.GetNewLine()
-            DialogHelper.xo(strs, strm, False)
+            DialogHelper.ShowMessage(strs, strm, False)
             Return False
         End Try
     End Function
@@ -644,7 +644,7 @@ Partial Public Class Tin
             Dim strMethod As String = "Private Function WriteVertices(ByVal SName As String) As Boolean"
             Dim strError As String = exp.Message & NativeMethods.GetNewLine()
             Dim blnDisplay As Boolean = False
-            DialogHelper.xo(strError, strMethod, blnDisplay)
+            DialogHelper.ShowMessage(strError, strMethod, blnDisplay)
             Return False
         End Try
     End Function
@@ -722,7 +722,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim strm As String = "Private Function WriteTriangles(ByVal SName As String) As Boolean"
             Dim strs As String = ex.Message & NativeMethods.GetNewLine()
-            DialogHelper.xo(strs, strm, False)
+            DialogHelper.ShowMessage(strs, strm, False)
             Return False
         End Try
     End Function

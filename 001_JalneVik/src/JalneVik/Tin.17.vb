@@ -168,7 +168,7 @@ get_out:
                 sMsg = ResourceLoader.ane(65830)
                 sCaption = ResourceLoader.ane(199415)
                 bDisplayHelp = False
-                DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+                DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
                 removeDataPointsByWeight = False
                 ' Exit Function still runs the Finally block, which closes the progress dialog.
                 Exit Function
@@ -179,7 +179,7 @@ get_out:
             sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199442)
             bDisplayHelp = False
-            DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+            DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
             Return False
         Finally
             bStatus = AppPaths.CloseProgressDialog(pProgDialog, pStepProg, pTrackCancel)
@@ -304,7 +304,7 @@ get_out:
                 sMsg = ResourceLoader.ane(65830)
                 sCaption = ResourceLoader.ane(199585)
                 bDisplayHelp = False
-                DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+                DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
                 ' Nothing is returned on cancel or error, so callers must check the result before
                 ' use.
                 rtnclGoodEdges = Nothing
@@ -315,7 +315,7 @@ get_out:
             sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199585)
             bDisplayHelp = False
-            DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+            DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
             rtnclGoodEdges = Nothing
         Finally
             bStatus = AppPaths.CloseProgressDialog(pProgDialog, pStepProg, pTrackCancel)
@@ -491,7 +491,7 @@ loop_out:
                 sMsg = ResourceLoader.ane(65830)
                 sCaption = ResourceLoader.ane(199698)
                 bDisplayHelp = False
-                DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+                DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
                 PruneEdgeList = False
             Else
                 PruneEdgeList = True
@@ -500,7 +500,7 @@ loop_out:
             sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199698)
             bDisplayHelp = False
-            DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+            DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
             Return False
         Finally
             bStatus = AppPaths.CloseProgressDialog(pProgDialog, pStepProg, pTrackCancel)
@@ -605,7 +605,7 @@ NextL:
                 sMsg = ResourceLoader.ane(65830)
                 sCaption = ResourceLoader.ane(199796)
                 bDisplayHelp = False
-                DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+                DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
                 RemoveFlatTriangles = False
             Else
                 RemoveFlatTriangles = True
@@ -615,7 +615,7 @@ NextL:
             sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199796)
             bDisplayHelp = False
-            DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+            DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
             Return False
         Finally
             bStatus = AppPaths.CloseProgressDialog(pProgDialog, pStepProg, pTrackCancel)
@@ -716,7 +716,7 @@ NextL:
             sMsg = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             sCaption = ResourceLoader.ane(199831)
             bDisplayHelp = False
-            DialogHelper.xo(sMsg, sCaption, bDisplayHelp)
+            DialogHelper.ShowMessage(sMsg, sCaption, bDisplayHelp)
             ' Returns Nothing on error, so callers must check the result.
             Return Nothing
         End Try

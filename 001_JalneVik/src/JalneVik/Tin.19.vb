@@ -146,7 +146,7 @@ Partial Public Class Tin
                 text1 = ResourceLoader.ane(65830)
                 text2 = ResourceLoader.ane(200076)
                 optionFlag = False
-                DialogHelper.xo(text1, text2, optionFlag)
+                DialogHelper.ShowMessage(text1, text2, optionFlag)
                 result = False
             Else
                 result = True
@@ -155,7 +155,7 @@ Partial Public Class Tin
             text2 = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             text1 = ResourceLoader.ane(200076)
             optionFlag = False
-            DialogHelper.xo(text2, text1, optionFlag)
+            DialogHelper.ShowMessage(text2, text1, optionFlag)
             result = False
         Finally
             ' Runs on success, cancel and error alike, so the progress dialog is always handed
@@ -325,7 +325,7 @@ AddEdges:
                 text1 = ResourceLoader.ane(65830)
                 text2 = ResourceLoader.ane(200105)
                 optionFlag = False
-                DialogHelper.xo(text1, text2, optionFlag)
+                DialogHelper.ShowMessage(text1, text2, optionFlag)
                 result = Nothing
             Else
                 result = collapsible
@@ -334,7 +334,7 @@ AddEdges:
             text2 = ResourceLoader.ane(62936) & ex.Message & NativeMethods.GetNewLine()
             text1 = ResourceLoader.ane(200105)
             optionFlag = False
-            DialogHelper.xo(text2, text1, optionFlag)
+            DialogHelper.ShowMessage(text2, text1, optionFlag)
             result = Nothing
         Finally
             isContinuing = AppPaths.CloseProgressDialog(swProgress, pStepProg, pTrackCancel)

@@ -47,7 +47,7 @@ Partial Public Class Tin
             Dim sBS As String
             Dim ct As Boolean
             sBS = App.ResourceLoader.ane(195356)
-            ct = App.DialogHelper.xo(cts, sBS, False)
+            ct = App.DialogHelper.ShowMessage(cts, sBS, False)
             ii = 1000099
         End Try
         Return ii
@@ -97,7 +97,7 @@ Partial Public Class Tin
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
                             Dim s2 As String = App.ResourceLoader.ane(195443)
-                            Dim rt1 As Boolean = App.DialogHelper.xo(s1, s2, False)
+                            Dim rt1 As Boolean = App.DialogHelper.ShowMessage(s1, s2, False)
                             ReadPointRecords = 1000001
                             Exit Function
                         End If
@@ -173,7 +173,7 @@ Partial Public Class Tin
             ' callers get a code rather than the exception.
             Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String = App.ResourceLoader.ane(195443)
-            Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
+            Dim ct1 As Boolean = App.DialogHelper.ShowMessage(cts, sBS, False)
             ReadPointRecords = 1000099
         End Try
     End Function
@@ -216,7 +216,7 @@ Partial Public Class Tin
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
                             Dim s2 As String = App.ResourceLoader.ane(195443)
-                            App.DialogHelper.xo(s1, s2, False)
+                            App.DialogHelper.ShowMessage(s1, s2, False)
                             ReadPointRecordsCounted = 1000001
                             Exit Function
                         End If
@@ -284,7 +284,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String = App.ResourceLoader.ane(195443)
-            Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
+            Dim ct1 As Boolean = App.DialogHelper.ShowMessage(cts, sBS, False)
             ReadPointRecordsCounted = 1000099
         End Try
     End Function
@@ -339,7 +339,7 @@ Partial Public Class Tin
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
                             Dim s2 As String = App.ResourceLoader.ane(195502)
-                            App.DialogHelper.xo(s1, s2, False)
+                            App.DialogHelper.ShowMessage(s1, s2, False)
                             ReadPointBlocks = 1000001
                             Exit Function
                         End If
@@ -489,7 +489,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String = App.ResourceLoader.ane(195502)
-            Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
+            Dim ct1 As Boolean = App.DialogHelper.ShowMessage(cts, sBS, False)
             ReadPointBlocks = 1000099
         End Try
     End Function
@@ -543,7 +543,7 @@ Partial Public Class Tin
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
                             Dim s2 As String = App.ResourceLoader.ane(195502)
-                            Dim rt1 As Boolean = App.DialogHelper.xo(s1, s2, False)
+                            Dim rt1 As Boolean = App.DialogHelper.ShowMessage(s1, s2, False)
                             ReadPointBlocksFromFile = 1000001
                             Exit Function
                         End If
@@ -664,7 +664,7 @@ Partial Public Class Tin
         Catch ex As Exception
             Dim cts As String = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             Dim sBS As String = App.ResourceLoader.ane(195502)
-            Dim ct1 As Boolean = App.DialogHelper.xo(cts, sBS, False)
+            Dim ct1 As Boolean = App.DialogHelper.ShowMessage(cts, sBS, False)
             ReadPointBlocksFromFile = 1000099
         End Try
     End Function

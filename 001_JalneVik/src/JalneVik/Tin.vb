@@ -245,7 +245,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(194928)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         End Try
     End Function
@@ -358,7 +358,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(194951)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         End Try
     End Function
@@ -479,7 +479,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(194976)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         End Try
     End Function
@@ -586,7 +586,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(194976)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         End Try
     End Function
@@ -648,7 +648,7 @@ Partial Public Class Tin
                     Dim msg As String = App.ResourceLoader.ane(65830)
                     Dim title As String = App.ResourceLoader.ane(195046)
                     Dim flag As Boolean = False
-                    App.DialogHelper.xo(msg, title, flag)
+                    App.DialogHelper.ShowMessage(msg, title, flag)
                 End If
                 frmNo.updateProgress(App.ResourceLoader.ane(195061), "", 2)
             End If
@@ -660,7 +660,7 @@ Partial Public Class Tin
                     Dim msg As String = App.ResourceLoader.ane(65830)
                     Dim title As String = App.ResourceLoader.ane(195046)
                     Dim flag As Boolean = False
-                    App.DialogHelper.xo(msg, title, flag)
+                    App.DialogHelper.ShowMessage(msg, title, flag)
                 End If
                 frmNo.updateProgress(App.ResourceLoader.ane(195112), "", 3)
             End If
@@ -672,7 +672,7 @@ Partial Public Class Tin
                     Dim msg As String = App.ResourceLoader.ane(65830)
                     Dim title As String = App.ResourceLoader.ane(195046)
                     Dim flag As Boolean = False
-                    App.DialogHelper.xo(msg, title, flag)
+                    App.DialogHelper.ShowMessage(msg, title, flag)
                 End If
                 frmNo.updateProgress(App.ResourceLoader.ane(195163), "", 4)
             End If
@@ -686,7 +686,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195046)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return False
         Finally
             If showProgress Then frmNo.Hide()
@@ -734,7 +734,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195214)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         End Try
     End Function
@@ -801,7 +801,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195241)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         Finally
             If fstream IsNot Nothing Then fstream.Close()
@@ -846,7 +846,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195266)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         End Try
     End Function
@@ -895,7 +895,7 @@ Partial Public Class Tin
             ' This uses the same dialog title as LoadWithTempFile.
             Dim title As String = App.ResourceLoader.ane(195293)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         End Try
     End Function
@@ -967,7 +967,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195331)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         Finally
             If fstream IsNot Nothing Then fstream.Close()
@@ -1046,7 +1046,7 @@ Partial Public Class Tin
             Dim msg As String = App.ResourceLoader.ane(62936) & exc.Message & App.NativeMethods.GetNewLine()
             Dim title As String = App.ResourceLoader.ane(195293)
             Dim flag As Boolean = False
-            App.DialogHelper.xo(msg, title, flag)
+            App.DialogHelper.ShowMessage(msg, title, flag)
             Return 1000099
         Finally
             If fstream IsNot Nothing Then fstream.Close()

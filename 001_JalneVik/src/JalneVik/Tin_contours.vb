@@ -44,7 +44,7 @@ Partial Public Class Tin
                             title = App.ResourceLoader.ane(195698)
                             msg2 = App.ResourceLoader.ane(65830)
                             iconYesNo = False
-                            Dim answer As Boolean = App.DialogHelper.xo(msg2, title, iconYesNo)
+                            Dim answer As Boolean = App.DialogHelper.ShowMessage(msg2, title, iconYesNo)
                             ExportFacets = 1000001
                             Exit Function
                         End If
@@ -166,7 +166,7 @@ Partial Public Class Tin
             msg2 = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             title = App.ResourceLoader.ane(195698)
             iconYesNo = False
-            Dim answer As Boolean = App.DialogHelper.xo(msg2, title, iconYesNo)
+            Dim answer As Boolean = App.DialogHelper.ShowMessage(msg2, title, iconYesNo)
 
             ExportFacets = 1000099
 
@@ -260,7 +260,7 @@ Partial Public Class Tin
             ExportEdges = -cnt
             Exit Function
         Catch ex As Exception
-            App.DialogHelper.xo(App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine(), App.ResourceLoader.ane(195762), False)
+            App.DialogHelper.ShowMessage(App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine(), App.ResourceLoader.ane(195762), False)
             ExportEdges = 1000099
         Finally
             fstr.Close()
@@ -358,7 +358,7 @@ Partial Public Class Tin
                     title = App.ResourceLoader.ane(195846)
                     msg2 = App.ResourceLoader.ane(65830)
                     iconYesNo = False
-                    answer = App.DialogHelper.xo(msg2, title, iconYesNo)
+                    answer = App.DialogHelper.ShowMessage(msg2, title, iconYesNo)
                     ExportContours = 1000001
                     Exit Function
                 End If
@@ -442,7 +442,7 @@ Partial Public Class Tin
                     title = App.ResourceLoader.ane(195846)
                     msg2 = App.ResourceLoader.ane(65830)
                     iconYesNo = False
-                    Dim answer As Boolean = App.DialogHelper.xo(msg2, title, iconYesNo)
+                    Dim answer As Boolean = App.DialogHelper.ShowMessage(msg2, title, iconYesNo)
                     ExportContours = 1000001
                     Exit Function
                 End If
@@ -510,7 +510,7 @@ Partial Public Class Tin
             msg2 = App.ResourceLoader.ane(62936) & ex.Message & App.NativeMethods.GetNewLine()
             title = App.ResourceLoader.ane(195846)
             iconYesNo = False
-            answer = App.DialogHelper.xo(msg2, title, iconYesNo)
+            answer = App.DialogHelper.ShowMessage(msg2, title, iconYesNo)
 
             ExportContours = 1000099
 
