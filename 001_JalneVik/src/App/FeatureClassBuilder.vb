@@ -64,7 +64,7 @@ Friend Module FeatureClassBuilder
     Public Function DoGeneralizePolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTolerance As Double, ByVal sOIDName As Object) As IFeatureClass
         Return Generalize(pInFC, sOutFName, dTolerance)
     End Function
-    Public Function tf(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTolerance As Double, ByVal sOIDName As Object) As IFeatureClass
+    Public Function GeneralizePolygonClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTolerance As Double, ByVal sOIDName As Object) As IFeatureClass
         Return Generalize(pInFC, sOutFName, dTolerance)
     End Function
 

@@ -158,10 +158,10 @@ Public Class GeneralizePolygonsWizard
             End If
 
             Dim outputData As IFeatureClass
-            ' A checked box sends the layer to FeatureClassBuilder.tf for appending; an unchecked
+            ' A checked box sends the layer to FeatureClassBuilder.GeneralizePolygonClass for appending; an unchecked
             ' one sends it to PolygonGeneralizer.od for a new feature class.
             If checkStandAlone = True Then
-                outputData = App.FeatureClassBuilder.tf(pFeatureClass, locationOuput, inputTolerance, "#")
+                outputData = App.FeatureClassBuilder.GeneralizePolygonClass(pFeatureClass, locationOuput, inputTolerance, "#")
             Else
                 outputData = App.PolygonGeneralizer.od(pFeatureClass, locationOuput, inputTolerance)
             End If
