@@ -455,9 +455,6 @@ Friend Module FeatureClassBuilder
     Public Function CreateOutput(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dissolveFields As IEnumerable(Of String), ByVal updateRules As IDictionary(Of String, String)) As IFeatureClass
         Return CleanPseudoNodes(pInFC, sOutFName, dissolveFields, updateRules)
     End Function
-    Public Function ta(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dissolveFields As IEnumerable(Of String), ByVal updateRules As IDictionary(Of String, String)) As IFeatureClass
-        Return CleanPseudoNodes(pInFC, sOutFName, dissolveFields, updateRules)
-    End Function
 
     ''' <summary>
     ''' Clean contour gaps: open contours of equal elevation (field sElevationField, else the first

@@ -178,7 +178,7 @@ Public Class CleanPseudoWizard
             pArray = New List(Of String)
 
 
-            ' The fields in lst2 are passed to ta as a separate list, apart from the mapped rows.
+            ' The fields in lst2 are passed to CleanPseudoNodes as a separate list, apart from the mapped rows.
             For i As Integer = 0 To lst2.Items.Count - 1
                 pArray.Add(lst2.Items(i).ToString)
             Next
@@ -267,7 +267,7 @@ Public Class CleanPseudoWizard
             End If
 
             'Clean the pseudo
-            Dim pNewFClass As IFeatureClass = FeatureClassBuilder.ta(pFeatClass, pResultName, pArray, pValList)
+            Dim pNewFClass As IFeatureClass = FeatureClassBuilder.CleanPseudoNodes(pFeatClass, pResultName, pArray, pValList)
 
             ' On success the new class is added to the focus map before the summary is logged. On
             ' failure the result label falls back to a fixed text when pResultNamePM is empty.
