@@ -549,9 +549,6 @@ Friend Module FeatureClassBuilder
     Public Function TSplineConversion(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As String, ByVal iSmoothness As Integer, ByVal iFreedom As Integer, ByVal bKeepNodes As Boolean, ByVal dDensify As Double, ByVal dGeneralize As Double) As IFeatureClass
         Return SmoothLines(pInFC, sOutFName, sType, iSmoothness, iFreedom, bKeepNodes, dDensify, dGeneralize)
     End Function
-    Public Function th(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As String, ByVal iSmoothness As Integer, ByVal iFreedom As Integer, ByVal bKeepNodes As Boolean, ByVal dDensify As Double, ByVal dGeneralize As Double) As IFeatureClass
-        Return SmoothLines(pInFC, sOutFName, sType, iSmoothness, iFreedom, bKeepNodes, dDensify, dGeneralize)
-    End Function
     Public Function CreateTightFeatureClassfromNS(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As String, ByVal iSmoothness As Integer, ByVal iFreedom As Integer, ByVal bKeepNodes As Boolean, ByVal dDensify As Double, ByVal dGeneralize As Double) As IFeatureClass
         Return SmoothLines(pInFC, sOutFName, sType, iSmoothness, iFreedom, bKeepNodes, dDensify, dGeneralize)
     End Function

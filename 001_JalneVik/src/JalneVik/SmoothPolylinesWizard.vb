@@ -221,7 +221,7 @@ Public Class SmoothPolylinesWizard
 
             ' A Nothing result means the build failed. Warnings is only filled by ew above, so a
             ' failure here usually shows the generic message.
-            pFCSmoothed = App.FeatureClassBuilder.th(pFC, prefix, type, nPar1, nPar2, chkNetwork, nTol, nTol2)
+            pFCSmoothed = App.FeatureClassBuilder.SmoothLines(pFC, prefix, type, nPar1, nPar2, chkNetwork, nTol, nTol2)
 
             If Not pFCSmoothed Is Nothing Then
                 App.LayerLookup.bgz(pFCSmoothed, pMap)
