@@ -687,9 +687,6 @@ Friend Module FeatureClassBuilder
                                                  Return at
                                              End Function, updateRules)
     End Function
-    Public Function tj(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMethod As String, ByVal dValue As Double, ByVal updateRules As IDictionary(Of String, String), ByVal fldPairs As Object) As IFeatureClass
-        Return SplitPolylines(pInFC, sOutFName, sMethod, dValue, updateRules, fldPairs)
-    End Function
     Public Function ETMultiSegmentPolylines10(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMethod As String, ByVal dValue As Double, ByVal updateRules As IDictionary(Of String, String), ByVal fldPairs As Object) As IFeatureClass
         Return SplitPolylines(pInFC, sOutFName, sMethod, dValue, updateRules, fldPairs)
     End Function

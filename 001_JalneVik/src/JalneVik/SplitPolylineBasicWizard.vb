@@ -229,7 +229,7 @@ Public Class SplitPolylineBasicWizard
                 Dim pOutputFeatureClass As IFeatureClass
                 ' Returns Nothing when no output was produced. The result message then falls back
                 ' to checkMessage, or to the "no features" text when checkMessage is empty.
-                pOutputFeatureClass = App.FeatureClassBuilder.tj(inputClass, outputName, splitMethod, splitValue, fieldPairs, pairedCounts)
+                pOutputFeatureClass = App.FeatureClassBuilder.SplitPolylines(inputClass, outputName, splitMethod, splitValue, fieldPairs, pairedCounts)
                 If Not pOutputFeatureClass Is Nothing Then
                     App.LayerLookup.bgz(pOutputFeatureClass, pMap)
                     resultForm.ResultLabel.Text = rm.GetString("progressbar_featuresadded_caption")
