@@ -817,9 +817,6 @@ Friend Module FeatureClassBuilder
     Public Function UpdateLineAttributes(ByVal pInFC As IFeatureClass, ByVal bFractal As Boolean, ByVal iPrecision As Integer) As Boolean
         Return PolylineDescription(pInFC, bFractal, iPrecision)
     End Function
-    Public Function tl(ByVal pInFC As IFeatureClass, ByVal bFractal As Boolean, ByVal iPrecision As Integer) As Boolean
-        Return PolylineDescription(pInFC, bFractal, iPrecision)
-    End Function
     ''' <summary>A copy of pInFC at sOutFName with the polyline characteristics (see PolylineDescription), or Nothing.</summary>
     Public Function CreateLineAttributeClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bFractal As Boolean, ByVal iPrecision As Integer) As IFeatureClass
         Dim pOutFC As IFeatureClass = FieldHelper.ConvertToFeatureClass(pInFC, sOutFName)

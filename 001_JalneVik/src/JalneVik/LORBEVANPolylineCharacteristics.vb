@@ -316,7 +316,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
 
     ''' <summary>
     ''' Reads the input layer, the optional boolean and the vertex count in parameter order, runs
-    ''' the licence checks, then builds the attributes through FeatureClassBuilder.tl.
+    ''' the licence checks, then builds the attributes through FeatureClassBuilder.PolylineDescription.
     ''' </summary>
     Private Sub IGPFunction_Execute(ByVal paramvalues As esriSystem.IArray, ByVal trackcancel As esriSystem.ITrackCancel, ByVal envMgr As Geoprocessing.IGPEnvironmentManager, ByVal message As ESRI.ArcGIS.Geodatabase.IGPMessages) Implements Geoprocessing.IGPFunction.Execute
         Dim bRes As Boolean
@@ -371,7 +371,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
 
             ' Returns False when processing fails. That case is reported through message, not as
             ' an exception.
-            bRes = App.FeatureClassBuilder.tl(updateFeatureClass, LonguerPolyligV, CShort(Nvertices))
+            bRes = App.FeatureClassBuilder.PolylineDescription(updateFeatureClass, LonguerPolyligV, CShort(Nvertices))
             If bRes = False Then
                 message.AddError(2, App.ResourceLoader.ane(153836) & strInputParameterName & strResultMessage)
                 strStatus = App.ResourceLoader.ane(54021)
