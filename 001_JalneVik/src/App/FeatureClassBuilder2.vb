@@ -271,7 +271,7 @@ Friend Module FeatureClassBuilder2
     Public Function CreateEqualAreaCircles(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sKind As String, ByVal sShapeField As String, ByVal dDist As Double) As IFeatureClass
         Return CreateFeatureClass(pInFC, sOutFName, sOIDName, sKind, sShapeField, dDist)
     End Function
-    Public Function kk(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sKind As String, ByVal sShapeField As Object, ByVal dDist As Double) As IFeatureClass
+    Public Function FeaturesToShapesOfKind(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOIDName As String, ByVal sKind As String, ByVal sShapeField As Object, ByVal dDist As Double) As IFeatureClass
         Return CreateFeatureClass(pInFC, sOutFName, sOIDName, sKind, "", dDist)
     End Function
     Public Function AddFeatureClassWithSpatialIndex(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sType As String, ByVal s1 As String, ByVal s2 As String, ByVal dDist As Double) As IFeatureClass

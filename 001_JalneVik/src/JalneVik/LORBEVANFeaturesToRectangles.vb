@@ -378,7 +378,7 @@ Public Class LORBEVANFeaturesToRectangles
 
             ' Builds the rectangle output from the input features using the chosen field list.
             ' Nothing means the build failed.
-            Dim pOutGEO As IFeatureClass = App.FeatureClassBuilder2.kk(pInputFC, OutputFC_Str, App.ResourceLoader.ane(54199), App.ResourceLoader.ane(55801), fields, 0.0)
+            Dim pOutGEO As IFeatureClass = App.FeatureClassBuilder2.FeaturesToShapesOfKind(pInputFC, OutputFC_Str, App.ResourceLoader.ane(54199), App.ResourceLoader.ane(55801), fields, 0.0)
 
             ' On failure, the error message is added before the status calls and the routine exits
             ' early.
