@@ -466,7 +466,7 @@ Friend Module FeatureClassBuilder2
     Public Function PolylineToPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, ByVal bForce As Object, ByVal dTol As Object) As IFeatureClass
         Return ConvertPolylineToPolygon(pInFC, sOutFName, bOption, bForce, dTol)
     End Function
-    Public Function ke(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, ByVal bForce As Object, ByVal dTol As Object) As IFeatureClass
+    Public Function BuildPolygonsFromLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, ByVal bForce As Object, ByVal dTol As Object) As IFeatureClass
         Return ConvertPolylineToPolygon(pInFC, sOutFName, bOption, bForce, dTol)
     End Function
 
