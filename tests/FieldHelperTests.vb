@@ -190,7 +190,7 @@ Public Class FieldHelperTests
         Dim pSource As IFeatureClass = MakeClass(Out("cf_s2"), Pt, "SRCNAME:S,DBL:D", False, Row({5, 5}, "x", 1.5), Row({6, 6}, "y", 2.5))
         Assert.True(NoError(Validated(New JalneVik.LORBEVANCopyFields, Out("pts"), Out("cf_s2"), "SRCNAME;DBL")))
         ' Execute passes parameter 0 (the target) first, then parameter 1 (the field source).
-        Assert.True(FieldHelper.bfi(pTarget, pSource, New List(Of String) From {"SRCNAME", "DBL"}))
+        Assert.True(FieldHelper.CopyFields(pTarget, pSource, New List(Of String) From {"SRCNAME", "DBL"}))
         Dim f As IFeature = Feats(FieldHelper.GetFCFromPath(Out("pts")))(1)
         Assert.Equal({"y", "2.5"}, {CStr(Val(f, "SRCNAME")), CStr(Val(f, "DBL"))})
     End Sub

@@ -677,10 +677,6 @@ Friend Module FieldHelper
     Public Function setIndexAttribute(ByVal pFC As IFeatureClass, ByVal sField As String, ByVal bOverwrite As Boolean, ByVal bUnique As Boolean) As Boolean
         Return AddAttributeIndex(pFC, sField, bUnique)
     End Function
-    ''' <summary>CopyFields as the CopyFields tool passes it: the target class first, then the class the fields come from.</summary>
-    Public Function bfi(ByVal pTargetFC As IFeatureClass, ByVal pSourceFC As IFeatureClass, ByVal fieldList As IList(Of String)) As Boolean
-        Return CopyFields(pTargetFC, pSourceFC, fieldList)
-    End Function
     Public Function getCreatedSingleNewFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal fieldList As IList(Of String), Optional ByVal bView As Boolean = False) As IFeatureClass
         Return DeleteFields(pInFC, sOutFName, fieldList, True)
     End Function

@@ -285,7 +285,7 @@ Public Class LORBEVANCopyFields
 
             ' The copy result alone decides the outcome. On False, one error message is added and
             ' the dialogs are shown.
-            Dim success As Boolean = FieldHelper.bfi(pInputFClass, pInsertFClass, pListOfFields)
+            Dim success As Boolean = FieldHelper.CopyFields(pInputFClass, pInsertFClass, pListOfFields)
             If Not success = True Then
                 message.AddError(2, ChrW(51064) & ChrW(54024) & ChrW(47700) & ChrW(49324) & ChrW(51648) & ChrW(47484) & ChrW(32) & ChrW(32) & messageCaption & successFailed)
                 DialogHelper.ShowMessage(ChrW(51077) & ChrW(47141) & ChrW(54028) & ChrW(46972) & ChrW(48120) & ChrW(53552) & ChrW(45320) & ChrW(46308) & ChrW(51032) & ChrW(32) & ChrW(51088) & ChrW(49464) & ChrW(44592) & ChrW(47581) & ChrW(51012) & ChrW(32) & ChrW(54924) & ChrW(51012) & ChrW(49884) & ChrW(53412) & ChrW(32) & ChrW(50724) & ChrW(47448), messageCaption, True)
