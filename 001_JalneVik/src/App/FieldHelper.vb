@@ -687,7 +687,7 @@ Friend Module FieldHelper
     End Function
 
     ''' <summary>Type word of a field (Double, Integer, String...), as RedefineFields keeps it in its field map.</summary>
-    Public Function bft(ByVal pField As IField) As String
+    Public Function FieldTypeWord(ByVal pField As IField) As String
         Return pField.Type.ToString().Replace("esriFieldType", "")
     End Function
 

@@ -501,7 +501,7 @@ Namespace JalneVik
                                         If intFieldIndex <> -1 Then
 
                                             pTmpField = pFieldsEditTmp.Field(intFieldIndex)
-                                            sCurFieldType = FieldHelper.bft(pTmpField)
+                                            sCurFieldType = FieldHelper.FieldTypeWord(pTmpField)
 
                                             ' Geometry, blob, raster, OID, GlobalID and GUID
                                             ' fields cannot be redefined, so their rows are
@@ -791,7 +791,7 @@ Namespace JalneVik
 
                             End If
 
-                            pFieldType = FieldHelper.bft(pTmpField)
+                            pFieldType = FieldHelper.FieldTypeWord(pTmpField)
 
                             sScale = pTmpField.Scale.ToString
 
@@ -837,7 +837,7 @@ Namespace JalneVik
 
                         pTmpField = pFields.Field(intFieldIndex)
 
-                        pFieldType = FieldHelper.bft(pTmpField)
+                        pFieldType = FieldHelper.FieldTypeWord(pTmpField)
 
                         If pTmpField.Type = esriFieldType.esriFieldTypeGeometry Or _
                              pTmpField.Type = esriFieldType.esriFieldTypeBlob Or _
