@@ -695,7 +695,7 @@ Friend Module FieldHelper
     ''' RedefineFields' field-map check: True (an error, named in sError) when a mapped field name is
     ''' not valid for the output sPath or is used twice.
     ''' </summary>
-    Public Function bfq(ByVal sPath As String, ByVal sOIDName As String, ByVal pAdditional As Object, ByVal pMap As IDictionary(Of String, String), ByRef sError As String) As Boolean
+    Public Function FieldMapHasBadName(ByVal sPath As String, ByVal sOIDName As String, ByVal pAdditional As Object, ByVal pMap As IDictionary(Of String, String), ByRef sError As String) As Boolean
         Dim iMax As Integer = If(GetWorkspaceType(sPath) = ResourceLoader.GetString(66182), 64, 10)
         Dim sUsed As New List(Of String)
         For Each sName As String In pMap.Keys

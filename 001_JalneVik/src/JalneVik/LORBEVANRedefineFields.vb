@@ -448,7 +448,7 @@ Namespace JalneVik
 
                             ipDEFC = pDeTable
 
-                            ' The shape type picks the value passed to bfq as fldAdditional; any
+                            ' The shape type picks the value passed to FieldMapHasBadName as fldAdditional; any
                             ' shape not listed gets the last resource.
                             If ipDEFC.ShapeType = esriGeometryType.esriGeometryPolygon Then
                                 fldAdditional = ResourceLoader.ane(9171)
@@ -516,7 +516,7 @@ Namespace JalneVik
                                                 fieldMap.RemoveRecord(cnt)
                                                 ' RemoveRecord shortens the table while cnt keeps
                                                 ' counting, so the loop ends at once. Rows after
-                                                ' this one are not checked in this pass, but bfq
+                                                ' this one are not checked in this pass, but FieldMapHasBadName
                                                 ' below still runs on the names collected so far.
                                                 Exit For
 
@@ -661,9 +661,9 @@ Namespace JalneVik
 
                             sInQuery = String.Empty
 
-                            ' When bfq returns True, sInQuery holds the text shown as the field
+                            ' When FieldMapHasBadName returns True, sInQuery holds the text shown as the field
                             ' map error.
-                            bRes = FieldHelper.bfq(InName, ResourceLoader.ane(54745), fldAdditional, dictionarFromValueFieldMapUpdated, sInQuery)
+                            bRes = FieldHelper.FieldMapHasBadName(InName, ResourceLoader.ane(54745), fldAdditional, dictionarFromValueFieldMapUpdated, sInQuery)
 
                             If bRes = True Then
                                 IGPFunction_Validate.ReplaceError(iCount, 2, sInQuery)
