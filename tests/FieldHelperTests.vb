@@ -205,7 +205,7 @@ Public Class FieldHelperTests
             pMap.Add(pField.Name, pField.Name & sep & If(pField.Type = esriFieldType.esriFieldTypeString, pField.Length, pField.Precision) & sep & pField.Scale)
         Next
         pMap("NAME") = "LABEL" & sep & "20" & sep & "0"
-        Dim pOut As IFeatureClass = FieldHelper.bfn(pIn, Out("rd_out"), pMap)
+        Dim pOut As IFeatureClass = FieldHelper.CopyWithFieldMap(pIn, Out("rd_out"), pMap)
         Dim pFields As IFields = FieldHelper.GetFCFromPath(Out("rd_out")).Fields
         Assert.True(pFields.FindField("NAME") < 0)
         Assert.Equal({esriFieldType.esriFieldTypeString, esriFieldType.esriFieldTypeDouble, esriFieldType.esriFieldTypeInteger}, {"LABEL", "VAL", "K"}.Select(Function(n) pFields.Field(pFields.FindField(n)).Type).ToArray())

@@ -713,7 +713,7 @@ Friend Module FieldHelper
     ''' joined by ane(63065), as RedefineFields' Execute builds it), each keeping its type and filled
     ''' from that input field, and copies every row.
     ''' </summary>
-    Public Function bfn(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal pMap As IDictionary(Of String, String)) As IFeatureClass
+    Public Function CopyWithFieldMap(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal pMap As IDictionary(Of String, String)) As IFeatureClass
         Try
             Dim pOut As IFieldsEdit = CType(New Fields, IFieldsEdit)
             Dim pNames As New Dictionary(Of String, String)

@@ -933,7 +933,7 @@ Namespace JalneVik
 
                 ' FieldMapFromName holds one entry per carried field. Renamed fields have their
                 ' new name, length and scale; the others have their original values.
-                pOutFeatureClass = FieldHelper.bfn(pFeatureClass, inFC, FieldMapFromName)
+                pOutFeatureClass = FieldHelper.CopyWithFieldMap(pFeatureClass, inFC, FieldMapFromName)
 
                 ' A Nothing result is reported as a failed run. The same closing progress calls as
                 ' on success are made before leaving.
