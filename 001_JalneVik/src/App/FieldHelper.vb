@@ -950,9 +950,6 @@ Friend Module FieldHelper
     Public Function ValidateFileName(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
     End Function
-    Public Function bep(ByVal sPath As String) As String
-        Return GetWorkspaceType(sPath)
-    End Function
     Public Function checkpath(ByVal sPath As String) As String
         Return GetWorkspaceType(sPath)
     End Function

@@ -197,7 +197,7 @@ Public Class LORBEVANFeaturesToRectangles
                         If y.Contains(App.ResourceLoader.ane(53818)) Then y = App.PathNormalizer.atb(y)
                         ' An empty data type means the output location was not recognised, and no
                         ' schema is derived.
-                        Dim sDatatype As String = App.FieldHelper.bep(y)
+                        Dim sDatatype As String = App.FieldHelper.GetWorkspaceType(y)
                         If Not sDatatype = String.Empty Then
 
                             Dim pGPValue As IGPParameter = CType(paramvalues.Element(0), IGPParameter)

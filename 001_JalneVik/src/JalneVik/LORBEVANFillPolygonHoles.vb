@@ -232,7 +232,7 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
 
                         ' The output format is taken from the path. Only the three formats tested
                         ' below continue; any other gets an error.
-                        fileName = FieldHelper.bep(fullPath)
+                        fileName = FieldHelper.GetWorkspaceType(fullPath)
                         If fileName <> String.Empty Then
 
                             ' The output schema is built from the input layer's fields, so it

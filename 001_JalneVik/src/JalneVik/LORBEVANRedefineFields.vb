@@ -323,7 +323,7 @@ Namespace JalneVik
 
                             ' The output path's type decides which field conversion is applied
                             ' below.
-                            InType = FieldHelper.bep(InName)
+                            InType = FieldHelper.GetWorkspaceType(InName)
 
                             If InType <> String.Empty Then
 
@@ -434,7 +434,7 @@ Namespace JalneVik
 
                             End If
 
-                            InType = FieldHelper.bep(InName)
+                            InType = FieldHelper.GetWorkspaceType(InName)
 
                             pDeTable = m_gpUtilities.DecodeDETable(inValue)
 

@@ -222,7 +222,7 @@ Public Class LORBEVANThinPoints
                         End If
                         ' The output schema is derived from the output path's workspace kind; an
                         ' empty result leaves the output parameter unchanged.
-                        Dim TestWspace As String = FieldHelper.bep(TestPath)
+                        Dim TestWspace As String = FieldHelper.GetWorkspaceType(TestPath)
                         If TestWspace <> String.Empty Then
                             Dim pParamIn As IGPParameter
                             pParamIn = paramvalues.Element(0)
