@@ -1212,7 +1212,7 @@ Friend Module FieldHelper
     Public Function ValidateFieldNames(ByVal pFields As Object, ByVal pNameMap As Object) As IFields
         Return ToShapefileFields(pFields, pNameMap)
     End Function
-    Public Function bee(ByVal pFields As Object, ByVal pNameMap As Object) As IFields
+    Public Function ShapefileFieldsOf(ByVal pFields As Object, ByVal pNameMap As Object) As IFields
         Return ToShapefileFields(pFields, pNameMap)
     End Function
     Public Function excludeOutputfields(ByVal pFields As Object, ByVal pNameMap As Object) As IFields
@@ -1483,9 +1483,6 @@ Friend Module FieldHelper
         Return ToGeodatabaseFields(pFields)
     End Function
     Public Function ValidateDBF(ByVal pFields As Object) As IFields
-        Return ToGeodatabaseFields(pFields)
-    End Function
-    Public Function bed(ByVal pFields As Object) As IFields
         Return ToGeodatabaseFields(pFields)
     End Function
     Public Function excludeOutputfields(ByVal pFields As Object) As IFields

@@ -216,11 +216,11 @@ Public Class LORBEVANFeaturesToRectangles
 
 
                             Dim pOutFC2 As IFields = Nothing
-                            ' The first workspace kind passes the fields straight through bee. The
+                            ' The first workspace kind passes the fields straight through ShapefileFieldsOf. The
                             ' other two kinds are first checked with bgq and rejected when bReturn
                             ' comes back False. Any other kind is an error.
                             If sDatatype = App.ResourceLoader.ane(62093) Then
-                                pOutFC2 = App.FieldHelper.bee(outFields, Nothing)
+                                pOutFC2 = App.FieldHelper.ShapefileFieldsOf(outFields, Nothing)
                             ElseIf sDatatype = App.ResourceLoader.ane(66182) Or sDatatype = App.ResourceLoader.ane(62112) Then
                                 Dim bReturn As Boolean = True
                                 If App.FieldHelper.bgq(y, bReturn) = True Then
@@ -229,7 +229,7 @@ Public Class LORBEVANFeaturesToRectangles
                                         Return messages
                                     End If
                                 End If
-                                pOutFC2 = App.FieldHelper.bed(outFields)
+                                pOutFC2 = App.FieldHelper.ToGeodatabaseFields(outFields)
 
                             Else
                                 messages.ReplaceError(listCount, 2, parameter.DisplayName & App.ResourceLoader.ane(155366))

@@ -257,7 +257,7 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
                             pOutFields = Nothing
 
                             If fileName = ResourceLoader.ane(62093) Then
-                                pOutFields = FieldHelper.bee(CType(pOutFlds, IFields), Nothing)
+                                pOutFields = FieldHelper.ShapefileFieldsOf(CType(pOutFlds, IFields), Nothing)
                             ElseIf fileName = ResourceLoader.ane(66182) Or fileName = ResourceLoader.ane(62112) Then
                                 ' isGDBFC starts as True and is passed to bgq. The error is raised
                                 ' only when bgq returns True and the flag has become False.
@@ -269,7 +269,7 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
                                         Return returnMessages
                                     End If
                                 End If
-                                pOutFields = FieldHelper.bed(CType(pOutFlds, IFields))
+                                pOutFields = FieldHelper.ToGeodatabaseFields(CType(pOutFlds, IFields))
                             Else
                                 returnMessages.ReplaceError(i, 2, parameter.DisplayName & ResourceLoader.ane(155366))
                                 Return returnMessages

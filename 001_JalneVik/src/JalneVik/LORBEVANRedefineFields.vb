@@ -362,7 +362,7 @@ Namespace JalneVik
                                 ' type other than the three handled here is reported as an error
                                 ' on the output parameter and ends validation.
                                 If InType = ResourceLoader.ane(62093) Then
-                                    newFields = FieldHelper.bee(CType(pFieldsEditTmp, IFields), Nothing)
+                                    newFields = FieldHelper.ShapefileFieldsOf(CType(pFieldsEditTmp, IFields), Nothing)
                                 ElseIf InType = ResourceLoader.ane(66182) Or InType = ResourceLoader.ane(62112) Then
                                     bProcessOK = True
                                     ' bProcessOK is passed in as True and read back. The error is
@@ -373,7 +373,7 @@ Namespace JalneVik
                                             Exit Function
                                         End If
                                     End If
-                                    newFields = FieldHelper.bed(CType(pFieldsEditTmp, IFields))
+                                    newFields = FieldHelper.ToGeodatabaseFields(CType(pFieldsEditTmp, IFields))
                                 Else
                                     IGPFunction_Validate.ReplaceError(iCount, 2, pGPparam.DisplayName + ResourceLoader.ane(155366))
                                     Exit Function

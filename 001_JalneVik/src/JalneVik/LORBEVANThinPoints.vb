@@ -247,7 +247,7 @@ Public Class LORBEVANThinPoints
 
                             newfields = Nothing
                             If TestWspace = ResourceLoader.ane(62093) Then
-                                newfields = FieldHelper.bee(modifyfiedls, Nothing)
+                                newfields = FieldHelper.ShapefileFieldsOf(modifyfiedls, Nothing)
                             ElseIf TestWspace = ResourceLoader.ane(66182) Or TestWspace = ResourceLoader.ane(62112) Then
                                 Dim isGDB As Boolean = True
                                 ' If this check returns False, newfields stays Nothing and the
@@ -257,7 +257,7 @@ Public Class LORBEVANThinPoints
                                         returnMessage.ReplaceError(paramcount, 2, pGPParam.DisplayName & ResourceLoader.ane(155214))
                                         Return returnMessage
                                     End If
-                                    newfields = FieldHelper.bed(modifyfiedls)
+                                    newfields = FieldHelper.ToGeodatabaseFields(modifyfiedls)
                                 End If
                             Else
                                 ' Any workspace kind other than the three recognised ones is
