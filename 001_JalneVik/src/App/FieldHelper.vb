@@ -1761,9 +1761,6 @@ Friend Module FieldHelper
     Public Function bValGdbNameCheck(ByVal sPath As String, ByRef bFlag As Object) As Boolean
         Return CheckOutputWorkspace(sPath, bFlag)
     End Function
-    Public Function bgq(ByVal sPath As String, ByRef bFlag As Object) As Boolean
-        Return CheckOutputWorkspace(sPath, bFlag)
-    End Function
     Public Function checkDistValue(ByVal sPath As String, ByRef bFlag As Object) As Boolean
         Return CheckOutputWorkspace(sPath, bFlag)
     End Function

@@ -217,13 +217,13 @@ Public Class LORBEVANFeaturesToRectangles
 
                             Dim pOutFC2 As IFields = Nothing
                             ' The first workspace kind passes the fields straight through ShapefileFieldsOf. The
-                            ' other two kinds are first checked with bgq and rejected when bReturn
+                            ' other two kinds are first checked with CheckOutputWorkspace and rejected when bReturn
                             ' comes back False. Any other kind is an error.
                             If sDatatype = App.ResourceLoader.ane(62093) Then
                                 pOutFC2 = App.FieldHelper.ShapefileFieldsOf(outFields, Nothing)
                             ElseIf sDatatype = App.ResourceLoader.ane(66182) Or sDatatype = App.ResourceLoader.ane(62112) Then
                                 Dim bReturn As Boolean = True
-                                If App.FieldHelper.bgq(y, bReturn) = True Then
+                                If App.FieldHelper.CheckOutputWorkspace(y, bReturn) = True Then
                                     If bReturn = False Then
                                         messages.ReplaceError(listCount, 2, parameter.DisplayName & App.ResourceLoader.ane(155214))
                                         Return messages

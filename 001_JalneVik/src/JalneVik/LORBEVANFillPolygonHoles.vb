@@ -259,11 +259,11 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
                             If fileName = ResourceLoader.ane(62093) Then
                                 pOutFields = FieldHelper.ShapefileFieldsOf(CType(pOutFlds, IFields), Nothing)
                             ElseIf fileName = ResourceLoader.ane(66182) Or fileName = ResourceLoader.ane(62112) Then
-                                ' isGDBFC starts as True and is passed to bgq. The error is raised
-                                ' only when bgq returns True and the flag has become False.
+                                ' isGDBFC starts as True and is passed to CheckOutputWorkspace. The error is raised
+                                ' only when CheckOutputWorkspace returns True and the flag has become False.
                                 isGDBFC = True
                                 'Check if output is in a GDB
-                                If FieldHelper.bgq(fullPath, isGDBFC) Then
+                                If FieldHelper.CheckOutputWorkspace(fullPath, isGDBFC) Then
                                     If isGDBFC = False Then
                                         returnMessages.ReplaceError(i, 2, parameter.DisplayName & ResourceLoader.ane(155214))
                                         Return returnMessages

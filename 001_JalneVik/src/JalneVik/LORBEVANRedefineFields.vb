@@ -366,8 +366,8 @@ Namespace JalneVik
                                 ElseIf InType = ResourceLoader.ane(66182) Or InType = ResourceLoader.ane(62112) Then
                                     bProcessOK = True
                                     ' bProcessOK is passed in as True and read back. The error is
-                                    ' raised only when bgq returns True and has cleared it.
-                                    If FieldHelper.bgq(InName, bProcessOK) Then
+                                    ' raised only when CheckOutputWorkspace returns True and has cleared it.
+                                    If FieldHelper.CheckOutputWorkspace(InName, bProcessOK) Then
                                         If Not bProcessOK Then
                                             IGPFunction_Validate.ReplaceError(iCount, 2, pGPparam.DisplayName + ResourceLoader.ane(155214))
                                             Exit Function

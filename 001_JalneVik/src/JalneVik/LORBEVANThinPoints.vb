@@ -252,7 +252,7 @@ Public Class LORBEVANThinPoints
                                 Dim isGDB As Boolean = True
                                 ' If this check returns False, newfields stays Nothing and the
                                 ' cloned input fields are used unchanged.
-                                If FieldHelper.bgq(TestPath, isGDB) = True Then
+                                If FieldHelper.CheckOutputWorkspace(TestPath, isGDB) = True Then
                                     If isGDB = False Then
                                         returnMessage.ReplaceError(paramcount, 2, pGPParam.DisplayName & ResourceLoader.ane(155214))
                                         Return returnMessage
