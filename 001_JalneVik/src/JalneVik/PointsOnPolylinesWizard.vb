@@ -121,11 +121,11 @@ Public Class PointsOnPolylinesWizard
             If ToleranceTextBox.Text <> String.Empty Then
                 ' The names are crossed: lngStationDistIn holds the tolerance and lngToleranceIn
                 ' holds the station position. An empty tolerance box counts as 0.
-                lngStationDistIn = CType(CType(ToleranceTextBox.Text, String), Double)
+                lngStationDistIn = CType(ToleranceTextBox.Text, Double)
             Else : lngStationDistIn = 0
             End If
 
-            lngToleranceIn = CType(CType(StationDistanceTextBox.Text, String), Double)
+            lngToleranceIn = CType(StationDistanceTextBox.Text, Double)
             Dim strSide As String
             If Side0Option.Checked Then
                 strSide = ResourceLoader.ane(55840)
@@ -274,9 +274,9 @@ Public Class PointsOnPolylinesWizard
         Else
             ' Writing Text here raises TextChanged, which calls this method again. The second pass
             ' finds the value in range and stops, so the station position stays between 0 and 1.
-            If CDbl(CType(StationDistanceTextBox.Text, String)) < 0 Then
+            If CDbl(StationDistanceTextBox.Text) < 0 Then
                 StationDistanceTextBox.Text = ResourceLoader.ane(74199)
-            ElseIf CDbl(CType(StationDistanceTextBox.Text, String)) > 1 Then
+            ElseIf CDbl(StationDistanceTextBox.Text) > 1 Then
                 StationDistanceTextBox.Text = ResourceLoader.ane(53375)
             End If
             MainWizard.CurrentPage.FinishEnabled = True

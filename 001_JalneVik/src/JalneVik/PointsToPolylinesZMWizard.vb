@@ -123,7 +123,7 @@ Public Class PointsToPolylinesZMWizard
         Try
             tmpgwtitle = Me.Text
 
-            Dim lay = CType(cmbLay.Text, String)
+            Dim lay = cmbLay.Text
             Dim sResultName As String = m_Wizard.fullName
 
             ' When the replace flag is set and bIsNull returns False for the chosen target,
@@ -145,8 +145,8 @@ Public Class PointsToPolylinesZMWizard
 
             ' When Z or M is checked, the builder gets either a field name or the geometry entry
             ' added in getFields when the class has Z or M.
-            If ZCheckBox.Checked = True Then sZfield = CType(cmbZ.Text, String)
-            If MCheckBox.Checked = True Then sMfield = CType(cmbM.Text, String)
+            If ZCheckBox.Checked = True Then sZfield = cmbZ.Text
+            If MCheckBox.Checked = True Then sMfield = cmbM.Text
 
             Dim sOrderBy As String
             If OrderCheckBox.Checked = True Then

@@ -208,8 +208,8 @@ Public Class PointsToRectanglesWizard
 
                 frm.ResultLabel.Text = sMsg
                 frm.StartPosition = FormStartPosition.Manual
-                frm.Left = CInt(Me.Left - 20)
-                frm.Top = CInt(Me.Top - 20)
+                frm.Left = Me.Left - 20
+                frm.Top = Me.Top - 20
                 frm.Owner = Me.Owner
                 Call frm.ShowDialog()
                 frm.Dispose()

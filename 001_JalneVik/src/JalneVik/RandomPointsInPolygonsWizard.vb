@@ -172,13 +172,13 @@ Public Class RandomPointsInPolygonsWizard
         If (IsNumeric(Me.MinDistTextBox.Text) = True) Then
             lMinDistFromPolyBorder = Convert.ToDouble(Me.MinDistTextBox.Text)
         Else
-            lMinDistFromPolyBorder = CDbl(0)
+            lMinDistFromPolyBorder = 0
         End If
 
         If (IsNumeric(Me.MinDistBetweenTextBox.Text) = True) Then
             lMinDistBetween = Convert.ToDouble(Me.MinDistBetweenTextBox.Text)
         Else
-            lMinDistBetween = CDbl(0)
+            lMinDistBetween = 0
         End If
 
         ' Reset so that the dialog only shows text that the validation or generation calls put

@@ -363,7 +363,7 @@ Public Class ReverseGeocodeWizard
         End If
         ' A zero tolerance, or text that does not read as a Double, keeps Next disabled.
         Dim dTolerance As Double
-        If Not Double.TryParse(ToleranceBox.Text, dTolerance) OrElse dTolerance = CType(0.0#, Double) Then
+        If Not Double.TryParse(ToleranceBox.Text, dTolerance) OrElse dTolerance = 0.0# Then
             MainWizard.CurrentPage.NextEnabled = False
             Exit Sub
         End If
@@ -452,10 +452,10 @@ Public Class ReverseGeocodeWizard
             Dim pField As IField = pFields.Field(Ix)
             'Static fields
             If Not ((pField.Type = esriFieldType.esriFieldTypeBlob) Or (pField.Type = esriFieldType.esriFieldTypeGeometry) Or (pField.Type = esriFieldType.esriFieldTypeOID) Or (pField.Type = esriFieldType.esriFieldTypeDate)) Then
-                Dim iRes As Integer = FirstFieldCombo.Items.Add(CType(pField.Name, Object))
-                SecondFieldCombo.Items.Add(CType(pField.Name, Object))
-                iRes = ThirdFieldCombo.Items.Add(CType(pField.Name, Object))
-                iRes = FourthFieldCombo.Items.Add(CType(pField.Name, Object))
+                Dim iRes As Integer = FirstFieldCombo.Items.Add(pField.Name)
+                SecondFieldCombo.Items.Add(pField.Name)
+                iRes = ThirdFieldCombo.Items.Add(pField.Name)
+                iRes = FourthFieldCombo.Items.Add(pField.Name)
             End If
         Next Ix
     End Sub
@@ -494,14 +494,14 @@ Public Class ReverseGeocodeWizard
                     ' then offered as new.
                     Dim iFieldIndex As Integer = pFClass.FindField(pField1.Name)
                     If iFieldIndex = -1 Then
-                        Dim i As Integer = RestFieldsList.Items.Add(CType(pField1.Name, Object))
+                        Dim i As Integer = RestFieldsList.Items.Add(pField1.Name)
                     Else
                         Dim pField As IField = pFields.Field(iFieldIndex)
                         ' A name that exists in both classes is offered only if the types match.
                         ' Example: a String ZIP in the locator and an Integer ZIP in the input
                         ' table leaves ZIP out.
                         If pField.Type = pField1.Type Then
-                            Dim i As Integer = RestFieldsList.Items.Add(CType(pField1.Name, Object))
+                            Dim i As Integer = RestFieldsList.Items.Add(pField1.Name)
                         End If
                     End If
                 End If

@@ -114,7 +114,7 @@ Public Class SplitPolylineBasicWizard
             ' which ValidateOptions has already required to be non-empty and non-zero.
             If AllOption.Checked = True Then
                 splitMethod = rm.GetString("LayerDensity_density_by60_label")
-                splitValue = CDbl(0)
+                splitValue = 0
             ElseIf VerticesOption.Checked = True Then
                 splitMethod = rm.GetString("LayerDensity_density_by58_label")
                 splitValue = CDbl(VerticesTextBox.Text)
@@ -422,7 +422,7 @@ Public Class SplitPolylineBasicWizard
             End If
 
 
-            If CDbl(VerticesTextBox.Text) = CDbl(0) Then
+            If CDbl(VerticesTextBox.Text) = 0 Then
                 MainWizard.CurrentPage.NextEnabled = False
                 Exit Sub
             Else
@@ -438,7 +438,7 @@ Public Class SplitPolylineBasicWizard
                 Exit Sub
             End If
 
-            If CDbl(SegmentsTextBox.Text) = CDbl(0) Then
+            If CDbl(SegmentsTextBox.Text) = 0 Then
                 MainWizard.CurrentPage.NextEnabled = False
                 Exit Sub
             Else
@@ -455,7 +455,7 @@ Public Class SplitPolylineBasicWizard
 
 
             Dim dLength As Double
-            If Not Double.TryParse(LengthTextBox.Text, dLength) OrElse dLength = CDbl(0) Then
+            If Not Double.TryParse(LengthTextBox.Text, dLength) OrElse dLength = 0 Then
                 MainWizard.CurrentPage.NextEnabled = False
                 Exit Sub
             Else
@@ -618,7 +618,7 @@ Public Class SplitPolylineBasicWizard
     Private Sub ValidateFieldMapping()
         MainWizard.labDescription.Text = MainWizard.CurrentPage.HelpText
         MainWizard.labDescription.ForeColor = SystemColors.ControlText
-        For i As Integer = CInt(0) To FieldGrid.Rows.Count - 1 Step 1
+        For i As Integer = 0 To FieldGrid.Rows.Count - 1 Step 1
             Dim FeatureClassField As String = FieldGrid.Item(1, i).Value.ToString
             Dim containsin As String = FieldGrid.Item(0, i).Value.ToString
             Dim pairedfield As String = String.Empty
@@ -653,7 +653,7 @@ Public Class SplitPolylineBasicWizard
 
             End If
         Next
-        For i As Integer = CInt(0) To FieldGrid.Rows.Count - 1 Step 1
+        For i As Integer = 0 To FieldGrid.Rows.Count - 1 Step 1
             Dim FeatureClassField As String = FieldGrid.Item(1, i).Value.ToString
             If FeatureClassField = rm.GetString("LayerDensity_createsize_fixedvalue_label") Or FeatureClassField = rm.GetString("LayerDensity_density_byMinValue_label") Then
                 Dim containsin As String = FieldGrid.Item(0, i).Value.ToString

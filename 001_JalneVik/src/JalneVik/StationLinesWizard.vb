@@ -192,7 +192,7 @@ Public Class StationLinesWizard
 				If v_Ris = String.Empty Then
 					v_frm.ResultLabel.Text = ResourceLoader.GetString(203690)
 				Else
-					v_frm.ResultLabel.Text = CStr(v_Ris)
+					v_frm.ResultLabel.Text = v_Ris
 				End If
 				Dim ris2 As Boolean = DialogHelper.WriteLog(ResourceLoader.GetString(54021), v_Title, True)
 				Dim v_tmp As String = ""
