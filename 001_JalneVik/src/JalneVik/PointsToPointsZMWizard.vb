@@ -249,7 +249,7 @@ Public Class PointsToPointsZMWizard
                 pField = pFields.Field(i)
                 ' In ArcObjects, field types below 4 are SmallInteger, Integer, Single and Double,
                 ' so only numeric fields are offered.
-                If pField.Type < 4 Then
+                If pField.Type < esriFieldType.esriFieldTypeString Then
                     Me.ElevationComboBox.Items.Add(pField.Name)
                     Me.MeasureComboBox.Items.Add(pField.Name)
                 End If

@@ -268,7 +268,7 @@ Public Class RandomPointsOnPolylineWizard
         ' resFile is set only through the save dialog. A cancelled dialog empties txtResult, which
         ' keeps Next disabled.
         If LayerComboBox.SelectedIndex < 0 Then
-            MsgBox("Select a layer before you can save your resulting featureclass to disk", 0, "Please select layer")
+            MsgBox("Select a layer before you can save your resulting featureclass to disk", MsgBoxStyle.OkOnly, "Please select layer")
             Exit Sub
         End If
 

@@ -247,7 +247,7 @@ Public Class ShapesToShapesZWizard
                 ' In the ArcObjects esriFieldType enumeration, values below 4 are the small
                 ' integer, integer, single and double types, so only numeric fields are offered as
                 ' heights.
-                If roundFieldObj.Type < 4 Then
+                If roundFieldObj.Type < esriFieldType.esriFieldTypeString Then
                     cmbZ.Items.Add(roundFieldObj.Name)
                 End If
             Next

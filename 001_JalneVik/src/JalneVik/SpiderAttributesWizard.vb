@@ -313,7 +313,7 @@ Public Class SpiderAttributesWizard
                 ' Values 0 to 4 of esriFieldType are SmallInteger, Integer, Single, Double and
                 ' String, so Date and the other types are left out. The OID field is added by the
                 ' separate check below.
-                If iField.Type <= 4 Then
+                If iField.Type <= esriFieldType.esriFieldTypeString Then
                     'if it is string or numeric
                     cmbCentersLink.Items.Add(iField.Name)
                 End If
@@ -331,7 +331,7 @@ Public Class SpiderAttributesWizard
         cmbDestLink.Items.Clear()
         For i = 0 To originsIFields.FieldCount - 1
             iField = originsIFields.Field(i)
-            If iField.Type <= 4 Then
+            If iField.Type <= esriFieldType.esriFieldTypeString Then
                 'if it is string or numeric
                 cmbDestLink.Items.Add(iField.Name)
             End If
