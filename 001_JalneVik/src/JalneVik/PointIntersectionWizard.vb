@@ -44,23 +44,23 @@ Public Class PointIntersectionWizard
 
 
         Dim lc As Integer
-        Dim temp10 As New Collection
+        Dim layerNames As New Collection
         ' The New Collection is replaced at once. The lookup may return Nothing or an empty
         ' collection, and both end construction with cmbLay left empty.
-        temp10 = LayerLookup.bgt(ResourceLoader.ane(129682))
-        If temp10 Is Nothing Then
+        layerNames = LayerLookup.bgt(ResourceLoader.ane(129682))
+        If layerNames Is Nothing Then
             Dim r As MsgBoxResult = MsgBox(("The current project does not contain shapefile layers(s) and Not Geodatabase feature layers."), , (ResourceLoader.ane(203980)))
             Me.Close()
 
             Exit Sub
-        ElseIf temp10.Count = 0 Then
+        ElseIf layerNames.Count = 0 Then
             MsgBox(("The current project does not contain shapefile layers(s) and Not Geodatabase feature layers."), , (ResourceLoader.ane(203980)))
             Me.Close()
             Exit Sub
         Else
             ' VB Collection indexes start at 1, so this runs from 1 to Count.
-            For lc = 1 To temp10.Count
-                Dim ad As Integer = cmbLay.Items.Add(temp10(lc))
+            For lc = 1 To layerNames.Count
+                Dim ad As Integer = cmbLay.Items.Add(layerNames(lc))
             Next lc
         End If
 
@@ -335,8 +335,8 @@ Public Class PointIntersectionWizard
 
         ' True with a message is a warning shown in red, and Finish stays enabled. False shows the
         ' message and disables Finish.
-        Dim reStr126 As Boolean = AppContext.ValidateTolerance(Me.cmbLay.Text, Me.FuzzyTextBox.Text, msg)
-        If reStr126 = True Then
+        Dim toleranceAccepted As Boolean = AppContext.ValidateTolerance(Me.cmbLay.Text, Me.FuzzyTextBox.Text, msg)
+        If toleranceAccepted = True Then
             If msg.Length > 0 Then
                 Me.MainWizard.labDescription.Text = msg
                 Me.MainWizard.labDescription.ForeColor = Color.Red
