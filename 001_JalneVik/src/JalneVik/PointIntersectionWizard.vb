@@ -108,8 +108,7 @@ Public Class PointIntersectionWizard
             Dim FirstInFuncText As String = Me.Text
             Dim file1 As String = Me.cmbLay.Text
 
-            Dim temp15 As String = resultpath.fullName
-            Dim resultname As String = temp15
+            Dim resultname As String = resultpath.fullName
             ' With classReplace set, the target class must already exist at its location.
             ' Otherwise nothing runs, the path box is cleared and the wizard stays open.
             If resultpath.classReplace = True Then
