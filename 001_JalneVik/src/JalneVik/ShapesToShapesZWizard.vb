@@ -11,7 +11,7 @@ Namespace JalneVik
 Public Class ShapesToShapesZWizard
 
 #Region " Declare General Variables "
-    Private pfeShape2shape0 As App.AppContext.DatasetNameInfo
+    Private resultClass As App.AppContext.DatasetNameInfo
     Private pfeShape2shape1 As App.AppContext.DatasetNameInfo
     Private psModulo As String
 #End Region
@@ -95,10 +95,10 @@ Public Class ShapesToShapesZWizard
             Exit Sub
         End If
         Dim gcFilter As String = App.ResourceLoader.GetText(203880)
-        ' The dialog fills pfeShape2shape0; on cancel the text is emptied so ValidW keeps Finish
+        ' The dialog fills resultClass; on cancel the text is emptied so ValidW keeps Finish
         ' disabled.
-        If App.AppContext.GetNewFeatureClassDialogExtend(gcFilter, pfeShape2shape0, Me) Then
-            txtResult.Text = pfeShape2shape0.fullName
+        If App.AppContext.GetNewFeatureClassDialogExtend(gcFilter, resultClass, Me) Then
+            txtResult.Text = resultClass.fullName
         Else
             txtResult.Text = String.Empty
         End If
@@ -156,21 +156,21 @@ Public Class ShapesToShapesZWizard
         Try
             Dim nearSearch As String = Me.Text
             Dim fromName As String = Me.cmbLay.Text
-            Dim newName1 As String = pfeShape2shape0.fullName
+            Dim newName1 As String = resultClass.fullName
 
             ' When the output replaces an existing class and this check fails, the run stops with
             ' a red message and the output name is cleared so it must be picked again.
-            If pfeShape2shape0.classReplace Then
-                If App.AppContext.ExistInMemorySpatialDataset(pfeShape2shape0.locationPath, _
-                pfeShape2shape0.baseName, pfeShape2shape0.locationCategory) = False Then
-                    Me.MainWizard.labDescription.Text = App.ResourceLoader.GetText(203465) & pfeShape2shape0.fullName & App.ResourceLoader.GetText(203500)
+            If resultClass.classReplace Then
+                If App.AppContext.ExistInMemorySpatialDataset(resultClass.locationPath, _
+                resultClass.baseName, resultClass.locationCategory) = False Then
+                    Me.MainWizard.labDescription.Text = App.ResourceLoader.GetText(203465) & resultClass.fullName & App.ResourceLoader.GetText(203500)
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
                     ValidW()
                     Exit Sub
                 End If
             End If
-            Dim a4 As String = Me.cmbZ.Text
+            Dim zFieldName As String = Me.cmbZ.Text
             Dim chkMbln As Boolean = Me.MatchCheck.Checked
             Dim analyst As String = String.Empty
             Dim notList As New App.ResultLogoForm
@@ -184,7 +184,7 @@ Public Class ShapesToShapesZWizard
             Dim lineFeatureClass As IFeatureClass = nearLayer.FeatureClass
             ' A result of Nothing means the class was not created; that branch reports failure
             ' instead of adding a layer.
-            retString = App.FeatureClassBuilder2.CreateShapeToShapeZ(lineFeatureClass, newName1, App.ResourceLoader.GetText(54199), a4, chkMbln)
+            retString = App.FeatureClassBuilder2.CreateShapeToShapeZ(lineFeatureClass, newName1, App.ResourceLoader.GetText(54199), zFieldName, chkMbln)
             If retString Is Nothing = False Then
                 Call App.LayerLookup.AddDataToTOC(retString, pMap)
                 notList.ResultLabel.Text = App.ResourceLoader.GetText(137087)
@@ -232,33 +232,33 @@ Public Class ShapesToShapesZWizard
 #Region " Wizard Functions "
 
     Private Sub FillAttribsFloatOnly(ByVal nestString As String)
-        Dim cShape2shape2 As IFeatureLayer
-        Dim roundFieldObj As IField = Nothing
+        Dim sourceLayer As IFeatureLayer
+        Dim layerField As IField = Nothing
         ' Get Layers From TOC
-        cShape2shape2 = App.LayerLookup.GetLayerFromTOC(nestString)
-        Dim twigFields As IFields = Nothing
-        Dim nameClass As IFeatureClass = cShape2shape2.FeatureClass
-        twigFields = nameClass.Fields
+        sourceLayer = App.LayerLookup.GetLayerFromTOC(nestString)
+        Dim layerFields As IFields = Nothing
+        Dim nameClass As IFeatureClass = sourceLayer.FeatureClass
+        layerFields = nameClass.Fields
         Try
             cmbZ.Items.Clear()
             ' Buscar el Campo Numerico
-            For m1 As Integer = 0 To twigFields.FieldCount - 1
-                roundFieldObj = twigFields.Field(m1)
+            For m1 As Integer = 0 To layerFields.FieldCount - 1
+                layerField = layerFields.Field(m1)
                 ' In the ArcObjects esriFieldType enumeration, values below 4 are the small
                 ' integer, integer, single and double types, so only numeric fields are offered as
                 ' heights.
-                If roundFieldObj.Type < esriFieldType.esriFieldTypeString Then
-                    cmbZ.Items.Add(roundFieldObj.Name)
+                If layerField.Type < esriFieldType.esriFieldTypeString Then
+                    cmbZ.Items.Add(layerField.Name)
                 End If
             Next
         Catch
         Finally
-            ' Released even if reading the fields fails; roundFieldObj holds only the last field
+            ' Released even if reading the fields fails; layerField holds only the last field
             ' read.
-            App.NativeMethods.ReleaseComObject(cShape2shape2)
+            App.NativeMethods.ReleaseComObject(sourceLayer)
             App.NativeMethods.ReleaseComObject(nameClass)
-            App.NativeMethods.ReleaseComObject(twigFields)
-            App.NativeMethods.ReleaseComObject(roundFieldObj)
+            App.NativeMethods.ReleaseComObject(layerFields)
+            App.NativeMethods.ReleaseComObject(layerField)
         End Try
     End Sub
 
