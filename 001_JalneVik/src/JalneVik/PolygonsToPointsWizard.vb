@@ -117,7 +117,7 @@ Public Class PolygonsToPointsWizard
             Dim multipart As Boolean = DuplicatesCheck.Checked
             Dim addunfill As Boolean = PositionCheck.Checked
             Dim Exists As String = String.Empty
-            Dim tipo As Boolean = ZmCheck.Checked
+            Dim keepZM As Boolean = ZmCheck.Checked
             Dim msgS As New App.ResultLogoForm
             msgS.Text = sFrmTit
             App.DialogHelper.etFWA("Started at: ", sFrmTit, True)
@@ -130,7 +130,7 @@ Public Class PolygonsToPointsWizard
                 ' multipart, Z and POS options are never passed on for it.
                 myVertices = App.LineRasterizer.fromPolysCentersIn2(myFCL, myResName, sFrmTit, "Works 1 of ", 20000)
             Else
-                myVertices = App.FeatureClassBuilder2.fromPolysToPoints(myFCL, myResName, Mytipo, multipart, "vertices", sFrmTit, "Works 1 of ", addunfill, tipo)
+                myVertices = App.FeatureClassBuilder2.fromPolysToPoints(myFCL, myResName, Mytipo, multipart, "vertices", sFrmTit, "Works 1 of ", addunfill, keepZM)
             End If
             ' A Nothing result is reported as failure.
             If Not myVertices Is Nothing Then

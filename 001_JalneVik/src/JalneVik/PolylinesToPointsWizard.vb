@@ -141,7 +141,7 @@ Public Class PolylinesToPointsWizard
 
             ' A hidden checkbox keeps its Checked state. This value and withPos are read whatever
             ' their visibility.
-            Dim zzzm As Boolean = ZmCheck.Checked
+            Dim keepZM As Boolean = ZmCheck.Checked
             Dim outFeas As String = String.Empty
 
             Dim form As New ResultLogoForm
@@ -153,7 +153,7 @@ Public Class PolylinesToPointsWizard
 
             Dim pFlay As IFeatureLayer = LayerLookup.getFeatLayer(inPoly)
             Dim inFeat As IFeatureClass = pFlay.FeatureClass
-            Poly2Points = FeatureClassBuilder2.PolyFC2Points(inFeat, outPoint, verts, withAng, fromWhere, withDupl, withPos, zzzm)
+            Poly2Points = FeatureClassBuilder2.PolyFC2Points(inFeat, outPoint, verts, withAng, fromWhere, withDupl, withPos, keepZM)
             If Not Poly2Points Is Nothing Then
                 LayerLookup.addFCtoMap(Poly2Points, pMap)
                 form.ResultLabel.Text = "The point features were successfully created."
