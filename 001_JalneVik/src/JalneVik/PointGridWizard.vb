@@ -26,15 +26,15 @@ Partial Public Class PointGridWizard
         'This call is required by the Windows Form Designer.
         InitializeComponent()
         Dim intI As Integer
-        Dim ccCol As New Collection 'collection of layer names in the map
+        Dim layerNames As New Collection 'collection of layer names in the map
         'add layer names to the collection
-        ccCol = LayerLookup.GetLayersNames(ResourceLoader.GetString(111004))
-        If ccCol Is Nothing Then
+        layerNames = LayerLookup.GetLayersNames(ResourceLoader.GetString(111004))
+        If layerNames Is Nothing Then
             MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
             Me.Close()
             Exit Sub
         Else
-            If ccCol.Count = 0 Then
+            If layerNames.Count = 0 Then
                 Dim X As MsgBoxResult = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
                 Me.Close()
                 Exit Sub
@@ -44,8 +44,8 @@ Partial Public Class PointGridWizard
         Me.cmbLay.Items.Add(ResourceLoader.GetString(302672))
         ' The Collection is 1-based, so the loop runs from 1 to Count. The layers follow the
         ' current-extent entry added just above.
-        For intI = 1 To ccCol.Count
-            Me.cmbLay.Items.Add(ccCol.Item(intI))
+        For intI = 1 To layerNames.Count
+            Me.cmbLay.Items.Add(layerNames.Item(intI))
         Next intI
         Me.IntroPage.HelpText = ResourceLoader.GetString(304668)
         Me.OptionsPage.HelpText = ResourceLoader.GetString(305106)
