@@ -95,9 +95,9 @@ Public Class Points2LinesDirDistWizard
             ' When replacing an existing class, the run stops if identifyLayerExist returns False.
             ' The output name is cleared so the user must choose it again.
             If ResultShapeFile.classReplace Then
-                Dim B30 As Boolean
-                B30 = App.AppContext.identifyLayerExist(ResultShapeFile.locationPath, ResultShapeFile.baseName, ResultShapeFile.locationCategory)
-                If B30 = False Then
+                Dim layerExists As Boolean
+                layerExists = App.AppContext.identifyLayerExist(ResultShapeFile.locationPath, ResultShapeFile.baseName, ResultShapeFile.locationCategory)
+                If layerExists = False Then
                     WizardControl.labDescription.Text = pub_ETPara.GetETParameter(190) & ResultShapeFile.fullName & pub_ETPara.GetETParameter(191)
                     WizardControl.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
