@@ -22,23 +22,23 @@ Public Class RenodeWizard
         'EVENT HANDLERS AND INITIAL SETTINGS
         ''''''''''''''''''''''''''''''''''''''''''''''''''''''''''''
         'WizardPage 1: SELECT LINE LAYER
-        Dim lStr As New Collection
+        Dim lineLayers As New Collection
         Dim layKind As String = "Line"
-        lStr = LayerLookup.GetLineLayers(layKind)
+        lineLayers = LayerLookup.GetLineLayers(layKind)
         ' A Nothing collection and an empty one get the same message and close the form, so the
         ' combo box is never left empty.
-        If lStr Is Nothing Then
+        If lineLayers Is Nothing Then
             Dim rez As MsgBoxResult = MsgBox(Message(728), MsgBoxStyle.OkOnly, Message(729))
             Me.Close()
             Exit Sub
-        ElseIf lStr.Count = 0 Then
+        ElseIf lineLayers.Count = 0 Then
             MsgBox(Message(728), MsgBoxStyle.OkOnly, Message(729))
             Me.Close()
             Exit Sub
         End If
         ' VB Collection indexes start at 1, so the loop runs from 1 to Count.
-        For i As Integer = 1 To lStr.Count
-            Dim idx As Integer = cmbLay.Items.Add(lStr.Item(i))
+        For i As Integer = 1 To lineLayers.Count
+            Dim idx As Integer = cmbLay.Items.Add(lineLayers.Item(i))
         Next
         ''''''''''''''''''''''''''''''''''''''''''''''
         Me.ResultPage.HelpText = "<P>This command coverts a regular line shape into a geometric network edge-featu" & _
@@ -204,11 +204,11 @@ Public Class RenodeWizard
             MsgBox(Message(430), MsgBoxStyle.OkOnly, Message(148))
             Exit Sub
         End If
-        Dim zit As String = Message(326)
+        Dim dialogTitle As String = Message(326)
         Dim ownerForm As System.Windows.Forms.Form = Me
         ' getSFileName fills buffFConfig. On False the path is cleared, which turns Finish off
         ' again.
-        If App.AppContext.getSFileName(zit, buffFConfig, ownerForm) = True Then
+        If App.AppContext.getSFileName(dialogTitle, buffFConfig, ownerForm) = True Then
             txtResult.Text = buffFConfig.fullName
         Else
             txtResult.Text = String.Empty
