@@ -22,7 +22,7 @@ Imports App
 Namespace JalneVik
 Public Class SplitByAttributesWizard
 
-    Dim gcp As App.AppContext.WorkspaceInfo
+    Dim outputWorkspace As App.AppContext.WorkspaceInfo
 
 
     '---------------------------------------------------------------------
@@ -122,7 +122,7 @@ Public Class SplitByAttributesWizard
             Dim errMSG As String = String.Empty
 
             Dim prefix As String = String.Empty
-            Select Case gcp.wsCategory
+            Select Case outputWorkspace.wsCategory
                 Case ResourceLoader.GetString(127658)
                     prefix = ResourceLoader.GetString(62112)
                 Case ResourceLoader.GetString(127691)
@@ -179,9 +179,9 @@ Public Class SplitByAttributesWizard
                 Exit Sub
             End If
 
-            ' The output location is gcp.wsName, which cmdResultShape_Click fills through
+            ' The output location is outputWorkspace.wsName, which cmdResultShape_Click fills through
             ' SaveAsFile. The prefix and field come straight from the page controls.
-            bres = BufferBuilder.SplitByAttributes(pDSTL, gcp.wsName, Me._prefixTextBox2.Text, Me._fieldComboBox2.Text, Me._loadCheckBox2.Checked, pMap)
+            bres = BufferBuilder.SplitByAttributes(pDSTL, outputWorkspace.wsName, Me._prefixTextBox2.Text, Me._fieldComboBox2.Text, Me._loadCheckBox2.Checked, pMap)
 
             If bres = True Then
                 wizForm.ResultLabel.Text = ResourceLoader.GetString(137087)
@@ -253,10 +253,10 @@ Public Class SplitByAttributesWizard
 
         strPath = ResourceLoader.GetString(160156)
 
-        retval = App.AppContext.SaveAsFile(strPath, gcp, Me)
+        retval = App.AppContext.SaveAsFile(strPath, outputWorkspace, Me)
 
         If retval = True Then
-            txtResult.Text = gcp.wsName
+            txtResult.Text = outputWorkspace.wsName
         Else
             txtResult.Text = String.Empty
         End If
@@ -274,7 +274,7 @@ Public Class SplitByAttributesWizard
             Exit Sub
         End If
 
-        If gcp.wsValid = False Then
+        If outputWorkspace.wsValid = False Then
             Me._wizardControl2.CurrentPage.FinishEnabled = False
             Exit Sub
         End If
