@@ -563,11 +563,11 @@ Public Class SplitPolylineBasicWizard
     Private Sub ChoiceListBox_Click(ByVal sender As Object, ByVal e As System.EventArgs) Handles ChoiceListBox.Click
         FieldGrid(cellColumnX, cellRowX).Value = ChoiceListBox.Text
         ChoiceListBox.Visible = False
-        Dim caskedforfield2 As Boolean = False
+        Dim needsPartnerColumn As Boolean = False
         For i As Integer = 0 To FieldGrid.Rows.Count - 1 Step 1
             Dim value2 As String = FieldGrid.Item(1, i).Value.ToString
             If value2 = rm.GetString("LayerDensity_createsize_fixedvalue_label") Or value2 = rm.GetString("LayerDensity_density_byMinValue_label") Then
-                caskedforfield2 = True
+                needsPartnerColumn = True
 
             Else
                 ' Rows that do not use a pairing command lose their partner as soon as any command
@@ -576,7 +576,7 @@ Public Class SplitPolylineBasicWizard
             End If
 
         Next
-        If caskedforfield2 = True Then
+        If needsPartnerColumn = True Then
             ' With the partner column shown, the widths are 90 + 80 = 170, the same total as the
             ' single 170 column, so the grid keeps its width.
             FieldGrid.Columns(1).Width = CInt(90 * App.SharedDefinitions.DisplayScale)
