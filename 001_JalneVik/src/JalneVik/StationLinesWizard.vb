@@ -186,8 +186,7 @@ Public Class StationLinesWizard
 				Call LayerLookup.AddLayerToMap(v_fcOutput, v_MyMap)
 				v_frm.ResultLabel.Text = ResourceLoader.GetString(137087)
 				Dim e As Boolean = DialogHelper.WriteLog(ResourceLoader.GetString(54127), v_Title, True)
-				Dim v_tmp As String = ""
-				DialogHelper.WriteLog(ResourceLoader.GetString(54036), v_tmp, False)
+				DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
 			Else
 				If v_Ris = String.Empty Then
 					v_frm.ResultLabel.Text = ResourceLoader.GetString(203690)
@@ -195,8 +194,7 @@ Public Class StationLinesWizard
 					v_frm.ResultLabel.Text = v_Ris
 				End If
 				Dim ris2 As Boolean = DialogHelper.WriteLog(ResourceLoader.GetString(54021), v_Title, True)
-				Dim v_tmp As String = ""
-				Dim v_dr As Boolean = DialogHelper.WriteLog(ResourceLoader.GetString(54036), v_tmp, False)
+				Dim v_dr As Boolean = DialogHelper.WriteLog(ResourceLoader.GetString(54036), "", False)
 			End If
 
 
