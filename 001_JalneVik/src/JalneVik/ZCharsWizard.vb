@@ -103,9 +103,9 @@ Public Class ZCharsWizard
             End If
             ' True means a new dataset. The flag is passed to ZCharacteristic and also decides
             ' whether the result is added to the map.
-            Dim replC As Boolean = NewOptionButton.Checked
+            Dim createNewDataset As Boolean = NewOptionButton.Checked
             Dim outLay As String = ""
-            If (replC = True) Then
+            If (createNewDataset = True) Then
                 outLay = m_saveAs.fullName
                 ' A target marked for replacement must still exist. If it does not, the error
                 ' shows in red and the handler returns without closing, so the user can pick
@@ -170,13 +170,13 @@ Public Class ZCharsWizard
 
             ' pRCurr goes in as Nothing. After the call, only a non-Nothing value is put on the
             ' map.
-            Dim success As Boolean = App.FeatureClassBuilder.ZCharacteristic(pFC, replC, outLay, pRCurr, wTitle, lin, ang, res)
+            Dim success As Boolean = App.FeatureClassBuilder.ZCharacteristic(pFC, createNewDataset, outLay, pRCurr, wTitle, lin, ang, res)
             Dim msgStr As String
             Dim emptyStr As String
 
             If success = True Then
                 fStats2.ResultLabel.Text = App.ResourceLoader.GetString(137087)
-                If (replC = True) Then
+                If (createNewDataset = True) Then
                     ' In new-dataset mode, success without an output class is reported as failure.
                     ' The handler returns without showing the result form or closing the wizard.
                     If Not (pRCurr Is Nothing) Then
