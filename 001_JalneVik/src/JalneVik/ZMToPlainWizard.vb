@@ -36,19 +36,19 @@ Public Class ZMToPlainWizard
         InitializeComponent()
 
         'The graphic layers
-        Dim barrasEnListas As Collection = New Collection()
+        Dim layerNames As Collection = New Collection()
 
 
         'Get a list of the graphic layers present in TOC
-        barrasEnListas = LayerLookup.returnListOfLayersOfType("INPUT_FEATURES")
+        layerNames = LayerLookup.returnListOfLayersOfType("INPUT_FEATURES")
 
         ' A missing list and an empty list are handled alike. The constructor returns before the
         ' combo box, caption and help text are filled.
-        If (barrasEnListas Is Nothing) Then
+        If (layerNames Is Nothing) Then
             MsgBox("TocHasNoLayers", MsgBoxStyle.OkOnly, "ExclamationBoxText")
             Me.Close()
             Exit Sub
-        ElseIf (barrasEnListas.Count = 0) Then
+        ElseIf (layerNames.Count = 0) Then
             MsgBox("TocHasNoLayers", MsgBoxStyle.OkOnly, "ExclamationBoxText")
             Me.Close()
             Exit Sub
@@ -56,8 +56,8 @@ Public Class ZMToPlainWizard
             'Get the layers that are going to be used by the tool
             Dim i As Integer
             ' Collection items are indexed from 1, so the loop runs from 1 to Count.
-            For i = 1 To barrasEnListas.Count
-                cmbLay.Items.Add(barrasEnListas(i))
+            For i = 1 To layerNames.Count
+                cmbLay.Items.Add(layerNames(i))
             Next i
         End If
 
@@ -135,8 +135,8 @@ Public Class ZMToPlainWizard
             Dim stIgnore As String = String.Empty
 
             'Create the result form
-            Dim Esp_qry As New ResultLogoForm
-            Esp_qry.Text = useCaption
+            Dim resultForm As New ResultLogoForm
+            resultForm.Text = useCaption
 
             'Add it to the descriptions collection
             Dim Stitle As String = "Layer"
@@ -156,7 +156,7 @@ Public Class ZMToPlainWizard
                 LayerLookup.addFCtoTOC(lFeatureFC, thisMap)
 
                 'Display the description
-                Esp_qry.ResultLabel.Text = "Result: Succesfully exported with vertex attributes"
+                resultForm.ResultLabel.Text = "Result: Succesfully exported with vertex attributes"
 
                 'Add the label text
                 Call DialogHelper.addLabelText("Result", useCaption, True)
@@ -165,9 +165,9 @@ Public Class ZMToPlainWizard
             Else
 
                 If stIgnore = String.Empty Then
-                    Esp_qry.ResultLabel.Text = "Cancelled by the User."
+                    resultForm.ResultLabel.Text = "Cancelled by the User."
                 Else
-                    Esp_qry.ResultLabel.Text = stIgnore
+                    resultForm.ResultLabel.Text = stIgnore
                 End If
 
                 'Add the label text
@@ -178,14 +178,14 @@ Public Class ZMToPlainWizard
 
             ' The summary opens at the wizard's position and takes the wizard's owner, since the
             ' wizard closes right after.
-            Esp_qry.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-            Esp_qry.Left = Me.Left
-            Esp_qry.Top = Me.Top
-            Esp_qry.Owner = Me.Owner
+            resultForm.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
 
             ' Modal: the wizard closes only once the summary is dismissed.
-            Dim myResult As System.Windows.Forms.DialogResult = Esp_qry.ShowDialog()
-            Esp_qry.Dispose()
+            Dim myResult As System.Windows.Forms.DialogResult = resultForm.ShowDialog()
+            resultForm.Dispose()
 
             Me.Close()
             Me.Finalize()
