@@ -101,8 +101,8 @@ Public Class SpiderAttributesWizard
                     Exit Sub
                 End If
             End If
-            Dim option1 As Boolean = MiddleOption.Checked
-            Dim option2 As Boolean = ClosestCheckBox.Checked
+            Dim useMiddle As Boolean = MiddleOption.Checked
+            Dim closestOnly As Boolean = ClosestCheckBox.Checked
             Dim mB As String = String.Empty
             Dim aStat As New ResultLogoForm
             aStat.Text = theWizTitle
@@ -140,7 +140,7 @@ Public Class SpiderAttributesWizard
             End If
             ' The checkbox value is passed before the middle-option value, the reverse of their
             ' declaration order, so keep this argument order in step with SpiderAttributes.
-            outputLinesFeatureClass = BufferBuilder.SpiderAttributes(originsFeatureClass, centersLinkFieldName, destinationsFeatureClass, destinationsLinkFieldName, derivedLayerName, option2, option1, toleranceDistance)
+            outputLinesFeatureClass = BufferBuilder.SpiderAttributes(originsFeatureClass, centersLinkFieldName, destinationsFeatureClass, destinationsLinkFieldName, derivedLayerName, closestOnly, useMiddle, toleranceDistance)
             If outputLinesFeatureClass IsNot Nothing Then
 
                 LayerLookup.AddLayerToMap(outputLinesFeatureClass, myCurrentMap)
