@@ -116,7 +116,7 @@ Public Class SpiderDiagramWizard
 
             ' Parsing follows the current culture's decimal separator, and DistanceBox_KeyPress
             ' limits which keys reach the box.
-            Dim dinstanceCheck As Double = Convert.ToDouble(DistanceBox.Text)
+            Dim cutOffDistance As Double = Convert.ToDouble(DistanceBox.Text)
 
 
             Dim strError As String = String.Empty
@@ -170,7 +170,7 @@ Public Class SpiderDiagramWizard
             End If
 
             ' A Nothing result falls through to the failure report below.
-            result_featureClass = BufferBuilder.Generate(in_featureClass1, in_featureClass, result_fullname, dinstanceCheck, m_Srs)
+            result_featureClass = BufferBuilder.Generate(in_featureClass1, in_featureClass, result_fullname, cutOffDistance, m_Srs)
 
 
             If Not (result_featureClass Is Nothing) Then
