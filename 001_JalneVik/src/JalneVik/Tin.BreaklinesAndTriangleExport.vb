@@ -459,7 +459,7 @@ Partial Public Class Tin
                                 End If
                             Next
 
-                            ' With 195591 (the side option of Tin.13), sw True types the twin and sw False types the edge
+                            ' With 195591 (the side option of Tin.PointInsertion), sw True types the twin and sw False types the edge
                             ' itself. 195596 does the opposite, and 55840 types both. Any other
                             ' value types nothing and leaves the tags in place.
                             If triangles = App.ResourceLoader.ane(195591) Then
