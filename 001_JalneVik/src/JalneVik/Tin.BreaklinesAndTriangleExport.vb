@@ -156,7 +156,7 @@ Partial Public Class Tin
                 Do Until existsOneVertex = True
                     myPoint = myPointList(y)
                     If myPoint.z <> 2147483647 Then
-                        pointNow = _findpoint(myPoint.x, myPoint.y, myPoint.z)
+                        pointNow = InsertVertex(myPoint.x, myPoint.y, myPoint.z)
                         ' Every non-separator point must match an existing vertex. Otherwise the
                         ' whole read stops with 1000098.
                         If pointNow Is Nothing Then Return 1000098

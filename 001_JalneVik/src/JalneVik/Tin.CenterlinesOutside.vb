@@ -201,24 +201,24 @@ Partial Public Class Tin
 
                         ' Only an unclassified triangle that borders an already classified one
                         ' across a type-0 edge is treated. The first matching edge, in edge order,
-                        ' is the one passed to treatCell.
+                        ' is the one passed to GetRegionBoundaryEdges.
                         If cStream.Edge.twinHE.edgeType = 0 And cStream.Edge.twinHE.triangle.inDA > 0 Then
                             ' Setting inDA to 1 here keeps this cell out of later passes that look
                             ' for 0, and includes it in the passes and restore loop that look for
                             ' values above 0.
                             cStream.inDA = 1
                             e = cStream.Edge
-                            streams = treatCell(e, isExtContour)
+                            streams = GetRegionBoundaryEdges(e, isExtContour)
                         ElseIf cStream.Edge.nextHE.twinHE.edgeType = 0 And cStream.Edge.nextHE.twinHE.triangle.inDA > 0 Then
                             cStream.inDA = 1
                             e = cStream.Edge.nextHE
-                            streams = treatCell(e, isExtContour)
+                            streams = GetRegionBoundaryEdges(e, isExtContour)
                         ElseIf cStream.Edge.nextHE.nextHE.twinHE.edgeType = 0 And cStream.Edge.nextHE.nextHE.twinHE.triangle.inDA > 0 Then
                             cStream.inDA = 1
                             e = cStream.Edge.nextHE.nextHE
-                            streams = treatCell(e, isExtContour)
+                            streams = GetRegionBoundaryEdges(e, isExtContour)
                         End If
-                        ' treatCell may return Nothing. That case and an empty list both leave the
+                        ' GetRegionBoundaryEdges may return Nothing. That case and an empty list both leave the
                         ' cell with no lines.
                         If Not streams Is Nothing Then
                             If streams.Count > 0 Then

@@ -400,7 +400,7 @@ Partial Public Class Tin
                     ' This repeats the validity test used above. A failing point adds Nothing to v
                     ' so the break in the line is kept.
                     If (p.x <> 0 And p.y <> 0 And p.z <> 2147483648.0F) Then
-                        v1 = Me.cpg(p.x, p.y, p.z) 'creates new vertex if needed
+                        v1 = Me.InsertVertex(p.x, p.y, p.z) 'creates new vertex if needed
                         If v1 Is Nothing Then ReadPointBlocks = 1000098 : Exit Function
                         pvList.Add(p) 'New List to save row info that should match info on v list
                         v.Add(v1)
@@ -415,7 +415,7 @@ Partial Public Class Tin
                     Dim prvV As clsVertex = Nothing
                     Dim v0 As New List(Of clsVertex)
                     ' This collapses consecutive repeats of the same vertex object, so no
-                    ' zero-length segment is walked. Since cpg returns an existing vertex for a
+                    ' zero-length segment is walked. Since InsertVertex returns an existing vertex for a
                     ' repeated point, a block of A, A, B gives A, B. Adjacent Nothing entries also
                     ' collapse into one gap.
                     For Each v1 In v
@@ -589,7 +589,7 @@ Partial Public Class Tin
                 Do Until bLoop = True
                     Dim p As clsPoint = pList(i)
                     If (p.x <> 0 And p.y <> 0 And p.z <> 2147483648.0F) Then
-                        v1 = Me.cpg(p.x, p.y, p.z) 'creates new vertex if needed
+                        v1 = Me.InsertVertex(p.x, p.y, p.z) 'creates new vertex if needed
                         If v1 Is Nothing Then ReadPointBlocksFromFile = 1000098 : Exit Function
                         pvList.Add(p) 'New List to save row info that should match info on v list
                         v.Add(v1)

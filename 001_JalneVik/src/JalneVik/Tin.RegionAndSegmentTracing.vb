@@ -860,30 +860,14 @@ Partial Public Class Tin
 
 
 #Region "Other names the files call"
-    ''' <summary>Inserts a vertex at x, y, z or returns the one already there (InsertVertex).</summary>
-    Friend Function cpg(ByVal x As Double, ByVal y As Double, ByVal z As Single) As clsVertex
-        Return InsertVertex(x, y, z)
-    End Function
-    Friend Function _findpoint(ByVal x As Double, ByVal y As Double, ByVal z As Single) As clsVertex
-        Return InsertVertex(x, y, z)
-    End Function
     Private Function InsertVertexInTriangle(ByRef tri As clsTriangle, ByRef vertex As clsVertex) As clsTriangle
         Return SplitTriangle(tri, vertex)
     End Function
     Private Sub removeShortSegments(ByVal lengthLimit As Double)
         ProcessLongEdges(lengthLimit)
     End Sub
-    Private Function treatCell(ByRef startEdge As clsHEdge, ByRef isIsolated As Boolean) As List(Of clsHEdge)
-        Return GetRegionBoundaryEdges(startEdge, isIsolated)
-    End Function
     Private Function CollectRegionEdges(ByRef startEdge As clsHEdge, ByRef isIsolated As Boolean) As List(Of clsHEdge)
         Return GetRegionBoundaryEdges(startEdge, isIsolated)
-    End Function
-    Private Function cph(ByRef x As Double, ByRef y As Double, ByRef z As Single) As Object
-        Return InterpolateAtPoint(x, y, z)
-    End Function
-    Private Function cpi(ByRef p1 As clsPoint, ByRef p2 As clsPoint, ByRef o1 As Object, ByRef o2 As Object) As List(Of clsPoint)
-        Return TraceSegmentIntersections(p1, p2, o1, o2)
     End Function
 #End Region
 End Class

@@ -90,11 +90,11 @@ Partial Public Class Tin
                     ' Invalid points are kept but not counted, and they never become newp. Extra
                     ' points are only placed between two consecutive valid points.
                     If (pp.x <> 0D) And (pp.y <> 0D) And (pp.z <> 2.1474836E+09F) Then
-                        z1temp = cph(pp.x, pp.y, pp.z)
+                        z1temp = InterpolateAtPoint(pp.x, pp.y, pp.z)
                         If newp IsNot Nothing Then
-                            ' Compares the cph results as object references.
+                            ' Compares the InterpolateAtPoint results as object references.
                             If z1temp IsNot z0temp Then
-                                chunk = cpi(newp, pp, z0temp, z1temp)
+                                chunk = TraceSegmentIntersections(newp, pp, z0temp, z1temp)
                                 If chunk IsNot Nothing Then
                                     'add the point list
                                     For k = 0 To chunk.Count - 1

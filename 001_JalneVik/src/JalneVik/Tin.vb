@@ -347,10 +347,10 @@ Partial Public Class Tin
             ' length has already been derived from them.
             dx = 0.1 * dx
             dy = 0.1 * dy
-            no = cpg(_xmin - dx, _ymin - dy, NoDataZ)             'corner point 1
-            no = cpg(_xmin - dx, MaxY + dy, NoDataZ)              'corner point 2
-            no = cpg(_xmax + dx, MaxY + dy, NoDataZ)              'corner point 3
-            no = cpg(_xmax + dx, _ymin - dy, NoDataZ)             'corner point 4
+            no = InsertVertex(_xmin - dx, _ymin - dy, NoDataZ)             'corner point 1
+            no = InsertVertex(_xmin - dx, MaxY + dy, NoDataZ)              'corner point 2
+            no = InsertVertex(_xmax + dx, MaxY + dy, NoDataZ)              'corner point 3
+            no = InsertVertex(_xmax + dx, _ymin - dy, NoDataZ)             'corner point 4
 
             Return -1
 
