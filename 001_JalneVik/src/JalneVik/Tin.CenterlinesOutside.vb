@@ -108,7 +108,7 @@ Partial Public Class Tin
 
             ' This runs after the flood fill and before the classification below, so the edge
             ' types counted there already reflect its changes.
-            Call removeShortSegments(tempDist)
+            Call ProcessLongEdges(tempDist)
 
             For j As Integer = 0 To _tList.Count - 1
                 If _tList(j).Edge.TargetVertex > 8 And _tList(j).Edge.nextHE.TargetVertex > 8 And _tList(j).Edge.nextHE.nextHE.TargetVertex > 8 Then

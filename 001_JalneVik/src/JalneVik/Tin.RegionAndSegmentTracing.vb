@@ -863,9 +863,6 @@ Partial Public Class Tin
     Private Function InsertVertexInTriangle(ByRef tri As clsTriangle, ByRef vertex As clsVertex) As clsTriangle
         Return SplitTriangle(tri, vertex)
     End Function
-    Private Sub removeShortSegments(ByVal lengthLimit As Double)
-        ProcessLongEdges(lengthLimit)
-    End Sub
     Private Function CollectRegionEdges(ByRef startEdge As clsHEdge, ByRef isIsolated As Boolean) As List(Of clsHEdge)
         Return GetRegionBoundaryEdges(startEdge, isIsolated)
     End Function
