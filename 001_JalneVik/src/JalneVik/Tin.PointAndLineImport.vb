@@ -8,24 +8,24 @@ Partial Public Class Tin
     ''' Otherwise it returns the result of the last step run. The file length is passed on as the
     ''' byte limit for reading.
     ''' </summary>
-    Friend Function ImportFromFile(ByVal ss As String, ByVal wt As Double, ByVal thsDtnp As String, ByVal cvpo As String, ByRef pp As frmRun) As Integer
+    Friend Function ImportFromFile(ByVal dataFileName As String, ByVal epsilon As Double, ByVal edgeSide As String, ByVal breakType As String, ByRef pp As frmRun) As Integer
         Dim ii As Integer
         Dim fis1 As FileStream
         Dim rv As Integer
         Dim fi1 As System.IO.FileInfo
-        Dim df1 As Long
+        Dim fileLength As Long
         Dim br1 As BinaryReader
         Try
-            If System.IO.File.Exists(ss) = True Then
-                fi1 = App.AppServices.ComputerInstance.FileSystem.GetFileInfo(ss)
-                df1 = fi1.Length
-                fis1 = New System.IO.FileStream(ss, IO.FileMode.Open, IO.FileAccess.Read)
+            If System.IO.File.Exists(dataFileName) = True Then
+                fi1 = App.AppServices.ComputerInstance.FileSystem.GetFileInfo(dataFileName)
+                fileLength = fi1.Length
+                fis1 = New System.IO.FileStream(dataFileName, IO.FileMode.Open, IO.FileAccess.Read)
                 br1 = New System.IO.BinaryReader(fis1)
                 rv = BuildBoundingGrid(br1)
                 ' Topology is read only when the bounding grid returns exactly -1. Any other value
                 ' is kept as the result.
                 If rv = -1 Then
-                    rv = ReadTopology(br1, df1, wt, thsDtnp, cvpo, pp)
+                    rv = ReadTopology(br1, fileLength, epsilon, edgeSide, breakType, pp)
                 End If
                 ' The reader and stream are closed before the hull is computed, so that step does
                 ' not read the file.
@@ -53,8 +53,8 @@ Partial Public Class Tin
         Return ii
     End Function
     Private Function ReadPointRecords(ByRef br1 As BinaryReader, _
-                            ByVal wt As Double, _
-                            ByVal thsDtnp As Integer, _
+                            ByVal epsilon As Double, _
+                            ByVal nRecords As Integer, _
                             ByRef pp As frmRun) As Integer
         Dim cK As Integer
         Dim cT As Integer
@@ -64,9 +64,9 @@ Partial Public Class Tin
         Dim pt1 As clsPoint = Nothing
         oav = False
         Try
-            ' wt is stored on the instance before any vertex is inserted, and it stays set after
+            ' epsilon is stored on the instance before any vertex is inserted, and it stays set after
             ' this function returns.
-            Me._epsilon = wt
+            Me._epsilon = epsilon
             If (pp Is Nothing = False) Then
                 oav = True
             End If
@@ -85,11 +85,11 @@ Partial Public Class Tin
             Dim iv1 As Double
             Dim pj As Single
             Dim mo As Integer
-            ' When thsDtnp is 0 the loop does not run, so the division above never sees zero and
+            ' When nRecords is 0 the loop does not run, so the division above never sees zero and
             ' the function returns -1.
-            For i As Integer = 1 To thsDtnp
+            For i As Integer = 1 To nRecords
                 If (oav = True) Then
-                    mo = iu * 100 \ thsDtnp
+                    mo = iu * 100 \ nRecords
                     ' Progress updates only when the whole percent crosses a step of cT past the
                     ' last reported value. For example, with cT = 5 and cX = 10, a value of 13
                     ' does nothing and 15 reports 15. Cancel is checked only at these steps.
@@ -178,8 +178,8 @@ Partial Public Class Tin
         End Try
     End Function
     Private Function ReadPointRecordsCounted(ByRef br1 As BinaryReader, _
-                            ByVal wt As Double, _
-                            ByVal thsDtnp As Integer, _
+                            ByVal epsilon As Double, _
+                            ByVal nRecords As Integer, _
                             ByRef pp As frmRun) As Integer
         Dim i As Integer
         Dim cK As Integer
@@ -191,7 +191,7 @@ Partial Public Class Tin
         i = 0
         oav = False
         Try
-            Me._epsilon = wt
+            Me._epsilon = epsilon
             If (pp Is Nothing = False) Then
                 oav = True
             End If
@@ -209,9 +209,9 @@ Partial Public Class Tin
             Dim iv1 As Double
             Dim pj As Single
             Dim mo As Integer
-            For ik As Integer = 1 To thsDtnp
+            For ik As Integer = 1 To nRecords
                 If (oav = True) Then
-                    mo = iu * 100 \ thsDtnp
+                    mo = iu * 100 \ nRecords
                     If (mo - cX >= cT) Then
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
@@ -289,10 +289,10 @@ Partial Public Class Tin
         End Try
     End Function
     Private Function ReadPointBlocks(ByRef br1 As BinaryReader, _
-                            ByVal df1 As Long, _
-                            ByVal wt As Double, _
-                            ByVal ssa As String, _
-                            ByVal cvpo As String, _
+                            ByVal fileLength As Long, _
+                            ByVal epsilon As Double, _
+                            ByVal edgeSide As String, _
+                            ByVal breakType As String, _
                             ByRef pp As frmRun) As Integer
         Dim boo As Boolean
         Dim v1 As clsVertex = Nothing
@@ -313,12 +313,12 @@ Partial Public Class Tin
         Dim cX As Integer
         boo = False
         Try
-            Me._epsilon = wt
-            ' fid stays 0 if cvpo matches neither resource string. Edges are then marked with edge
+            Me._epsilon = epsilon
+            ' fid stays 0 if breakType matches neither resource string. Edges are then marked with edge
             ' type 0.
-            If (cvpo = App.ResourceLoader.ane(195493)) Then
+            If (breakType = App.ResourceLoader.ane(195493)) Then
                 fid = 1
-            ElseIf (cvpo = App.ResourceLoader.ane(195322)) Then
+            ElseIf (breakType = App.ResourceLoader.ane(195322)) Then
                 fid = 2
             End If
             If (pp Is Nothing = False) Then boo = True
@@ -331,10 +331,10 @@ Partial Public Class Tin
                 pp.Show()
                 System.Windows.Forms.Application.DoEvents()
             End If
-            Do While (bytesRead < df1)
+            Do While (bytesRead < fileLength)
                 Dim coUnt As Integer
                 If (boo = True) Then
-                    coUnt = (bytesRead * 100) \ df1
+                    coUnt = (bytesRead * 100) \ fileLength
                     If (coUnt - cX >= cT) Then
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
@@ -494,11 +494,11 @@ Partial Public Class Tin
         End Try
     End Function
     Private Function ReadPointBlocksFromFile(ByRef br1 As BinaryReader, _
-                            ByVal df1 As Long, _
+                            ByVal fileLength As Long, _
                             ByVal myIfileVertex As Long, _
-                            ByVal wt As Double, _
-                            ByVal ssa As String, _
-                            ByVal cvpo As String, _
+                            ByVal epsilon As Double, _
+                            ByVal edgeSide As String, _
+                            ByVal breakType As String, _
                             ByRef pp As frmRun) As Integer
         Dim pordId As Integer
         Dim boo As Boolean
@@ -514,10 +514,10 @@ Partial Public Class Tin
         Dim cT As Integer
         boo = False
         Try
-            Me._epsilon = wt
-            If (cvpo = App.ResourceLoader.ane(195493)) Then
+            Me._epsilon = epsilon
+            If (breakType = App.ResourceLoader.ane(195493)) Then
                 fid = 1
-            ElseIf (cvpo = App.ResourceLoader.ane(195322)) Then
+            ElseIf (breakType = App.ResourceLoader.ane(195322)) Then
                 fid = 2
             End If
             If (pp Is Nothing = False) Then boo = True
@@ -533,12 +533,12 @@ Partial Public Class Tin
             Dim cX As Integer
             ' This works like ReadPointBlocks but starts from the byte position the caller passes.
             ' The position is passed ByVal, so the caller's value does not move.
-            Do While (myIfileVertex < df1)
+            Do While (myIfileVertex < fileLength)
                 Dim coUnt As Integer
                 If (boo = True) Then
                     ' The percentage is measured from the start of the file, so the first update
                     ' already includes the bytes before myIfileVertex.
-                    coUnt = (myIfileVertex * 100) \ df1
+                    coUnt = (myIfileVertex * 100) \ fileLength
                     If (coUnt - cX >= cT) Then
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
