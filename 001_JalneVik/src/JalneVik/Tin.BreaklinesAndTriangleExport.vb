@@ -9,7 +9,7 @@ Partial Public Class Tin
     ''' matching vertex, 1000099 on any exception, or a negative code passed back from WalkBoundary.
     ''' </summary>
     Private Function ReadTopology(ByRef fileReader As BinaryReader, ByVal totalBytes As Long, _
-                                  ByVal e As Double, ByVal triangles As String, ByVal vertexes As String, _
+                                  ByVal epsilon As Double, ByVal edgeSide As String, ByVal breakType As String, _
                                   ByRef pProgDial As frmRun) As Integer
         Dim idEdgeType, kpKK, kpNN, valInd As Integer
         Dim myPointActive As Boolean
@@ -63,12 +63,12 @@ Partial Public Class Tin
         Dim statOut As Boolean
 
         Try
-            _epsilon = e
+            _epsilon = epsilon
 
-            ' Any other vertexes value leaves idEdgeType at 0, so matched edges get type 0.
-            If vertexes = App.ResourceLoader.ane(195493) Then
+            ' Any other breakType value leaves idEdgeType at 0, so matched edges get type 0.
+            If breakType = App.ResourceLoader.ane(195493) Then
                 idEdgeType = 1
-            ElseIf vertexes = App.ResourceLoader.ane(195322) Then
+            ElseIf breakType = App.ResourceLoader.ane(195322) Then
                 idEdgeType = 2
             End If
 
@@ -462,7 +462,7 @@ Partial Public Class Tin
                             ' With 195591 (the side option of Tin.PointInsertion), sw True types the twin and sw False types the edge
                             ' itself. 195596 does the opposite, and 55840 types both. Any other
                             ' value types nothing and leaves the tags in place.
-                            If triangles = App.ResourceLoader.ane(195591) Then
+                            If edgeSide = App.ResourceLoader.ane(195591) Then
                                 If sw = True Then
                                     For elemi = 0 To cHe.Count - 1
                                         If cHe(elemi).index = nVerticesRead Then
@@ -478,7 +478,7 @@ Partial Public Class Tin
                                         End If
                                     Next
                                 End If
-                            ElseIf triangles = App.ResourceLoader.ane(195596) Then
+                            ElseIf edgeSide = App.ResourceLoader.ane(195596) Then
                                 If sw = True Then
                                     For elemi = 0 To cHe.Count - 1
                                         If cHe(elemi).index = nVerticesRead Then
@@ -494,7 +494,7 @@ Partial Public Class Tin
                                         End If
                                     Next
                                 End If
-                            ElseIf triangles = App.ResourceLoader.ane(55840) Then
+                            ElseIf edgeSide = App.ResourceLoader.ane(55840) Then
                                 For elemi = 0 To cHe.Count - 1
                                     If cHe(elemi).index = nVerticesRead Then
                                         cHe(elemi).index = 0
