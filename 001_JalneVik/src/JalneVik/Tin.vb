@@ -695,10 +695,10 @@ Partial Public Class Tin
 
     ''' <summary>Initializes the TIN with bounding triangles and adds all data points of the file.</summary>
     ''' <param name="fname">String representing the path and name of the data points file</param>
-    ''' <param name="lowerbound">Double representing the minimum filter height</param>
+    ''' <param name="epsilon">Double representing the tolerance within which points snap together</param>
     ''' <param name="frmNo">Progress form</param>
     ''' <returns>Integer representing the error code. -1 for no error, 1000098 if no file was found, 1000099 if an error occurred.</returns>
-    Friend Function LoadFile(ByVal fname As String, ByVal lowerbound As Double, ByRef frmNo As frmRun) As Integer
+    Friend Function LoadFile(ByVal fname As String, ByVal epsilon As Double, ByRef frmNo As frmRun) As Integer
         Try
             ' A missing file is reported with 1000098 and no dialog, distinct from a read failure.
             If File.Exists(fname) Then
@@ -720,7 +720,7 @@ Partial Public Class Tin
                 rslt = BuildBoundingTriangles(bReader)
                 ' Points are read only after the bounding triangles exist, because every inserted
                 ' point must fall inside them.
-                If rslt = -1 Then rslt = ReadPointRecords(bReader, lowerbound, points - 2, frmNo)
+                If rslt = -1 Then rslt = ReadPointRecords(bReader, epsilon, points - 2, frmNo)
                 bReader.Close()
                 fstream.Close()
                 ' The hull is traced only after the stream is closed and only when both earlier
@@ -741,10 +741,10 @@ Partial Public Class Tin
 
     ''' <summary>Adds the data points of a file whose extent overlaps the current bounds of the TIN.</summary>
     ''' <param name="fname">String representing the path and name of the data points file.</param>
-    ''' <param name="lowerbound">Double representing the minimum filter height</param>
+    ''' <param name="epsilon">Double representing the tolerance within which points snap together</param>
     ''' <param name="frmNo">Progress form</param>
     ''' <returns>Integer representing the error code. -1 for no error, 0 if the file's extent lies outside the bounds, 1000098 if no file was found, 1000099 if an error occurred.</returns>
-    Friend Function LoadFileInBounds(ByVal fname As String, ByVal lowerbound As Double, ByRef frmNo As frmRun) As Integer
+    Friend Function LoadFileInBounds(ByVal fname As String, ByVal epsilon As Double, ByRef frmNo As frmRun) As Integer
         Dim fstream As FileStream = Nothing
         Try
             If File.Exists(fname) Then
@@ -785,7 +785,7 @@ Partial Public Class Tin
                     Return 0
                 End If
 
-                rslt = ReadPointRecordsCounted(bReader, lowerbound, nE - 2, frmNo)
+                rslt = ReadPointRecordsCounted(bReader, epsilon, nE - 2, frmNo)
 
                 bReader.Close()
                 fstream.Close()
@@ -810,13 +810,13 @@ Partial Public Class Tin
 
     ''' <summary>Initializes the TIN with bounding triangles and virtual diagonal points and adds the data points of the file in blocks.</summary>
     ''' <param name="fname">String representing the path and name of the data points file</param>
-    ''' <param name="lowerbound">Double representing the minimum filter height</param>
-    ''' <param name="spatialReference">String passed on to the point reader</param>
-    ''' <param name="filtermode">String representing the filter mode</param>
+    ''' <param name="epsilon">Double representing the tolerance within which points snap together</param>
+    ''' <param name="edgeSide">String representing the edge side, passed on to the point reader</param>
+    ''' <param name="breakType">String representing the break type</param>
     ''' <param name="frmRun">Progress form</param>
     ''' <returns>Integer representing the error code. -1 for no error, 1000098 if no file was found, 1000099 if an error occurred.</returns>
-    Friend Function LoadFromFiles(ByVal fname As String, ByVal lowerbound As Double, ByVal spatialReference As String, _
-                                  ByVal filtermode As String, ByRef frmRun As frmRun) As Integer
+    Friend Function LoadFromFiles(ByVal fname As String, ByVal epsilon As Double, ByVal edgeSide As String, _
+                                  ByVal breakType As String, ByRef frmRun As frmRun) As Integer
         Try
 
             If File.Exists(fname) Then
@@ -835,7 +835,7 @@ Partial Public Class Tin
                 rslt = BuildBoundingGrid(bReader)
                 ' No hull trace follows in this method. IndexHalfEdgesAndHull treats the eight
                 ' vertices from BuildBoundingGrid as virtual.
-                If rslt = -1 Then rslt = ReadPointBlocks(bReader, flength, lowerbound, spatialReference, filtermode, frmRun)
+                If rslt = -1 Then rslt = ReadPointBlocks(bReader, flength, epsilon, edgeSide, breakType, frmRun)
                 bReader.Close()
                 fstream.Close()
                 Return rslt
@@ -853,13 +853,13 @@ Partial Public Class Tin
 
     ''' <summary>Initializes the TIN with bounding triangles, adds the data points of the file in blocks and traces the convex hull.</summary>
     ''' <param name="fname">String representing the path and name of the data points file</param>
-    ''' <param name="lowerbound">Double representing the minimum filter height</param>
-    ''' <param name="spatialReference">String passed on to the point reader</param>
-    ''' <param name="filtermode">String representing the filter mode</param>
+    ''' <param name="epsilon">Double representing the tolerance within which points snap together</param>
+    ''' <param name="edgeSide">String representing the edge side, passed on to the point reader</param>
+    ''' <param name="breakType">String representing the break type</param>
     ''' <param name="frmRun">Progress form</param>
     ''' <returns>Integer representing the error code. -1 for no error, 1000098 if no file was found, 1000099 if an error occurred.</returns>
-    Friend Function LoadFromFileChecked(ByVal fname As String, ByVal lowerbound As Double, ByVal spatialReference As String, _
-                                        ByVal filtermode As String, ByRef frmRun As frmRun) As Integer
+    Friend Function LoadFromFileChecked(ByVal fname As String, ByVal epsilon As Double, ByVal edgeSide As String, _
+                                        ByVal breakType As String, ByRef frmRun As frmRun) As Integer
         Try
 
             If File.Exists(fname) Then
@@ -877,7 +877,7 @@ Partial Public Class Tin
 
                 ' The block reader gets the full file length, and the reader already stands after
                 ' the 40-byte header.
-                If rslt = -1 Then rslt = ReadPointBlocks(bReader, flength, lowerbound, spatialReference, filtermode, frmRun)
+                If rslt = -1 Then rslt = ReadPointBlocks(bReader, flength, epsilon, edgeSide, breakType, frmRun)
 
                 bReader.Close()
                 fstream.Close()
@@ -902,13 +902,13 @@ Partial Public Class Tin
 
     ''' <summary>Adds the data points of a file whose extent overlaps the current bounds of the TIN, depending on the filter mode.</summary>
     ''' <param name="fname">String representing the path and name of the data points file</param>
-    ''' <param name="lowerbound">Double representing the minimum filter height</param>
-    ''' <param name="spatialReference">String passed on to the point reader</param>
-    ''' <param name="filtermode">String representing the filter mode</param>
+    ''' <param name="epsilon">Double representing the tolerance within which points snap together</param>
+    ''' <param name="edgeSide">String representing the edge side, passed on to the point reader</param>
+    ''' <param name="breakType">String representing the break type</param>
     ''' <param name="frmRun">Progress form</param>
     ''' <returns>Integer representing the error code. -1 for no error, 0 if the file's extent lies outside the bounds, 1000098 if no file was found, 1000099 if an error occurred.</returns>
-    Friend Function LoadFromFileFiltered(ByVal fname As String, ByVal lowerbound As Double, ByVal spatialReference As String, _
-                                         ByVal filtermode As String, ByRef frmRun As frmRun) As Integer
+    Friend Function LoadFromFileFiltered(ByVal fname As String, ByVal epsilon As Double, ByVal edgeSide As String, _
+                                         ByVal breakType As String, ByRef frmRun As frmRun) As Integer
         Dim rslt As Integer
         Dim fstream As FileStream = Nothing
         Try
@@ -953,8 +953,8 @@ Partial Public Class Tin
                 ' Only the filter mode matching this resource string reads points. For any other
                 ' mode rslt keeps the Integer default 0, so the call returns 0 like an
                 ' out-of-bounds file and no hull is traced.
-                If filtermode = App.ResourceLoader.ane(195322) Then
-                    rslt = ReadPointBlocksFromFile(bReader, flength, offset, lowerbound, spatialReference, filtermode, frmRun)
+                If breakType = App.ResourceLoader.ane(195322) Then
+                    rslt = ReadPointBlocksFromFile(bReader, flength, offset, epsilon, edgeSide, breakType, frmRun)
                 End If
                 bReader.Close()
                 fstream.Close()
@@ -976,13 +976,13 @@ Partial Public Class Tin
 
     ''' <summary>Writes a simplified copy of the data points to a temporary file and adds the points of that file in blocks.</summary>
     ''' <param name="fname">String representing the path and name of the data points file</param>
-    ''' <param name="lowerbound">Double representing the minimum filter height</param>
-    ''' <param name="spatialReference">String passed on to the point reader</param>
-    ''' <param name="filtermode">String representing the filter mode</param>
+    ''' <param name="epsilon">Double representing the tolerance within which points snap together</param>
+    ''' <param name="edgeSide">String representing the edge side, passed on to the point reader</param>
+    ''' <param name="breakType">String representing the break type</param>
     ''' <param name="frmRun">Progress form</param>
     ''' <returns>Integer representing the error code. -1 for no error, 1000098 if no file was found, 1000099 if an error occurred.</returns>
-    Friend Function LoadWithTempFile(ByVal fname As String, ByVal lowerbound As Double, ByVal spatialReference As String, _
-                                     ByVal filtermode As String, ByRef frmRun As frmRun) As Integer
+    Friend Function LoadWithTempFile(ByVal fname As String, ByVal epsilon As Double, ByVal edgeSide As String, _
+                                     ByVal breakType As String, ByRef frmRun As frmRun) As Integer
         Dim fstream As FileStream = Nothing
         Try
 
@@ -1014,7 +1014,7 @@ Partial Public Class Tin
                 tempName = My.Computer.FileSystem.GetTempFileName()
                 ' The simplified points go to a fresh temporary file. That file is then reread as
                 ' a plain point file.
-                rslt = SimplifyToFile(bReader, flength, offset, tempName, lowerbound, frmRun)
+                rslt = SimplifyToFile(bReader, flength, offset, tempName, epsilon, frmRun)
                 bReader.Close()
                 fstream.Close()
 
@@ -1028,7 +1028,7 @@ Partial Public Class Tin
                     ' Offset 0 makes the block reader start at the first byte of the temporary
                     ' file instead of skipping a 40-byte header.
                     offset = 0
-                    rslt = ReadPointBlocksFromFile(bReader, flength, offset, lowerbound, spatialReference, filtermode, frmRun)
+                    rslt = ReadPointBlocksFromFile(bReader, flength, offset, epsilon, edgeSide, breakType, frmRun)
                     bReader.Close()
                     fstream.Close()
                     ' The hull is traced only after the temporary file's reader has been closed.
