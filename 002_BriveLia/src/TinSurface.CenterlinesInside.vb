@@ -548,7 +548,7 @@ Partial Public Class TinSurface
                                                 ' closing pair of _dZero values. A 4-point segment
                                                 ' writes 5, then four X,Y pairs, then the zero pair.
                                                 ' Every record in the file uses this layout.
-                                                bw.Write(CInt((mPnts.Count) + 1))
+                                                bw.Write((mPnts.Count) + 1)
 
                                                 For Each wPnt In mPnts
                                                     bw.Write(wPnt.X)
@@ -601,7 +601,7 @@ Partial Public Class TinSurface
                                                 mPnts.Add(step2ret)
 
                                                 If mPnts.Count > 1 Then
-                                                    bw.Write(CInt((mPnts.Count) + 1))
+                                                    bw.Write((mPnts.Count) + 1)
 
                                                     For Each wPnt In mPnts
                                                         bw.Write(wPnt.X)
@@ -635,7 +635,7 @@ Partial Public Class TinSurface
 
                 If Not mPnts Is Nothing Then
                     If mPnts.Count > 1 Then
-                        bw.Write(CInt((mPnts.Count) + 1))
+                        bw.Write((mPnts.Count) + 1)
 
                         For Each wPnt In mPnts
                             bw.Write(wPnt.X)
@@ -830,7 +830,7 @@ Partial Public Class TinSurface
             For Each mPnts In mPnts1
                 If Not mPnts Is Nothing Then
                     If mPnts.Count > 1 Then
-                        bw.Write(CInt((mPnts.Count) + 1))
+                        bw.Write((mPnts.Count) + 1)
 
                         For Each wPnt In mPnts
                             bw.Write(wPnt.X)
@@ -950,7 +950,7 @@ Partial Public Class TinSurface
             For Each mPnts In mPnts1
                 If Not mPnts Is Nothing Then
                     If mPnts.Count > 1 Then
-                        bw.Write(CInt((mPnts.Count) + 1))
+                        bw.Write((mPnts.Count) + 1)
 
                         For Each wPnt In mPnts
                             bw.Write(wPnt.X)

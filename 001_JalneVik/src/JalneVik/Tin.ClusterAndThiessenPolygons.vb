@@ -533,7 +533,7 @@ Partial Public Class Tin
 
                             endNode = endNode + 1
 
-                            bw.Write(CInt(endNode))
+                            bw.Write(endNode)
 
                             If linePart.Count > 1 Then
 

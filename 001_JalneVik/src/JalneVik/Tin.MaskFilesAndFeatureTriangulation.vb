@@ -211,7 +211,7 @@ Partial Public Class Tin
 
     System.Array.Reverse(bytes)
 
-    ReadBigEndianInt32 = CInt(BitConverter.ToInt32(bytes, 0))
+    ReadBigEndianInt32 = BitConverter.ToInt32(bytes, 0)
     Debug.Assert((bytes.Length = 4))
   End Function
 

@@ -211,7 +211,7 @@ Partial Public Class Tin
             binWriter = New BinaryWriter(File.Open(_sFileName, FileMode.Create))
             ' Int32 header holding the highest ID assigned. For example, with IDs 3 and 4, id ends
             ' at 5 and 4 is written.
-            binWriter.Write(CInt(id - 1))
+            binWriter.Write(id - 1)
 
             jValue = 0
             For i = 0 To _tList.Count - 1
