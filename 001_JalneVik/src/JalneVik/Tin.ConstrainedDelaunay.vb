@@ -326,8 +326,7 @@ Namespace JalneVik
                 ' Z is interpolated along the traced line between its end Z values, not taken from
                 ' the edge, and is narrowed to Single.
                 z = CSng(startVertex.Z + param * (endPoint.z - startVertex.Z))
-                Dim inPoint As clsPoint = New clsPoint(x, y, z)
-                Return inPoint
+                Return New clsPoint(x, y, z)
             Catch ex As Exception
                 Return Nothing
             End Try
@@ -444,8 +443,7 @@ Namespace JalneVik
         ''' </summary>
         Private Function CrossProduct(ByVal x1 As Double, ByVal y1 As Double, ByVal x2 As Double, ByVal y2 As Double) As Double
             Try
-                Dim z As Double = x1 * y2 - x2 * y1
-                Return z
+                Return x1 * y2 - x2 * y1
             Catch ex As Exception
                 Return 0.0
             End Try

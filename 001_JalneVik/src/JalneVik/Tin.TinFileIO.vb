@@ -285,8 +285,7 @@ Partial Public Class Tin
     End Function
     Private Function GetTempFileName() As String
         Try
-            Dim tempPath As String = My.Computer.FileSystem.GetTempFileName()
-            Return tempPath
+            Return My.Computer.FileSystem.GetTempFileName()
         Catch ex As Exception
             DialogHelper.ShowMessage(Err.Description, "Private Function GetTempFileName() As String", False)
             Return ""
