@@ -742,8 +742,7 @@ Partial Public Class TinSurface
     Private Function CreateTempFileName() As String
 
         Try
-            Dim tempName As String = My.Computer.FileSystem.GetTempFileName
-            Return tempName
+            Return My.Computer.FileSystem.GetTempFileName
 
         Catch ex As Exception
             ET_WriteLogEntry(Err.Description, _
@@ -762,8 +761,7 @@ Partial Public Class TinSurface
             ' FileShare.ReadWrite lets the file open while another process has it open for
             ' writing. Nothing is returned on failure so the caller can fall back to a temporary
             ' copy.
-            Dim fs As FileStream = New FileStream(fName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
-            Return fs
+            Return New FileStream(fName, FileMode.Open, FileAccess.Read, FileShare.ReadWrite)
 
         Catch ex As Exception
             ET_WriteLogEntry(Err.Description, _

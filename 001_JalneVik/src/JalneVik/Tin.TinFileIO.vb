@@ -298,8 +298,7 @@ Partial Public Class Tin
         Try
             ' FileShare.ReadWrite lets this read a file that another process still holds open for
             ' writing.
-            Dim sharedFS As New IO.FileStream(filePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
-            Return sharedFS
+            Return New IO.FileStream(filePath, IO.FileMode.Open, IO.FileAccess.Read, IO.FileShare.ReadWrite)
         Catch ex As Exception
             DialogHelper.ShowMessage(Err.Description, "Private Function OpenSharedFile(ByVal filePath As String) As IO.FileStream", False)
             Return Nothing
