@@ -56,44 +56,44 @@ Partial Public Class Tin
                             ByVal epsilon As Double, _
                             ByVal nRecords As Integer, _
                             ByRef pp As frmRun) As Integer
-        Dim cK As Integer
-        Dim cT As Integer
-        Dim cX As Integer
-        Dim oav As Boolean
-        Dim pf As Boolean
+        Dim progressMax As Integer
+        Dim percentStep As Integer
+        Dim percentShown As Integer
+        Dim showProgress As Boolean
+        Dim inserted As Boolean
         Dim pt1 As clsPoint = Nothing
-        oav = False
+        showProgress = False
         Try
             ' epsilon is stored on the instance before any vertex is inserted, and it stays set after
             ' this function returns.
             Me._epsilon = epsilon
             If (pp Is Nothing = False) Then
-                oav = True
+                showProgress = True
             End If
-            If (oav = True) Then
+            If (showProgress = True) Then
                 Dim io As Integer = 100
-                runTIN.GetMagnitudeDivisor(io, cK, cT)
+                runTIN.GetMagnitudeDivisor(io, progressMax, percentStep)
                 pp.initStep(App.ResourceLoader.ane(195383), _
                             App.ResourceLoader.ane(195418), _
-                            0, cK, cT)
+                            0, progressMax, percentStep)
                 ' DoEvents lets the progress form paint before the reading loop starts.
                 pp.Show()
                 System.Windows.Forms.Application.DoEvents()
             End If
-            Dim iu As Integer = 0
-            Dim iv As Double
-            Dim iv1 As Double
-            Dim pj As Single
-            Dim mo As Integer
+            Dim recordsRead As Integer = 0
+            Dim x As Double
+            Dim y As Double
+            Dim z As Single
+            Dim percentDone As Integer
             ' When nRecords is 0 the loop does not run, so the division above never sees zero and
             ' the function returns -1.
             For i As Integer = 1 To nRecords
-                If (oav = True) Then
-                    mo = iu * 100 \ nRecords
-                    ' Progress updates only when the whole percent crosses a step of cT past the
-                    ' last reported value. For example, with cT = 5 and cX = 10, a value of 13
+                If (showProgress = True) Then
+                    percentDone = recordsRead * 100 \ nRecords
+                    ' Progress updates only when the whole percent crosses a step of percentStep past the
+                    ' last reported value. For example, with percentStep = 5 and percentShown = 10, a value of 13
                     ' does nothing and 15 reports 15. Cancel is checked only at these steps.
-                    If (mo - cX >= cT) Then
+                    If (percentDone - percentShown >= percentStep) Then
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
                             Dim s2 As String = App.ResourceLoader.ane(195443)
@@ -101,44 +101,44 @@ Partial Public Class Tin
                             ReadPointRecords = 1000001
                             Exit Function
                         End If
-                        ' This rounds down to a multiple of cT. For example, with cT = 5 and mo =
-                        ' 17, cX becomes 15.
-                        cX = (mo \ cT) * cT
-                        Dim s As String = cX.ToString
-                        pp.updateProgress("", s & App.ResourceLoader.ane(195470), cX)
+                        ' This rounds down to a multiple of percentStep. For example, with percentStep = 5 and percentDone =
+                        ' 17, percentShown becomes 15.
+                        percentShown = (percentDone \ percentStep) * percentStep
+                        Dim s As String = percentShown.ToString
+                        pp.updateProgress("", s & App.ResourceLoader.ane(195470), percentShown)
                     End If
                 End If
-                iv = br1.ReadDouble()
-                iv1 = br1.ReadDouble()
-                pj = br1.ReadSingle()
+                x = br1.ReadDouble()
+                y = br1.ReadDouble()
+                z = br1.ReadSingle()
                 If (i = 1) Then
                     ' When the vertex list holds exactly four entries, the first record resets the
                     ' range to its own z. Otherwise the range carried over from earlier reads is
                     ' widened.
                     If (_vList.Count = 4) Then
-                        _zmin = pj
-                        MaxZ = pj
+                        _zmin = z
+                        MaxZ = z
                     Else
-                        _zmin = Math.Min(_zmin, pj)
-                        MaxZ = Math.Max(MaxZ, pj)
+                        _zmin = Math.Min(_zmin, z)
+                        MaxZ = Math.Max(MaxZ, z)
                     End If
                 Else
-                    _zmin = Math.Min(_zmin, pj)
-                    MaxZ = Math.Max(MaxZ, pj)
+                    _zmin = Math.Min(_zmin, z)
+                    MaxZ = Math.Max(MaxZ, z)
                 End If
                 ' The result may be a triangle, a half-edge, a vertex or an Integer status, and
                 ' each is handled differently below. Any other result, including Nothing, inserts
                 ' nothing, but the record still counts toward progress.
-                Dim cts As Object = Me.LocateContainingTriangle(iv, iv1)
-                pt1 = New clsPoint(iv, iv1, pj)
+                Dim cts As Object = Me.LocateContainingTriangle(x, y)
+                pt1 = New clsPoint(x, y, z)
                 Dim tt As clsTriangle = Nothing
                 Dim thE As clsHEdge = Nothing
                 Dim v1 As clsVertex = Nothing
                 If (TypeOf cts Is clsTriangle) = True Then
                     tt = cts
                     If (tt Is Nothing = False) Then
-                        pf = Me.TryInsertPoint(pt1, tt, -1)
-                        If (pf = False) Then
+                        inserted = Me.TryInsertPoint(pt1, tt, -1)
+                        If (inserted = False) Then
                             ReadPointRecords = 1000098
                             Exit Function
                         End If
@@ -146,8 +146,8 @@ Partial Public Class Tin
                 ElseIf (TypeOf cts Is clsHEdge) = True Then
                     thE = cts
                     If (thE Is Nothing = False) Then
-                        pf = Me.TryInsertOnEdge(pt1, thE, -1)
-                        If (pf = False) Then
+                        inserted = Me.TryInsertOnEdge(pt1, thE, -1)
+                        If (inserted = False) Then
                             ReadPointRecords = 1000098
                             Exit Function
                         End If
@@ -162,9 +162,9 @@ Partial Public Class Tin
                     ' result.
                     ReadPointRecords = CInt(cts) : Exit Function
                 End If
-                iu = iu + 1
+                recordsRead = recordsRead + 1
             Next
-            If (oav = True) Then pp.Hide()
+            If (showProgress = True) Then pp.Hide()
             ' -1 means every record was read. 1000001 means cancel, 1000098 a failed insertion,
             ' and 1000099 an exception.
             ReadPointRecords = -1
@@ -182,37 +182,37 @@ Partial Public Class Tin
                             ByVal nRecords As Integer, _
                             ByRef pp As frmRun) As Integer
         Dim i As Integer
-        Dim cK As Integer
-        Dim cT As Integer
-        Dim cX As Integer
-        Dim oav As Boolean
-        Dim pf As Boolean
+        Dim progressMax As Integer
+        Dim percentStep As Integer
+        Dim percentShown As Integer
+        Dim showProgress As Boolean
+        Dim inserted As Boolean
         Dim pt1 As clsPoint = Nothing
         i = 0
-        oav = False
+        showProgress = False
         Try
             Me._epsilon = epsilon
             If (pp Is Nothing = False) Then
-                oav = True
+                showProgress = True
             End If
-            If (oav = True) Then
+            If (showProgress = True) Then
                 Dim io As Integer = 100
-                runTIN.GetMagnitudeDivisor(io, cK, cT)
+                runTIN.GetMagnitudeDivisor(io, progressMax, percentStep)
                 pp.initStep(App.ResourceLoader.ane(195383), _
                             App.ResourceLoader.ane(195418), _
-                            0, cK, cT)
+                            0, progressMax, percentStep)
                 pp.Show()
                 System.Windows.Forms.Application.DoEvents()
             End If
-            Dim iu As Integer = 0
-            Dim iv As Double
-            Dim iv1 As Double
-            Dim pj As Single
-            Dim mo As Integer
+            Dim recordsRead As Integer = 0
+            Dim x As Double
+            Dim y As Double
+            Dim z As Single
+            Dim percentDone As Integer
             For ik As Integer = 1 To nRecords
-                If (oav = True) Then
-                    mo = iu * 100 \ nRecords
-                    If (mo - cX >= cT) Then
+                If (showProgress = True) Then
+                    percentDone = recordsRead * 100 \ nRecords
+                    If (percentDone - percentShown >= percentStep) Then
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
                             Dim s2 As String = App.ResourceLoader.ane(195443)
@@ -220,36 +220,36 @@ Partial Public Class Tin
                             ReadPointRecordsCounted = 1000001
                             Exit Function
                         End If
-                        cX = (mo \ cT) * cT
-                        Dim s As String = cX.ToString
-                        pp.updateProgress("", s & App.ResourceLoader.ane(195470), cX)
+                        percentShown = (percentDone \ percentStep) * percentStep
+                        Dim s As String = percentShown.ToString
+                        pp.updateProgress("", s & App.ResourceLoader.ane(195470), percentShown)
                     End If
                 End If
-                iv = br1.ReadDouble()
-                iv1 = br1.ReadDouble()
-                pj = br1.ReadSingle()
+                x = br1.ReadDouble()
+                y = br1.ReadDouble()
+                z = br1.ReadSingle()
                 If (ik = 1) Then
                     If (_vList.Count = 4) Then
-                        _zmin = pj
-                        MaxZ = pj
+                        _zmin = z
+                        MaxZ = z
                     Else
-                        _zmin = Math.Min(_zmin, pj)
-                        MaxZ = Math.Max(MaxZ, pj)
+                        _zmin = Math.Min(_zmin, z)
+                        MaxZ = Math.Max(MaxZ, z)
                     End If
                 Else
-                    _zmin = Math.Min(_zmin, pj)
-                    MaxZ = Math.Max(MaxZ, pj)
+                    _zmin = Math.Min(_zmin, z)
+                    MaxZ = Math.Max(MaxZ, z)
                 End If
-                Dim cts As Object = Me.LocateContainingTriangle(iv, iv1)
-                pt1 = New clsPoint(iv, iv1, pj)
+                Dim cts As Object = Me.LocateContainingTriangle(x, y)
+                pt1 = New clsPoint(x, y, z)
                 Dim tt As clsTriangle = Nothing
                 Dim thE As clsHEdge = Nothing
                 Dim v1 As clsVertex = Nothing
                 If (TypeOf cts Is clsTriangle) = True Then
                     tt = cts
                     If (tt Is Nothing = False) Then
-                        pf = Me.TryInsertPoint(pt1, tt, -1) '' check if new point does not exist in the tin
-                        If (pf = False) Then
+                        inserted = Me.TryInsertPoint(pt1, tt, -1) '' check if new point does not exist in the tin
+                        If (inserted = False) Then
                             ReadPointRecordsCounted = 1000098
                             Exit Function
                         Else
@@ -261,8 +261,8 @@ Partial Public Class Tin
                 ElseIf (TypeOf cts Is clsHEdge) = True Then
                     thE = cts
                     If (thE Is Nothing = False) Then
-                        pf = Me.TryInsertOnEdge(pt1, thE, -1)
-                        If (pf = False) Then
+                        inserted = Me.TryInsertOnEdge(pt1, thE, -1)
+                        If (inserted = False) Then
                             ReadPointRecordsCounted = 1000098
                             Exit Function
                         Else
@@ -275,9 +275,9 @@ Partial Public Class Tin
                 ElseIf (TypeOf cts Is Integer) = True Then
                     ReadPointRecordsCounted = CInt(cts) : Exit Function
                 End If
-                iu = iu + 1
+                recordsRead = recordsRead + 1
             Next
-            If (oav = True) Then pp.Hide()
+            If (showProgress = True) Then pp.Hide()
             ' The count is returned negated, so any successful result is 0 or less. Positive
             ' values are cancel or error codes.
             ReadPointRecordsCounted = -(i)
