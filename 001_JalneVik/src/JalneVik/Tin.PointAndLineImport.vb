@@ -294,48 +294,48 @@ Partial Public Class Tin
                             ByVal edgeSide As String, _
                             ByVal breakType As String, _
                             ByRef pp As frmRun) As Integer
-        Dim boo As Boolean
+        Dim showProgress As Boolean
         Dim v1 As clsVertex = Nothing
         Dim v2 As clsVertex = Nothing
         Dim thE As List(Of clsHEdge)
-        Dim vid As Integer
-        Dim iii As Integer
-        Dim fid As Integer
-        Dim pordId As Integer
+        Dim walkResult As Integer
+        Dim blockTag As Integer
+        Dim breakEdgeType As Integer
+        Dim blockId As Integer
         Dim pList As List(Of clsPoint)
         Dim v As List(Of clsVertex) = Nothing
-        Const eSH As Long = 40
+        Const headerSize As Long = 40
         ' The byte count starts at 40 and is kept by hand rather than taken from the stream. The
         ' loop ends once 40 plus the bytes of all blocks read reaches the file length.
-        Dim bytesRead As Long = eSH
-        Dim cK As Integer
-        Dim cT As Integer
-        Dim cX As Integer
-        boo = False
+        Dim bytesRead As Long = headerSize
+        Dim progressMax As Integer
+        Dim percentStep As Integer
+        Dim percentShown As Integer
+        showProgress = False
         Try
             Me._epsilon = epsilon
-            ' fid stays 0 if breakType matches neither resource string. Edges are then marked with edge
+            ' breakEdgeType stays 0 if breakType matches neither resource string. Edges are then marked with edge
             ' type 0.
             If (breakType = App.ResourceLoader.ane(195493)) Then
-                fid = 1
+                breakEdgeType = 1
             ElseIf (breakType = App.ResourceLoader.ane(195322)) Then
-                fid = 2
+                breakEdgeType = 2
             End If
-            If (pp Is Nothing = False) Then boo = True
-            If (boo = True) Then
+            If (pp Is Nothing = False) Then showProgress = True
+            If (showProgress = True) Then
                 Dim io As Integer = 100
-                runTIN.GetMagnitudeDivisor(io, cK, cT)
+                runTIN.GetMagnitudeDivisor(io, progressMax, percentStep)
                 pp.initStep(App.ResourceLoader.ane(195383), _
                             App.ResourceLoader.ane(195418), _
-                            0, cK, cT)
+                            0, progressMax, percentStep)
                 pp.Show()
                 System.Windows.Forms.Application.DoEvents()
             End If
             Do While (bytesRead < fileLength)
-                Dim coUnt As Integer
-                If (boo = True) Then
-                    coUnt = (bytesRead * 100) \ fileLength
-                    If (coUnt - cX >= cT) Then
+                Dim percentDone As Integer
+                If (showProgress = True) Then
+                    percentDone = (bytesRead * 100) \ fileLength
+                    If (percentDone - percentShown >= percentStep) Then
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
                             Dim s2 As String = App.ResourceLoader.ane(195502)
@@ -343,49 +343,49 @@ Partial Public Class Tin
                             ReadPointBlocks = 1000001
                             Exit Function
                         End If
-                        cX = (coUnt \ cT) * cT
-                        pp.progressMessage = cX.ToString + App.ResourceLoader.ane(195470)
-                        pp.updateProgress("", "", cX)
+                        percentShown = (percentDone \ percentStep) * percentStep
+                        pp.progressMessage = percentShown.ToString + App.ResourceLoader.ane(195470)
+                        pp.updateProgress("", "", percentShown)
                     End If
                 End If
-                pordId = br1.ReadInt32()
-                Dim nf As Integer = br1.ReadInt32()
+                blockId = br1.ReadInt32()
+                Dim pointCount As Integer = br1.ReadInt32()
                 ' Each block starts with two Int32 values, 8 bytes in all. Each point is two
                 ' Doubles and a Single, 20 bytes. A block of 3 points therefore uses 8 + 60 = 68
                 ' bytes. If the file ends partway through a block, the read throws, and the Catch
                 ' returns 1000099.
                 bytesRead = bytesRead + 8
-                ' Edges walked for this block are tagged with pordId + 3 in their index, so the
+                ' Edges walked for this block are tagged with blockId + 3 in their index, so the
                 ' loop further down can tell which edges of the collected runs belong to this
                 ' block.
-                iii = pordId + 3
+                blockTag = blockId + 3
                 pList = New List(Of clsPoint)
-                For iv As Integer = 1 To nf 'Get Point Info
-                    Dim iv1 As Double = br1.ReadDouble()
-                    Dim iv2 As Double = br1.ReadDouble()
-                    Dim pj As Single = br1.ReadSingle()
+                For iv As Integer = 1 To pointCount 'Get Point Info
+                    Dim x As Double = br1.ReadDouble()
+                    Dim y As Double = br1.ReadDouble()
+                    Dim z As Single = br1.ReadSingle()
                     '
                     bytesRead = bytesRead + 20
                     '
                     'Check Valid Point
-                    If (iv1 <> 0 And iv2 <> 0 And pj <> 2147483648.0F) Then
+                    If (x <> 0 And y <> 0 And z <> 2147483648.0F) Then
                         ' Only points that pass the check above widen the z range.
                         If iv = 1 Then
                             If Me._vList.Count = 4 Then
-                                Me._zmin = pj
-                                Me.MaxZ = pj
+                                Me._zmin = z
+                                Me.MaxZ = z
                             Else
-                                Me._zmin = Math.Min(Me._zmin, pj)
-                                Me.MaxZ = Math.Max(Me.MaxZ, pj)
+                                Me._zmin = Math.Min(Me._zmin, z)
+                                Me.MaxZ = Math.Max(Me.MaxZ, z)
                             End If
                         Else
-                            Me._zmin = Math.Min(Me._zmin, pj)
-                            Me.MaxZ = Math.Max(Me.MaxZ, pj)
+                            Me._zmin = Math.Min(Me._zmin, z)
+                            Me.MaxZ = Math.Max(Me.MaxZ, z)
                         End If
                     End If
                     ' Invalid points are still added, so the positions in pList match the
                     ' positions in v below.
-                    pList.Add(New clsPoint(iv1, iv2, pj))
+                    pList.Add(New clsPoint(x, y, z))
                 Next
                 Dim i As Integer = 0
 
@@ -439,12 +439,12 @@ Partial Public Class Tin
                             If Not v2 Is Nothing Then
                                 If Not v1 Is Nothing Then
                                     If Not v1 Is v2 Then
-                                        vid = Me.WalkBoundary(v1, v2, iii, thE)
-                                        If vid < 0 Then
+                                        walkResult = Me.WalkBoundary(v1, v2, blockTag, thE)
+                                        If walkResult < 0 Then
                                             ' A negative result from WalkBoundary ends the whole
                                             ' read and is passed back unchanged as the return
                                             ' value.
-                                            ReadPointBlocks = vid : Exit Function
+                                            ReadPointBlocks = walkResult : Exit Function
                                         End If
                                     End If
                                 End If
@@ -468,10 +468,10 @@ Partial Public Class Tin
                                     ' one's index goes back to 0 and its edge type is set on both
                                     ' half-edges, so the constraint reads the same from either
                                     ' side.
-                                    If (lEdges(i).index = iii) Then
+                                    If (lEdges(i).index = blockTag) Then
                                         lEdges(i).index = 0 'read
-                                        lEdges(i).edgeType = fid
-                                        lEdges(i).twinHE.edgeType = fid
+                                        lEdges(i).edgeType = breakEdgeType
+                                        lEdges(i).twinHE.edgeType = breakEdgeType
                                     End If
                                 Next
                             End If
@@ -479,7 +479,7 @@ Partial Public Class Tin
                     End If
                 End If
             Loop
-            If (boo = True) Then
+            If (showProgress = True) Then
                 pp.Hide()
                 System.Windows.Forms.Application.DoEvents()
             End If
@@ -500,46 +500,46 @@ Partial Public Class Tin
                             ByVal edgeSide As String, _
                             ByVal breakType As String, _
                             ByRef pp As frmRun) As Integer
-        Dim pordId As Integer
-        Dim boo As Boolean
+        Dim blockId As Integer
+        Dim showProgress As Boolean
         Dim v1 As clsVertex = Nothing
         Dim v2 As clsVertex = Nothing
         Dim thE As List(Of clsHEdge)
-        Dim vid As Integer
-        Dim iii As Integer
-        Dim fid As Integer
+        Dim walkResult As Integer
+        Dim blockTag As Integer
+        Dim breakEdgeType As Integer
         Dim pList As List(Of clsPoint)
         Dim v As List(Of clsVertex) = Nothing
-        Dim cK As Integer
-        Dim cT As Integer
-        boo = False
+        Dim progressMax As Integer
+        Dim percentStep As Integer
+        showProgress = False
         Try
             Me._epsilon = epsilon
             If (breakType = App.ResourceLoader.ane(195493)) Then
-                fid = 1
+                breakEdgeType = 1
             ElseIf (breakType = App.ResourceLoader.ane(195322)) Then
-                fid = 2
+                breakEdgeType = 2
             End If
-            If (pp Is Nothing = False) Then boo = True
-            If (boo = True) Then
+            If (pp Is Nothing = False) Then showProgress = True
+            If (showProgress = True) Then
                 Dim io As Integer = 100
-                runTIN.GetMagnitudeDivisor(io, cK, cT)
+                runTIN.GetMagnitudeDivisor(io, progressMax, percentStep)
                 pp.initStep(App.ResourceLoader.ane(195383), _
                             App.ResourceLoader.ane(195418), _
-                            0, cK, cT)
+                            0, progressMax, percentStep)
                 pp.Show()
                 System.Windows.Forms.Application.DoEvents()
             End If
-            Dim cX As Integer
+            Dim percentShown As Integer
             ' This works like ReadPointBlocks but starts from the byte position the caller passes.
             ' The position is passed ByVal, so the caller's value does not move.
             Do While (myIfileVertex < fileLength)
-                Dim coUnt As Integer
-                If (boo = True) Then
+                Dim percentDone As Integer
+                If (showProgress = True) Then
                     ' The percentage is measured from the start of the file, so the first update
                     ' already includes the bytes before myIfileVertex.
-                    coUnt = (myIfileVertex * 100) \ fileLength
-                    If (coUnt - cX >= cT) Then
+                    percentDone = (myIfileVertex * 100) \ fileLength
+                    If (percentDone - percentShown >= percentStep) Then
                         If (pp.cancelPressed = True) Then
                             Dim s1 As String = App.ResourceLoader.ane(65830)
                             Dim s2 As String = App.ResourceLoader.ane(195502)
@@ -547,37 +547,37 @@ Partial Public Class Tin
                             ReadPointBlocksFromFile = 1000001
                             Exit Function
                         End If
-                        cX = (coUnt \ cT) * cT
-                        pp.progressMessage = cX.ToString + App.ResourceLoader.ane(195470)
-                        pp.updateProgress("", "", cX)
+                        percentShown = (percentDone \ percentStep) * percentStep
+                        pp.progressMessage = percentShown.ToString + App.ResourceLoader.ane(195470)
+                        pp.updateProgress("", "", percentShown)
                     End If
                 End If
-                pordId = br1.ReadInt32()
-                Dim nf As Integer = br1.ReadInt32()
+                blockId = br1.ReadInt32()
+                Dim pointCount As Integer = br1.ReadInt32()
                 myIfileVertex = myIfileVertex + 8
-                iii = pordId + 3
+                blockTag = blockId + 3
                 pList = New List(Of clsPoint)
-                For iv As Integer = 1 To nf 'Get Point Info
-                    Dim iv1 As Double = br1.ReadDouble()
-                    Dim iv2 As Double = br1.ReadDouble()
-                    Dim pj As Single = br1.ReadSingle()
+                For iv As Integer = 1 To pointCount 'Get Point Info
+                    Dim x As Double = br1.ReadDouble()
+                    Dim y As Double = br1.ReadDouble()
+                    Dim z As Single = br1.ReadSingle()
                     myIfileVertex = myIfileVertex + 20
                     'Check Valid Point
-                    If (iv1 <> 0 And iv2 <> 0 And pj <> 2147483648.0F) Then
+                    If (x <> 0 And y <> 0 And z <> 2147483648.0F) Then
                         If iv = 1 Then
                             If Me._vList.Count = 4 Then
-                                Me._zmin = pj
-                                Me.MaxZ = pj
+                                Me._zmin = z
+                                Me.MaxZ = z
                             Else
-                                Me._zmin = Math.Min(Me._zmin, pj)
-                                Me.MaxZ = Math.Max(Me.MaxZ, pj)
+                                Me._zmin = Math.Min(Me._zmin, z)
+                                Me.MaxZ = Math.Max(Me.MaxZ, z)
                             End If
                         Else
-                            Me._zmin = Math.Min(Me._zmin, pj)
-                            Me.MaxZ = Math.Max(Me.MaxZ, pj)
+                            Me._zmin = Math.Min(Me._zmin, z)
+                            Me.MaxZ = Math.Max(Me.MaxZ, z)
                         End If
                     End If
-                    pList.Add(New clsPoint(iv1, iv2, pj))
+                    pList.Add(New clsPoint(x, y, z))
                 Next
                 Dim i As Integer = 0
                 '
@@ -621,9 +621,9 @@ Partial Public Class Tin
                             If Not v2 Is Nothing Then
                                 If Not v1 Is Nothing Then
                                     If Not v1 Is v2 Then
-                                        vid = Me.WalkBoundary(v1, v2, iii, thE)
-                                        If vid < 0 Then
-                                            ReadPointBlocksFromFile = vid : Exit Function
+                                        walkResult = Me.WalkBoundary(v1, v2, blockTag, thE)
+                                        If walkResult < 0 Then
+                                            ReadPointBlocksFromFile = walkResult : Exit Function
                                         End If
                                     End If
                                 End If
@@ -645,10 +645,10 @@ Partial Public Class Tin
                         For Each lEdges As List(Of clsHEdge) In clcThE ' change edge type for pid
                             If lEdges.Count > 0 Then
                                 For i = 0 To lEdges.Count - 1
-                                    If (lEdges(i).index = iii) Then
+                                    If (lEdges(i).index = blockTag) Then
                                         lEdges(i).index = 0 'read
-                                        lEdges(i).edgeType = fid
-                                        lEdges(i).twinHE.edgeType = fid
+                                        lEdges(i).edgeType = breakEdgeType
+                                        lEdges(i).twinHE.edgeType = breakEdgeType
                                     End If
                                 Next
                             End If
@@ -656,7 +656,7 @@ Partial Public Class Tin
                     End If
                 End If
             Loop
-            If (boo = True) Then
+            If (showProgress = True) Then
                 pp.Hide()
                 System.Windows.Forms.Application.DoEvents()
             End If
