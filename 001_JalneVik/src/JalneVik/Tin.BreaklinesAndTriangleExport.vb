@@ -11,7 +11,7 @@ Partial Public Class Tin
     Private Function ReadTopology(ByRef fileReader As BinaryReader, ByVal totalBytes As Long, _
                                   ByVal epsilon As Double, ByVal edgeSide As String, ByVal breakType As String, _
                                   ByRef pProgDial As frmRun) As Integer
-        Dim idEdgeType, kpKK, kpNN, valInd As Integer
+        Dim idEdgeType, progressMax, percentStep, percentShown As Integer
         Dim myPointActive As Boolean
         Dim ver As Integer
         Dim nVert As Integer
@@ -36,7 +36,7 @@ Partial Public Class Tin
         Dim aVertexx, dVertexy As Double
         Dim aVertexz As Single
         Dim ijk As Integer
-        Dim elemrr As Integer
+        Dim percentDone As Integer
 
         Dim myPoint As clsPoint
         Dim myPointList As List(Of clsPoint)
@@ -78,9 +78,9 @@ Partial Public Class Tin
 
             If myPointActive = True Then
                 idProg = 100
-                runTIN.GetMagnitudeDivisor(idProg, kpKK, kpNN)
+                runTIN.GetMagnitudeDivisor(idProg, progressMax, percentStep)
 
-                pProgDial.initStep("Input Arc Tin", "Adding vertexes", 0, kpKK, kpNN)
+                pProgDial.initStep("Input Arc Tin", "Adding vertexes", 0, progressMax, percentStep)
                 pProgDial.Show()
                 System.Windows.Forms.Application.DoEvents()
             End If
@@ -89,10 +89,10 @@ Partial Public Class Tin
 
                 If myPointActive = True Then
                     ' Progress is the percentage of bytes read. It is reported, and cancel is
-                    ' checked, only after it advances by kpNN. For example, with kpNN 5 and elemrr
-                    ' 23, valInd becomes 20.
-                    elemrr = CInt(bytesLeidos * 100 \ totalBytes)
-                    If elemrr - valInd >= kpNN Then
+                    ' checked, only after it advances by percentStep. For example, with percentStep 5 and percentDone
+                    ' 23, percentShown becomes 20.
+                    percentDone = CInt(bytesLeidos * 100 \ totalBytes)
+                    If percentDone - percentShown >= percentStep Then
                         If pProgDial.cancelPressed = True Then
                             msj = "By pressing cancel, TIN will not be built._t" & vbCrLf & "Are you sure you want to stop process?"
                             msjTit = "ET GeoWizards-Input Arc TIN_t"
@@ -100,9 +100,9 @@ Partial Public Class Tin
                             App.DialogHelper.ShowMessage(msj, msjTit, statOut)
                             Return 1000001
                         End If
-                        valInd = (elemrr \ kpNN) * kpNN
-                        pProgDial.progressMessage = valInd.ToString & "%"
-                        pProgDial.updateProgress("", "", valInd)
+                        percentShown = (percentDone \ percentStep) * percentStep
+                        pProgDial.progressMessage = percentShown.ToString & "%"
+                        pProgDial.updateProgress("", "", percentShown)
                     End If
                 End If
 
@@ -539,7 +539,7 @@ Partial Public Class Tin
     ''' 1000099 on an exception.
     ''' </summary>
     Friend Function WriteFile(ByVal fileName As String, ByRef pProgDial As frmRun) As Integer
-        Dim kpKK, kpNN As Integer
+        Dim progressMax, progressStep As Integer
         Dim activarProgreso As Boolean
         Dim tri As clsTriangle
         Dim c As Integer
@@ -561,9 +561,9 @@ Partial Public Class Tin
             End If
 
             If activarProgreso = True Then
-                runTIN.GetMagnitudeDivisor(Me._dtriangles, kpKK, kpNN)
+                runTIN.GetMagnitudeDivisor(Me._dtriangles, progressMax, progressStep)
 
-                pProgDial.initStep("Export TIN", "", 0, kpKK, kpNN)
+                pProgDial.initStep("Export TIN", "", 0, progressMax, progressStep)
                 pProgDial.Show()
                 System.Windows.Forms.Application.DoEvents()
 
@@ -580,11 +580,11 @@ Partial Public Class Tin
 
             For x = 0 To _tList.Count - 1
                 If activarProgreso = True Then
-                    Dim mZC As Boolean
+                    Dim atProgressStep As Boolean
                     ' c counts written triangles only. While skipped triangles leave c on a
-                    ' multiple of kpNN, the cancel check repeats for each of them.
-                    mZC = c Mod kpNN = 0
-                    If mZC = True Then
+                    ' multiple of progressStep, the cancel check repeats for each of them.
+                    atProgressStep = c Mod progressStep = 0
+                    If atProgressStep = True Then
                         If pProgDial.cancelPressed = True Then
                             msj = "By pressing cancel, TIN will not be built._t" & vbCrLf & "Are you sure you want to stop process?"
                             msjTit = "ET GeoWizards-Export TIN_t"
