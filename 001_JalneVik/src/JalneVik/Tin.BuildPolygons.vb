@@ -14,7 +14,7 @@ Imports App
 Namespace JalneVik
 Partial Public Class Tin
 
-    Friend Function ExportContours(ByVal e As String, ByRef o As frmRun) As Integer
+    Friend Function ExportBuiltPolygons(ByVal e As String, ByRef o As frmRun) As Integer
         Dim q As Boolean = False 'needed if we pass the form
         Dim x As System.IO.BinaryWriter = Nothing
         Try

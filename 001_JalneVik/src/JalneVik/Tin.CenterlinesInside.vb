@@ -26,7 +26,7 @@ Namespace JalneVik
         ''' Returns 0 minus the number of lines written, so success gives zero or a negative count;
         ''' 1000001 means cancelled and 1000099 means an exception was caught and reported.
         ''' </summary>
-        Friend Function ExportContours(ByVal iPath As String, ByVal dTolerance As Double, ByVal iSnap As Double, ByRef fProgress As frmRun) As Integer
+        Friend Function ExportCenterlinesInside(ByVal iPath As String, ByVal dTolerance As Double, ByVal iSnap As Double, ByRef fProgress As frmRun) As Integer
             ' FileMode.Create replaces any existing file at iPath, so an earlier export there is
             ' lost once this line runs.
             Dim bw As New System.IO.BinaryWriter(File.Open(iPath, FileMode.Create))

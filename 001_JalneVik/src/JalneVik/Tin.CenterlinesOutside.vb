@@ -20,7 +20,7 @@ Partial Public Class Tin
 
 
     '*****************************************************************************
-    Friend Function ExportContours2(ByVal outFileName As String, ByVal pDist As Double, ByVal intv As Double, ByRef frmR As frmRun) As Integer
+    Friend Function ExportCenterlinesOutside(ByVal outFileName As String, ByVal pDist As Double, ByVal intv As Double, ByRef frmR As frmRun) As Integer
         'create stream and LJC isoline for general contours
         'assumption: coordinate system is meters; factor to use feet can be added for coordinate systems using feet
         Dim cx3 As Double = 0, cy3 As Double = 0

@@ -271,7 +271,7 @@ Partial Public Class Tin
     ''' behind each one to outside. It then writes the resulting outline. Returns -1 on success,
     ''' 1000001 on cancel and 1000099 on error. The changed inDA values remain after the call.
     ''' </summary>
-    Friend Function ExportContours(ByVal distance As Double, ByVal fileName As String, ByRef pForm As frmRun) As Integer
+    Friend Function ExportConcaveHull(ByVal distance As Double, ByVal fileName As String, ByRef pForm As frmRun) As Integer
         'creates a temporary point feature class that can be used to generate the breaklines
         'if there is collision with the current layout by means of vertices included in the contour lines
         Dim useVal As Boolean = False
@@ -359,7 +359,7 @@ Partial Public Class Tin
                     msg2 = App.ResourceLoader.ane(65830)
                     iconYesNo = False
                     answer = App.DialogHelper.ShowMessage(msg2, title, iconYesNo)
-                    ExportContours = 1000001
+                    ExportConcaveHull = 1000001
                     Exit Function
                 End If
                 pForm.updateProgress(App.ResourceLoader.ane(195871), , 2)
@@ -443,7 +443,7 @@ Partial Public Class Tin
                     msg2 = App.ResourceLoader.ane(65830)
                     iconYesNo = False
                     Dim answer As Boolean = App.DialogHelper.ShowMessage(msg2, title, iconYesNo)
-                    ExportContours = 1000001
+                    ExportConcaveHull = 1000001
                     Exit Function
                 End If
                 pForm.updateProgress(App.ResourceLoader.ane(195942), , 3)
@@ -501,7 +501,7 @@ Partial Public Class Tin
             If useVal = True Then
                 pForm.Hide()
             End If
-            ExportContours = -dCnt
+            ExportConcaveHull = -dCnt
         Catch ex As Exception
             Dim answer As Boolean
             Dim title As String
@@ -512,7 +512,7 @@ Partial Public Class Tin
             iconYesNo = False
             answer = App.DialogHelper.ShowMessage(msg2, title, iconYesNo)
 
-            ExportContours = 1000099
+            ExportConcaveHull = 1000099
 
         Finally
             If fstr IsNot Nothing Then fstr.Close()

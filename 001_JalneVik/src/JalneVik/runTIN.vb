@@ -278,7 +278,7 @@ Public Module runTIN
 
             ' dDist is passed to the export and not to the load. The load uses only dFuzzy.
             If nRet = -1 Then
-                nRet = oTin.ExportContours(dDist, outBinName, tR)
+                nRet = oTin.ExportConcaveHull(dDist, outBinName, tR)
             End If
 
             If bP = True Then
@@ -487,12 +487,12 @@ Public Module runTIN
                 ' routine. Keep each pair together.
                 nRet = oTin.ImportFromFile(binFileName, dFuzzy, getString(195591), getString(195322), tR)
                 If nRet = -1 Then
-                    nRet = oTin.ExportContours(outBinName, dMin, dMax, tR)
+                    nRet = oTin.ExportCenterlinesInside(outBinName, dMin, dMax, tR)
                 End If
             ElseIf sType = getString(58149) Then
                 nRet = oTin.ImportFromFile(binFileName, dFuzzy, getString(195596), getString(195322), tR)
                 If nRet = -1 Then
-                    nRet = oTin.ExportContours2(outBinName, dMin, dMax, tR)
+                    nRet = oTin.ExportCenterlinesOutside(outBinName, dMin, dMax, tR)
                 End If
             End If
 
@@ -597,7 +597,7 @@ Public Module runTIN
             nRet = oTin.LoadFromFiles(binFileName, dTol, getString(55840), getString(195322), tR)
 
             If nRet < 0 Then
-                nRet = oTin.ExportContours(outBinName, tR)
+                nRet = oTin.ExportBuiltPolygons(outBinName, tR)
             End If
 
             If bP = True Then
