@@ -64,6 +64,15 @@ Public Class ConversionJobsTests
     End Sub
 
     <Fact>
+    Public Sub PolygonsToPointsWizardTakesItsPositionBoxBeforeItsZBox()
+        Dim pU As IFeatureClass = MakeClass(Out("p"), Pg, "NAME:S", False, Row({0, 0, 0, 10, 10, 10, 10, 0}, "p"))
+        Dim pPos As IFeatureClass = FeatureClassBuilder2.fromPolysToPoints(pU, Out("p_pos"), "All", False, "vertices", "Polygons To Points", "Works 1 of ", True, False)
+        Assert.True(pPos.Fields.FindField("POS") >= 0)
+        Dim pZ As IFeatureClass = FeatureClassBuilder2.fromPolysToPoints(pU, Out("p_z"), "All", False, "vertices", "Polygons To Points", "Works 1 of ", False, True)
+        Assert.True(pZ.Fields.FindField("POS") < 0)
+    End Sub
+
+    <Fact>
     Public Sub PolylinesToPointsGiveNodesMidpointsAndTheToolsAngleAndPosFields()
         Dim pIn As IFeatureClass = Lines("pl")
         Dim run = Function(sName As String, sOption As String, bAngle As Boolean, bPos As Boolean) FeatureClassBuilder2.PolyFC2Points(pIn, Out(sName), sOption, bAngle, ResourceLoader.GetString(If(bAngle, 54567, 54642)), False, bPos, False)

@@ -414,12 +414,12 @@ Friend Module FeatureClassBuilder2
     ''' <summary>
     ''' The polygons to points wizard: its codes name its radios the other way round ("Centers" is
     ''' its In Shape radio, "Vertices" its Centers radio, "All" all vertices); rest holds its title,
-    ''' its progress text, its Z and its POS check.
+    ''' its progress text, its POS check and its Z check.
     ''' </summary>
     Public Function fromPolysToPoints(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sOption As Object, ByVal bMultipart As Object, ByVal sWhat As Object, ParamArray ByVal rest As Object()) As IFeatureClass
         Dim o As String = CStr(If(sOption, ""))
         Dim sMode As String = ResourceLoader.GetString(If(o = "Centers", 54369, If(o = "Vertices", 9158, If(o = "Labels", 9147, 54356))))
-        Return VerticesToPoints(pInFC, sOutFName, sMode, False, rest.Length > 2 AndAlso CBool(If(rest(2), False)), Nothing, rest.Length > 3 AndAlso CBool(If(rest(3), False)))
+        Return VerticesToPoints(pInFC, sOutFName, sMode, False, rest.Length > 3 AndAlso CBool(If(rest(3), False)), Nothing, rest.Length > 2 AndAlso CBool(If(rest(2), False)))
     End Function
     ''' <summary>The polyline to points tool: its flags stand where FeatureVerticesToPoints takes angle, direction, duplicates, POS and Z.</summary>
     Public Function CreatePointFeatureClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sPointType As Object, Optional ByVal bAngle As Object = False, Optional ByVal sAng As Object = Nothing, Optional ByVal bDuplicates As Boolean = False, Optional ByVal bPos As Object = False, Optional ByVal bKeepZM As Boolean = False) As IFeatureClass
