@@ -70,9 +70,6 @@ Module HelpNative
     End Sub
 
     ''' <summary>The wizards ask for help under these names too; each is ShowHelp.</summary>
-    Friend Sub atn(ByVal hWnd As Integer, ByVal topic As String)
-        ShowHelp(hWnd, topic)
-    End Sub
     Friend Sub HtmlHelp(ByVal hWnd As Integer, ByVal topic As String)
         ShowHelp(hWnd, topic)
     End Sub

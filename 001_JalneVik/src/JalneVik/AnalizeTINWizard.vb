@@ -54,7 +54,7 @@ Public Class AnalizeTINWizard
             Dim myHelpHandle As System.IntPtr = Me.Handle
             Dim myHelpHandleInt32 As Integer = myHelpHandle.ToInt32()
             Dim myHelpStr As String = App.ResourceLoader.ane(311777)
-            App.HelpNative.atn(myHelpHandleInt32, myHelpStr)
+            App.HelpNative.ShowHelp(myHelpHandleInt32, myHelpStr)
         End If
     End Sub
 
@@ -62,7 +62,7 @@ Public Class AnalizeTINWizard
         Dim myHelpHandle As System.IntPtr = Me.Handle
         Dim myHelpHandleInt32 As Integer = myHelpHandle.ToInt32()
         Dim myHelpStr As String = App.ResourceLoader.ane(311777)
-        App.HelpNative.atn(myHelpHandleInt32, myHelpStr)
+        App.HelpNative.ShowHelp(myHelpHandleInt32, myHelpStr)
     End Sub
 
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick

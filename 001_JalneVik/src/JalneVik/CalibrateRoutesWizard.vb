@@ -57,12 +57,12 @@ Public Class CalibrateRoutesWizard
     ''' </summary>
     Private Sub CalibrateRoutesWizard_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         If e.KeyCode = Keys.F1 Then
-            Call HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(250366))
+            Call HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(250366))
         End If
     End Sub
 
     Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
-        Call HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(250366))
+        Call HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(250366))
     End Sub
 
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick

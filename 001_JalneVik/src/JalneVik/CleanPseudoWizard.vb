@@ -68,7 +68,7 @@ Public Class CleanPseudoWizard
         ' F1 reaches this handler from any child control because KeyPreview is set on the form.
         Select Case e.KeyCode
             Case Keys.F1
-                HelpNative.atn(Me.Handle.ToInt32, "etg_cleanpseudoobj.htm")
+                HelpNative.ShowHelp(Me.Handle.ToInt32, "etg_cleanpseudoobj.htm")
         End Select
     End Sub
 
@@ -77,7 +77,7 @@ Public Class CleanPseudoWizard
     ''' </summary>
     ''' <remarks></remarks>
     Private Sub HelpClick() Handles MainWizard.HelpClick
-        HelpNative.atn(Me.Handle.ToInt32, "etg_cleanpseudoobj.htm")
+        HelpNative.ShowHelp(Me.Handle.ToInt32, "etg_cleanpseudoobj.htm")
     End Sub
 
     ''' <summary>

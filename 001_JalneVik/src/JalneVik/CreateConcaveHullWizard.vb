@@ -50,12 +50,12 @@ Public Class CreateConcaveHullWizard
     Private Sub Me_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyCode
             Case Keys.F1
-                App.HelpNative.atn(Me.Handle.ToInt32, App.ResourceLoader.ane(206799))
+                App.HelpNative.ShowHelp(Me.Handle.ToInt32, App.ResourceLoader.ane(206799))
 
         End Select
     End Sub
     Private Sub Wizard1_HelpClick() Handles MainWizard.HelpClick
-        App.HelpNative.atn(Me.Handle.ToInt32, App.ResourceLoader.ane(206799))
+        App.HelpNative.ShowHelp(Me.Handle.ToInt32, App.ResourceLoader.ane(206799))
     End Sub
     Private Sub Wizard1_CancelClick() Handles MainWizard.CancelClick
         Dim lResult As MsgBoxResult = MsgBox(App.ResourceLoader.ane(203355), MsgBoxStyle.Question Or MsgBoxStyle.YesNo, App.ResourceLoader.ane(203440))

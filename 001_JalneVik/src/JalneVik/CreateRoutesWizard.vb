@@ -52,14 +52,14 @@ Public Class CreateRoutesWizard
     Select Case e.KeyCode
       Case System.Windows.Forms.Keys.F1
         Dim pForm As Form = Me
-        App.HelpNative.atn(pForm.Handle.ToInt32, App.ResourceLoader.ane(251965))
+        App.HelpNative.ShowHelp(pForm.Handle.ToInt32, App.ResourceLoader.ane(251965))
     End Select
   End Sub
 
   ' Wizard Events
   Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
     Dim pForm As Form = Me
-    App.HelpNative.atn(pForm.Handle.ToInt32, App.ResourceLoader.ane(251965))
+    App.HelpNative.ShowHelp(pForm.Handle.ToInt32, App.ResourceLoader.ane(251965))
   End Sub
 
   Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick

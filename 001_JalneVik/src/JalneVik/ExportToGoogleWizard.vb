@@ -142,7 +142,7 @@ Public Class ExportToGoogleWizard
     Private Sub ExportToGoogleWizard_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Keys.F1
-                HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(236921))
+                HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(236921))
         End Select
     End Sub
 
@@ -168,7 +168,7 @@ Public Class ExportToGoogleWizard
 
 
     Private Sub Wizard_HelpClick() Handles MainWizard.HelpClick
-        HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(236921))
+        HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(236921))
     End Sub
 
     '   An event handler that allows the user to exit the dialog gracefully

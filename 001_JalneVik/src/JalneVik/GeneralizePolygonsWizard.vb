@@ -51,7 +51,7 @@ Public Class GeneralizePolygonsWizard
         Select Case e.KeyCode
             Case Keys.F1
 
-                Call App.HelpNative.atn(Me.Handle.ToInt32, App.ResourceLoader.ane(283594))
+                Call App.HelpNative.ShowHelp(Me.Handle.ToInt32, App.ResourceLoader.ane(283594))
         End Select
     End Sub
 
@@ -60,7 +60,7 @@ Public Class GeneralizePolygonsWizard
 #Region "Button Handlers to Show Help, Cancel, and Next Page"
     Private Sub ET_HelpClick() Handles MainWizard.HelpClick
 
-        Call App.HelpNative.atn(Me.Handle.ToInt32, App.ResourceLoader.ane(283594))
+        Call App.HelpNative.ShowHelp(Me.Handle.ToInt32, App.ResourceLoader.ane(283594))
     End Sub
 
 

@@ -55,14 +55,14 @@ Public Class InterpolateContoursWizard
             Case Windows.Forms.Keys.F1
                 ' KeyPreview is set on the form, so F1 reaches here whichever control has focus.
                 ' Keep this topic id equal to the one in the HelpClick handler.
-                HelpNative.atn(Me.Handle.ToInt32, "b0f937e3-f790-4a6a-ba91-95757b3b7247")
+                HelpNative.ShowHelp(Me.Handle.ToInt32, "b0f937e3-f790-4a6a-ba91-95757b3b7247")
 
         End Select
 
     End Sub
 
     Private Sub InterpolateContoursWizard_HelpClick() Handles MainWizard.HelpClick
-        HelpNative.atn(Me.Handle.ToInt32, "b0f937e3-f790-4a6a-ba91-95757b3b7247")
+        HelpNative.ShowHelp(Me.Handle.ToInt32, "b0f937e3-f790-4a6a-ba91-95757b3b7247")
     End Sub
 
     Private Sub InterpolateContoursWizard_CancelClick() Handles MainWizard.CancelClick

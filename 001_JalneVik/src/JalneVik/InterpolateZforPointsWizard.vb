@@ -47,11 +47,11 @@ Public Class InterpolateZforPointsWizard
     Private Sub KeyHandler(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         ' Key code 112 is F1, so F1 opens the same help page as the wizard's Help button.
         If e.KeyCode = 112 Then
-            HelpNative.atn(Me.Handle.ToInt32, "app_details/index_intro_data_tools.html#interpolate_z_for_points")
+            HelpNative.ShowHelp(Me.Handle.ToInt32, "app_details/index_intro_data_tools.html#interpolate_z_for_points")
         End If
     End Sub
     Private Sub HelpClick() Handles MainWizard.HelpClick
-        HelpNative.atn(Me.Handle.ToInt32, "app_details/index_intro_data_tools.html#interpolate_z_for_points")
+        HelpNative.ShowHelp(Me.Handle.ToInt32, "app_details/index_intro_data_tools.html#interpolate_z_for_points")
     End Sub
 
     Private Sub CancelClick() Handles MainWizard.CancelClick

@@ -44,12 +44,12 @@ Public Class MarkDuplicatesWizard
             Case Keys.F1
                 ' F1 reaches the form even when a child control has focus, because KeyPreview is
                 ' True.
-                HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(223895))
+                HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(223895))
         End Select
     End Sub
 
     Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
-        HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(223895))
+        HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(223895))
 
     End Sub
 

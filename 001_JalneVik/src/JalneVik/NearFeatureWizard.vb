@@ -76,13 +76,13 @@ Public Class NearFeatureWizard
     Private Sub NearFeatureWizard_KeyDown(ByVal sender As Object, ByVal e As KeyEventArgs) Handles Me.KeyDown
         ' This handler sees F1 from any control because the form's KeyPreview is True.
         If e.KeyCode = Keys.F1 Then
-            App.HelpNative.atn(Me.Handle.ToInt32, "idh_graphicConverter_to_regions.htm")
+            App.HelpNative.ShowHelp(Me.Handle.ToInt32, "idh_graphicConverter_to_regions.htm")
         End If
     End Sub
 
     'Call help
     Private Sub CallHelp() Handles MainWizard.HelpClick
-        App.HelpNative.atn(Me.Handle.ToInt32, "idh_graphicConverter_to_regions.htm")
+        App.HelpNative.ShowHelp(Me.Handle.ToInt32, "idh_graphicConverter_to_regions.htm")
     End Sub
 
     'Quit the wizard

@@ -11,7 +11,7 @@ Public Class PointAngleAndPositionWizard
     Private Sub KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyCode
             Case Windows.Forms.Keys.F1
-                HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(266605))
+                HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(266605))
         End Select
     End Sub
     Public Sub New()
@@ -64,7 +64,7 @@ Public Class PointAngleAndPositionWizard
     End Sub
 
     Private Sub Wizard1_HelpClick() Handles MainWizard.HelpClick
-        HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(266605))
+        HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(266605))
     End Sub
 
     Private Sub Wizard1_CancelClick() Handles MainWizard.CancelClick

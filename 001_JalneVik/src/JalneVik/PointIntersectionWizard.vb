@@ -72,13 +72,13 @@ Public Class PointIntersectionWizard
         Select Case e.KeyCode
             Case Keys.F1
                 Dim i As Integer = Me.Handle.ToInt32()
-                HelpNative.atn(i, ("Getting_Started_With_AIP_GEOWIZARDS.htm"))
+                HelpNative.ShowHelp(i, ("Getting_Started_With_AIP_GEOWIZARDS.htm"))
         End Select
     End Sub
 
     Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
         Dim i As Integer = Me.Handle.ToInt32()
-        HelpNative.atn(i, ("Getting_Started_With_AIP_GEOWIZARDS.htm"))
+        HelpNative.ShowHelp(i, ("Getting_Started_With_AIP_GEOWIZARDS.htm"))
     End Sub
 
 #Region "Cancel_Form_Functionality"

@@ -63,14 +63,14 @@ Public Class PointsOnPolylinesWizard
     Private Sub PointsOnPolylinesWizard_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles Me.KeyDown
         Select Case e.KeyCode
             Case Windows.Forms.Keys.F1
-                HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(261733))
+                HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(261733))
             Case Else
 
         End Select
     End Sub
 
     Private Sub MainWizard_WizHelpClick() Handles MainWizard.HelpClick
-        HelpNative.atn(Me.Handle.ToInt32, ResourceLoader.ane(261733))
+        HelpNative.ShowHelp(Me.Handle.ToInt32, ResourceLoader.ane(261733))
     End Sub
 
     Private Sub MainWizard_WizCanceled() Handles MainWizard.CancelClick

@@ -67,12 +67,12 @@ Public Class PointsToRectanglesWizard
         Dim KeyCode As System.Windows.Forms.Keys = e.KeyCode
 
         If KeyCode = System.Windows.Forms.Keys.F1 Then
-            HelpNative.atn(Me.Handle.ToInt32(), "PointsToRectanglesWizard.htm")
+            HelpNative.ShowHelp(Me.Handle.ToInt32(), "PointsToRectanglesWizard.htm")
         End If
     End Sub
 
     Private Sub PointsToRectanglesWizard_HelpClick() Handles MainWizard.HelpClick
-        HelpNative.atn(Me.Handle.ToInt32(), "PointsToRectanglesWizard.htm")
+        HelpNative.ShowHelp(Me.Handle.ToInt32(), "PointsToRectanglesWizard.htm")
     End Sub
 
     Private Sub WizardPage1_CancelClick() Handles MainWizard.CancelClick

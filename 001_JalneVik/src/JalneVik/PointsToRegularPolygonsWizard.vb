@@ -43,7 +43,7 @@ Public Class PointsToRegularPolygonsWizard
 
         If e.KeyCode = Keys.F1 Then
             Dim helpKeyword As String = "pr_redispoint"
-            App.HelpNative.atn(Me.Handle.ToInt32(), helpKeyword)
+            App.HelpNative.ShowHelp(Me.Handle.ToInt32(), helpKeyword)
             Exit Sub
         End If
 
@@ -51,7 +51,7 @@ Public Class PointsToRegularPolygonsWizard
 
     Private Sub Wizard1_HelpClick() Handles WizardControl.HelpClick
         Dim helpKeyword As String = "pr_redispoint"
-        App.HelpNative.atn(Me.Handle.ToInt32(), helpKeyword)
+        App.HelpNative.ShowHelp(Me.Handle.ToInt32(), helpKeyword)
     End Sub
 
     Private Sub Wizard1_CancelClick() Handles WizardControl.CancelClick

@@ -53,7 +53,7 @@ Public Class PolylinesToPolygonsWizard
             Dim helpTopic As String
             Dim hWnd As Integer = Handle.ToInt32()
             helpTopic = App.ResourceLoader.ane(221260)
-            Call App.HelpNative.atn(hWnd, helpTopic)
+            Call App.HelpNative.ShowHelp(hWnd, helpTopic)
         End If
     End Sub
 
@@ -61,7 +61,7 @@ Public Class PolylinesToPolygonsWizard
     Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
         Dim hWnd As Integer = Me.Handle.ToInt32()
         Dim helpTopic As String = App.ResourceLoader.ane(221260)
-        Call App.HelpNative.atn(hWnd, helpTopic)
+        Call App.HelpNative.ShowHelp(hWnd, helpTopic)
     End Sub
 
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick

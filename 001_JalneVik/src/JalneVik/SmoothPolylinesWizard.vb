@@ -66,7 +66,7 @@ Public Class SmoothPolylinesWizard
             Case System.Windows.Forms.Keys.F1
                 Dim lhWnd As System.IntPtr = Me.Handle
 
-                App.HelpNative.atn(lhWnd.ToInt32, App.ResourceLoader.ane(296375))
+                App.HelpNative.ShowHelp(lhWnd.ToInt32, App.ResourceLoader.ane(296375))
         End Select
     End Sub
 
@@ -74,7 +74,7 @@ Public Class SmoothPolylinesWizard
 
         Dim lhWnd As Integer = Me.Handle.ToInt32
 
-        App.HelpNative.atn(lhWnd, App.ResourceLoader.ane(296375))
+        App.HelpNative.ShowHelp(lhWnd, App.ResourceLoader.ane(296375))
 
     End Sub
 

@@ -69,13 +69,13 @@ Public Class SnapPointsWizard
         If KeyCode <> System.Windows.Forms.Keys.F1 Then Exit Sub
         Dim intResult As Integer
         intResult = Me.Handle.ToInt32
-        App.HelpNative.atn(intResult, App.ResourceLoader.ane(272717))
+        App.HelpNative.ShowHelp(intResult, App.ResourceLoader.ane(272717))
     End Sub
 
     Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
         Dim MyResult As Integer
         MyResult = Me.Handle.ToInt32
-        App.HelpNative.atn(MyResult, App.ResourceLoader.ane(272717))
+        App.HelpNative.ShowHelp(MyResult, App.ResourceLoader.ane(272717))
     End Sub
 
 

@@ -61,7 +61,7 @@ Public Class SplitPolylineBasicWizard
     Private Sub SplitPolylineBasicWizard_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles MyBase.KeyDown
         Select Case e.KeyCode
             Case Windows.Forms.Keys.F1
-                App.HelpNative.atn(Handle.ToInt32, "ET_GeoWizards.chm::/Polyline/PL_Split_by_other.htm")
+                App.HelpNative.ShowHelp(Handle.ToInt32, "ET_GeoWizards.chm::/Polyline/PL_Split_by_other.htm")
                 Exit Select
             Case Else
         End Select
@@ -70,7 +70,7 @@ Public Class SplitPolylineBasicWizard
     Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
         Dim intHwnd As Integer
         intHwnd = Me.Handle.ToInt32
-        App.HelpNative.atn(intHwnd, "ET_GeoWizards.chm::/Polyline/PL_Split_by_other.htm")
+        App.HelpNative.ShowHelp(intHwnd, "ET_GeoWizards.chm::/Polyline/PL_Split_by_other.htm")
     End Sub
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick
         Dim intResponse As Microsoft.VisualBasic.MsgBoxResult
