@@ -164,9 +164,6 @@ Module LayerLookup
     Public Function returnFeatureLayer(ByVal sName As String) As IFeatureLayer
         Return GrabLayer(sName)
     End Function
-    Public Function bgv(ByVal sName As String) As IFeatureLayer
-        Return GrabLayer(sName)
-    End Function
     Public Function GetLayerByName(ByVal sName As String) As IFeatureLayer
         Return GrabLayer(sName)
     End Function

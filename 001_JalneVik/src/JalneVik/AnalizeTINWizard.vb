@@ -122,7 +122,7 @@ Public Class AnalizeTINWizard
             Dim LcOutFc As ESRI.ArcGIS.Geodatabase.IFeatureClass = Nothing
             Dim LcInFc As ESRI.ArcGIS.Geodatabase.IFeatureClass
             Dim LcInLay As ESRI.ArcGIS.Carto.IFeatureLayer
-            LcInLay = App.LayerLookup.bgv(sourceLayerName)
+            LcInLay = App.LayerLookup.GrabLayer(sourceLayerName)
             LcInFc = LcInLay.FeatureClass
             ' Proceed to calculations
             If Not App.KeyTable.ew(LcInFc, errorMessage, Nothing) Then
@@ -221,7 +221,7 @@ Public Class AnalizeTINWizard
         cmdResultShape.Visible = True
         Dim LcInFc As ESRI.ArcGIS.Geodatabase.IFeatureClass
         Dim LcInLay As ESRI.ArcGIS.Carto.IFeatureLayer
-        LcInLay = App.LayerLookup.bgv(LayerComboBox.Text)
+        LcInLay = App.LayerLookup.GrabLayer(LayerComboBox.Text)
         LcInFc = LcInLay.FeatureClass
         Dim GEOINDs As ESRI.ArcGIS.Geodatabase.IGeoDataset = LcInFc
         Dim SREF As ESRI.ArcGIS.Geometry.ISpatialReference2 = GEOINDs.SpatialReference

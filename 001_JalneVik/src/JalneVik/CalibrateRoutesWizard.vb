@@ -104,10 +104,10 @@ Public Class CalibrateRoutesWizard
         Try
             ' pFClassLine comes from the first-page layer and pFClassEvents from the second-page
             ' layer. They are passed to kq in that order.
-            pflTmp1 = LayerLookup.bgv(LayerCombo.Text)
+            pflTmp1 = LayerLookup.GrabLayer(LayerCombo.Text)
             pFClassLine = pflTmp1.FeatureClass
 
-            pflTmp2 = LayerLookup.bgv(RouteLayerCombo.Text)
+            pflTmp2 = LayerLookup.GrabLayer(RouteLayerCombo.Text)
             pFClassEvents = pflTmp2.FeatureClass
 
             sefText = Me.Text
@@ -235,7 +235,7 @@ Public Class CalibrateRoutesWizard
         Dim pgeodatast As IGeoDataset
         Dim m_pFeatureClass3 As IFeatureClass
 
-        m_pFeatureLayer3 = LayerLookup.bgv(LayerCombo.Text)
+        m_pFeatureLayer3 = LayerLookup.GrabLayer(LayerCombo.Text)
         m_pFeatureClass3 = m_pFeatureLayer3.FeatureClass
         pgeodatast = CType(m_pFeatureClass3, IGeoDataset)
 
@@ -326,7 +326,7 @@ Public Class CalibrateRoutesWizard
 
         Dim pSpatialReference2 As ISpatialReference
 
-        m_pFeatureLayer3 = LayerLookup.bgv(LayerCombo.Text)
+        m_pFeatureLayer3 = LayerLookup.GrabLayer(LayerCombo.Text)
         m_pFeatureClass3 = m_pFeatureLayer3.FeatureClass
         pgeodatast = CType(m_pFeatureClass3, IGeoDataset)
 
@@ -376,7 +376,7 @@ Public Class CalibrateRoutesWizard
         Dim pfcBase As IFeatureClass = Nothing
         Dim flds As ESRI.ArcGIS.Geodatabase.IFields
 
-        pflBase = LayerLookup.bgv(e)
+        pflBase = LayerLookup.GrabLayer(e)
         pfcBase = pflBase.FeatureClass
         flds = pfcBase.Fields
 

@@ -222,7 +222,7 @@ Public Class CleanPseudoWizard
             frm.Text = pTitle
 
             Dim pFeatClass As IFeatureClass = Nothing
-            Dim pFLayer As IFeatureLayer = LayerLookup.bgv(pOrgLayerName)
+            Dim pFLayer As IFeatureLayer = LayerLookup.GrabLayer(pOrgLayerName)
 
             pFeatClass = pFLayer.FeatureClass
 
@@ -350,7 +350,7 @@ Public Class CleanPseudoWizard
 
     End Sub
     Private Sub PopFieldsListBox(ByVal pLayerName As String)
-        Dim pLay As IFeatureLayer = LayerLookup.bgv(pLayerName)
+        Dim pLay As IFeatureLayer = LayerLookup.GrabLayer(pLayerName)
         Dim pFC As IFeatureClass = pLay.FeatureClass
         Dim pFields As IFields
 

@@ -93,7 +93,7 @@ Public Class CreateConcaveHullWizard
             Dim frmTitle As String = Me.Text
             'ShapeIn
             Dim lLayName As String = cmbLay.Text
-            Dim lFeatureLayer As IFeatureLayer = App.LayerLookup.bgv(lLayName)
+            Dim lFeatureLayer As IFeatureLayer = App.LayerLookup.GrabLayer(lLayName)
             Dim lFeatureClass As IFeatureClass = lFeatureLayer.FeatureClass
             'BufferOutput
             Dim BufOutName As String = m_ResultShape.fullName
@@ -220,7 +220,7 @@ Public Class CreateConcaveHullWizard
         labS1.Visible = True
         txtResult.Visible = True
         cmdResultShape.Visible = True
-        Dim ShapeLay As IFeatureLayer = App.LayerLookup.bgv(cmbLay.Text)
+        Dim ShapeLay As IFeatureLayer = App.LayerLookup.GrabLayer(cmbLay.Text)
         Dim lFC As IFeatureClass = ShapeLay.FeatureClass
         Dim lgeods As IGeoDataset = lFC
         Dim lProjName As ISpatialReference2 = lgeods.SpatialReference

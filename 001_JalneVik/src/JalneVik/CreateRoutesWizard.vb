@@ -89,7 +89,7 @@ Public Class CreateRoutesWizard
 
     Try
       With cmbLay
-        lay = App.LayerLookup.bgv(.Text)
+        lay = App.LayerLookup.GrabLayer(.Text)
       End With
 
       fc = lay.FeatureClass
@@ -227,7 +227,7 @@ Public Class CreateRoutesWizard
   Private Sub cmbLay_SelectionChangeCommited(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLay.SelectedIndexChanged
     Dim lay As IFeatureLayer
     With cmbLay
-      lay = App.LayerLookup.bgv(.Text)
+      lay = App.LayerLookup.GrabLayer(.Text)
     End With
     Dim fc As IFeatureClass = lay.FeatureClass
 
@@ -308,7 +308,7 @@ Public Class CreateRoutesWizard
   Private Sub cmbLayT_SelectionChangeCommitted(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SpatialRefButton.Click
     Dim lay As IFeatureLayer
     With cmbLay
-      lay = App.LayerLookup.bgv(.Text)
+      lay = App.LayerLookup.GrabLayer(.Text)
     End With
     Dim fc As IFeatureClass = lay.FeatureClass
 
@@ -379,7 +379,7 @@ Public Class CreateRoutesWizard
   Private Sub OnLayerSelected(ByVal strTextLayer As String)
     Dim pFC As ESRI.ArcGIS.Geodatabase.IFeatureClass
     Dim pFeatField As ESRI.ArcGIS.Geodatabase.IField = Nothing
-    Dim pLay As IFeatureLayer = App.LayerLookup.bgv(strTextLayer)
+    Dim pLay As IFeatureLayer = App.LayerLookup.GrabLayer(strTextLayer)
 
     Dim pfieldsEdit As IFields
     With pLay

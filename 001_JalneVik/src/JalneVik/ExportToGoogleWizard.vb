@@ -649,7 +649,7 @@ Public Class ExportToGoogleWizard
             For Each rw As System.Data.DataRow In vtTable.Rows
 
                 Dim vLName As String = rw(ResourceLoader.ane(234858)).ToString
-                pFLayer = LayerLookup.bgv(vLName)
+                pFLayer = LayerLookup.GrabLayer(vLName)
 
                 pLayerInformation = CType(LayerInfoColn(vLName), NativeMethods.LayerSettings)
                 pLayerInformation.layerFC = pFLayer.FeatureClass
@@ -696,7 +696,7 @@ Public Class ExportToGoogleWizard
             For Each rw As System.Data.DataRow In vtTable.Rows
 
                 Dim vLName As String = rw(ResourceLoader.ane(234858)).ToString
-                pFLayer = LayerLookup.bgv(vLName)
+                pFLayer = LayerLookup.GrabLayer(vLName)
                 pLayerInformation = CType(LayerInfoColn(vLName), NativeMethods.LayerSettings)
 
                 'create the style settings of the kml file
@@ -707,7 +707,7 @@ Public Class ExportToGoogleWizard
             'Progress dialog showing current layer name being exported.
             For Each rw As System.Data.DataRow In vtTable.Rows
                 Dim vLName As String = rw(ResourceLoader.ane(234858)).ToString
-                pFLayer = LayerLookup.bgv(vLName)
+                pFLayer = LayerLookup.GrabLayer(vLName)
 
                 pLayerInformation = CType(LayerInfoColn(vLName), NativeMethods.LayerSettings)
                 pProgDialog.Description = ResourceLoader.ane(237390) & vLName

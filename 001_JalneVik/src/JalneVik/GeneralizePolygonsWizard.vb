@@ -124,7 +124,7 @@ Public Class GeneralizePolygonsWizard
             dlg.Text = titleString
 
 
-            Dim pMapLayers As IFeatureLayer = App.LayerLookup.bgv(selectedLayer)
+            Dim pMapLayers As IFeatureLayer = App.LayerLookup.GrabLayer(selectedLayer)
             Dim pFeatureClass As IFeatureClass = pMapLayers.FeatureClass
 
 
@@ -213,7 +213,7 @@ Public Class GeneralizePolygonsWizard
         txtResult.Visible = True
         cmdResultShape.Visible = True
 
-        Dim pMapLayers As IFeatureLayer = App.LayerLookup.bgv(cmbLay.Text)
+        Dim pMapLayers As IFeatureLayer = App.LayerLookup.GrabLayer(cmbLay.Text)
         Dim pFeatureClass As IFeatureClass = pMapLayers.FeatureClass
         Dim pGeoDataset As IGeoDataset = CType(pFeatureClass, IGeoDataset)
         Dim pFCSpatialRef As ISpatialReference2 = CType(pGeoDataset.SpatialReference, ISpatialReference2)

@@ -127,7 +127,7 @@ Public Class InterpolateContoursWizard
             Dim outputPolyline As IFeatureClass = Nothing
 
 
-            Dim pLyrOtherTemp0 As IFeatureLayer = LayerLookup.bgv(lname0)
+            Dim pLyrOtherTemp0 As IFeatureLayer = LayerLookup.GrabLayer(lname0)
             Dim pFeatureClassReal0 As IFeatureClass = pLyrOtherTemp0.FeatureClass
 
             If Not KeyTable.ew(pFeatureClassReal0, OutPut, Nothing) Then
@@ -227,7 +227,7 @@ Public Class InterpolateContoursWizard
         txtResult.Visible = True
         cmdResultShape.Visible = True
 
-        Dim pLyrOtherTemp As IFeatureLayer = LayerLookup.bgv(cmbLay.Text)
+        Dim pLyrOtherTemp As IFeatureLayer = LayerLookup.GrabLayer(cmbLay.Text)
         Dim pFeatureClassReal As IFeatureClass = pLyrOtherTemp.FeatureClass
         Dim PGeoDataSet As IGeoDataset = CType(pFeatureClassReal, IGeoDataset)
         Dim pSpatialRef As ISpatialReference2 = CType(PGeoDataSet.SpatialReference, ISpatialReference2)

@@ -121,10 +121,10 @@ Public Class InterpolateZforPointsWizard
             Dim fcResult As IFeatureClass = Nothing
             Dim res As Boolean
 
-            flNormal = LayerLookup.bgv(sIn1)
+            flNormal = LayerLookup.GrabLayer(sIn1)
             fcNormal = flNormal.FeatureClass
 
-            flField = LayerLookup.bgv(sIn3)
+            flField = LayerLookup.GrabLayer(sIn3)
             fcField = flField.FeatureClass
 
             ' If KeyTable.ew rejects the source class, its message in descrString is shown in the

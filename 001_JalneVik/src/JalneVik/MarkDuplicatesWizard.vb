@@ -87,7 +87,7 @@ Public Class MarkDuplicatesWizard
             Dim pFC As IFeatureClass = Nothing
             Dim pFCC As Integer
 
-            Dim pFL = LayerLookup.bgv(LayName)
+            Dim pFL = LayerLookup.GrabLayer(LayName)
             pFC = pFL.FeatureClass
 
             ' If this check fails, sMsg holds the text shown in the result window. Nothing is
@@ -174,7 +174,7 @@ Public Class MarkDuplicatesWizard
     Private Sub LayerCombo_SelectedIndexChanged(sender As Object, e As EventArgs) Handles LayerCombo.SelectedIndexChanged
 
         Dim pFeatLay As IFeatureLayer
-        pFeatLay = LayerLookup.bgv(LayerCombo.Text)
+        pFeatLay = LayerLookup.GrabLayer(LayerCombo.Text)
         Dim pGeoDS As IGeoDataset
         pGeoDS = pFeatLay.FeatureClass
         Dim pSpatRef As ISpatialReference
@@ -227,7 +227,7 @@ Public Class MarkDuplicatesWizard
         Dim i As Integer
         Dim pFields As IFields
         Dim pField As IField = Nothing
-        pFeatLay = LayerLookup.bgv(sLayerName)
+        pFeatLay = LayerLookup.GrabLayer(sLayerName)
         pFeatCls = pFeatLay.FeatureClass
         pFields = pFeatCls.Fields
         Me.FieldCombo.Items.Clear()

@@ -147,9 +147,9 @@ Public Class NearFeatureWizard
         pProDlg = New App.ResultLogoForm
         pProDlg.Text = strTitle
 
-        pFLayer = App.LayerLookup.bgv(strNFCName1)
+        pFLayer = App.LayerLookup.GrabLayer(strNFCName1)
         pFCBase = pFLayer.FeatureClass
-        pHelpObj = App.LayerLookup.bgv(strNFCName2)
+        pHelpObj = App.LayerLookup.GrabLayer(strNFCName2)
         pHelopFC = pHelpObj.FeatureClass
 
         ' If this check fails, its message is shown in the result dialog, placed 20 pixels up and
@@ -274,7 +274,7 @@ Public Class NearFeatureWizard
             Dim pGeoDs1 As IGeoDataset
             Dim pTestObject As ESRI.ArcGIS.Geodatabase.IFeatureClass
 
-            pFLayer = App.LayerLookup.bgv(Me.SourceLayerCombo.Text)
+            pFLayer = App.LayerLookup.GrabLayer(Me.SourceLayerCombo.Text)
             pTestObject = pFLayer.FeatureClass
 
             pGeoDs = CType(pTestObject, IGeoDataset)
@@ -286,7 +286,7 @@ Public Class NearFeatureWizard
                 MsgBox("Not valid Extent Value", MsgBoxStyle.Information, "Attention")
                 Exit Sub
             End If
-            pFLayer1 = App.LayerLookup.bgv(Me.TargetLayerCombo.Text)
+            pFLayer1 = App.LayerLookup.GrabLayer(Me.TargetLayerCombo.Text)
             pGeoDs1 = CType(pFLayer1, IGeoDataset)
             Dim pEnvelope1 As IEnvelope = pGeoDs1.Extent
             If pEnvelope1.IsEmpty = True Then

@@ -125,10 +125,10 @@ Public Class PointAngleAndPositionWizard
             Dim BaseDataSest As IFeatureClass = Nothing
             'check for missing layers
             Dim pFeatureClass, pFeatureClass1 As IFeatureClass
-            pFeatureLayer = LayerLookup.bgv(snap_point)
+            pFeatureLayer = LayerLookup.GrabLayer(snap_point)
             pFeatureClass = pFeatureLayer.FeatureClass
 
-            pFeatureLayer1 = LayerLookup.bgv(snap_point1)
+            pFeatureLayer1 = LayerLookup.GrabLayer(snap_point1)
             pFeatureClass1 = pFeatureLayer1.FeatureClass
             ' If ew returns False, the text in strMissLay is shown and the wizard closes without
             ' building any output.
@@ -253,7 +253,7 @@ Public Class PointAngleAndPositionWizard
             Dim pSpatialReference As ISpatialReference
             Dim sTypText As String
 
-            pFeatLyr = LayerLookup.bgv(LayerComboBox.Text)
+            pFeatLyr = LayerLookup.GrabLayer(LayerComboBox.Text)
             ipFeatClass = pFeatLyr.FeatureClass
 
 
@@ -267,7 +267,7 @@ Public Class PointAngleAndPositionWizard
                 Exit Sub
             End If
 
-            pFeatLyr1 = LayerLookup.bgv(TargetLayerComboBox.Text)
+            pFeatLyr1 = LayerLookup.GrabLayer(TargetLayerComboBox.Text)
 
             pGeoDataset1 = pFeatLyr1
             ipEnv1 = pGeoDataset1.Extent

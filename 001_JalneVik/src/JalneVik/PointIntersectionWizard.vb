@@ -133,9 +133,9 @@ Public Class PointIntersectionWizard
             statusForm.Text = FirstInFuncText
 
             Dim OutFC As IFeatureClass = Nothing
-            Dim FeatureLayerobj As IFeatureLayer = LayerLookup.bgv(file1)
+            Dim FeatureLayerobj As IFeatureLayer = LayerLookup.GrabLayer(file1)
             Dim inFeatureClass As IFeatureClass = FeatureLayerobj.FeatureClass
-            Dim FeatureLayerobj1 As IFeatureLayer = LayerLookup.bgv(file2)
+            Dim FeatureLayerobj1 As IFeatureLayer = LayerLookup.GrabLayer(file2)
             Dim inFeatureClass1 As IFeatureClass = FeatureLayerobj1.FeatureClass
 
             ' On failure ew leaves its reason in errorMsg. The status form opens 20 pixels up and
@@ -246,7 +246,7 @@ Public Class PointIntersectionWizard
             Next lc
         End If
 
-        pFeatureLayer = LayerLookup.bgv(Me.cmbLay.Text)
+        pFeatureLayer = LayerLookup.GrabLayer(Me.cmbLay.Text)
         pFeatureClass = pFeatureLayer.FeatureClass
         Dim FBoxValmax As Double = NativeMethods.XYTolerance(pFeatureClass)
         ' Any distance already typed is overwritten. Setting Text raises TextChanged and reruns

@@ -141,7 +141,7 @@ Public Class PointsOnPolylinesWizard
             frm.Text = strFormTitle
 
             Dim returnFeatClass As IFeatureClass = Nothing
-            Dim pILayer = LayerLookup.bgv(strLayer)
+            Dim pILayer = LayerLookup.GrabLayer(strLayer)
             Dim pIFclass As IFeatureClass = pILayer.FeatureClass
             ' When ew returns False, its message is shown in the result form, placed 20 pixels up
             ' and left of the wizard, and the wizard closes without building output.
@@ -221,7 +221,7 @@ Public Class PointsOnPolylinesWizard
 
         ' The units label beside the tolerance comes from the selected layer's spatial reference,
         ' so the tolerance is read in those units.
-        pIFeatLay = LayerLookup.bgv(LayerComboBox.Text)
+        pIFeatLay = LayerLookup.GrabLayer(LayerComboBox.Text)
         pFeatClass = pIFeatLay.FeatureClass
         pIGeoDataset = pFeatClass
         pSpRf = pIGeoDataset.SpatialReference

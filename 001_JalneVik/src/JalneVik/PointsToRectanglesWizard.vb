@@ -199,7 +199,7 @@ Public Class PointsToRectanglesWizard
             frm.Text = title
             Dim pOutputFeatureClass As IFeatureClass = Nothing
             ' The layer is looked up again by the name shown in the combo.
-            Dim pLayer As IFeatureLayer = LayerLookup.bgv(strcmb)
+            Dim pLayer As IFeatureLayer = LayerLookup.GrabLayer(strcmb)
             Dim pFInputClass As IFeatureClass = pLayer.FeatureClass
 
             ' On a failed check, sMsg is shown in the result form, placed 20 pixels up and left of
@@ -296,7 +296,7 @@ Public Class PointsToRectanglesWizard
 
         ' Selecting a layer refreshes the units label from its spatial reference, shows the output
         ' controls, reloads the field lists, then rechecks Next.
-        pLayer = LayerLookup.bgv(cmbLay.Text)
+        pLayer = LayerLookup.GrabLayer(cmbLay.Text)
         pFC = pLayer.FeatureClass
         pFds = CType(pFC, IGeoDataset)
         pSpatRef = pFds.SpatialReference
@@ -424,7 +424,7 @@ Public Class PointsToRectanglesWizard
             Exit Sub
         End If
 
-        pLayer = LayerLookup.bgv(cmbLay.Text)
+        pLayer = LayerLookup.GrabLayer(cmbLay.Text)
         pFC = pLayer.FeatureClass
 
         ' load distances
@@ -525,7 +525,7 @@ Public Class PointsToRectanglesWizard
             Exit Sub
         End If
 
-        pLayer = LayerLookup.bgv(cmbLay.Text)
+        pLayer = LayerLookup.GrabLayer(cmbLay.Text)
         pFC = pLayer.FeatureClass
 
         ' load distances
@@ -575,7 +575,7 @@ Public Class PointsToRectanglesWizard
         Dim pFld As IField = Nothing
 
 
-        pFLayer = LayerLookup.bgv(sLayerName)
+        pFLayer = LayerLookup.GrabLayer(sLayerName)
         pFClass = pFLayer.FeatureClass
         pFields = pFClass.Fields
 

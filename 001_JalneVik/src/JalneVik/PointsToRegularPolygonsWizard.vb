@@ -163,7 +163,7 @@ Public Class PointsToRegularPolygonsWizard
 
             resultLayerClass = Nothing
 
-            layerInput = App.LayerLookup.bgv(layerNameInput)
+            layerInput = App.LayerLookup.GrabLayer(layerNameInput)
 
             inputLayerClass = layerInput.FeatureClass
 
@@ -266,7 +266,7 @@ Public Class PointsToRegularPolygonsWizard
         Dim layerFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass
         Dim layerGeoDataset As ESRI.ArcGIS.Geodatabase.IGeoDataset
         Dim layerSpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference
-        layerFeatureClass = App.LayerLookup.bgv(cmbLay.Text).FeatureClass
+        layerFeatureClass = App.LayerLookup.GrabLayer(cmbLay.Text).FeatureClass
         layerGeoDataset = layerFeatureClass
         layerSpatialReference = layerGeoDataset.SpatialReference
         UnitsLabel.Text = App.NativeMethods.GetUnits(layerSpatialReference)
@@ -417,7 +417,7 @@ Public Class PointsToRegularPolygonsWizard
         Dim layerFeatureClass As ESRI.ArcGIS.Geodatabase.IFeatureClass
         Dim layerInput As ESRI.ArcGIS.Carto.IFeatureLayer
 
-        layerInput = App.LayerLookup.bgv(cmbLay.Text)
+        layerInput = App.LayerLookup.GrabLayer(cmbLay.Text)
         layerFeatureClass = layerInput.FeatureClass
 
         Dim polygonSizeValue As Double
@@ -478,7 +478,7 @@ Public Class PointsToRegularPolygonsWizard
 
     Private Sub fillField(ByVal xlayerName As String)
         Dim layerFields As ESRI.ArcGIS.Geodatabase.IFields
-        Dim playerObject As IFeatureLayer = App.LayerLookup.bgv(xlayerName)
+        Dim playerObject As IFeatureLayer = App.LayerLookup.GrabLayer(xlayerName)
 
         Dim aFeatureClass As IFeatureClass = playerObject.FeatureClass
 

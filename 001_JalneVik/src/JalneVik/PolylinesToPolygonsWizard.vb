@@ -108,7 +108,7 @@ Public Class PolylinesToPolygonsWizard
             ' get all the data from the form
             CurrentApp = Me.Text
             ' The layer is found again by its display name at Finish time, so the combo text must
-            ' match a name LayerLookup.bgv accepts.
+            ' match a name LayerLookup.GrabLayer accepts.
             lpPath = LayerComboBox.Text
             targetPolygonShapefile = _featClass.fullName
             ' The writable check runs only when classReplace is set. Otherwise the target path
@@ -146,7 +146,7 @@ Public Class PolylinesToPolygonsWizard
 
             ' make the polygons
             pResultFeatClass = Nothing
-            pFeatLayer = App.LayerLookup.bgv(lpPath)
+            pFeatLayer = App.LayerLookup.GrabLayer(lpPath)
             pInFeatClass = pFeatLayer.FeatureClass
             ' A Nothing result is the only failure signal. In that case nothing is added to the
             ' map and the failure text is shown instead.
@@ -218,7 +218,7 @@ Public Class PolylinesToPolygonsWizard
         Me.cmdResultShape.Visible = True
 
         'this gets the coordinate system in string format
-        pFeatLayer = App.LayerLookup.bgv(Me.LayerComboBox.Text)
+        pFeatLayer = App.LayerLookup.GrabLayer(Me.LayerComboBox.Text)
         pInFeatClass = pFeatLayer.FeatureClass
         GeODTS = pInFeatClass
         pSpaRef = GeODTS.SpatialReference

@@ -178,7 +178,7 @@ Public Class SmoothPolylinesWizard
             Dim pFCSmoothed As IFeatureClass = Nothing
 
             Dim pLay As IFeatureLayer
-            pLay = App.LayerLookup.bgv(layName)
+            pLay = App.LayerLookup.GrabLayer(layName)
             Dim pFC As IFeatureClass = pLay.FeatureClass
 
             ' If ew rejects the source class, its warnings text is shown in the result dialog,
@@ -272,7 +272,7 @@ Public Class SmoothPolylinesWizard
     ''' </summary>
     Private Sub cmbLay_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLay.SelectedIndexChanged
         Dim pFeatureClassLay As IFeatureLayer
-        pFeatureClassLay = App.LayerLookup.bgv(cmbLay.Text)
+        pFeatureClassLay = App.LayerLookup.GrabLayer(cmbLay.Text)
         Dim pFeatureClass As IFeatureClass
         pFeatureClass = pFeatureClassLay.FeatureClass
         Dim pGeoDataset As IGeoDataset

@@ -164,8 +164,8 @@ Public Class SnapPointsWizard
             Dim DB As New App.ResultLogoForm
             DB.Text = DataTitle
 
-            PFeature = (App.LayerLookup.bgv(LayerName)).FeatureClass
-            PFeature1 = (App.LayerLookup.bgv(LayerName1)).FeatureClass
+            PFeature = (App.LayerLookup.GrabLayer(LayerName)).FeatureClass
+            PFeature1 = (App.LayerLookup.GrabLayer(LayerName1)).FeatureClass
             'check valid input shape
 
             If App.KeyTable.ew(PFeature, sMessage, PFeature1) = False Then
@@ -256,7 +256,7 @@ Public Class SnapPointsWizard
     Private Sub LayerList_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles LayerList.SelectedIndexChanged
         Dim pLayer As IFeatureLayer
         Dim pFClass As IFeatureClass
-        pLayer = App.LayerLookup.bgv(LayerList.Text)
+        pLayer = App.LayerLookup.GrabLayer(LayerList.Text)
         pFClass = pLayer.FeatureClass
         Dim sMess As String
         sMess = App.NativeMethods.GetUnits((CType(pFClass, IGeoDataset)).SpatialReference)
@@ -276,8 +276,8 @@ Public Class SnapPointsWizard
     Private Sub SecondLayerList_SelectedIndexChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles SecondLayerList.SelectedIndexChanged
         Dim pFClass, pFClass1 As ESRI.ArcGIS.Geodatabase.IFeatureClass
 
-        pFClass = (App.LayerLookup.bgv(SecondLayerList.Text)).FeatureClass
-        pFClass1 = (App.LayerLookup.bgv(LayerList.Text)).FeatureClass
+        pFClass = (App.LayerLookup.GrabLayer(SecondLayerList.Text)).FeatureClass
+        pFClass1 = (App.LayerLookup.GrabLayer(LayerList.Text)).FeatureClass
         If App.NativeMethods.HasZ(pFClass1) = True Then
             'z values will be handled
             If App.NativeMethods.HasZ(pFClass) = True Then

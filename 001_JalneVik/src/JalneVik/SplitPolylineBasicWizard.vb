@@ -193,7 +193,7 @@ Public Class SplitPolylineBasicWizard
             resultForm.Text = formTitle
             Dim inputClass As IFeatureClass
             Dim inputLayer As IFeatureLayer
-            inputLayer = App.LayerLookup.bgv(layerName)
+            inputLayer = App.LayerLookup.GrabLayer(layerName)
             inputClass = inputLayer.FeatureClass
             ' When the input class fails this check, its message is shown and the wizard closes
             ' without processing.
@@ -267,7 +267,7 @@ Public Class SplitPolylineBasicWizard
     Private Sub cmbLay_SelectedIndexChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles cmbLay.SelectedIndexChanged
         Dim FeatureLayer As IFeatureLayer, pGeoDataSet As IGeoDataset, pSpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference, sUnits As String, fc As IFeatureClass
         Dim layerName As String = cmbLay.Text
-        FeatureLayer = App.LayerLookup.bgv(layerName)
+        FeatureLayer = App.LayerLookup.GrabLayer(layerName)
         cmbLay.Text = layerName
         fc = FeatureLayer.FeatureClass
         pGeoDataSet = CType(fc, IGeoDataset)
@@ -323,7 +323,7 @@ Public Class SplitPolylineBasicWizard
         If Not txtResult.Text = String.Empty Then
             Dim FeatureLayer As IFeatureLayer
             Dim layerName As String = cmbLay.Text
-            FeatureLayer = App.LayerLookup.bgv(layerName)
+            FeatureLayer = App.LayerLookup.GrabLayer(layerName)
             cmbLay.Text = layerName
 
             Dim fc As IFeatureClass
