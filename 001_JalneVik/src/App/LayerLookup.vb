@@ -255,18 +255,6 @@ Module LayerLookup
     Public Function returnLayerCollection(ByVal kind As Object) As Collection
         Return GetLayerNames(kind)
     End Function
-    Public Function bgt(ByVal kind As Object) As Collection
-        Return GetLayerNames(kind)
-    End Function
-    Public Function bhb(ByVal kind As Object) As Collection
-        Return GetLayerNames(kind)
-    End Function
-    Public Function bgu(ByVal kind As Object) As Collection
-        Return GetLayerNames(kind)
-    End Function
-    Public Function bhc(ByVal kind As Object) As Collection
-        Return GetLayerNames(kind)
-    End Function
     Public Function GetLayerList(ByVal kind As Object) As Collection
         Return GetLayerNames(kind)
     End Function

@@ -20,7 +20,7 @@ Public Class AnalizeTINWizard
         InitializeComponent()
         Dim layerIndex As Integer
         Dim layerNames As New Collection
-        layerNames = App.LayerLookup.bhb(App.ResourceLoader.ane(9171))
+        layerNames = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(9171))
         ' A null result and an empty list get the same message and both close the form.
         If layerNames Is Nothing Then
             MsgBox(App.ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.ane(203980))

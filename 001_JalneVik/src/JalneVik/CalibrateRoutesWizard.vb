@@ -25,7 +25,7 @@ Public Class CalibrateRoutesWizard
         InitializeComponent()
 
         Dim col As New Collection
-        col = LayerLookup.bgu(ResourceLoader.ane(9338))
+        col = LayerLookup.GetLayerNames(ResourceLoader.ane(9338))
         ' A missing or empty layer list ends construction after the message.
         If col Is Nothing Then
             MsgBox(ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, ResourceLoader.ane(203980))
@@ -252,7 +252,7 @@ Public Class CalibrateRoutesWizard
         Me.RouteLayerCombo.Items.Clear()
         Me.RouteLayerCombo.Text = String.Empty
 
-        col = LayerLookup.bgt(ResourceLoader.ane(16459))
+        col = LayerLookup.GetLayerNames(ResourceLoader.ane(16459))
         For n As Integer = 1 To col.Count
             Me.RouteLayerCombo.Items.Add(col.Item(n))
         Next

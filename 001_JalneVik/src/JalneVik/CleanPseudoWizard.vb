@@ -28,7 +28,7 @@ Public Class CleanPseudoWizard
         Dim pColl As New Collection
         ' A Nothing result and an empty collection both lead to the same message and close the
         ' form.
-        pColl = LayerLookup.bgt(ResourceLoader.ane(9338))
+        pColl = LayerLookup.GetLayerNames(ResourceLoader.ane(9338))
 
         If pColl Is Nothing Then
             Dim rslt = MsgBox(ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, ResourceLoader.ane(203980))

@@ -23,7 +23,7 @@ Public Class CreateConcaveHullWizard
 
         Dim lLayerNames As New Collection
         Dim I As Integer
-        lLayerNames = App.LayerLookup.bgt(App.ResourceLoader.ane(129704))
+        lLayerNames = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(129704))
         With lLayerNames
             If lLayerNames Is Nothing Then
                 MsgBox(App.ResourceLoader.ane(203921), , App.ResourceLoader.ane(203980))

@@ -24,7 +24,7 @@ Public Class CreateRoutesWizard
     InitializeComponent()
 
     Dim layList As New Collection
-    layList = App.LayerLookup.bhc(App.ResourceLoader.ane(9338))
+    layList = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(9338))
     If layList Is Nothing Then
       MsgBox(App.ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.ane(203980))
       Close()

@@ -16,7 +16,7 @@ Public Class GeneralizePolygonsWizard
         Dim i As Integer
         Dim layerNames As New Collection
         Dim layerType As String = App.ResourceLoader.ane(9171)
-        layerNames = App.LayerLookup.bgt(layerType)
+        layerNames = App.LayerLookup.GetLayerNames(layerType)
 
         ' A Nothing result and an empty collection both get the same message and close the form.
         If layerNames Is Nothing Then

@@ -23,7 +23,7 @@ Public Class InterpolateContoursWizard
 
         Dim i As Integer
         Dim LayerList As Collection = New Collection
-        LayerList = LayerLookup.bhb("")
+        LayerList = LayerLookup.GetLayerNames("")
         ' A missing list and an empty list are checked separately, and both end construction
         ' before the combo is filled.
         If LayerList Is Nothing Then

@@ -21,7 +21,7 @@ Public Class InterpolateZforPointsWizard
         InitializeComponent()
 
         Dim ColLay As New Collection
-        ColLay = LayerLookup.bgt(ResourceLoader.ane(16459))
+        ColLay = LayerLookup.GetLayerNames(ResourceLoader.ane(16459))
         If ColLay Is Nothing Then
             Dim res As MsgBoxResult
             res = MsgBox(ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, ResourceLoader.ane(203980))
@@ -218,7 +218,7 @@ Public Class InterpolateZforPointsWizard
         Me.TargetLayerComboBox.Text = String.Empty
 
 
-        ColLay = LayerLookup.bhb(ResourceLoader.ane(9171))
+        ColLay = LayerLookup.GetLayerNames(ResourceLoader.ane(9171))
         If Not ColLay Is Nothing Then
 
             For i As Integer = 1 To ColLay.Count

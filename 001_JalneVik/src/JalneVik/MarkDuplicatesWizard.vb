@@ -21,7 +21,7 @@ Public Class MarkDuplicatesWizard
         ' Add any initialization after the InitializeComponent() call.
         Dim pLayCol As New Collection
         Dim sLayer As String = ResourceLoader.ane(129704)
-        pLayCol = LayerLookup.bgt(sLayer)
+        pLayCol = LayerLookup.GetLayerNames(sLayer)
         If pLayCol Is Nothing Then
             Dim res As MsgBoxResult = MsgBox(ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, ResourceLoader.ane(203980))
             Me.Close()

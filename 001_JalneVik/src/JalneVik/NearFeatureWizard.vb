@@ -32,7 +32,7 @@ Public Class NearFeatureWizard
         Dim pFLName As Collection = New Collection
         ' With no polygon layers, the user is told and the constructor stops before any combo is
         ' filled.
-        pFLName = App.LayerLookup.bgt(App.ResourceLoader.ane(129704))
+        pFLName = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(129704))
         If pFLName Is Nothing Then
             MsgBox("No Layer Compatible." & "You need a polygon file Layer in the map.", MsgBoxStyle.OkOnly, "Attention")
             Me.Close()
@@ -49,7 +49,7 @@ Public Class NearFeatureWizard
         Next i
         ''' Look for any polygon layers in the map
         'Get the array for polygon layers
-        pFLName = App.LayerLookup.bgt(App.ResourceLoader.ane(129704))
+        pFLName = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(129704))
         If pFLName Is Nothing Then
             MsgBox("No Layer Compatible." & "You need a polygon file Layer in the map.", MsgBoxStyle.OkOnly, "Attention")
             Me.Close()

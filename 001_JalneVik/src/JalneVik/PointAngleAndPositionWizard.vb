@@ -24,7 +24,7 @@ Public Class PointAngleAndPositionWizard
         Dim c As Integer
         Dim col As Microsoft.VisualBasic.Collection = New Microsoft.VisualBasic.Collection()
         'populate drop downs with layers
-        col = LayerLookup.bgt(ResourceLoader.ane(16459))
+        col = LayerLookup.GetLayerNames(ResourceLoader.ane(16459))
         ' A missing list and an empty list both show the same message and close the form.
         If col Is Nothing Then
             Dim msgAns As MsgBoxResult
@@ -44,7 +44,7 @@ Public Class PointAngleAndPositionWizard
             LayerComboBox.Items.Add(col.Item(c))
         Next c
 
-        col = LayerLookup.bgt(ResourceLoader.ane(9338))
+        col = LayerLookup.GetLayerNames(ResourceLoader.ane(9338))
         If col Is Nothing Then
             MsgBox(ResourceLoader.ane(203921), _
             MsgBoxStyle.OkOnly, ResourceLoader.ane(203980))

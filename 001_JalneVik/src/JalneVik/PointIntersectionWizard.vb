@@ -47,7 +47,7 @@ Public Class PointIntersectionWizard
         Dim layerNames As New Collection
         ' The New Collection is replaced at once. The lookup may return Nothing or an empty
         ' collection, and both end construction with cmbLay left empty.
-        layerNames = LayerLookup.bgt(ResourceLoader.ane(129682))
+        layerNames = LayerLookup.GetLayerNames(ResourceLoader.ane(129682))
         If layerNames Is Nothing Then
             Dim r As MsgBoxResult = MsgBox(("The current project does not contain shapefile layers(s) and Not Geodatabase feature layers."), , (ResourceLoader.ane(203980)))
             Me.Close()
@@ -235,7 +235,7 @@ Public Class PointIntersectionWizard
         ' picked again.
         cmbLay1.Items.Clear()
         cmbLay1.Text = String.Empty
-        Coll = LayerLookup.bgt(ResourceLoader.ane(129682))
+        Coll = LayerLookup.GetLayerNames(ResourceLoader.ane(129682))
         If Coll IsNot Nothing Then
             For lc = 1 To Coll.Count
                 ' Matching is by display text, so every layer named like the first one is left out

@@ -28,7 +28,7 @@ Public Class PointsOnPolylinesWizard
         Dim intCount As Integer
 
         Dim strArLayers As Collection = New Collection
-        strArLayers = LayerLookup.bgt(ResourceLoader.ane(9338))
+        strArLayers = LayerLookup.GetLayerNames(ResourceLoader.ane(9338))
         If strArLayers Is Nothing Then
             MsgBox(ResourceLoader.ane(203921), , ResourceLoader.ane(203980))
             Me.Close()

@@ -35,7 +35,7 @@ Public Class PointsToRectanglesWizard
 
         Dim iIndex As Integer
         Dim pLayers As New Collection
-        pLayers = LayerLookup.bgt(ResourceLoader.ane(16459))
+        pLayers = LayerLookup.GetLayerNames(ResourceLoader.ane(16459))
 
         ' Both a missing collection and an empty one show the same message and stop before the
         ' layer list is filled.

@@ -13,7 +13,7 @@ Public Class PointsToRegularPolygonsWizard
         Dim i As Integer
         Dim layerList As Collection = New Collection
         Dim layerFilter As String = App.ResourceLoader.ane(16459)
-        layerList = App.LayerLookup.bgt(layerFilter)
+        layerList = App.LayerLookup.GetLayerNames(layerFilter)
 
         ' A Nothing result and an empty list show the same message.
         If layerList Is Nothing Then

@@ -24,7 +24,7 @@ Public Class PolylinesToPolygonsWizard
         Dim i As Integer
         Dim lyrcoll As Collection = New Collection
         Dim layerKind As String = App.ResourceLoader.ane(9338)
-        lyrcoll = App.LayerLookup.bgt(layerKind)
+        lyrcoll = App.LayerLookup.GetLayerNames(layerKind)
         ' A Nothing collection and an empty one show the same message and skip filling the combo.
         If lyrcoll Is Nothing Then
             Dim smesg As MsgBoxResult = MsgBox(App.ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.ane(203980))

@@ -19,7 +19,7 @@ Public Class SmoothPolylinesWizard
         ' LayerPage.NextEnabled starts False, so with no layers nothing can get past the first
         ' page.
         Dim pLayers As New Collection
-        pLayers = App.LayerLookup.bgt(App.ResourceLoader.ane(9338))
+        pLayers = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(9338))
         ' Nothing and an empty collection both show the same message and return before the combos
         ' are filled.
         If pLayers Is Nothing Then

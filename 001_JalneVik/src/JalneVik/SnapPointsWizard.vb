@@ -24,7 +24,7 @@ Public Class SnapPointsWizard
 
         ' The target list and the snap list must both have at least one entry, or the form closes
         ' with the same message.
-        MyList = App.LayerLookup.bgt(App.ResourceLoader.ane(16459))
+        MyList = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(16459))
 
         If MyList Is Nothing Then
             MsgBox(App.ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.ane(203980))
@@ -40,7 +40,7 @@ Public Class SnapPointsWizard
             Next j
         End If
 
-        MyList = App.LayerLookup.bgt(App.ResourceLoader.ane(111004))
+        MyList = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(111004))
         If MyList Is Nothing Then
             MsgBox(App.ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.ane(203980))
             Me.Close()

@@ -26,7 +26,7 @@ Public Class SplitPolylineBasicWizard
         Dim pCol As New Collection
         ' When no candidate layer is found, a message is shown and the constructor returns before
         ' the grid scaling and help text are applied.
-        pCol = App.LayerLookup.bgt(App.ResourceLoader.ane(9338))
+        pCol = App.LayerLookup.GetLayerNames(App.ResourceLoader.ane(9338))
         If pCol Is Nothing Then
             MsgBox(App.ResourceLoader.ane(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.ane(203980))
             Close()
