@@ -116,7 +116,7 @@ Module LayerLookup
     ''' ResourceLoader.ane(129902) for a text field (the two the wizards compare), the basic type name
     ''' for any other field, "" when the layer or the field is missing.
     ''' </summary>
-    Public Function bgy(ByVal sLayer As String, ByVal sField As String) As String
+    Public Function GetFieldValueKind(ByVal sLayer As String, ByVal sField As String) As String
         Dim pField As IField = LayerField(sLayer, sField)
         If pField Is Nothing Then Return ""
         Select Case pField.Type
@@ -129,7 +129,7 @@ Module LayerLookup
         End Select
     End Function
     Public Function displaysOptions(ByVal sLayer As String, ByVal sField As String) As String
-        Return bgy(sLayer, sField)
+        Return GetFieldValueKind(sLayer, sField)
     End Function
 
     ''' <summary>

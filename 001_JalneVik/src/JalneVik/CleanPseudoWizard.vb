@@ -123,7 +123,7 @@ Public Class CleanPseudoWizard
                     .Rows(i).Cells(0).Value = FieldName
 
                     Dim LayerName As String = cmbLay.Text
-                    PseudoType = LayerLookup.bgy(LayerName, FieldName)
+                    PseudoType = LayerLookup.GetFieldValueKind(LayerName, FieldName)
                     ' Each known layer type starts on the first entry of its option list (sLine or
                     ' sPoly). Any other type is shown as returned.
                     Select Case PseudoType
@@ -513,7 +513,7 @@ Public Class CleanPseudoWizard
 
                     rd = MappingGrid.GetCellDisplayRectangle(CurrentCol, CurrentRow, True)
                     sPointField = MappingGrid.Item(0, CurrentRow).Value.ToString
-                    sPseudoType = LayerLookup.bgy(sOrgLayerName, sPointField)
+                    sPseudoType = LayerLookup.GetFieldValueKind(sOrgLayerName, sPointField)
 
                     ' OptionsList and FieldPicker belong to the form, not the grid. The cell
                     ' rectangle is therefore offset by the wizard, page and grid positions to
@@ -572,7 +572,7 @@ Public Class CleanPseudoWizard
                             Dim sName As String = MappingGrid.Item(0, i).Value.ToString
                             If (i <> CurrentRow) Then
                                 Dim sLayerName As String = cmbLay.Text
-                                Dim pSType As String = LayerLookup.bgy(sLayerName, sName)
+                                Dim pSType As String = LayerLookup.GetFieldValueKind(sLayerName, sName)
                                 If (pSType = ResourceLoader.ane(129895)) Then
                                     FieldPicker.Items.Add(sName)
                                 End If

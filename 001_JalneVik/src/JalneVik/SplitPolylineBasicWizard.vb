@@ -490,7 +490,7 @@ Public Class SplitPolylineBasicWizard
             If cellColumnX = 1 Then
                 Dim cellRect As Drawing.Rectangle = FieldGrid.GetCellDisplayRectangle(cellColumnX, cellRowX, True)
                 Dim fieldname As String = FieldGrid.Item(0, cellRowX).Value.ToString
-                Dim fieldtype As String = App.LayerLookup.bgy((cmbLay.Text), fieldname)
+                Dim fieldtype As String = App.LayerLookup.GetFieldValueKind((cmbLay.Text), fieldname)
                 ' The OptionsPage offset is used even though the grid sits on FieldMappingPage.
                 ' This works only because every wizard page is placed at (0, 50), so keep the page
                 ' locations equal.
@@ -535,7 +535,7 @@ Public Class SplitPolylineBasicWizard
                     For i As Integer = 0 To FieldGrid.Rows.Count - 1 Step 1
                         Dim FeatureClassField1 As String = FieldGrid.Item(0, i).Value.ToString
                         If Not i = cellRowX Then
-                            Dim fieldtype As String = App.LayerLookup.bgy((cmbLay.Text), FeatureClassField1)
+                            Dim fieldtype As String = App.LayerLookup.GetFieldValueKind((cmbLay.Text), FeatureClassField1)
                             If fieldtype = rm.GetString("getfieldtype_numeric_label") Or fieldtype = rm.GetString("getfieldtype_string_label") Then
                                 Dim r As Integer = Me.OtherFieldsListBox.Items.Add(FeatureClassField1)
                             End If
