@@ -419,9 +419,6 @@ Module LayerLookup
     Public Sub addLayerToArcMap(ByVal pFC As IFeatureClass, ByVal pMap As IMap)
         AddFeatureClassToMap(pFC, pMap)
     End Sub
-    Public Sub bgz(ByVal pFC As IFeatureClass, ByVal pMap As IMap)
-        AddFeatureClassToMap(pFC, pMap)
-    End Sub
     Public Sub AddLayerToMap(ByVal pFC As IFeatureClass, ByVal pMap As IMap)
         AddFeatureClassToMap(pFC, pMap)
     End Sub

@@ -163,7 +163,7 @@ Public Class AnalizeTINWizard
                 LcOutFc = App.Interpolator.xf(LcInFc, outputName, doElevation, doSlope, doAspect, doHill,
                                        azimuth, altitude, doArea, Nothing, False)
                 If Not LcOutFc Is Nothing Then
-                    App.LayerLookup.bgz(LcOutFc, LcMap)
+                    App.LayerLookup.AddFeatureClassToMap(LcOutFc, LcMap)
                     resultForm.ResultLabel.Text = App.ResourceLoader.ane(137087)
                     statusKey = App.ResourceLoader.ane(54127)
                     flagValue = True

@@ -193,7 +193,7 @@ Public Class CalibrateRoutesWizard
             ' A Nothing result shows the failure text. Otherwise the new class is added to the
             ' focus map.
             If Not pfcResultLayer Is Nothing Then
-                Call LayerLookup.bgz(pfcResultLayer, pMap)
+                Call LayerLookup.AddFeatureClassToMap(pfcResultLayer, pMap)
 
                 fMain.ResultLabel.Text = ResourceLoader.ane(137087)
                 Call DialogHelper.ShowMessage(ResourceLoader.ane(54127), sefText, True)

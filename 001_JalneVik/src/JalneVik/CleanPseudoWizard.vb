@@ -273,7 +273,7 @@ Public Class CleanPseudoWizard
             ' failure the result label falls back to a fixed text when pResultNamePM is empty.
             If Not pNewFClass Is Nothing Then
 
-                LayerLookup.bgz(pNewFClass, pMap)
+                LayerLookup.AddFeatureClassToMap(pNewFClass, pMap)
                 frm.ResultLabel.Text = ResourceLoader.ane(137087)
                 pMess = ResourceLoader.ane(54127)
                 DialogHelper.ShowMessage(pMess, pTitle, True)

@@ -159,7 +159,7 @@ Public Class CreateConcaveHullWizard
             ' shown instead.
             If lBufferFC IsNot Nothing Then
                 'add the output to the map
-                App.LayerLookup.bgz(lBufferFC, lMap)
+                App.LayerLookup.AddFeatureClassToMap(lBufferFC, lMap)
 
                 frm.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 'add to log

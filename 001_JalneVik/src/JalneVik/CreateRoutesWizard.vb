@@ -186,7 +186,7 @@ Public Class CreateRoutesWizard
 
       If Not fc2 Is Nothing Then
 
-        App.LayerLookup.bgz(fc2, pMap)
+        App.LayerLookup.AddFeatureClassToMap(fc2, pMap)
         oFrm.ResultLabel.Text = App.ResourceLoader.ane(137087)
         App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), fcOut, True)
         App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)

@@ -167,7 +167,7 @@ Public Class GeneralizePolygonsWizard
             End If
 
             If Not outputData Is Nothing Then
-                App.LayerLookup.bgz(outputData, pMap)
+                App.LayerLookup.AddFeatureClassToMap(outputData, pMap)
                 dlg.ResultLabel.Text = "The generalized feature class sucessfully created"
                 App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), titleString, True)
 

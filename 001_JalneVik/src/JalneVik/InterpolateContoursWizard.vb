@@ -169,7 +169,7 @@ Public Class InterpolateContoursWizard
             ' window.
             If Not outputPolyline Is Nothing Then
                 'Add the result into the map.
-                LayerLookup.bgz(outputPolyline, pMap)
+                LayerLookup.AddFeatureClassToMap(outputPolyline, pMap)
                 pResultWindow.ResultLabel.Text = "Processed successfully."
 
                 'Ouput information into ResultWindow.

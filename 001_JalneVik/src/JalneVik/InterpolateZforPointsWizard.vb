@@ -160,7 +160,7 @@ Public Class InterpolateZforPointsWizard
             ' added to the focus map.
             fcResult = Interpolator.xm(fcNormal, fcField, sOut)
             If Not fcResult Is Nothing Then
-                LayerLookup.bgz(fcResult, pMap1)
+                LayerLookup.AddFeatureClassToMap(fcResult, pMap1)
                 frmRes.ResultLabel.Text = ResourceLoader.ane(137087)
 
                 res = DialogHelper.ShowMessage(ResourceLoader.ane(54127), sCaption, True)

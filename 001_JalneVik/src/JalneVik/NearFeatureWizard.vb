@@ -186,7 +186,7 @@ Public Class NearFeatureWizard
         ' A Nothing result is reported as cancelled unless strErr holds a message.
         pFCResult = App.BufferBuilder.NearFeature(pFCBase, pHelopFC, ResName, dblTolerance)
         If Not pFCResult Is Nothing Then
-            App.LayerLookup.bgz(pFCResult, pMap)
+            App.LayerLookup.AddFeatureClassToMap(pFCResult, pMap)
             pProDlg.ResultLabel.Text = "Near Features Creation Successfull"
             bCanceld = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), strTitle, True)
             App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54036), "", False)

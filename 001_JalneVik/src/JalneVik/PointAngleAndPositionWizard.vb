@@ -167,7 +167,7 @@ Public Class PointAngleAndPositionWizard
             ' strMissLay is empty.
             If Not BaseDataSest Is Nothing Then
                 'add result layer to map
-                LayerLookup.bgz(BaseDataSest, pMap)
+                LayerLookup.AddFeatureClassToMap(BaseDataSest, pMap)
                 formDMsg.ResultLabel.Text = ResourceLoader.ane(137087)
                 DialogHelper.ShowMessage(ResourceLoader.ane(54127), batchTitle, True)
                 DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)

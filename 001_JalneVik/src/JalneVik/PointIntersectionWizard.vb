@@ -187,7 +187,7 @@ Public Class PointIntersectionWizard
                 DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             Else
                 ' The result is added to the map only when nx returns a class.
-                LayerLookup.bgz(OutFC, pMap) 'get the feature class load it in ArcMap
+                LayerLookup.AddFeatureClassToMap(OutFC, pMap) 'get the feature class load it in ArcMap
                 statusForm.ResultLabel.Text = "Overlay geoprocess completed successfully."
 
                 Dim systemMessage As String = ResourceLoader.ane(54127)

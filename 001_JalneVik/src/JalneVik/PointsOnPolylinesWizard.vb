@@ -178,7 +178,7 @@ Public Class PointsOnPolylinesWizard
             ' above. Keep this order if either variable is renamed.
             returnFeatClass = OutputBuilder.nz(pIFclass, strFeatureClassName, lngToleranceIn, strSide, lngStationDistIn)
             If returnFeatClass IsNot Nothing Then
-                LayerLookup.bgz(returnFeatClass, Map)
+                LayerLookup.AddFeatureClassToMap(returnFeatClass, Map)
                 frm.ResultLabel.Text = ResourceLoader.ane(137087)
                 Msg = ResourceLoader.ane(54127)
                 DialogHelper.ShowMessage(Msg, strFormTitle, True)

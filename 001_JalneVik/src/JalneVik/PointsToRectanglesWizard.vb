@@ -247,7 +247,7 @@ Public Class PointsToRectanglesWizard
             If Not pOutputFeatureClass Is Nothing Then
 
                 ' The new class is added to the focus map only when a class was returned.
-                LayerLookup.bgz(pOutputFeatureClass, pMap)
+                LayerLookup.AddFeatureClassToMap(pOutputFeatureClass, pMap)
 
                 frm.ResultLabel.Text = ResourceLoader.ane(137087)
                 DialogHelper.ShowMessage(ResourceLoader.ane(54127), title, True)

@@ -213,7 +213,7 @@ Public Class PointsToRegularPolygonsWizard
             If Not resultLayerClass Is Nothing Then
 
                 ' Adds the new layer to the focus map.
-                App.LayerLookup.bgz(resultLayerClass, ActMap)
+                App.LayerLookup.AddFeatureClassToMap(resultLayerClass, ActMap)
                 pfrmWaitingDialog.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 messageText = App.ResourceLoader.ane(54127)
                 messageFlag = True

@@ -152,7 +152,7 @@ Public Class PolylinesToPolygonsWizard
             ' map and the failure text is shown instead.
             pResultFeatClass = App.FeatureClassBuilder2.BuildPolygonsFromLines(pInFeatClass, targetPolygonShapefile, chainArcs, useTolerance, tolerance)
             If Not pResultFeatClass Is Nothing Then
-                App.LayerLookup.bgz(pResultFeatClass, pMap)
+                App.LayerLookup.AddFeatureClassToMap(pResultFeatClass, pMap)
                 pWaitFrm.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 logMessage = App.ResourceLoader.ane(54127)
                 logFlag = True

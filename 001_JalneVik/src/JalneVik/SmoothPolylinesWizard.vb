@@ -224,7 +224,7 @@ Public Class SmoothPolylinesWizard
             pFCSmoothed = App.FeatureClassBuilder.SmoothLines(pFC, prefix, type, nPar1, nPar2, chkNetwork, nTol, nTol2)
 
             If Not pFCSmoothed Is Nothing Then
-                App.LayerLookup.bgz(pFCSmoothed, pMap)
+                App.LayerLookup.AddFeatureClassToMap(pFCSmoothed, pMap)
 
                 dlg1.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 stc = App.ResourceLoader.ane(54127)

@@ -211,7 +211,7 @@ Public Class SnapPointsWizard
                 layerTolerance, OptionV, OptionE, bsnapZ)
 
             If pResultClass IsNot Nothing Then
-                App.LayerLookup.bgz(pResultClass, myMap)
+                App.LayerLookup.AddFeatureClassToMap(pResultClass, myMap)
                 DB.ResultLabel.Text = App.ResourceLoader.ane(137087)
                 sExecute = App.ResourceLoader.ane(54127)
                 App.DialogHelper.ShowMessage(sExecute, DataTitle, True)

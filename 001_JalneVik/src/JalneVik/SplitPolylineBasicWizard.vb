@@ -231,7 +231,7 @@ Public Class SplitPolylineBasicWizard
                 ' to checkMessage, or to the "no features" text when checkMessage is empty.
                 pOutputFeatureClass = App.FeatureClassBuilder.SplitPolylines(inputClass, outputName, splitMethod, splitValue, fieldPairs, pairedCounts)
                 If Not pOutputFeatureClass Is Nothing Then
-                    App.LayerLookup.bgz(pOutputFeatureClass, pMap)
+                    App.LayerLookup.AddFeatureClassToMap(pOutputFeatureClass, pMap)
                     resultForm.ResultLabel.Text = rm.GetString("progressbar_featuresadded_caption")
                     App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54127), formTitle, True)
                     App.DialogHelper.ShowMessage(rm.GetString("progressbar_M_warning_label"), "", False)
