@@ -64,7 +64,7 @@ Friend Module LengthCalculator
     Public Function CalculateLength(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
         Return AddMeasure(pFC, sUnits, sField, False, sError, pSR)
     End Function
-    Public Function dd(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
+    Public Function AddLengthField(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
         Return AddMeasure(pFC, sUnits, sField, False, sError, pSR)
     End Function
     Public Function CalculateArea(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
