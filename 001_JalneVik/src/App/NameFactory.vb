@@ -87,7 +87,7 @@ Module NameFactory
     Public Function CreateFunctionName(ByVal n As Integer) As IName
         Return CType(GetGPName(n), IName)
     End Function
-    Public Function dh(ByVal n As Integer) As IName
+    Public Function GetToolGPName(ByVal n As Integer) As IName
         Return CType(GetGPName(n), IName)
     End Function
     Public Function CreateToolName(ByVal n As Integer) As IName

@@ -47,7 +47,7 @@ Namespace JalneVik
             Get
 
                 Dim iNumber As Integer = 131
-                Return NameFactory.dh(iNumber)
+                Return NameFactory.GetToolGPName(iNumber)
 
             End Get
         End Property
