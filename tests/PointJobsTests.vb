@@ -82,8 +82,8 @@ Public Class PointJobsTests
     Public Sub RegularPolygonsTakeTheSizeAsEachCallerMeansIt()
         Dim pIn As IFeatureClass = Make("rp", Pt, "NAME:S", False, Row({10, 10}, "a"))
         ' The wizard: the maximum width, and the polyline type writes outlines.
-        Assert.Equal(2.0, Feats(OutputBuilder.ny(pIn, Out("rp_w"), 4, "ESRIGEOMETRYPOLYGON", 2, False, "", 0)).Single().Shape.Envelope.Width, 6)
-        Assert.Equal(esriGeometryType.esriGeometryPolyline, OutputBuilder.ny(pIn, Out("rp_l"), 4, "ESRIGEOMETRYPOLYLINE", 2, False, "", 0).ShapeType)
+        Assert.Equal(2.0, Feats(OutputBuilder.RegularPolygonsAroundPoints(pIn, Out("rp_w"), 4, "ESRIGEOMETRYPOLYGON", 2, False, "", 0)).Single().Shape.Envelope.Width, 6)
+        Assert.Equal(esriGeometryType.esriGeometryPolyline, OutputBuilder.RegularPolygonsAroundPoints(pIn, Out("rp_l"), 4, "ESRIGEOMETRYPOLYLINE", 2, False, "", 0).ShapeType)
         ' The tool: the distance to the corners (Apex) or to the edge midpoints (Midpoint).
         Assert.Equal({8.0, 16.0}, {"Apex", "Midpoint"}.Select(Function(s) Area(OutputBuilder.RegularFeaturesPolygon(pIn, Out("rp_" & s), 4, s, 0, False, "", 2))))
         ' The API: the size as the diameter (57664) or the area (57685).
@@ -95,7 +95,7 @@ Public Class PointJobsTests
         Dim pIn As IFeatureClass = Make("rc", Pt, "W:D,H:D,A:D", False, Row({10, 10}, 4.0, 2.0, 90.0))
         Dim box = Function(pFC As IFeatureClass) String.Join(" ", {Feats(pFC).Single().Shape.Envelope}.SelectMany(Function(e) {e.XMin, e.YMin, e.XMax, e.YMax}).Select(Function(d) Math.Round(d, 6)))
         ' The wizard: each size from the field named when its box is checked.
-        Assert.Equal("9 8 11 12", box(OutputBuilder.nw(pIn, Out("rc_w"), 0, True, "W", 0, True, "H", 0, True, "A", "Center")))
+        Assert.Equal("9 8 11 12", box(OutputBuilder.RectanglesAroundPoints(pIn, Out("rc_w"), 0, True, "W", 0, True, "H", 0, True, "A", "Center")))
         ' The tool: the output second, the fields, then its lower left corner (63444).
         Assert.Equal("8 10 10 14", box(OutputBuilder.CreateRectanglesFromPoints(pIn, Out("rc_t"), 0, True, "W", 0, True, "H", 0, True, "A", ResourceLoader.GetString(63444))))
     End Sub

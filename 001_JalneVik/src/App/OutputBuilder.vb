@@ -61,7 +61,7 @@ Friend Module OutputBuilder
     Public Function after10231_CreateThinPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal bFlag As Object, ByVal sField As Object) As IFeatureClass
         Return KeepApart(vIn, sOutFName, dTol, sField)
     End Function
-    Public Function nv(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal bUsePriority As Object, ByVal sField As Object) As IFeatureClass
+    Public Function ThinPointsByPriority(ByVal vIn As Object, ByVal sOutFName As String, ByVal dTol As Double, ByVal bUsePriority As Object, ByVal sField As Object) As IFeatureClass
         Return KeepApart(vIn, sOutFName, dTol, If(CBool(If(bUsePriority, False)), sField, Nothing))
     End Function
 
@@ -148,7 +148,7 @@ Friend Module OutputBuilder
     Public Function GetPointsAlongLinesFC(ByVal vIn As Object, ByVal sOutFName As String, ByVal dStep As Double, ByVal sSide As Object, ByVal dOffset As Double) As IFeatureClass
         Return Stations(vIn, sOutFName, dStep, dOffset, sSide)
     End Function
-    Public Function nz(ByVal vIn As Object, ByVal sOutFName As String, ByVal dOffset As Double, ByVal sSide As Object, ByVal dStep As Double) As IFeatureClass
+    Public Function PointsAlongLinesWithOffset(ByVal vIn As Object, ByVal sOutFName As String, ByVal dOffset As Double, ByVal sSide As Object, ByVal dStep As Double) As IFeatureClass
         Return Stations(vIn, sOutFName, dStep, dOffset, sSide)
     End Function
 #End Region
@@ -199,7 +199,7 @@ Friend Module OutputBuilder
     Public Function PointAngleAndPosition(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return AgainstReference(vIn, vRef, sOutFName, dTol, 1)
     End Function
-    Public Function nr(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
+    Public Function GetPointAngleAndPosition(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return AgainstReference(vIn, vRef, sOutFName, dTol, 1)
     End Function
 
@@ -292,7 +292,7 @@ Friend Module OutputBuilder
         Return ShapesAroundPoints(vIn, sOutFName, 0, If(CStr(If(sWField, "")) <> "", sWField, dW), If(CStr(If(sHField, "")) <> "", sHField, dH), If(CStr(If(sAField, "")) <> "", sAField, dA), sLocation)
     End Function
     ''' <summary>The wizard: each size the field named when its flag is set, else the number.</summary>
-    Public Function nw(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal bWField As Object, ByVal sWMode As Object, ByVal dH As Object, ByVal bHField As Object, ByVal sHMode As Object, ByVal dA As Object, ByVal bAField As Object, ByVal sAMode As Object, ByVal sLocation As Object) As IFeatureClass
+    Public Function RectanglesAroundPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal bWField As Object, ByVal sWMode As Object, ByVal dH As Object, ByVal bHField As Object, ByVal sHMode As Object, ByVal dA As Object, ByVal bAField As Object, ByVal sAMode As Object, ByVal sLocation As Object) As IFeatureClass
         Return ShapesAroundPoints(vIn, sOutFName, 0, If(CBool(bWField), sWMode, dW), If(CBool(bHField), sHMode, dH), If(CBool(bAField), sAMode, dA), sLocation)
     End Function
     Public Function CreateRectanglesFromPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal dW As Object, ByVal b1 As Object, ByVal sWField As Object, ByVal dH As Object, ByVal b2 As Object, ByVal sHField As Object, ByVal dA As Object, ByVal b3 As Object, ByVal sAField As Object, ByVal sLocation As Object) As IFeatureClass
@@ -309,7 +309,7 @@ Friend Module OutputBuilder
         Return ShapesAroundPoints(vIn, sOutFName, n, If(bArea, sField, dSize), Nothing, dAngle, fRadius:=Function(d) If(bArea, RadiusOfArea(n, d), d / If(bMid, Math.Cos(Math.PI / n), 1)))
     End Function
     ''' <summary>The wizard: dSize (or the field's value) the maximum width; sType ESRIGEOMETRYPOLYLINE writes the outlines.</summary>
-    Public Function ny(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal sType As Object, ByVal dSize As Double, ByVal bUseField As Object, ByVal sField As Object, ByVal dAngle As Double) As IFeatureClass
+    Public Function RegularPolygonsAroundPoints(ByVal vIn As Object, ByVal sOutFName As String, ByVal iSides As Integer, ByVal sType As Object, ByVal dSize As Double, ByVal bUseField As Object, ByVal sField As Object, ByVal dAngle As Double) As IFeatureClass
         Dim n As Integer = Math.Max(3, iSides)
         Return ShapesAroundPoints(vIn, sOutFName, n, If(CBool(If(bUseField, False)), sField, dSize), Nothing, dAngle, fRadius:=Function(d) d / 2 / Math.Sin(Math.PI * (n \ 2) / n), eType:=If(CStr(If(sType, "")) = "ESRIGEOMETRYPOLYLINE", esriGeometryType.esriGeometryPolyline, esriGeometryType.esriGeometryPolygon))
     End Function

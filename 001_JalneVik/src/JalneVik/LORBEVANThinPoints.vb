@@ -409,7 +409,7 @@ Public Class LORBEVANThinPoints
             Dim ResultFeature As IFeatureClass
             ' A Nothing result is the only failure signal from the thinning call. It is reported
             ' as an error, and the progress display is closed on both paths.
-            ResultFeature = OutputBuilder.nv(ExportFeatureClass, OutPutPath, SpaceValue, UsePriority, PriorityfieldName)
+            ResultFeature = OutputBuilder.ThinPointsByPriority(ExportFeatureClass, OutPutPath, SpaceValue, UsePriority, PriorityfieldName)
 
             If ResultFeature Is Nothing Then
                 message.AddError(2, ResourceLoader.ane(153836) & toolName & funName)

@@ -176,7 +176,7 @@ Public Class PointsOnPolylinesWizard
 
             ' The station value is passed third and the tolerance last, matching the crossed names
             ' above. Keep this order if either variable is renamed.
-            returnFeatClass = OutputBuilder.nz(pIFclass, strFeatureClassName, lngToleranceIn, strSide, lngStationDistIn)
+            returnFeatClass = OutputBuilder.PointsAlongLinesWithOffset(pIFclass, strFeatureClassName, lngToleranceIn, strSide, lngStationDistIn)
             If returnFeatClass IsNot Nothing Then
                 LayerLookup.AddFeatureClassToMap(returnFeatClass, Map)
                 frm.ResultLabel.Text = ResourceLoader.ane(137087)

@@ -176,7 +176,7 @@ Public Class PointsToRectanglesWizard
             ' Location
             Dim locationMode As String = String.Empty
             ' locationMode is the caption of the checked radio button ("LL", "UL", "UR", "LR" or
-            ' "Center"), so renaming a caption changes the value passed to OutputBuilder.nw.
+            ' "Center"), so renaming a caption changes the value passed to OutputBuilder.RectanglesAroundPoints.
             ' Center is checked in the designer, so one option is normally set.
             If LocationOption0.Checked Then
                 locationMode = LocationOption0.Text
@@ -241,7 +241,7 @@ Public Class PointsToRectanglesWizard
             ' Width, height and angle are each passed as value, field flag and field name, then
             ' the location. When a field flag is True, its value stays 0 and the field name
             ' carries the input. When it is False, the name is empty and the typed number is used.
-            pOutputFeatureClass = OutputBuilder.nw(pFInputClass, sOutputName, dInputWidth, bIsWidthField, widthMode, dInputHeight, bIsHeightField, heightMode, dInputAngle, bIsAngleField, inputMode, locationMode)
+            pOutputFeatureClass = OutputBuilder.RectanglesAroundPoints(pFInputClass, sOutputName, dInputWidth, bIsWidthField, widthMode, dInputHeight, bIsHeightField, heightMode, dInputAngle, bIsAngleField, inputMode, locationMode)
 
             'PROCESS
             If Not pOutputFeatureClass Is Nothing Then

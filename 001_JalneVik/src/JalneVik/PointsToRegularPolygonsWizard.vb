@@ -207,7 +207,7 @@ Public Class PointsToRegularPolygonsWizard
             End If
 
             ' A Nothing result is treated as failure.
-            resultLayerClass = App.OutputBuilder.ny(inputLayerClass, resultLayerPath, polygonNum, polygonType, _
+            resultLayerClass = App.OutputBuilder.RegularPolygonsAroundPoints(inputLayerClass, resultLayerPath, polygonNum, polygonType, _
                                                     polygonSize, useField, fieldName, firstAngle)
 
             If Not resultLayerClass Is Nothing Then
