@@ -224,9 +224,6 @@ Friend Module OutputBuilder
     Public Function gp_aETFeature_Erzeugen(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As Object, ByVal dTol As Double) As IFeatureClass
         Return PointIntersection(vIn, vRef, sOutFName, dTol)
     End Function
-    Public Function nx(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As Object, ByVal dTol As Double) As IFeatureClass
-        Return PointIntersection(vIn, vRef, sOutFName, dTol)
-    End Function
 
     ''' <summary>
     ''' For each point of vIn, the values of the chosen fields of the closest feature of vLocator

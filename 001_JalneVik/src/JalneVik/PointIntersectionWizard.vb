@@ -171,7 +171,7 @@ Public Class PointIntersectionWizard
                 Exit Sub
             End If
 
-            OutFC = OutputBuilder.nx(inFeatureClass, inFeatureClass1, resultname, distance)
+            OutFC = OutputBuilder.PointIntersection(inFeatureClass, inFeatureClass1, resultname, distance)
             ' Nothing means no output class came back. The label shows errorMsg if one is set,
             ' otherwise the no-match text.
             If OutFC Is Nothing Then
@@ -186,7 +186,7 @@ Public Class PointIntersectionWizard
                 DialogHelper.ShowMessage(sysMessage, FirstInFuncText, sysErrMsg)
                 DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
             Else
-                ' The result is added to the map only when nx returns a class.
+                ' The result is added to the map only when PointIntersection returns a class.
                 LayerLookup.AddFeatureClassToMap(OutFC, pMap) 'get the feature class load it in ArcMap
                 statusForm.ResultLabel.Text = "Overlay geoprocess completed successfully."
 
