@@ -279,9 +279,6 @@ Friend Module PathNormalizer
     Public Function WorkspacePath(ByVal sText As String) As String
         Return Normalize(sText)
     End Function
-    Public Function atb(ByVal sText As String) As String
-        Return Normalize(sText)
-    End Function
     Public Function getPathFromLayer(ByVal sText As String) As String
         Return Normalize(sText)
     End Function

@@ -211,7 +211,7 @@ Public Class LORBEVANCalculateLength
                                 Dim lstrWhere As String = ligpVariant.GetAsText
                                 If lstrWhere.Contains(ResourceLoader.ane(53818)) = True Then
 
-                                    lstrWhere = PathNormalizer.atb(lstrWhere)
+                                    lstrWhere = PathNormalizer.Normalize(lstrWhere)
                                 End If
                                 gGPUtilities.DecodeFeatureLayer(ligpVariant, lpFeatureCls, Nothing)
                             End If

@@ -189,14 +189,14 @@ Public Class LORBEVANCopyFields
                         If gpUtilities.Exists(gpValue) Then
                             Dim strPath As String = gpValue.GetAsText
                             If strPath.Contains(ChrW(58)) Then
-                                strPath = PathNormalizer.atb(strPath)
+                                strPath = PathNormalizer.Normalize(strPath)
                             End If
                         End If
                     ElseIf i = 1 Then
                         If gpUtilities.Exists(gpValue) Then
                             Dim strPath As String = gpValue.GetAsText
                             If strPath.Contains(ChrW(58)) Then
-                                strPath = PathNormalizer.atb(strPath)
+                                strPath = PathNormalizer.Normalize(strPath)
                             End If
                         End If
                     End If

@@ -190,11 +190,11 @@ Public Class LORBEVANFeaturesToRectangles
                     If listCount = 0 Then
                         If m_gpUtilities.Exists(m_Input_Features) Then
                             Dim y As String = m_Input_Features.GetAsText
-                            If y.Contains(App.ResourceLoader.ane(53818)) Then y = App.PathNormalizer.atb(y)
+                            If y.Contains(App.ResourceLoader.ane(53818)) Then y = App.PathNormalizer.Normalize(y)
                         End If
                     ElseIf listCount = 1 Then 'OutFeature
                         Dim y As String = m_Input_Features.GetAsText
-                        If y.Contains(App.ResourceLoader.ane(53818)) Then y = App.PathNormalizer.atb(y)
+                        If y.Contains(App.ResourceLoader.ane(53818)) Then y = App.PathNormalizer.Normalize(y)
                         ' An empty data type means the output location was not recognised, and no
                         ' schema is derived.
                         Dim sDatatype As String = App.FieldHelper.GetWorkspaceType(y)

@@ -220,14 +220,14 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
                             parm = m_value.GetAsText
                             'Handle Parameter passed from Model Builder
                             If parm.Contains(ResourceLoader.ane(53818)) Then
-                                parm = PathNormalizer.atb(parm)
+                                parm = PathNormalizer.Normalize(parm)
                             End If
                         End If
                     ElseIf i = 1 Then
                         fullPath = m_value.GetAsText
                         'Handle Parameter passed from Model Builder
                         If fullPath.Contains(ResourceLoader.ane(53818)) Then
-                            fullPath = PathNormalizer.atb(fullPath)
+                            fullPath = PathNormalizer.Normalize(fullPath)
                         End If
 
                         ' The output format is taken from the path. Only the three formats tested

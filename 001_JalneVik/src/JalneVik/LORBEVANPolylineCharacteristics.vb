@@ -198,7 +198,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
                         If gpUtils.Exists(v) Then
                             Dim test1 As String = v.GetAsText()
                             If test1.Contains(App.ResourceLoader.ane(53818)) = True Then
-                                test1 = App.PathNormalizer.atb(test1)
+                                test1 = App.PathNormalizer.Normalize(test1)
                             End If
                             gpUtils.DecodeFeatureLayer(v, updateFeatureClass, Nothing)
                         End If

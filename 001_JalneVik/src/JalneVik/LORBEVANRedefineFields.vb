@@ -305,7 +305,7 @@ Namespace JalneVik
 
                                 If InName.Contains(ResourceLoader.ane(53818)) = True Then
 
-                                    InName = PathNormalizer.atb(InName)
+                                    InName = PathNormalizer.Normalize(InName)
 
                                 End If
 
@@ -317,7 +317,7 @@ Namespace JalneVik
 
                             If InName.Contains(ResourceLoader.ane(53818)) = True Then
 
-                                InName = PathNormalizer.atb(InName)
+                                InName = PathNormalizer.Normalize(InName)
 
                             End If
 
@@ -430,7 +430,7 @@ Namespace JalneVik
 
                             If InName.Contains(ResourceLoader.ane(53818)) = True Then
 
-                                InName = PathNormalizer.atb(InName)
+                                InName = PathNormalizer.Normalize(InName)
 
                             End If
 

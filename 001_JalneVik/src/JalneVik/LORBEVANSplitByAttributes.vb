@@ -218,14 +218,14 @@ Public Class LORBEVANSplitByAttributes
                   If (pGPUtil.Exists(pValue) = True) Then
                      Dim iStr As String = pValue.GetAsText()
                      If iStr.Contains(App.ResourceLoader.ane(53818)) = True Then
-                        iStr = App.PathNormalizer.atb(iStr)
+                        iStr = App.PathNormalizer.Normalize(iStr)
                      End If
                   End If
 
                ElseIf (iCnt = 1) Then
                   Dim iStr As String = pValue.GetAsText()
                   If iStr.Contains(App.ResourceLoader.ane(53818)) = True Then
-                     iStr = App.PathNormalizer.atb(iStr)
+                     iStr = App.PathNormalizer.Normalize(iStr)
                   End If
 
                ElseIf (iCnt = 2) Then

@@ -210,7 +210,7 @@ Public Class LORBEVANThinPoints
                             Dim pInputPath As String
                             pInputPath = gpValue.GetAsText
                             If pInputPath.Contains(ResourceLoader.ane(53818)) Then
-                                pInputPath = PathNormalizer.atb(pInputPath)
+                                pInputPath = PathNormalizer.Normalize(pInputPath)
                             End If
                         End If
 
@@ -218,7 +218,7 @@ Public Class LORBEVANThinPoints
                         Dim TestPath As String
                         TestPath = gpValue.GetAsText
                         If TestPath.Contains(ResourceLoader.ane(53818)) Then
-                            TestPath = PathNormalizer.atb(TestPath)
+                            TestPath = PathNormalizer.Normalize(TestPath)
                         End If
                         ' The output schema is derived from the output path's workspace kind; an
                         ' empty result leaves the output parameter unchanged.
