@@ -78,14 +78,14 @@ Friend Module PolygonGeneralizer
     Public Function FillHolesByMaxSurface(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal dTol As Double, ByVal s1 As Object, ByVal s2 As Object) As IFeatureClass
         Return FillPolygonHoles(pInFC, sOutFName, sLabel, dTol)
     End Function
-    Public Function oc(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal dTol As Double, ByVal s1 As Object, ByVal s2 As Object) As IFeatureClass
+    Public Function FillHolesUpToArea(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal dTol As Double, ByVal s1 As Object, ByVal s2 As Object) As IFeatureClass
         Return FillPolygonHoles(pInFC, sOutFName, sLabel, dTol)
     End Function
 
     Public Function GeneralizePolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return FeatureClassBuilder.Generalize(pInFC, sOutFName, dTol)
     End Function
-    Public Function od(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
+    Public Function GeneralizeToNewClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return FeatureClassBuilder.Generalize(pInFC, sOutFName, dTol)
     End Function
     Public Function DoGeneralizePolygonsGpUtilities(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
