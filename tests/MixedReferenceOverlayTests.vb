@@ -68,9 +68,9 @@ Public Class MixedReferenceOverlayTests
 
     <Fact>
     Public Sub SnapPointsSnapsToAReferenceInAnotherSystem()
-        ' As the wizard calls it (wy): vertices only.
+        ' As the wizard calls it (SnapPoints2Points): vertices only.
         Dim pIn As IFeatureClass = MakeClassIn(Utm33N, Out("sp"), Pt, "NAME:S", False, Row({500001, 4649777}, "p"))
-        SameAsInUtm("sp", Ln, Function(pRef, sOut) PolygonSnapper.wy(pIn, pRef, sOut, 3, True, False, False),
+        SameAsInUtm("sp", Ln, Function(pRef, sOut) PolygonSnapper.SnapPoints2Points(pIn, pRef, sOut, 3, True, False, False),
                     Row({500000, 4649776, 500100, 4649876}, "r"))
     End Sub
 

@@ -48,8 +48,8 @@ Public Class PointJobsTests
         Dim pPts As IFeatureClass = Make("sp", Pt, "NAME:S", True, Row({1, 4, 0}, "a"))
         Dim pRef As IFeatureClass = Make("sp_ref", Ln, "NAME:S", True, Row({0, 5, 10, 9, 5, 19}, "r"))
         ' The wizard: SNAP_EDGE passes False, True; Snap Z takes the reference's Z there.
-        Assert.Equal({"1 5 11"}, Where(PolygonSnapper.wy(pPts, pRef, Out("sp_e"), 3, False, True, True), True))
-        Assert.Equal({"0 5 0"}, Where(PolygonSnapper.wy(pPts, pRef, Out("sp_ve"), 3, True, True, False), True))
+        Assert.Equal({"1 5 11"}, Where(PolygonSnapper.SnapPoints2Points(pPts, pRef, Out("sp_e"), 3, False, True, True), True))
+        Assert.Equal({"0 5 0"}, Where(PolygonSnapper.SnapPoints2Points(pPts, pRef, Out("sp_ve"), 3, True, True, False), True))
         ' The tool: Copy Line Vertices keeps a line's reference to its vertices.
         Dim pFar As IFeatureClass = Make("sp_far", Pt, "NAME:S", False, Row({5, 4}, "a"))
         Assert.Equal({"5 5"}, Where(PolygonSnapper.GPSnapPointsFunction(pFar, pRef, Out("sp_t0"), 3, False, False, False)))

@@ -120,8 +120,5 @@ Friend Module PolygonSnapper
         If pRefFC Is Nothing Then Return Nothing
         Return SnapTo(pInFC, pRefFC, sOutFName, dTol, CBool(If(pRefFC.ShapeType = esriGeometryType.esriGeometryPolyline, bLine, If(pRefFC.ShapeType = esriGeometryType.esriGeometryPolygon, bPolygon, bPoint))), False)
     End Function
-    Public Function wy(ByVal pInFC As IFeatureClass, ByVal pRefFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double, ByVal bVertex As Object, ByVal bEdge As Object, ByVal bZ As Object) As IFeatureClass
-        Return SnapPoints2Points(pInFC, pRefFC, sOutFName, dTol, bVertex, bEdge, bZ)
-    End Function
 End Module
 End Namespace

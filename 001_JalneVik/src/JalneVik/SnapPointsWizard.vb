@@ -205,9 +205,9 @@ Public Class SnapPointsWizard
 
             Dim pResultClass As IFeatureClass
 
-            ' The parentheses pass PFeature and PFeature1 as expressions, so wy cannot reassign
+            ' The parentheses pass PFeature and PFeature1 as expressions, so SnapPoints2Points cannot reassign
             ' these variables even if its parameters are ByRef.
-            pResultClass = App.PolygonSnapper.wy((PFeature), (PFeature1), sOutput, _
+            pResultClass = App.PolygonSnapper.SnapPoints2Points((PFeature), (PFeature1), sOutput, _
                 layerTolerance, OptionV, OptionE, bsnapZ)
 
             If pResultClass IsNot Nothing Then
