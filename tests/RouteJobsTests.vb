@@ -31,7 +31,7 @@ Public Class RouteJobsTests
     Private Function Route() As String
         If File.Exists(Out("route")) Then Return Out("route")
         JobData.MakeClass(Out("lines"), JobData.Ln, "RID:S", False, JobData.Row({1010, 1010, 1015, 1010}, "r1"), JobData.Row({1015, 1010, 1020, 1010}, "r1"))
-        Assert.NotNull(RouteBuilder.kp(Out("lines"), Out("route"), "RID", ResourceLoader.ane(89029), False, ""))
+        Assert.NotNull(RouteBuilder.RoutesFromStartCorner(Out("lines"), Out("route"), "RID", ResourceLoader.ane(89029), False, ""))
         Return Out("route")
     End Function
 
@@ -48,9 +48,9 @@ Public Class RouteJobsTests
                           JobData.Row({1010, 1010, 1020, 1010}, "r1", 100.0, 0.0, 100.0),
                           JobData.Row({1020, 1010, 1025, 1010, 1030, 1010}, "r1", 50.0, 500.0, 600.0))
         ' Lower right: the route starts at x 1030, the second line 50 long, the first 100.
-        Dim f As IFeature = JobData.Feats(RouteBuilder.kp(Out("in"), Out("one"), "RID", ResourceLoader.ane(89024), False, "LEN")).Single()
+        Dim f As IFeature = JobData.Feats(RouteBuilder.RoutesFromStartCorner(Out("in"), Out("one"), "RID", ResourceLoader.ane(89024), False, "LEN")).Single()
         Assert.Equal({0.0, 50.0, 150.0}, {MAtX(f, 1030), MAtX(f, 1020), MAtX(f, 1010)})
-        f = JobData.Feats(RouteBuilder.ko(Out("in"), Out("two"), "RID", "F", "T")).Single()
+        f = JobData.Feats(RouteBuilder.RoutesFromMeasureFields(Out("in"), Out("two"), "RID", "F", "T")).Single()
         Assert.Equal({0.0, 100.0, 550.0, 600.0}, {MAtX(f, 1010), MAtX(f, 1020), MAtX(f, 1025), MAtX(f, 1030)})
     End Sub
 

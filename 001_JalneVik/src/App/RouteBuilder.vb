@@ -125,7 +125,7 @@ Friend Module RouteBuilder
         Return WriteRoutes(sOutFName, If(pSR, CType(pInFC, IGeoDataset).SpatialReference), rows)
     End Function
     ''' <summary>Routes of the lines (the selected ones when bSelected) started at the corner vLoc; measured along, or each line as long as its value of the field vM when one is named.</summary>
-    Public Function kp(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal vLoc As Object, ByVal bSelected As Object, ByVal vM As Object, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
+    Public Function RoutesFromStartCorner(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal vLoc As Object, ByVal bSelected As Object, ByVal vM As Object, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Dim sM As String = CStr(If(vM, ""))
         Return Routes(vIn, sOutFName, sIdField, If(sM = "", Nothing, New Func(Of IFeature, Double, Boolean, Double())(Function(f, m0, bFirst)
             Dim v As Double = FeatureClassBuilder2.NumberOr(f, sM, 0)
@@ -133,7 +133,7 @@ Friend Module RouteBuilder
         End Function)), vLoc, CBool(If(bSelected, False)), pSR)
     End Function
     ''' <summary>Routes of the lines, each line measured from its sFromField value at its first vertex to its sToField value at its last.</summary>
-    Public Function ko(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sFromField As String, ByVal sToField As String, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
+    Public Function RoutesFromMeasureFields(ByVal vIn As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sFromField As String, ByVal sToField As String, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Return Routes(vIn, sOutFName, sIdField, Function(f, m0, bFirst) New Double() {FeatureClassBuilder2.NumberOr(f, sFromField, 0), FeatureClassBuilder2.NumberOr(f, sToField, 0)}, pSR:=pSR)
     End Function
 
@@ -162,7 +162,7 @@ Friend Module RouteBuilder
     ''' along it, linearly between them and beyond the first and last; in pSR (the wizard's chosen
     ''' reference) when given, else in the lines' reference.
     ''' </summary>
-    Public Function kq(ByVal vLines As Object, ByVal vPoints As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sEventId As String, ByVal o6 As Object, ByVal sMeasureField As String, ByVal o8 As Object, ByVal o9 As Object, ByVal o10 As Object, ByVal dBuffer As Object, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
+    Public Function CalibrateRoutesWithPoints(ByVal vLines As Object, ByVal vPoints As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sEventId As String, ByVal o6 As Object, ByVal sMeasureField As String, ByVal o8 As Object, ByVal o9 As Object, ByVal o10 As Object, ByVal dBuffer As Object, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Dim pts As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vPoints), If(CObj(pSR), GeometryHelper.AsClass(vLines)))
         Dim dTol As Double = GeometryHelper.Num(dBuffer, 0)
         Dim pInFC As IFeatureClass = GeometryHelper.AsClass(vLines)

@@ -103,7 +103,7 @@ Public Class CalibrateRoutesWizard
 
         Try
             ' pFClassLine comes from the first-page layer and pFClassEvents from the second-page
-            ' layer. They are passed to kq in that order.
+            ' layer. They are passed to CalibrateRoutesWithPoints in that order.
             pflTmp1 = LayerLookup.GrabLayer(LayerCombo.Text)
             pFClassLine = pflTmp1.FeatureClass
 
@@ -187,7 +187,7 @@ Public Class CalibrateRoutesWizard
             Call DialogHelper.ShowMessage(specstr, sefText, True)
 
             ' Ejecutando método directamente:
-            pfcResultLayer = RouteBuilder.kq(pFClassLine, pFClassEvents, outputFullName, inputIdField, inputEventId, _
+            pfcResultLayer = RouteBuilder.CalibrateRoutesWithPoints(pFClassLine, pFClassEvents, outputFullName, inputIdField, inputEventId, _
              inputRealLines, measureField, criteriaType, outputRefSysType, SmoothOption, buffer, sr)
 
             ' A Nothing result shows the failure text. Otherwise the new class is added to the

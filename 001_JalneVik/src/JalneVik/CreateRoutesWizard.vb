@@ -174,14 +174,14 @@ Public Class CreateRoutesWizard
       ' match is by string.
       Select Case ptType
         Case App.ResourceLoader.ane(62769)
-          fc2 = App.RouteBuilder.kp(fc, outFc, idField, typeLoc, useselected, "", pSR)
+          fc2 = App.RouteBuilder.RoutesFromStartCorner(fc, outFc, idField, typeLoc, useselected, "", pSR)
         Case App.ResourceLoader.ane(252012)
-          fc2 = App.RouteBuilder.kp(fc, outFc, idField, typeLoc, useselected, typeM, pSR)
+          fc2 = App.RouteBuilder.RoutesFromStartCorner(fc, outFc, idField, typeLoc, useselected, typeM, pSR)
         Case App.ResourceLoader.ane(252019)
           ' The from/to build takes neither typeLoc nor useselected, so OptionsPage settings do
           ' not apply here, which is why MethodPage_Activate offers Finish instead of Next for
           ' this method.
-          fc2 = App.RouteBuilder.ko(fc, outFc, idField, typeMFrom, typeMTo, pSR)
+          fc2 = App.RouteBuilder.RoutesFromMeasureFields(fc, outFc, idField, typeMFrom, typeMTo, pSR)
       End Select
 
       If Not fc2 Is Nothing Then
