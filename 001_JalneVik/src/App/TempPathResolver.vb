@@ -55,9 +55,6 @@ Module TempPathResolver
     Public Function TempFolder() As String
         Return GetTempPath()
     End Function
-    Public Function jb() As String
-        Return GetTempPath()
-    End Function
 
     ''' <summary>
     ''' A value kept for the user under HKEY_CURRENT_USER\Software\DisplayTitle (the registration values

@@ -579,7 +579,7 @@ Public Class ExportToGoogleWizard
             ' into a temporary folder first and zipped afterwards.
             Dim locExt As String = UCase(Strings.Right(outFileName, 3))
             If locExt = ResourceLoader.ane(171895) Then
-                Dim tempRoot As String = TempPathResolver.jb()
+                Dim tempRoot As String = TempPathResolver.GetTempPath()
 
                 Dim fInfo As System.IO.FileInfo = AppServices.ComputerInstance.FileSystem.GetFileInfo(outFileName)
                 ' The temporary folder is named after the output file without its last four
