@@ -8,7 +8,7 @@ Public Class ETPlAtNode
     Protected _nodeType As Short 'local copy
     Protected _ang As Double 'local copy
     ''' <summary>
-    ''' The parameterless constructor leaves plID as Nothing and nodeType and ang at 0.
+    ''' The parameterless constructor leaves plID as Nothing and nodeType and NodeAngle at 0.
     ''' </summary>
     Public Sub New()
 
@@ -42,9 +42,9 @@ Public Class ETPlAtNode
 		End Set
     End Property
 
-    Public Property ang() As Double
+    Public Property NodeAngle() As Double
         Get
-            ang = _ang
+            NodeAngle = _ang
         End Get
         Set(ByVal Value As Double)
             _ang = Value
