@@ -46,9 +46,6 @@ Friend Module Interpolator
     Public Function InterpolateZforPoints(ByVal vIn As Object, ByVal vTin As Object, ByVal sOutFName As String) As IFeatureClass
         Return InterpolateZ(vIn, vTin, sOutFName)
     End Function
-    Public Function xm(ByVal vIn As Object, ByVal vTin As Object, ByVal sOutFName As String) As IFeatureClass
-        Return InterpolateZ(vIn, vTin, sOutFName)
-    End Function
 
     ''' <summary>Layer to 3D: the features of the first layer with Z from the TIN of the second, written to sOutFName (in the folder sWs when not a full path).</summary>
     Public Function ConvertFeaturesTo3D(ByVal vIn As Object, ByVal vTin As Object, ByVal sOutFName As String, ByVal sWs As Object, ByVal pMap As Object, ByRef sMessage As String) As Boolean

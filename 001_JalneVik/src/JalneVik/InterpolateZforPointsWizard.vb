@@ -144,7 +144,7 @@ Public Class InterpolateZforPointsWizard
             End If
 
             res = DialogHelper.ShowMessage(ResourceLoader.ane(155480), sCaption, True)
-            ' When KeyTable.gc fails, the wizard closes without running Interpolator.xm.
+            ' When KeyTable.gc fails, the wizard closes without running Interpolator.InterpolateZ.
             If Not KeyTable.gc(KeyTable.fc(100, fcNormal.FeatureCount(Nothing))) Then
                 res = NativeMethods.ht(sCaption)
                 DialogHelper.ShowMessage(ResourceLoader.ane(54127), sCaption, True)
@@ -156,9 +156,9 @@ Public Class InterpolateZforPointsWizard
             End If
 
 
-            ' Interpolator.xm returns Nothing when it builds no result. Only a non-null class is
+            ' Interpolator.InterpolateZ returns Nothing when it builds no result. Only a non-null class is
             ' added to the focus map.
-            fcResult = Interpolator.xm(fcNormal, fcField, sOut)
+            fcResult = Interpolator.InterpolateZ(fcNormal, fcField, sOut)
             If Not fcResult Is Nothing Then
                 LayerLookup.AddFeatureClassToMap(fcResult, pMap1)
                 frmRes.ResultLabel.Text = ResourceLoader.ane(137087)
