@@ -63,7 +63,7 @@ Public Class SurfaceJobsTests
 #Region "Contours and the TIN"
     <Fact>
     Public Sub ContoursAlongTriangleEdgesAreKept()
-        Dim c As List(Of IFeature) = Feats(Interpolator.xn(Surface(), Out("ctr"), 0, 5, False))
+        Dim c As List(Of IFeature) = Feats(Interpolator.InterpolateContours(Surface(), Out("ctr"), 0, 5, False))
         Dim ten As IFeature = c.Single(Function(x) CDbl(Val(x, "CONTOUR")) = 10)
         Assert.Equal(2 * Math.Sqrt(50), CType(ten.Shape, ICurve).Length, 6)
         Assert.Equal(Math.Sqrt(50), CType(c.Single(Function(x) CDbl(Val(x, "CONTOUR")) = 5).Shape, ICurve).Length, 6)

@@ -92,9 +92,6 @@ Friend Module Interpolator
             pColl.UpdatePoint(i, FeatureClassBuilder2.NewPoint(pColl.Point(i).X, pColl.Point(i).Y, z))
         Next
     End Sub
-    Public Function xn(ByVal pTinFC As IFeatureClass, ByVal sOutFName As String, ByVal dBase As Double, ByVal dInterval As Double, ByVal bZ As Object) As IFeatureClass
-        Return InterpolateContours(pTinFC, sOutFName, dBase, dInterval, bZ)
-    End Function
 
     ''' <summary>
     ''' Points every dSpacing along each contour line, the first dDist from the line's start, with its

@@ -164,7 +164,7 @@ Public Class InterpolateContoursWizard
             End If
 
             'Interpolate the contours.
-            outputPolyline = Interpolator.xn(pFeatureClassReal0, lname1, Z1, CI, chkZinFeet)
+            outputPolyline = Interpolator.InterpolateContours(pFeatureClassReal0, lname1, Z1, CI, chkZinFeet)
             ' A Nothing result skips adding a layer but still logs completion and shows the result
             ' window.
             If Not outputPolyline Is Nothing Then
