@@ -96,7 +96,7 @@ Public Class SurfaceJobsTests
 
     <Fact>
     Public Sub AnalyzeTinWritesOnlyTheFieldsTheWizardChose()
-        Dim f As IFeature = Feats(Interpolator.xf(Surface(), Out("at_out"), True, False, False, False, 315, 45, True, Nothing, False))(0)
+        Dim f As IFeature = Feats(Interpolator.AnalyzeTIN(Surface(), Out("at_out"), True, False, False, False, 315, 45, True, Nothing, False))(0)
         Assert.Equal(-1, f.Fields.FindField("SLOPE"))
         Assert.Equal(-1, f.Fields.FindField("HILLSHADE"))
         Assert.Equal(25.0, CDbl(Val(f, "AREA")), 6)

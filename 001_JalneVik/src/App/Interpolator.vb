@@ -140,8 +140,5 @@ Friend Module Interpolator
                                                                                                                                                                                           Return New Object() {f.ShapeCopy, f}.Concat(New Object() {t.Average(Function(p) p.Z), slope * 180 / Math.PI, aspect, shade, Math.Abs(nz) / 2}.Where(Function(v, i) bOn(i))).ToArray()
                                                                                                                                                                                       End Function))
     End Function
-    Public Function xf(ByVal pTinFC As IFeatureClass, ByVal sOutFName As String, ByVal b1 As Object, ByVal b2 As Object, ByVal b3 As Object, ByVal b4 As Object, ByVal dAzimuth As Double, ByVal dAltitude As Double, ByVal b5 As Object, ByVal o6 As Object, ByVal b7 As Object) As IFeatureClass
-        Return AnalyzeTIN(pTinFC, sOutFName, b1, b2, b3, b4, dAzimuth, dAltitude, b5, o6, b7)
-    End Function
 End Module
 End Namespace

@@ -160,7 +160,7 @@ Public Class AnalizeTINWizard
 
                 ' Argument order matters: doArea follows azimuth and altitude rather than the
                 ' other flags.
-                LcOutFc = App.Interpolator.xf(LcInFc, outputName, doElevation, doSlope, doAspect, doHill,
+                LcOutFc = App.Interpolator.AnalyzeTIN(LcInFc, outputName, doElevation, doSlope, doAspect, doHill,
                                        azimuth, altitude, doArea, Nothing, False)
                 If Not LcOutFc Is Nothing Then
                     App.LayerLookup.AddFeatureClassToMap(LcOutFc, LcMap)
