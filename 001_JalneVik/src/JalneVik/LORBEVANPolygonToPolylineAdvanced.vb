@@ -53,9 +53,9 @@ Public Class LORBEVANPolygonToPolylineAdvanced
         End Get
     End Property
 
-    Private ReadOnly Property lhc() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext
+    Private ReadOnly Property HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext
         Get
-            lhc = 1105
+            HelpContext = 1105
         End Get
     End Property
 
