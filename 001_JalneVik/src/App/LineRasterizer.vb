@@ -153,39 +153,39 @@ Module LineRasterizer
     ''' </summary>
     Public Function ETR_BrezLine(ByVal x As Integer, ByVal y As Integer, ByVal x2 As Integer, ByVal y2 As Integer) As Point3D()
         Dim pt As Point3D
-        Dim dy As Integer = x2 - x
-        Dim dx As Integer = y2 - y
+        Dim dx As Integer = x2 - x
+        Dim dy As Integer = y2 - y
         Dim xInc As Integer = 0
         Dim yInc As Integer = 0
         Dim xInc2 As Integer = 0
         Dim yInc2 As Integer = 0
         Try
             'get directions of travel
-            If dy < 0 Then
+            If dx < 0 Then
                 xInc = -1
-            ElseIf dy > 0 Then
+            ElseIf dx > 0 Then
                 xInc = 1
             End If
-            If dx < 0 Then
+            If dy < 0 Then
                 yInc = -1
-            ElseIf dx > 0 Then
+            ElseIf dy > 0 Then
                 yInc = 1
             End If
-            If dy < 0 Then
+            If dx < 0 Then
                 xInc2 = -1
-            ElseIf dy > 0 Then
+            ElseIf dx > 0 Then
                 xInc2 = 1
             End If
-            Dim a As Integer = Math.Abs(dy)
-            Dim b As Integer = Math.Abs(dx)
+            Dim a As Integer = Math.Abs(dx)
+            Dim b As Integer = Math.Abs(dy)
             ' Whichever span is longer drives the loop; plain steps move along it only, overflow
             ' steps also move the other axis.
             If a <= b Then
-                a = Math.Abs(dx)
-                b = Math.Abs(dy)
-                If dx < 0 Then
+                a = Math.Abs(dy)
+                b = Math.Abs(dx)
+                If dy < 0 Then
                     yInc2 = -1
-                ElseIf dx > 0 Then
+                ElseIf dy > 0 Then
                     yInc2 = 1
                 End If
                 xInc2 = 0
