@@ -64,9 +64,6 @@ Friend Module LengthCalculator
     Public Function CalculateLength(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
         Return AddMeasure(pFC, sUnits, sField, False, sError, pSR)
     End Function
-    Public Function AddLengthField(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
-        Return AddMeasure(pFC, sUnits, sField, False, sError, pSR)
-    End Function
     Public Function CalculateArea(ByVal pFC As IFeatureClass, ByVal pSR As Object, ByVal sUnits As Object, ByVal sField As Object, ByRef sError As String) As Boolean
         Return AddMeasure(pFC, sUnits, sField, True, sError, pSR)
     End Function

@@ -385,9 +385,9 @@ Public Class LORBEVANCalculateLength
                 Exit Sub
             Else
                 Dim szErrDescription As String = String.Empty
-                ' AddLengthField returns False on failure and puts the reason into szErrDescription, which is
+                ' CalculateLength returns False on failure and puts the reason into szErrDescription, which is
                 ' passed on as an error.
-                blnLengthAdded = LengthCalculator.AddLengthField(lpInputFeatureCls, lpSpatRef, strStringUnit, strLengthField, szErrDescription)
+                blnLengthAdded = LengthCalculator.CalculateLength(lpInputFeatureCls, lpSpatRef, strStringUnit, strLengthField, szErrDescription)
                 If blnLengthAdded = False Then
                     message.AddError(2, ResourceLoader.ane(166927) & szErrDescription)
                     Exit Sub
