@@ -199,9 +199,6 @@ Friend Module OutputBuilder
     Public Function PointAngleAndPosition(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return AgainstReference(vIn, vRef, sOutFName, dTol, 1)
     End Function
-    Public Function GetPointAngleAndPosition(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
-        Return AgainstReference(vIn, vRef, sOutFName, dTol, 1)
-    End Function
 
     ''' <summary>The points where the lines of vIn cross or touch those of vRef (the outlines of polygons), each once.</summary>
     Public Function PointIntersection(ByVal vIn As Object, ByVal vRef As Object, ByVal sOutFName As Object, ByVal dTol As Double) As IFeatureClass

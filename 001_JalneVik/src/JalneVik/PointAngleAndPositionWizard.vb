@@ -162,7 +162,7 @@ Public Class PointAngleAndPositionWizard
                 Exit Sub
             End If
             'call module to process
-            BaseDataSest = OutputBuilder.GetPointAngleAndPosition(pFeatureClass, pFeatureClass1, result_shape, toler)
+            BaseDataSest = OutputBuilder.PointAngleAndPosition(pFeatureClass, pFeatureClass1, result_shape, toler)
             ' Nothing means no dataset was built. The message falls back to a generic text when
             ' strMissLay is empty.
             If Not BaseDataSest Is Nothing Then
