@@ -78,9 +78,6 @@ Friend Module PolygonGeneralizer
     Public Function FillHolesByMaxSurface(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal dTol As Double, ByVal s1 As Object, ByVal s2 As Object) As IFeatureClass
         Return FillPolygonHoles(pInFC, sOutFName, sLabel, dTol)
     End Function
-    Public Function FillHolesUpToArea(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sLabel As Object, ByVal dTol As Double, ByVal s1 As Object, ByVal s2 As Object) As IFeatureClass
-        Return FillPolygonHoles(pInFC, sOutFName, sLabel, dTol)
-    End Function
 
     Public Function GeneralizePolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return FeatureClassBuilder.Generalize(pInFC, sOutFName, dTol)

@@ -430,10 +430,10 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
             DialogHelper.ShowMessage(ResourceLoader.ane(155480), toolName, True)
             bProgressOpen = True
 
-            pOutputFC = PolygonGeneralizer.FillHolesUpToArea(pInputFC, outputFile, ResourceLoader.ane(54199), MaxHoleArea, _
+            pOutputFC = PolygonGeneralizer.FillHolesByMaxSurface(pInputFC, outputFile, ResourceLoader.ane(54199), MaxHoleArea, _
                                        ResourceLoader.ane(58913), ResourceLoader.ane(58974))
 
-            ' A result of Nothing from FillHolesUpToArea is reported as a failure, with the tool name in the
+            ' A result of Nothing from FillHolesByMaxSurface is reported as a failure, with the tool name in the
             ' error.
             If (pOutputFC Is Nothing) Then
                 message.AddError(2, ResourceLoader.ane(153836) & toolName & metaStr)
