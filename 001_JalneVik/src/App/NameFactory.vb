@@ -87,9 +87,6 @@ Module NameFactory
     Public Function CreateFunctionName(ByVal n As Integer) As IName
         Return CType(GetGPName(n), IName)
     End Function
-    Public Function GetToolGPName(ByVal n As Integer) As IName
-        Return CType(GetGPName(n), IName)
-    End Function
     Public Function CreateToolName(ByVal n As Integer) As IName
         Return CType(GetGPName(n), IName)
     End Function

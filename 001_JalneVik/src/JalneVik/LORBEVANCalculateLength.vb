@@ -33,7 +33,7 @@ Public Class LORBEVANCalculateLength
     Private ReadOnly Property IGPFunction_FullName As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim lint As Integer = 38
-            Return CType(NameFactory.GetToolGPName(lint), IName)
+            Return CType(NameFactory.GetFunctionName(lint), IName)
         End Get
     End Property
     Private ReadOnly Property IGPFunction_HelpContext As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext

@@ -43,7 +43,7 @@ Public Class LORBEVANCopyFields
     ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
             Dim factoryCode As Integer = 125
-            Return CType(NameFactory.GetToolGPName(factoryCode), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.GetFunctionName(factoryCode), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
     ReadOnly Property HelpContext() As Integer Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.HelpContext

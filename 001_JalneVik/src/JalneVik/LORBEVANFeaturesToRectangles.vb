@@ -39,7 +39,7 @@ Public Class LORBEVANFeaturesToRectangles
 
     Public ReadOnly Property FullName() As IName Implements IGPFunction.FullName
         Get
-            Return CType(App.NameFactory.GetToolGPName(76), IName)
+            Return CType(App.NameFactory.GetFunctionName(76), IName)
         End Get
     End Property
 

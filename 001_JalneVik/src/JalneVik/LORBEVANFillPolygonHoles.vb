@@ -69,7 +69,7 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
 
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return CType(NameFactory.GetToolGPName(104), ESRI.ArcGIS.esriSystem.IName)
+            Return CType(NameFactory.GetFunctionName(104), ESRI.ArcGIS.esriSystem.IName)
         End Get
     End Property
 

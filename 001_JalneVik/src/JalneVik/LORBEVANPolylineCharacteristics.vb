@@ -35,7 +35,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
         Get
             Dim nID As Integer
             nID = 142
-            Return CType(App.NameFactory.GetToolGPName(nID), esriSystem.IName)
+            Return CType(App.NameFactory.GetFunctionName(nID), esriSystem.IName)
         End Get
     End Property
 

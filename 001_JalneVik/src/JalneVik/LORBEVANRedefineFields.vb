@@ -47,7 +47,7 @@ Namespace JalneVik
             Get
 
                 Dim iNumber As Integer = 131
-                Return NameFactory.GetToolGPName(iNumber)
+                Return NameFactory.GetFunctionName(iNumber)
 
             End Get
         End Property

@@ -48,7 +48,7 @@ Public Class LORBEVANSplitByAttributes
 
    Private ReadOnly Property IGPFunction_FullName() As IName Implements IGPFunction.FullName
       Get
-         Return App.NameFactory.GetToolGPName(22)
+         Return App.NameFactory.GetFunctionName(22)
       End Get
    End Property
 

@@ -50,7 +50,7 @@ Public Class LORBEVANThinPoints
 
     Private ReadOnly Property FullName() As ESRI.ArcGIS.esriSystem.IName Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.FullName
         Get
-            Return NameFactory.GetToolGPName(72)
+            Return NameFactory.GetFunctionName(72)
         End Get
     End Property
 
