@@ -89,13 +89,13 @@ Public Class ConversionJobsTests
     <Fact>
     Public Sub PolylinesToPolygonsJoinsSegmentsAndClosesOpenLinesOnlyWhenForced()
         Dim pSegs As IFeatureClass = MakeClass(Out("segs"), Ln, "NAME:S", False, Row({0, 0, 0, 10}, "a"), Row({0, 10, 10, 10}, "b"), Row({10, 10, 10, 0}, "c"), Row({10, 0, 0, 0}, "d"))
-        Dim pSquare As IFeature = Feats(FeatureClassBuilder2.BuildPolygonsFromLines(pSegs, Out("segs_pg"), True, False, 0.0)).Single()
+        Dim pSquare As IFeature = Feats(FeatureClassBuilder2.ConvertPolylineToPolygon(pSegs, Out("segs_pg"), True, False, 0.0)).Single()
         Assert.Equal(100.0, Math.Abs(CType(pSquare.Shape, IArea).Area), 6)
         Assert.Equal("a", CStr(Val(pSquare, "NAME")))
         Dim pL As IFeatureClass = MakeClass(Out("l"), Ln, "NAME:S", False, Row({0, 0, 0, 10, 10, 10}, "L"))
-        Assert.Empty(Feats(FeatureClassBuilder2.BuildPolygonsFromLines(pL, Out("l_open"), True, False, 0.0)))
-        Assert.Empty(Feats(FeatureClassBuilder2.BuildPolygonsFromLines(pL, Out("l_far"), True, True, 5.0)))
-        Assert.Equal(50.0, Math.Abs(CType(Feats(FeatureClassBuilder2.BuildPolygonsFromLines(pL, Out("l_near"), True, True, 15.0)).Single().Shape, IArea).Area), 6)
+        Assert.Empty(Feats(FeatureClassBuilder2.ConvertPolylineToPolygon(pL, Out("l_open"), True, False, 0.0)))
+        Assert.Empty(Feats(FeatureClassBuilder2.ConvertPolylineToPolygon(pL, Out("l_far"), True, True, 5.0)))
+        Assert.Equal(50.0, Math.Abs(CType(Feats(FeatureClassBuilder2.ConvertPolylineToPolygon(pL, Out("l_near"), True, True, 15.0)).Single().Shape, IArea).Area), 6)
     End Sub
 
     <Fact>

@@ -466,9 +466,6 @@ Friend Module FeatureClassBuilder2
     Public Function PolylineToPolygon(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, ByVal bForce As Object, ByVal dTol As Object) As IFeatureClass
         Return ConvertPolylineToPolygon(pInFC, sOutFName, bOption, bForce, dTol)
     End Function
-    Public Function BuildPolygonsFromLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal bOption As Object, ByVal bForce As Object, ByVal dTol As Object) As IFeatureClass
-        Return ConvertPolylineToPolygon(pInFC, sOutFName, bOption, bForce, dTol)
-    End Function
 
     ''' <summary>Shapes without Z and M values.</summary>
     Public Function DropZMexec(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, Optional ByVal sLabel As Object = Nothing) As IFeatureClass

@@ -112,7 +112,7 @@ Public Class PolylinesToPolygonsWizard
             lpPath = LayerComboBox.Text
             targetPolygonShapefile = _featClass.fullName
             ' The writable check runs only when classReplace is set. Otherwise the target path
-            ' goes to BuildPolygonsFromLines unchecked.
+            ' goes to ConvertPolylineToPolygon unchecked.
             If _featClass.classReplace Then
                 'check if the path is writable
                 If Not App.AppContext.DeleteExistingClass(_featClass.locationPath, _featClass.baseName, _featClass.locationCategory) Then
@@ -150,7 +150,7 @@ Public Class PolylinesToPolygonsWizard
             pInFeatClass = pFeatLayer.FeatureClass
             ' A Nothing result is the only failure signal. In that case nothing is added to the
             ' map and the failure text is shown instead.
-            pResultFeatClass = App.FeatureClassBuilder2.BuildPolygonsFromLines(pInFeatClass, targetPolygonShapefile, chainArcs, useTolerance, tolerance)
+            pResultFeatClass = App.FeatureClassBuilder2.ConvertPolylineToPolygon(pInFeatClass, targetPolygonShapefile, chainArcs, useTolerance, tolerance)
             If Not pResultFeatClass Is Nothing Then
                 App.LayerLookup.AddFeatureClassToMap(pResultFeatClass, pMap)
                 pWaitFrm.ResultLabel.Text = App.ResourceLoader.ane(137087)
