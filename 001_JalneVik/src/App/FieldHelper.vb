@@ -1212,9 +1212,6 @@ Friend Module FieldHelper
     Public Function ValidateFieldNames(ByVal pFields As Object, ByVal pNameMap As Object) As IFields
         Return ToShapefileFields(pFields, pNameMap)
     End Function
-    Public Function ShapefileFieldsOf(ByVal pFields As Object, ByVal pNameMap As Object) As IFields
-        Return ToShapefileFields(pFields, pNameMap)
-    End Function
     Public Function excludeOutputfields(ByVal pFields As Object, ByVal pNameMap As Object) As IFields
         Return ToShapefileFields(pFields, pNameMap)
     End Function

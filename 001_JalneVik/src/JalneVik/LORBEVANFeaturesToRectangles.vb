@@ -216,11 +216,11 @@ Public Class LORBEVANFeaturesToRectangles
 
 
                             Dim pOutFC2 As IFields = Nothing
-                            ' The first workspace kind passes the fields straight through ShapefileFieldsOf. The
+                            ' The first workspace kind passes the fields straight through ToShapefileFields. The
                             ' other two kinds are first checked with CheckOutputWorkspace and rejected when bReturn
                             ' comes back False. Any other kind is an error.
                             If sDatatype = App.ResourceLoader.ane(62093) Then
-                                pOutFC2 = App.FieldHelper.ShapefileFieldsOf(outFields, Nothing)
+                                pOutFC2 = App.FieldHelper.ToShapefileFields(outFields, Nothing)
                             ElseIf sDatatype = App.ResourceLoader.ane(66182) Or sDatatype = App.ResourceLoader.ane(62112) Then
                                 Dim bReturn As Boolean = True
                                 If App.FieldHelper.CheckOutputWorkspace(y, bReturn) = True Then

@@ -257,7 +257,7 @@ Public Class LORBEVANFillPolygonHoles : Implements IGPFunction, IGPToolBackgroun
                             pOutFields = Nothing
 
                             If fileName = ResourceLoader.ane(62093) Then
-                                pOutFields = FieldHelper.ShapefileFieldsOf(CType(pOutFlds, IFields), Nothing)
+                                pOutFields = FieldHelper.ToShapefileFields(CType(pOutFlds, IFields), Nothing)
                             ElseIf fileName = ResourceLoader.ane(66182) Or fileName = ResourceLoader.ane(62112) Then
                                 ' isGDBFC starts as True and is passed to CheckOutputWorkspace. The error is raised
                                 ' only when CheckOutputWorkspace returns True and the flag has become False.

@@ -362,7 +362,7 @@ Namespace JalneVik
                                 ' type other than the three handled here is reported as an error
                                 ' on the output parameter and ends validation.
                                 If InType = ResourceLoader.ane(62093) Then
-                                    newFields = FieldHelper.ShapefileFieldsOf(CType(pFieldsEditTmp, IFields), Nothing)
+                                    newFields = FieldHelper.ToShapefileFields(CType(pFieldsEditTmp, IFields), Nothing)
                                 ElseIf InType = ResourceLoader.ane(66182) Or InType = ResourceLoader.ane(62112) Then
                                     bProcessOK = True
                                     ' bProcessOK is passed in as True and read back. The error is

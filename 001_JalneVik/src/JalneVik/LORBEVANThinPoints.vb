@@ -247,7 +247,7 @@ Public Class LORBEVANThinPoints
 
                             newfields = Nothing
                             If TestWspace = ResourceLoader.ane(62093) Then
-                                newfields = FieldHelper.ShapefileFieldsOf(modifyfiedls, Nothing)
+                                newfields = FieldHelper.ToShapefileFields(modifyfiedls, Nothing)
                             ElseIf TestWspace = ResourceLoader.ane(66182) Or TestWspace = ResourceLoader.ane(62112) Then
                                 Dim isGDB As Boolean = True
                                 ' If this check returns False, newfields stays Nothing and the
