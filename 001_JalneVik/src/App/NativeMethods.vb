@@ -1574,9 +1574,6 @@ Module NativeMethods
         Return True
     End Function
     ' The wizards call FilterNumericKey by these names as well.
-    Public Function RejectNonDecimalKey(ByVal tb As TextBox, ByVal k As Char, ByVal neg As Boolean) As Boolean
-        Return FilterNumericKey(tb, k, neg)
-    End Function
     Public Function NumericKeyPress(ByVal tb As TextBox, ByVal k As Char, ByVal neg As Boolean) As Boolean
         Return FilterNumericKey(tb, k, neg)
     End Function

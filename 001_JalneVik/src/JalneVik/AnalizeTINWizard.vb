@@ -266,11 +266,11 @@ Public Class AnalizeTINWizard
     Private Sub AzimuthTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles AzimuthTextBox.KeyPress
         ' Both angle boxes use the same keystroke filter. Pasted text does not raise KeyPress and
         ' is not filtered.
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
     End Sub
 
     Private Sub AltitudeTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles AltitudeTextBox.KeyPress
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
     End Sub
 
     Private Sub UpdateFinishButton()

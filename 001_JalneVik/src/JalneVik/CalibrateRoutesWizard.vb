@@ -440,7 +440,7 @@ Public Class CalibrateRoutesWizard
     End Sub
 
     Private Sub DistanceTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles DistanceTextBox.KeyPress
-        e.Handled = NativeMethods.RejectNonDecimalKey(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = NativeMethods.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
 
     End Sub
 

@@ -264,9 +264,9 @@ Public Class CreateConcaveHullWizard
 
     Private Sub txtTolerance_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles ToleranceTextBox.KeyPress
         Dim lDouble As Boolean = False
-        ' Setting Handled to True drops the typed character, so RejectNonDecimalKey decides which keys the
+        ' Setting Handled to True drops the typed character, so FilterNumericKey decides which keys the
         ' tolerance box accepts.
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(CType(sender, TextBox), e.KeyChar, lDouble)
+        e.Handled = App.NativeMethods.FilterNumericKey(CType(sender, TextBox), e.KeyChar, lDouble)
     End Sub
 
     ''' <summary>

@@ -294,7 +294,7 @@ Public Class CreateRoutesWizard
 
   Private Sub txtResult_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs)
     Dim txt As TextBox = CType(sender, TextBox)
-    e.Handled = App.NativeMethods.RejectNonDecimalKey(txt, e.KeyChar, False)
+    e.Handled = App.NativeMethods.FilterNumericKey(txt, e.KeyChar, False)
   End Sub
 
   Private Sub MethodPageControls_ValueChange(ByVal sender As Object, ByVal e As System.EventArgs)

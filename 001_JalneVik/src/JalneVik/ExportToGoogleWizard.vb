@@ -1748,7 +1748,7 @@ Public Class ExportToGoogleWizard
                 End If
             End If
         ElseIf clickedColumn = 4 Or clickedColumn = 10 Then
-            e.Handled = NativeMethods.RejectNonDecimalKey(txtValue, e.KeyChar, False)
+            e.Handled = NativeMethods.FilterNumericKey(txtValue, e.KeyChar, False)
         End If
 
     End Sub

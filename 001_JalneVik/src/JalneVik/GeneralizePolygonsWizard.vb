@@ -262,7 +262,7 @@ Public Class GeneralizePolygonsWizard
         Dim tb As System.Windows.Forms.TextBox = CType(o, TextBox)
         Dim c As Char = e.KeyChar
         ' Setting Handled to True drops the typed character from the box.
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(tb, c, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(tb, c, False)
     End Sub
 
 #End Region

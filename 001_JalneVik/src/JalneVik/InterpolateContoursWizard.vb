@@ -316,14 +316,14 @@ Public Class InterpolateContoursWizard
         Dim KeyChar As Char = eventArgs.KeyChar
         ' The base box passes True and the interval box passes False as the last argument; keep
         ' each box paired with its own value.
-        eventArgs.Handled = NativeMethods.RejectNonDecimalKey(eventTextBox, KeyChar, True)
+        eventArgs.Handled = NativeMethods.FilterNumericKey(eventTextBox, KeyChar, True)
 
     End Sub
 
     Private Sub IntervalTextBox_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles IntervalTextBox.KeyPress
         Dim eventTextBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         Dim KeyChar As Char = eventArgs.KeyChar
-        eventArgs.Handled = NativeMethods.RejectNonDecimalKey(eventTextBox, KeyChar, False)
+        eventArgs.Handled = NativeMethods.FilterNumericKey(eventTextBox, KeyChar, False)
 
     End Sub
 #End Region

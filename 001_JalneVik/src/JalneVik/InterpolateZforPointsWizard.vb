@@ -275,7 +275,7 @@ Public Class InterpolateZforPointsWizard
 
     Private Sub txtResult_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Dim txt As TextBox = CType(sender, TextBox)
-        e.Handled = NativeMethods.RejectNonDecimalKey(txt, e.KeyChar, False)
+        e.Handled = NativeMethods.FilterNumericKey(txt, e.KeyChar, False)
     End Sub
 
     ''' <summary>

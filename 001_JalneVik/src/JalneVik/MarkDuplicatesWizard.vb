@@ -197,7 +197,7 @@ Public Class MarkDuplicatesWizard
     Private Sub TextBox_KeyPress(sender As Object, e As KeyPressEventArgs)
         Dim txBox As TextBox
         txBox = sender
-        e.Handled = NativeMethods.RejectNonDecimalKey(txBox, e.KeyChar, False)
+        e.Handled = NativeMethods.FilterNumericKey(txBox, e.KeyChar, False)
 
     End Sub
 #Region " Enable/Disable next button "

@@ -336,8 +336,8 @@ Public Class NearFeatureWizard
     Private Sub txtPolygon_KeyPress(ByVal sender As Object, ByVal e As KeyPressEventArgs) Handles ToleranceTextBox.KeyPress
         Dim tb As TextBox = sender
         Dim ch As Char = e.KeyChar
-        ' When RejectNonDecimalKey returns True, the keystroke is discarded.
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(tb, ch, False)
+        ' When FilterNumericKey returns True, the keystroke is discarded.
+        e.Handled = App.NativeMethods.FilterNumericKey(tb, ch, False)
     End Sub
     Private Sub txtTolerance_TextChanged(sender As Object, e As System.EventArgs) Handles ToleranceTextBox.TextChanged
         ControlStatusFinish()

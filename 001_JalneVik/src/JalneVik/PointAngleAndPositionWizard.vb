@@ -305,9 +305,9 @@ Public Class PointAngleAndPositionWizard
     Private Sub txtTolerance_KeyPress(sender As Object, e As System.Windows.Forms.KeyPressEventArgs) Handles ToleranceTextBox.KeyPress
         Dim txtBx1 As TextBox
         txtBx1 = DirectCast(sender, TextBox)
-        ' Setting Handled to True drops the keystroke, so RejectNonDecimalKey's result decides which characters
+        ' Setting Handled to True drops the keystroke, so FilterNumericKey's result decides which characters
         ' reach the tolerance box.
-        e.Handled = NativeMethods.RejectNonDecimalKey(txtBx1, e.KeyChar, False)
+        e.Handled = NativeMethods.FilterNumericKey(txtBx1, e.KeyChar, False)
     End Sub
 
     Private Sub txtTolerance_TextChanged(sender As System.Object, e As System.EventArgs) Handles ToleranceTextBox.TextChanged

@@ -304,7 +304,7 @@ Public Class PointIntersectionWizard
     Private Sub FuzzyTextBox_KeyPress(ByVal eventSender As Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles FuzzyTextBox.KeyPress
         Dim txtBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         ' Handled = True drops the keystroke before it reaches the box.
-        eventArgs.Handled = NativeMethods.RejectNonDecimalKey(txtBox, eventArgs.KeyChar, False)
+        eventArgs.Handled = NativeMethods.FilterNumericKey(txtBox, eventArgs.KeyChar, False)
     End Sub
 
     Private Sub FuzzyTextBox_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles FuzzyTextBox.TextChanged

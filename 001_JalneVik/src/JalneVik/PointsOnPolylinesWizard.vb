@@ -284,12 +284,12 @@ Public Class PointsOnPolylinesWizard
     End Sub
 
     ''' <summary>
-    ''' Both numeric boxes share one filter. Keys for which RejectNonDecimalKey returns True are discarded.
+    ''' Both numeric boxes share one filter. Keys for which FilterNumericKey returns True are discarded.
     ''' </summary>
     Private Sub NumericTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles StationDistanceTextBox.KeyPress, ToleranceTextBox.KeyPress
         Dim textBox As System.Windows.Forms.TextBox
         textBox = CType(sender, TextBox)
-        e.Handled = NativeMethods.RejectNonDecimalKey(textBox, e.KeyChar, False)
+        e.Handled = NativeMethods.FilterNumericKey(textBox, e.KeyChar, False)
     End Sub
 
     Private Sub NumericTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles StationDistanceTextBox.TextChanged, ToleranceTextBox.TextChanged

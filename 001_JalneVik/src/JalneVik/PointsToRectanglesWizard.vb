@@ -378,7 +378,7 @@ Public Class PointsToRectanglesWizard
     Private Sub txtWidth_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles WidthTextBox.KeyPress
         Dim textBox As TextBox = CType(eventSender, TextBox)
         ' When Handled is True, the keystroke does not reach the text box.
-        eventArgs.Handled = NativeMethods.RejectNonDecimalKey(textBox, eventArgs.KeyChar, False)
+        eventArgs.Handled = NativeMethods.FilterNumericKey(textBox, eventArgs.KeyChar, False)
     End Sub
 
     Private Sub txtWidth_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles WidthTextBox.TextChanged
@@ -387,7 +387,7 @@ Public Class PointsToRectanglesWizard
 
     Private Sub txtAngle_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles AngleTextBox.KeyPress
         Dim textBox As TextBox = CType(eventSender, TextBox)
-        eventArgs.Handled = NativeMethods.RejectNonDecimalKey(textBox, eventArgs.KeyChar, False)
+        eventArgs.Handled = NativeMethods.FilterNumericKey(textBox, eventArgs.KeyChar, False)
     End Sub
 
     Private Sub txtAngle_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles AngleTextBox.TextChanged
@@ -507,7 +507,7 @@ Public Class PointsToRectanglesWizard
 
     Private Sub txtHeight_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles HeightTextBox.KeyPress
         Dim textBox As TextBox = CType(eventSender, TextBox)
-        eventArgs.Handled = NativeMethods.RejectNonDecimalKey(textBox, eventArgs.KeyChar, False)
+        eventArgs.Handled = NativeMethods.FilterNumericKey(textBox, eventArgs.KeyChar, False)
     End Sub
 
     Private Sub txtHeight_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles HeightTextBox.TextChanged

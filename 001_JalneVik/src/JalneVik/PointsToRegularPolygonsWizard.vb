@@ -374,7 +374,7 @@ Public Class PointsToRegularPolygonsWizard
     End Sub
 
     Private Sub txtWidth_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles WidthTextBox.KeyPress
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
     End Sub
 
     Private Sub txtWidth_TextChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles WidthTextBox.TextChanged
@@ -383,7 +383,7 @@ Public Class PointsToRegularPolygonsWizard
     End Sub
 
     Private Sub txtMargin_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
 
     End Sub
 
@@ -466,7 +466,7 @@ Public Class PointsToRegularPolygonsWizard
     End Sub
 
     Private Sub txtMargin_KeyPress1(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(CType(sender, TextBox), e.KeyChar, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(CType(sender, TextBox), e.KeyChar, False)
 
     End Sub
 

@@ -276,8 +276,8 @@ Public Class PolylinesToPolygonsWizard
         Dim pTextBox As System.Windows.Forms.TextBox = CType(eventSender, System.Windows.Forms.TextBox)
         Dim KeyChar As Char = eventArgs.KeyChar
         ' Setting Handled to True drops the typed character. Which characters are kept is decided
-        ' by RejectNonDecimalKey.
-        eventArgs.Handled = App.NativeMethods.RejectNonDecimalKey(pTextBox, KeyChar, False)
+        ' by FilterNumericKey.
+        eventArgs.Handled = App.NativeMethods.FilterNumericKey(pTextBox, KeyChar, False)
     End Sub
 
     ' check if the Finish button can be enabled (when the tolerance textbox is empty)

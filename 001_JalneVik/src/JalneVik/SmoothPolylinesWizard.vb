@@ -325,7 +325,7 @@ Public Class SmoothPolylinesWizard
     End Sub
     Private Sub TextBox3_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs)
         Dim tb As System.Windows.Forms.TextBox = CType(sender, System.Windows.Forms.TextBox)
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(tb, e.KeyChar, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(tb, e.KeyChar, False)
     End Sub
 
 
@@ -351,11 +351,11 @@ Public Class SmoothPolylinesWizard
     End Sub
 
     ''' <summary>
-    ''' Keystrokes are filtered through RejectNonDecimalKey, and Handled=True drops the key.
+    ''' Keystrokes are filtered through FilterNumericKey, and Handled=True drops the key.
     ''' </summary>
     Private Sub ToleranceTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles DensifyTextBox.KeyPress, GeneralizeTextBox.KeyPress
         Dim tb As System.Windows.Forms.TextBox = CType(sender, System.Windows.Forms.TextBox)
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(tb, e.KeyChar, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(tb, e.KeyChar, False)
     End Sub
 
     Private Sub DensifyTextBox_TextChanged(ByVal sender As Object, ByVal e As System.EventArgs) Handles DensifyTextBox.TextChanged, GeneralizeTextBox.TextChanged

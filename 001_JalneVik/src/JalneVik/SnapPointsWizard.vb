@@ -339,9 +339,9 @@ Public Class SnapPointsWizard
     Private Sub ToleranceBox_KeyPress(ByVal eventSender As System.Object, ByVal eventArgs As System.Windows.Forms.KeyPressEventArgs) Handles ToleranceBox.KeyPress
         Dim eventSender1 As System.Windows.Forms.TextBox = eventSender
         Dim KeyChar As Char = eventArgs.KeyChar
-        ' Setting Handled to True drops the typed character, so RejectNonDecimalKey decides which keys reach the
+        ' Setting Handled to True drops the typed character, so FilterNumericKey decides which keys reach the
         ' box.
-        eventArgs.Handled = App.NativeMethods.RejectNonDecimalKey(eventSender1, KeyChar, False)
+        eventArgs.Handled = App.NativeMethods.FilterNumericKey(eventSender1, KeyChar, False)
     End Sub
 
     Private Sub ToleranceBox_TextChanged(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles ToleranceBox.TextChanged

@@ -467,7 +467,7 @@ Public Class SplitPolylineBasicWizard
     End Sub
     Private Sub LengthTextBox_KeyPress(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyPressEventArgs) Handles LengthTextBox.KeyPress
         Dim tx As TextBox = CType(sender, TextBox)
-        e.Handled = App.NativeMethods.RejectNonDecimalKey(tx, e.KeyChar, False)
+        e.Handled = App.NativeMethods.FilterNumericKey(tx, e.KeyChar, False)
 
     End Sub
     ''' <summary>
