@@ -82,9 +82,6 @@ Friend Module PolygonGeneralizer
     Public Function GeneralizePolygons(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return FeatureClassBuilder.Generalize(pInFC, sOutFName, dTol)
     End Function
-    Public Function GeneralizeToNewClass(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
-        Return FeatureClassBuilder.Generalize(pInFC, sOutFName, dTol)
-    End Function
     Public Function DoGeneralizePolygonsGpUtilities(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal dTol As Double) As IFeatureClass
         Return FeatureClassBuilder.Generalize(pInFC, sOutFName, dTol)
     End Function

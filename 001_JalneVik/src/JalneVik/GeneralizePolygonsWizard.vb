@@ -159,11 +159,11 @@ Public Class GeneralizePolygonsWizard
 
             Dim outputData As IFeatureClass
             ' A checked box sends the layer to FeatureClassBuilder.GeneralizePolygonClass for appending; an unchecked
-            ' one sends it to PolygonGeneralizer.GeneralizeToNewClass for a new feature class.
+            ' one sends it to PolygonGeneralizer.GeneralizePolygons for a new feature class.
             If checkStandAlone = True Then
                 outputData = App.FeatureClassBuilder.GeneralizePolygonClass(pFeatureClass, locationOuput, inputTolerance, "#")
             Else
-                outputData = App.PolygonGeneralizer.GeneralizeToNewClass(pFeatureClass, locationOuput, inputTolerance)
+                outputData = App.PolygonGeneralizer.GeneralizePolygons(pFeatureClass, locationOuput, inputTolerance)
             End If
 
             If Not outputData Is Nothing Then
