@@ -350,9 +350,9 @@ Namespace JalneVik
                 End If
 
                 Dim long_num As Double = ((lineEnd.x - lineStart.x) * (segStart.y - lineStart.y) - (lineEnd.y - lineStart.y) * (segStart.x - lineStart.x))
-                Dim anun As Double = ((segEnd.x - segStart.x) * (segStart.y - lineStart.y)) - ((segEnd.y - segStart.y) * (segStart.x - lineStart.x))
+                Dim line_num As Double = ((segEnd.x - segStart.x) * (segStart.y - lineStart.y)) - ((segEnd.y - segStart.y) * (segStart.x - lineStart.x))
                 Dim long_segment As Double = long_num / denom
-                Dim anun_segment As Double = anun / denom
+                Dim line_segment As Double = line_num / denom
                 ' If long_segment is between 0 and 1 the intersection lies on the first segment,
                 ' otherwise the nearer end point of the first segment is taken.
                 If (long_segment > 0.0 And long_segment < 1.0) Then
@@ -388,9 +388,9 @@ Namespace JalneVik
 
             Dim denom As Double
             Dim long_num As Double
-            Dim anun As Double
+            Dim edge_num As Double
             Dim long_segment As Double
-            Dim anun_segment As Double
+            Dim edge_segment As Double
             Dim inPoint As clsPoint = Nothing
             Try
                 edgeStart = _vList(edge.nextHE.nextHE.TargetVertex - 1)
@@ -401,15 +401,15 @@ Namespace JalneVik
                     Return Nothing
                 End If
                 long_num = (edgeEnd.X - edgeStart.X) * (lineStart.y - edgeStart.Y) - (edgeEnd.Y - edgeStart.Y) * (lineStart.x - edgeStart.X)
-                anun = (lineEnd.x - lineStart.x) * (lineStart.y - edgeStart.Y) - (lineEnd.y - lineStart.y) * (lineStart.x - edgeStart.X)
+                edge_num = (lineEnd.x - lineStart.x) * (lineStart.y - edgeStart.Y) - (lineEnd.y - lineStart.y) * (lineStart.x - edgeStart.X)
                 long_segment = long_num / denom
-                anun_segment = anun / denom
-                ' long_segment is the position along the line; anun_segment is the position along
+                edge_segment = edge_num / denom
+                ' long_segment is the position along the line; edge_segment is the position along
                 ' the edge.
                 If (long_segment >= 0.0 And long_segment <= 1.0) Then
-                    If (anun_segment >= 0.0 And anun_segment <= 1.0) Then
-                        a = edgeStart.X + anun_segment * (edgeEnd.X - edgeStart.X)
-                        b = edgeStart.Y + anun_segment * (edgeEnd.Y - edgeStart.Y)
+                    If (edge_segment >= 0.0 And edge_segment <= 1.0) Then
+                        a = edgeStart.X + edge_segment * (edgeEnd.X - edgeStart.X)
+                        b = edgeStart.Y + edge_segment * (edgeEnd.Y - edgeStart.Y)
                         ' A hit within _epsilon of an edge end snaps to that vertex and is
                         ' reported in hitVertex. An interior hit sets hitVertex to Nothing and
                         ' takes its Z from the edge.
