@@ -331,7 +331,7 @@ get_out:
     Friend Function PruneEdgeList(ByRef edgeList As List(Of clsHEdge), ByVal dGapTol As Double, ByVal bAggressive As Boolean) As Boolean
         '***Gap should be the shortest edge length which it is ever likely to make sense to produce an edge.  In some cases this will be less than the 
         '	minimum intended density of the output model
-        Dim bsdel As Boolean
+        Dim spokeDeletable As Boolean
         Dim l, k, lLast As Integer
         Dim v As clsVertex
         Dim h1 As clsHEdge
@@ -396,7 +396,7 @@ get_out:
                 Array.Sort(dEdgeLength, EdgeLength_objected)
 
                 For k = 0 To UBound(EdgeLength_objected)
-                    bsdel = False
+                    spokeDeletable = False
                     Dim smallestSpokeLen As Double
                     Dim kHE As clsHEdge = EdgeLength_objected(k)
                     smallestSpokeLen = dEdgeLength(k)
@@ -405,7 +405,7 @@ get_out:
                     ' whatever its length. With Z of 3 it is dropped only when longer than
                     ' dGapTol.
                     If v1.Z = 1 Then
-                        bsdel = True
+                        spokeDeletable = True
                         ' The list may hold either half, so both are looked up. Each half actually
                         ' removed lowers Z at both ends once.
                         If edgeList.Contains(kHE) Then
@@ -419,7 +419,7 @@ get_out:
                             v1.Z -= 1
                         End If
                     ElseIf v1.Z = 3 Then
-                        bsdel = True
+                        spokeDeletable = True
                         If smallestSpokeLen > dGapTol Then
                             If edgeList.Contains(kHE) Then
                                 Dim bRemove As Boolean = edgeList.Remove(kHE)
@@ -434,9 +434,9 @@ get_out:
                         End If
                     End If
                 Next
-                ' bsdel follows the Z test alone, so a spoke to a Z-of-3 vertex that is within
+                ' spokeDeletable follows the Z test alone, so a spoke to a Z-of-3 vertex that is within
                 ' dGapTol still blocks the aggressive pass.
-                If Not bsdel Then
+                If Not spokeDeletable Then
                     If bAggressive Then
                         Dim dAngMin, dAngCurr As Double
                         Dim sh0, sh1 As clsHEdge
