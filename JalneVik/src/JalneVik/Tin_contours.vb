@@ -376,10 +376,10 @@ Partial Public Class Tin
                 ' he.nextHE.
                 Dim rl As clsHEdge = he.nextHE
                 Dim found As Boolean = False
-                Dim asd As Boolean = False
+                Dim hasOutsideTriangle As Boolean = False
 
                 'removed inner triangle opposite to ditch
-                If rl.triangle.inDA <= 0 Then found = True : asd = True
+                If rl.triangle.inDA <= 0 Then found = True : hasOutsideTriangle = True
 
                 ' The triangle behind the ditch is turned outside only when every triangle around
                 ' the vertex opposite the ditch is still inside (inDA > 0). Otherwise the ditch is
@@ -389,10 +389,10 @@ Partial Public Class Tin
                     If rl Is he.nextHE Then
                         found = True
                     ElseIf rl.triangle.inDA <= 0 Then
-                        found = True : asd = True
+                        found = True : hasOutsideTriangle = True
                     End If
                 Loop
-                If asd = True Then
+                If hasOutsideTriangle = True Then
 
                     ditches.RemoveAt(0)
                 Else
