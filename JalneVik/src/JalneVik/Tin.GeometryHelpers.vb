@@ -251,17 +251,17 @@ Partial Public Class Tin
                         Exit Function
                     End If
                 End If
-                Dim bcw As Boolean
+                Dim goNext As Boolean
                 ' When the point is left of both other edges, the dot product with the edge
                 ' direction picks which neighbour to step into.
                 If r12 > 0.0# Then
                     If r12next > 0.0# Then
-                        bcw = (rVnext.X - px) * (rV2.X - rV1.X) + (rVnext.Y - py) * (rV2.Y - rV1.Y) > 0.0#
+                        goNext = (rVnext.X - px) * (rV2.X - rV1.X) + (rVnext.Y - py) * (rV2.Y - rV1.Y) > 0.0#
                     Else
-                        bcw = True
+                        goNext = True
                     End If
                 ElseIf r12next > 0.0# Then
-                    bcw = False
+                    goNext = False
                 Else
                     ' The point is on the right of, or on, all three edges, so connec's triangle
                     ' contains it. connec still advances once more, but ckf already holds the
@@ -269,7 +269,7 @@ Partial Public Class Tin
                     rDone = True
                     ckf = connec.triangle
                 End If
-                If bcw Then
+                If goNext Then
                     connec = connec.nextHE.twinHE
                 Else
                     connec = connec.nextHE.nextHE.twinHE
@@ -552,21 +552,21 @@ Partial Public Class Tin
             rP1P3Y = pt.y - rY1
             rP1P2 = rP1P3X * (rX2 - rX1) + rP1P3Y * (rY2 - rY1)
             r2 = (rX2 - rX1) * (rX2 - rX1) + (rY2 - rY1) * (rY2 - rY1)
-            ' pfp is the projection parameter, clamped to the segment's ends. For example, an edge
-            ' from (0,0) to (4,0) and a point at (2,3) give pfp = 8/16 = 0.5, a foot at (2,0), and
+            ' t is the projection parameter, clamped to the segment's ends. For example, an edge
+            ' from (0,0) to (4,0) and a point at (2,3) give t = 8/16 = 0.5, a foot at (2,0), and
             ' a distance of 3. A zero-length edge makes r2 zero, and Double division then gives
             ' NaN or infinity without throwing.
-            Dim pfp As Double = rP1P2 / r2
+            Dim t As Double = rP1P2 / r2
             Dim rX, rY As Double
-            If pfp < 0.0# Then
+            If t < 0.0# Then
                 rX = rX1
                 rY = rY1
-            ElseIf pfp > 1.0# Then
+            ElseIf t > 1.0# Then
                 rX = rX2
                 rY = rY2
             Else
-                rX = rX1 + pfp * (rX2 - rX1)
-                rY = rY1 + pfp * (rY2 - rY1)
+                rX = rX1 + t * (rX2 - rX1)
+                rY = rY1 + t * (rY2 - rY1)
             End If
             DistanceToSegment = Math.Sqrt((pt.x - rX) * (pt.x - rX) + (pt.y - rY) * (pt.y - rY))
         Catch ex As Exception
