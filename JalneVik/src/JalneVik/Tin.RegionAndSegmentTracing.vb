@@ -447,23 +447,23 @@ Partial Public Class Tin
     ''' <summary>
     ''' singles out polygons defining region Rji fallen in region Bij
     ''' </summary>
-    ''' <param name="Vj1">first vertex</param>
-    ''' <param name="Vj2">second vertex</param>
-    ''' <param name="Oa">type of D encountered (Triangle/HEDGE/VTX)</param>
-    ''' <param name="D">Triangle or HEdge (or vertex) to which Vj1 or/and Vj2 lie</param>
+    ''' <param name="segStart">first vertex</param>
+    ''' <param name="segEnd">second vertex</param>
+    ''' <param name="startLocation">Triangle, HEdge or vertex in which segStart lies</param>
+    ''' <param name="endLocation">Triangle, HEdge or vertex in which segEnd lies</param>
     ''' <returns>list of points cutting the first region  which lies within the other</returns>
     ''' <remarks></remarks>
-    Private Function TraceSegmentIntersections(ByRef Vj1 As clsPoint, ByRef Vj2 As clsPoint, ByRef Oa As Object, ByRef D As Object) As List(Of clsPoint)
+    Private Function TraceSegmentIntersections(ByRef segStart As clsPoint, ByRef segEnd As clsPoint, ByRef startLocation As Object, ByRef endLocation As Object) As List(Of clsPoint)
 
 
         'singles out polygons defining region Rji fallen in region Bij, list of skeletons
 
         Dim vlist As New List(Of clsPoint)
-        ' Follows the segment Vj1 to Vj2 through the triangles, starting from Oa (where Vj1 lies)
-        ' and stopping at D (where Vj2 lies). It collects the crossing points in the order the
-        ' walk meets them. The result is an empty list when D is an edge, twin or corner of the
+        ' Follows the segment segStart to segEnd through the triangles, starting from startLocation (where segStart lies)
+        ' and stopping at endLocation (where segEnd lies). It collects the crossing points in the order the
+        ' walk meets them. The result is an empty list when endLocation is an edge, twin or corner of the
         ' start triangle (for a hedge start, of either adjacent triangle). It is Nothing when no
-        ' first crossing is found, when Oa is of another type, or on an exception.
+        ' first crossing is found, when startLocation is of another type, or on an exception.
         Dim V As clsPoint = Nothing
         Dim the As clsHEdge = Nothing
         Dim tri As clsTriangle
@@ -479,22 +479,22 @@ Partial Public Class Tin
         Dim nextFound As Boolean
         Dim nextPt As clsPoint
         Try
-            'if Oa is a triangle
-            If TypeOf Oa Is clsTriangle Then
+            'if startLocation is a triangle
+            If TypeOf startLocation Is clsTriangle Then
                 'find the next one (*)
-                tri = CType(Oa, clsTriangle)
+                tri = CType(startLocation, clsTriangle)
 
                 'get the corresponding HE for any of the three edges
                 the = tri.Edge
 
 
-                ' When D shares an edge or corner with the start triangle, no crossing lies
+                ' When endLocation shares an edge or corner with the start triangle, no crossing lies
                 ' between the two ends.
-                If D Is the Or D Is the.nextHE Or D Is the.nextHE.nextHE Then
-                    'D and V2 both belong to same triangle
+                If endLocation Is the Or endLocation Is the.nextHE Or endLocation Is the.nextHE.nextHE Then
+                    'endLocation and V2 both belong to same triangle
                     Return vlist
-                ElseIf D Is the.twinHE Or D Is the.nextHE.twinHE Or D Is the.nextHE.nextHE.twinHE Then
-                    'D and V2 both belong to same triangle
+                ElseIf endLocation Is the.twinHE Or endLocation Is the.nextHE.twinHE Or endLocation Is the.nextHE.nextHE.twinHE Then
+                    'endLocation and V2 both belong to same triangle
                     Return vlist
                 End If
 
@@ -504,43 +504,43 @@ Partial Public Class Tin
                 v2 = _vList(the.nextHE.TargetVertex - 1)
                 v3 = _vList(the.nextHE.nextHE.TargetVertex - 1)
 
-                If D Is v1 Or D Is v2 Or D Is v3 Then
+                If endLocation Is v1 Or endLocation Is v2 Or endLocation Is v3 Then
                     Return vlist
                 End If
 
                 'start from any one corner and go in that direction
                 ver = Nothing
-                V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                V = FindEdgeIntersection(segStart, segEnd, the, ver)
 
                 'else try the next edges
                 If V Is Nothing Then
                     'get he of this vertex
                     the = the.nextHE
-                    V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                    V = FindEdgeIntersection(segStart, segEnd, the, ver)
                     If V Is Nothing Then
                         the = the.nextHE
-                        V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                        V = FindEdgeIntersection(segStart, segEnd, the, ver)
                     End If
 
                 End If
 
                 'if it is a clsHEDGE
-            ElseIf TypeOf Oa Is clsHEdge Then
+            ElseIf TypeOf startLocation Is clsHEdge Then
                 'get observed hedge
-                hep = CType(Oa, clsHEdge)
+                hep = CType(startLocation, clsHEdge)
 
-                If D Is hep.triangle Or D Is hep.twinHE.triangle Then
+                If endLocation Is hep.triangle Or endLocation Is hep.twinHE.triangle Then
                     Return vlist
 
-                ElseIf D Is hep.twinHE Then
+                ElseIf endLocation Is hep.twinHE Then
                     Return vlist
-                ElseIf D Is hep.nextHE Or D Is hep.nextHE.twinHE Then
+                ElseIf endLocation Is hep.nextHE Or endLocation Is hep.nextHE.twinHE Then
                     Return vlist
-                ElseIf D Is hep.nextHE.nextHE Or D Is hep.nextHE.nextHE.twinHE Then
+                ElseIf endLocation Is hep.nextHE.nextHE Or endLocation Is hep.nextHE.nextHE.twinHE Then
                     Return vlist
-                ElseIf D Is hep.twinHE.nextHE Or D Is hep.twinHE.nextHE.twinHE Then
+                ElseIf endLocation Is hep.twinHE.nextHE Or endLocation Is hep.twinHE.nextHE.twinHE Then
                     Return vlist
-                ElseIf D Is hep.twinHE.nextHE.nextHE Or D Is hep.twinHE.nextHE.nextHE.twinHE Then
+                ElseIf endLocation Is hep.twinHE.nextHE.nextHE Or endLocation Is hep.twinHE.nextHE.nextHE.twinHE Then
                     Return vlist
                 End If
 
@@ -550,12 +550,12 @@ Partial Public Class Tin
                 v2 = _vList(hep.nextHE.TargetVertex - 1)
                 v3 = _vList(hep.nextHE.nextHE.TargetVertex - 1)
 
-                If D Is v1 Or D Is v2 Or D Is v3 Then
+                If endLocation Is v1 Or endLocation Is v2 Or endLocation Is v3 Then
                     Return vlist
                 End If
 
                 v3 = _vList(hep.twinHE.nextHE.TargetVertex - 1)
-                If D Is v3 Then
+                If endLocation Is v3 Then
                     Return vlist
                 End If
                 'start from any one corner and go in that direction
@@ -563,28 +563,28 @@ Partial Public Class Tin
                 ' For a hedge start, only the four outer edges of the two triangles beside hep are
                 ' tested; hep itself is not.
                 the = hep.nextHE
-                V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                V = FindEdgeIntersection(segStart, segEnd, the, ver)
 
                 'else try the next edges
                 If V Is Nothing Then
                     'get he of this vertex
                     the = the.nextHE
-                    V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                    V = FindEdgeIntersection(segStart, segEnd, the, ver)
                     If V Is Nothing Then
                         the = hep.twinHE.nextHE
-                        V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                        V = FindEdgeIntersection(segStart, segEnd, the, ver)
                         If V Is Nothing Then
                             the = the.nextHE
-                            V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                            V = FindEdgeIntersection(segStart, segEnd, the, ver)
 
                         End If
                     End If
                 End If
 
                 'if it is a clsvertex
-            ElseIf TypeOf Oa Is clsVertex Then
+            ElseIf TypeOf startLocation Is clsVertex Then
                 'get observed vertex
-                iV = CType(Oa, clsVertex)
+                iV = CType(startLocation, clsVertex)
                 'find a suitable he
                 hep = iV.Edge.twinHE.nextHE
                 'get he of this vertex
@@ -598,26 +598,26 @@ Partial Public Class Tin
                 ' the segment from iV's position. A full turn back to hep without a hit returns
                 ' Nothing.
                 Do While found = False
-                    If D Is the.triangle Then
-                        'D is inside the given triangle
+                    If endLocation Is the.triangle Then
+                        'endLocation is inside the given triangle
                         'there should not be a casehere!
                         Return vlist
-                    ElseIf D Is the Or D Is the.twinHE Then
+                    ElseIf endLocation Is the Or endLocation Is the.twinHE Then
                         Return vlist
-                    ElseIf D Is the.nextHE Or D Is the.nextHE.twinHE Then
+                    ElseIf endLocation Is the.nextHE Or endLocation Is the.nextHE.twinHE Then
                         Return vlist
-                    ElseIf D Is the.nextHE.nextHE Or D Is the.nextHE.nextHE.twinHE Then
+                    ElseIf endLocation Is the.nextHE.nextHE Or endLocation Is the.nextHE.nextHE.twinHE Then
                         Return vlist
                     Else
 
                         v1 = _vList(the.TargetVertex - 1)
                         v2 = _vList(the.nextHE.nextHE.TargetVertex - 1)
 
-                        If D Is v1 Or D Is v2 Then
+                        If endLocation Is v1 Or endLocation Is v2 Then
                             Return vlist
                         End If
 
-                        V = FindEdgeIntersection(vPt, Vj2, the, ver)
+                        V = FindEdgeIntersection(vPt, segEnd, the, ver)
                         If V Is Nothing Then
                             'this he should be discarded and the program should go for the next he
                             'but be careful about the fan shaped triangle
@@ -654,24 +654,24 @@ Partial Public Class Tin
                 If ver Is Nothing Then
 
                     'if child triangles intersect the boundaries of AB
-                    If D Is the.twinHE.triangle Then
+                    If endLocation Is the.twinHE.triangle Then
                         'triangle is already in the list
                         'then don't do anything
                         flag = True
-                    ElseIf D Is _vList(the.twinHE.nextHE.TargetVertex - 1) Then
+                    ElseIf endLocation Is _vList(the.twinHE.nextHE.TargetVertex - 1) Then
                         flag = True
-                    ElseIf D Is the.twinHE.nextHE Or D Is the.twinHE.nextHE.twinHE Then
+                    ElseIf endLocation Is the.twinHE.nextHE Or endLocation Is the.twinHE.nextHE.twinHE Then
                         flag = True
 
-                    ElseIf D Is the.twinHE.nextHE.nextHE Or D Is the.twinHE.nextHE.nextHE.twinHE Then
+                    ElseIf endLocation Is the.twinHE.nextHE.nextHE Or endLocation Is the.twinHE.nextHE.nextHE.twinHE Then
                         flag = True
 
                     Else
                         the = the.twinHE.nextHE
-                        V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                        V = FindEdgeIntersection(segStart, segEnd, the, ver)
                         If V Is Nothing Then
                             the = the.nextHE
-                            V = FindEdgeIntersection(Vj1, Vj2, the, ver)
+                            V = FindEdgeIntersection(segStart, segEnd, the, ver)
                         End If
                     End If
 
@@ -686,18 +686,18 @@ Partial Public Class Tin
                     'initialize the flag to false so that the loop executes for the first time
                     nextFound = False
                     Do While nextFound = False And flag = False
-                        If D Is the.triangle Then
-                            'D is inside the given triangle
+                        If endLocation Is the.triangle Then
+                            'endLocation is inside the given triangle
                             'there should not be a casehere!
                             flag = True
 
-                        ElseIf D Is the Or D Is the.twinHE Then
+                        ElseIf endLocation Is the Or endLocation Is the.twinHE Then
                             flag = True
 
-                        ElseIf D Is the.nextHE Or D Is the.nextHE.twinHE Then
+                        ElseIf endLocation Is the.nextHE Or endLocation Is the.nextHE.twinHE Then
                             flag = True
 
-                        ElseIf D Is the.nextHE.nextHE Or D Is the.nextHE.nextHE.twinHE Then
+                        ElseIf endLocation Is the.nextHE.nextHE Or endLocation Is the.nextHE.nextHE.twinHE Then
                             flag = True
 
                         Else
@@ -705,11 +705,11 @@ Partial Public Class Tin
                             v1 = _vList(the.TargetVertex - 1)
                             v2 = _vList(the.nextHE.nextHE.TargetVertex - 1)
 
-                            If D Is v1 Or D Is v2 Then
+                            If endLocation Is v1 Or endLocation Is v2 Then
                                 flag = True
 
                             Else
-                                V = FindEdgeIntersection(nextPt, Vj2, the, ver)
+                                V = FindEdgeIntersection(nextPt, segEnd, the, ver)
                                 If V Is Nothing Then
                                     'this he should be discarded and the program should go for the next he
                                     'but be careful about the fan shaped triangle
