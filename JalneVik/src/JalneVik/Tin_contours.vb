@@ -268,8 +268,9 @@ Partial Public Class Tin
     End Function
     ''' <summary>
     ''' Trims outline edges longer than distance, longest first, by turning the inside triangle
-    ''' behind each one to outside. It then writes the resulting outline. Returns -1 on success,
-    ''' 1000001 on cancel and 1000099 on error. The changed inDA values remain after the call.
+    ''' behind each one to outside. It then writes the resulting outline. Returns the negated
+    ''' count of records written on success (one outline, so -1), 1000001 on cancel and 1000099
+    ''' on error. The changed inDA values remain after the call.
     ''' </summary>
     Friend Function ExportConcaveHull(ByVal distance As Double, ByVal fileName As String, ByRef pForm As frmRun) As Integer
         'creates a temporary point feature class that can be used to generate the breaklines
