@@ -212,10 +212,10 @@ Partial Public Class Tin
             End If
             Dim rDone As Boolean = False
             Dim connec As clsHEdge
-            Dim ckf As clsTriangle
+            Dim locT As clsTriangle
             Dim r12next As Double
             connec = he
-            ckf = Nothing
+            locT = Nothing
             While Not rDone
                 rV1 = _vList(connec.nextHE.nextHE.TargetVertex - 1)
                 rV2 = _vList(connec.TargetVertex - 1)
@@ -264,10 +264,10 @@ Partial Public Class Tin
                     goNext = False
                 Else
                     ' The point is on the right of, or on, all three edges, so connec's triangle
-                    ' contains it. connec still advances once more, but ckf already holds the
+                    ' contains it. connec still advances once more, but locT already holds the
                     ' result.
                     rDone = True
-                    ckf = connec.triangle
+                    locT = connec.triangle
                 End If
                 If goNext Then
                     connec = connec.nextHE.twinHE
@@ -276,7 +276,7 @@ Partial Public Class Tin
                 End If
             End While
             ' A point within _epsilon of an edge of its triangle lies on that edge, slanted or not.
-            LocateContainingTriangle = If(CType(FindNearestHalfEdge(New clsPoint(px, py, 0), ckf), Object), ckf)
+            LocateContainingTriangle = If(CType(FindNearestHalfEdge(New clsPoint(px, py, 0), locT), Object), locT)
         Catch ex As Exception
             Dim msg As String = ResourceLoader.GetString(62936) + ex.Message + NativeMethods.GetNewLine()
             Dim caption As String = ResourceLoader.GetString(198149)
