@@ -30,7 +30,7 @@ Partial Public Class Tin
             For vrbl As Integer = 0 To _tList.Count - 1
                 _tList.Item(vrbl).inDA = 0
             Next vrbl
-            Dim tbs As New List(Of clsTriangle)
+            Dim tQueue As New List(Of clsTriangle)
             Dim v1 As clsVertex
             Dim t As clsTriangle
             Dim he, li As Integer
@@ -38,32 +38,32 @@ Partial Public Class Tin
             ' raises an exception and the method returns 1000099.
             v1 = _vList.Item(1)
             t = v1.Edge.triangle
-            tbs.Add(t)
-            ' -1 marks triangles reachable from the start across type-0 edges. tbs is a FIFO
+            tQueue.Add(t)
+            ' -1 marks triangles reachable from the start across type-0 edges. tQueue is a FIFO
             ' queue, and marking on enqueue keeps a triangle from being queued twice.
             t.inDA = -1
-            Do While tbs.Count > 0
+            Do While tQueue.Count > 0
                 If Not (t.Edge.twinHE Is Nothing) Then
                     If t.Edge.edgeType = 0 And t.Edge.twinHE.triangle.inDA = 0 Then
                         t.Edge.twinHE.triangle.inDA = -1
-                        tbs.Add(t.Edge.twinHE.triangle)
+                        tQueue.Add(t.Edge.twinHE.triangle)
                     End If
                 End If
                 If Not (t.Edge.nextHE.twinHE Is Nothing) Then
                     If t.Edge.nextHE.edgeType = 0 And t.Edge.nextHE.twinHE.triangle.inDA = 0 Then
                         t.Edge.nextHE.twinHE.triangle.inDA = -1
-                        tbs.Add(t.Edge.nextHE.twinHE.triangle)
+                        tQueue.Add(t.Edge.nextHE.twinHE.triangle)
                     End If
                 End If
                 If Not (t.Edge.nextHE.nextHE.twinHE Is Nothing) Then
                     If t.Edge.nextHE.nextHE.edgeType = 0 And t.Edge.nextHE.nextHE.twinHE.triangle.inDA = 0 Then
                         t.Edge.nextHE.nextHE.twinHE.triangle.inDA = -1
-                        tbs.Add(t.Edge.nextHE.nextHE.twinHE.triangle)
+                        tQueue.Add(t.Edge.nextHE.nextHE.twinHE.triangle)
                     End If
                 End If
                 ' RemoveAt(0) dequeues, and t becomes the next triangle in the queue.
-                tbs.RemoveAt(0)
-                If tbs.Count > 0 Then t = tbs.Item(0)
+                tQueue.RemoveAt(0)
+                If tQueue.Count > 0 Then t = tQueue.Item(0)
             Loop
             If q Then o.Hide()
             If q Then
@@ -86,24 +86,24 @@ Partial Public Class Tin
                     ' gets one level.
                     If _tList.Item(vrbl).Edge.edgeType > 0 Or _tList.Item(vrbl).Edge.nextHE.edgeType > 0 Or _tList.Item(vrbl).Edge.nextHE.nextHE.edgeType > 0 Then
                         t = _tList.Item(vrbl)
-                        tbs.Clear()
-                        tbs.Add(t)
+                        tQueue.Clear()
+                        tQueue.Add(t)
                         t.inDA = he
-                        Do While tbs.Count > 0
+                        Do While tQueue.Count > 0
                             If t.Edge.edgeType = 0 And t.Edge.twinHE.triangle.inDA = 0 Then
                                 t.Edge.twinHE.triangle.inDA = he
-                                tbs.Add(t.Edge.twinHE.triangle)
+                                tQueue.Add(t.Edge.twinHE.triangle)
                             End If
                             If t.Edge.nextHE.edgeType = 0 And t.Edge.nextHE.twinHE.triangle.inDA = 0 Then
                                 t.Edge.nextHE.twinHE.triangle.inDA = he
-                                tbs.Add(t.Edge.nextHE.twinHE.triangle)
+                                tQueue.Add(t.Edge.nextHE.twinHE.triangle)
                             End If
                             If t.Edge.nextHE.nextHE.edgeType = 0 And t.Edge.nextHE.nextHE.twinHE.triangle.inDA = 0 Then
                                 t.Edge.nextHE.nextHE.twinHE.triangle.inDA = he
-                                tbs.Add(t.Edge.nextHE.nextHE.twinHE.triangle)
+                                tQueue.Add(t.Edge.nextHE.nextHE.twinHE.triangle)
                             End If
-                            tbs.RemoveAt(0)
-                            If tbs.Count > 0 Then t = tbs.Item(0)
+                            tQueue.RemoveAt(0)
+                            If tQueue.Count > 0 Then t = tQueue.Item(0)
                         Loop
                         he += 1
                     End If
