@@ -23,7 +23,7 @@ Partial Public Class Tin
     ''' _dtriangles comes before _dnodes, and WriteHeader must keep this exact order.
     ''' </summary>
     Private Function LoadHeader(ByVal SName As String) As Boolean
-        Dim omsFS As IO.FileStream
+        Dim tinFS As IO.FileStream
         Try
 
             ' SName is joined directly to the file name, so it must end with a path separator.
@@ -42,46 +42,46 @@ Partial Public Class Tin
                 Return False
             End If
 
-            omsFS = New IO.FileStream(tinPath, IO.FileMode.Open, IO.FileAccess.Read)
-            Dim omsBR As New IO.BinaryReader(omsFS)
+            tinFS = New IO.FileStream(tinPath, IO.FileMode.Open, IO.FileAccess.Read)
+            Dim tinBR As New IO.BinaryReader(tinFS)
 
             Dim val As Integer
-            _nodes = ReadBigEndianInt32(omsBR) 'First 4 bytes represents value of nodes as 32bit integer
-            _triangles = ReadBigEndianInt32(omsBR)
-            _chull = ReadBigEndianInt32(omsBR)
+            _nodes = ReadBigEndianInt32(tinBR) 'First 4 bytes represents value of nodes as 32bit integer
+            _triangles = ReadBigEndianInt32(tinBR)
+            _chull = ReadBigEndianInt32(tinBR)
             ' The fourth header value is discarded, and WriteHeader writes 0 in its place, so
             ' whatever the file held there is not kept.
-            val = ReadBigEndianInt32(omsBR)
-            _dtriangles = ReadBigEndianInt32(omsBR)
-            _dnodes = ReadBigEndianInt32(omsBR)
-            _snodes = ReadBigEndianInt32(omsBR)
-            _zmin = ReadBigEndianSingle(omsBR)
-            MaxZ = ReadBigEndianSingle(omsBR)
+            val = ReadBigEndianInt32(tinBR)
+            _dtriangles = ReadBigEndianInt32(tinBR)
+            _dnodes = ReadBigEndianInt32(tinBR)
+            _snodes = ReadBigEndianInt32(tinBR)
+            _zmin = ReadBigEndianSingle(tinBR)
+            MaxZ = ReadBigEndianSingle(tinBR)
             ' This Single is skipped. WriteHeader writes an Int32 0 here, which is the same four
             ' zero bytes.
-            Dim uselessdata As Single = ReadBigEndianSingle(omsBR)
+            Dim uselessdata As Single = ReadBigEndianSingle(tinBR)
 
-            _xmin = ReadBigEndianDouble(omsBR)
-            _ymin = ReadBigEndianDouble(omsBR)
-            _xmax = ReadBigEndianDouble(omsBR)
-            MaxY = ReadBigEndianDouble(omsBR)
+            _xmin = ReadBigEndianDouble(tinBR)
+            _ymin = ReadBigEndianDouble(tinBR)
+            _xmax = ReadBigEndianDouble(tinBR)
+            MaxY = ReadBigEndianDouble(tinBR)
 
             'Read 4 bytes support
-            val = ReadBigEndianInt32(omsBR)
-            val = ReadBigEndianInt32(omsBR)
-            val = ReadBigEndianInt32(omsBR)
-            val = ReadBigEndianInt32(omsBR)
+            val = ReadBigEndianInt32(tinBR)
+            val = ReadBigEndianInt32(tinBR)
+            val = ReadBigEndianInt32(tinBR)
+            val = ReadBigEndianInt32(tinBR)
 
             'Read version
-            _version = ReadBigEndianInt32(omsBR)
+            _version = ReadBigEndianInt32(tinBR)
 
             'Read 4 bytes support
-            val = ReadBigEndianInt32(omsBR)
-            val = ReadBigEndianInt32(omsBR)
-            val = ReadBigEndianInt32(omsBR)
+            val = ReadBigEndianInt32(tinBR)
+            val = ReadBigEndianInt32(tinBR)
+            val = ReadBigEndianInt32(tinBR)
 
-            omsBR.Close()
-            omsFS.Close()
+            tinBR.Close()
+            tinFS.Close()
 
             Return True
         Catch ex As Exception
@@ -90,7 +90,7 @@ Partial Public Class Tin
             DialogHelper.ShowMessage(strs, strm, False)
             Return False
         Finally
-            If omsFS IsNot Nothing Then omsFS.Close()
+            If tinFS IsNot Nothing Then tinFS.Close()
         End Try
     End Function
     Private Function LoadVertices(ByVal SName As String) As Boolean
