@@ -120,7 +120,7 @@ Public Class clsTriangle
 	Public Function getMaxSideLength(ByRef vList As System.Collections.Generic.List(Of clsVertex)) As Double
 		'Returns the longest side of the triangle
 
-		Dim ax, ay, bx, by, cx, cy, s1, s2, s3, ses, sms As Double
+		Dim ax, ay, bx, by, cx, cy, s1, s2, s3, s12, sMax As Double
 		ax = vList(_he.TargetVertex - 1).X
 		ay = vList(_he.TargetVertex - 1).Y
 		bx = vList(_he.nextHE.TargetVertex - 1).X
@@ -132,10 +132,10 @@ Public Class clsTriangle
 		s2 = System.Math.Sqrt((bx - cx) * (bx - cx) + (by - cy) * (by - cy))
 		s3 = System.Math.Sqrt((ax - cx) * (ax - cx) + (ay - cy) * (ay - cy))
 
-		ses = System.Math.Max(s1, s2)
-		sms = System.Math.Max(ses, s3)
+		s12 = System.Math.Max(s1, s2)
+		sMax = System.Math.Max(s12, s3)
 
-		Return sms
+		Return sMax
 
 	End Function
 
