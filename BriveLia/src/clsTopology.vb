@@ -246,11 +246,11 @@ Public Class clsTopology
         Dim pList As List(Of clsTopPnt)
         Dim comp As clsTopology.AngleComparer
         Dim ieList As List(Of clsTopEdge)
-        Dim ke, sie As clsTopEdge
+        Dim ke, leavingE As clsTopEdge
         Dim j, k, k2 As Integer
         Dim pntIdx As Integer
         Dim pe As clsTopPnt
-        Dim firstE, e1, ase As clsTopEdge
+        Dim firstE, e1, startE As clsTopEdge
         showProgress = False
         Try
             If Not frmProg Is Nothing Then
@@ -353,13 +353,13 @@ Public Class clsTopology
                     ' along the next leaving edge by angle. The largest angle wraps round to the
                     ' smallest. These links let nextE walk round one face.
                     For j = 0 To nList.Count - 1
-                        sie = nList(j)
+                        leavingE = nList(j)
                         If j >= nList.Count - 1 Then
 
-                            sie.twinE.nextE = nList(0)
+                            leavingE.twinE.nextE = nList(0)
                         Else
 
-                            sie.twinE.nextE = nList(j + 1)
+                            leavingE.twinE.nextE = nList(j + 1)
                         End If
                     Next
                 End If
@@ -520,8 +520,8 @@ Public Class clsTopology
                     End If
                 End If
                 'get first edge an start from there
-                ase = rp.startEdge
-                e1 = ase
+                startE = rp.startEdge
+                e1 = startE
                 occupiedEdges = New List(Of clsTopPnt)
                 isPart = True
                 Do While isPart = True
@@ -579,7 +579,7 @@ Public Class clsTopology
                     End If
                     'get next edge
                     e1 = e1.nextE
-                    If e1 Is ase Then
+                    If e1 Is startE Then
                         isPart = False
                     End If
                 Loop
@@ -736,7 +736,7 @@ Public Class clsTopology
         End If
         Try
             Dim i, j, k, ringCnt As Integer
-            Dim firstE, eln As clsTopEdge
+            Dim firstE, startE As clsTopEdge
             'the first value is the number of enclosing rings
             'write the enclosing rings followed by the interior rings
             For Each rg1 In _pList
@@ -770,8 +770,8 @@ Public Class clsTopology
                 cringPoints.Clear()
                 ringPoints.Clear()
                 If rp.ringOrientation = -1 Then
-                    eln = rp.startEdge
-                    firstE = eln
+                    startE = rp.startEdge
+                    firstE = startE
                     isPart = True
                     hasArc = False
                     Do While isPart = True
@@ -835,7 +835,7 @@ Public Class clsTopology
                         End If
 
                         firstE = firstE.nextE
-                        If firstE Is eln Then
+                        If firstE Is startE Then
                             isPart = False
                         End If
                     Loop
@@ -854,8 +854,8 @@ Public Class clsTopology
                         For Each inRing In rp.innerRingList
                             ringPoints.Clear()
                             hasArc = False
-                            eln = inRing.startEdge
-                            firstE = eln
+                            startE = inRing.startEdge
+                            firstE = startE
                             isPart = True
 
                             Do While isPart = True
@@ -914,7 +914,7 @@ Public Class clsTopology
                                 End If
 
                                 firstE = firstE.nextE
-                                If firstE Is eln Then
+                                If firstE Is startE Then
                                     isPart = False
                                 End If
                             Loop
