@@ -51,13 +51,13 @@ Partial Public Class TinSurface
                     Continue Do
                 End If
 
-                Dim tingle As clsTriangle 'Triangle opposite
+                Dim ftri As clsTriangle 'Triangle opposite
                 Dim v1 As Integer, v2 As Integer, v3 As Integer, v4 As Integer  'Verteces affected
                 Dim ang As Double, he1 As clsHEdge
                 Dim heB As clsHEdge, heC As clsHEdge
                 Dim heE As clsHEdge, heF As clsHEdge
 
-                tingle = tHE.triangle
+                ftri = tHE.triangle
                 v1 = he.nextHE.nextHE.DestinationVertex
                 v2 = he.DestinationVertex '(vertex in question)
                 v3 = he.nextHE.DestinationVertex
@@ -91,8 +91,8 @@ Partial Public Class TinSurface
                     he.nextHE = heC
                     heC.nextHE = heE
                     heE.nextHE = he
-                    heE.triangle = tingle
-                    tingle.he = he
+                    heE.triangle = ftri
+                    ftri.he = he
 
                     he1.DestinationVertex = v4
                     he1.nextHE = heF
@@ -120,7 +120,7 @@ Partial Public Class TinSurface
     End Function
 
     ''' <summary>
-    ''' Splits the edge shared by two triangles at v, turning them into four. tingle1 and tingle2
+    ''' Splits the edge shared by two triangles at v, turning them into four. baseTri and WTri
     ''' are reused, and two triangles are appended to _tList. Returns the last appended triangle, or
     ''' Nothing after a logged error. Edge must have a twin.
     ''' </summary>
@@ -129,7 +129,7 @@ Partial Public Class TinSurface
         Try
 
             Dim HE1 As clsHEdge
-            Dim tingle1 As clsTriangle, tingle2 As clsTriangle
+            Dim baseTri As clsTriangle, WTri As clsTriangle
             Dim idxT1 As Integer
             Dim idxT2 As Integer
 
@@ -142,12 +142,12 @@ Partial Public Class TinSurface
             Dim indT1 As Integer
             HE1 = Edge
             Dim HE2 As clsHEdge = HE1.twinHE
-            tingle1 = HE1.triangle
-            tingle2 = HE2.triangle
+            baseTri = HE1.triangle
+            WTri = HE2.triangle
 
             ' Each new triangle takes inDA from the triangle it was cut from.
-            idxT1 = tingle1.inDA
-            idxT2 = tingle2.inDA
+            idxT1 = baseTri.inDA
+            idxT2 = WTri.inDA
 
             HE1_1 = HE1.nextHE
             HE1_2 = HE1_1.nextHE
@@ -166,7 +166,7 @@ Partial Public Class TinSurface
             HE3_2 = New clsHEdge(indT1, HE1.nextHE.DestinationVertex)
             HE3_1.nextHE = HE1
             HE3_1.twinHE = HE3_2
-            HE3_1.triangle = tingle1
+            HE3_1.triangle = baseTri
 
             ' The new edge keeps OldType only for the listed insert kinds. Otherwise it is an
             ' ordinary edge (type 0), which a later flip may rotate.
@@ -214,7 +214,7 @@ Partial Public Class TinSurface
 
             HE5_2.nextHE = HE2_2
             HE5_2.twinHE = HE5_1
-            HE5_2.triangle = tingle2
+            HE5_2.triangle = WTri
 
             HE1_1.nextHE = HE3_1
 
@@ -227,7 +227,7 @@ Partial Public Class TinSurface
             HE2.DestinationVertex = indT1
             HE2.nextHE = HE5_2
 
-            tingle1.he = HE1
+            baseTri.he = HE1
 
             _tList.Item(_tList.Count - 2).he = HE3_2  'Last triangle
             _tList.Item(_tList.Count - 1).he = HE4_2  'New triangle
@@ -235,7 +235,7 @@ Partial Public Class TinSurface
             _tList.Item(_tList.Count - 2).inDA = idxT1
             _tList.Item(_tList.Count - 1).inDA = idxT2
 
-            tingle2.he = HE5_2
+            WTri.he = HE5_2
 
             ' v's he is HE2, which now ends at v; the flip walks start from its twin.
             _vList(indT1 - 1).he = HE2
@@ -382,7 +382,7 @@ Partial Public Class TinSurface
             Dim v As New clsVertex(n.X, n.Y, n.Z)
             Dim Exists As Boolean
             Dim firstHE As clsHEdge
-            Dim tingle As clsTriangle 'Trekant modsat    
+            Dim ftri As clsTriangle 'Trekant modsat    
             Dim v1 As Integer, v2 As Integer, v3 As Integer, v4 As Integer  'Knuder der ændres
             Dim ang As Double, he1 As clsHEdge
             Dim heB As clsHEdge, heC As clsHEdge
@@ -425,7 +425,7 @@ Partial Public Class TinSurface
                     Continue Do
                 End If
 
-                tingle = tHE.triangle
+                ftri = tHE.triangle
                 v1 = he.nextHE.nextHE.DestinationVertex
                 v2 = he.DestinationVertex '(vertex i spørgsmålet)
                 v3 = he.nextHE.DestinationVertex
@@ -450,8 +450,8 @@ Partial Public Class TinSurface
                     he.nextHE = heC
                     heC.nextHE = heE
                     heE.nextHE = he
-                    heE.triangle = tingle
-                    tingle.he = he
+                    heE.triangle = ftri
+                    ftri.he = he
 
                     he1.DestinationVertex = v4
                     he1.nextHE = heF
