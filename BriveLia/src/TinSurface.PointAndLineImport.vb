@@ -935,7 +935,7 @@ Partial Public Class TinSurface
     '                          bar or nothing if no form
     '   returns:    
     '       success:
-    '                   the value returned by finiliseN
+    '                   the value returned by ComputeConvexHull
     '       error:
     '                   1000001     processing cancelled by user
     '                   1000098     file not found or unable to add
@@ -1027,7 +1027,7 @@ Partial Public Class TinSurface
                 ' A negative result is success; only then is the TIN finalised. Positive error
                 ' codes pass through unchanged.
                 If rslt < 0 Then
-                    rslt = finiliseN()
+                    rslt = ComputeConvexHull()
                 End If
                 addSoftLines = rslt
 
@@ -1074,7 +1074,7 @@ Partial Public Class TinSurface
     '                          bar or nothing if no form
     '   returns:    
     '       success:
-    '                   the value returned by finiliseN
+    '                   the value returned by ComputeConvexHull
     '       error:
     '                   1000001     processing cancelled by user
     '                   1000098     file not found or unable to add
@@ -1119,9 +1119,9 @@ Partial Public Class TinSurface
         fs.Close()
 
 
-        ' A negative result is success; finiliseN runs only after the input file has been closed.
+        ' A negative result is success; ComputeConvexHull runs only after the input file has been closed.
         If n < 0 Then
-            n = finiliseN()
+            n = ComputeConvexHull()
         End If
 
 

@@ -235,7 +235,7 @@ Partial Public Class TinSurface
             he5.nextHE = he3
 
             ' Only the shared diagonal gets twins. The four outer edges keep twinHE Nothing, which
-            ' the hull walk in finiliseN uses to find the boundary.
+            ' the hull walk in ComputeConvexHull uses to find the boundary.
             he0.twinHE = he4
             he4.twinHE = he0
 
@@ -251,7 +251,7 @@ Partial Public Class TinSurface
             _tList.Add(t0)
             _tList.Add(t1)
 
-            ' These are the same five entries that lead the list finiliseN rebuilds, with -1
+            ' These are the same five entries that lead the list ComputeConvexHull rebuilds, with -1
             ' closing them before the hull vertices.
             _hList.Add(3)
             _hList.Add(4)
@@ -378,7 +378,7 @@ Partial Public Class TinSurface
             xLength = 0.1 * xLength
             yLength = 0.1 * yLength
             ' These four vertices follow the four seed vertices, which is what the < 9 test in
-            ' finiliseN8 relies on.
+            ' IndexHalfEdgesAndHull relies on.
             v0 = InsertVertex(_xmin - xLength, _ymin - yLength, DefaultZ)
             v0 = InsertVertex(_xmin - xLength, MaxY + yLength, DefaultZ)
             v0 = InsertVertex(_xmax + xLength, MaxY + yLength, DefaultZ)
@@ -397,7 +397,7 @@ Partial Public Class TinSurface
     ''' rebuilds _hList with the convex hull. Returns -1 on success and 1000099 on any exception,
     ''' which is logged.
     ''' </summary>
-    Public Function finiliseN() As Integer
+    Public Function ComputeConvexHull() As Integer
         ' Assumes the outer triangle contains Nodes no. 1,2,3,4
 
         Dim inDA As Integer
@@ -514,19 +514,19 @@ Partial Public Class TinSurface
             ' _chull counts the five leading entries as well as the traced hull vertices.
             _chull = _hList.Count
 
-            finiliseN = -1
+            ComputeConvexHull = -1
         Catch ex As Exception
             ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString(), "finiliseN tin", False)
-            finiliseN = 1000099
+            ComputeConvexHull = 1000099
         End Try
 
     End Function
 
     ''' <summary>
-    ''' Works like finiliseN, but also numbers every half-edge and treats vertices 1 to 8 as
+    ''' Works like ComputeConvexHull, but also numbers every half-edge and treats vertices 1 to 8 as
     ''' outside.
     ''' </summary>
-    Public Function finiliseN8() As Integer
+    Public Function IndexHalfEdgesAndHull() As Integer
         ' Assumes the outer triangle contains Nodes no. 1,2,3,4
 
         Dim inDA As Integer
@@ -570,7 +570,7 @@ Partial Public Class TinSurface
 
                 ' Numbers 1 to 8 count as outside here: the four seed vertices plus the four frame
                 ' vertices that ReadBoundsAndFrame inserts right after them. This relies on
-                ' InsertVertex giving those frame vertices the numbers 5 to 8. finiliseN would
+                ' InsertVertex giving those frame vertices the numbers 5 to 8. ComputeConvexHull would
                 ' leave the frame triangles marked inside.
                 If (he0 < 9 Or he1 < 9 Or he2 < 9) Then
                     _tList(i).inDA = 0
@@ -649,10 +649,10 @@ Partial Public Class TinSurface
             _chull = _hList.Count
 
 
-            finiliseN8 = -1
+            IndexHalfEdgesAndHull = -1
         Catch ex As Exception
             ET_WriteLogEntry("Error: " & ex.Message & ET_GetVerString(), "finiliseN tin", False)
-            finiliseN8 = 1000099
+            IndexHalfEdgesAndHull = 1000099
         End Try
 
     End Function
@@ -783,7 +783,7 @@ Partial Public Class TinSurface
     ''' <summary>
     ''' Seeds a new model from the point file's bounds, inserts the points and finalises it. Returns
     ''' -1 on success, 1000098 when the file does not exist and 1000099 on an exception. Any other
-    ''' value comes from InsertPointStream or finiliseN.
+    ''' value comes from InsertPointStream or ComputeConvexHull.
     ''' </summary>
     Public Function createNPoints(ByVal pntFileName As String, ByVal dTol As Double, ByRef frmProg As frmRun) As Integer
 
@@ -820,7 +820,7 @@ Partial Public Class TinSurface
                 dataStream.Close()
 
                 If retV = -1 Then
-                    retV = finiliseN()
+                    retV = ComputeConvexHull()
                 End If
 
                 createNPoints = retV
@@ -904,7 +904,7 @@ Partial Public Class TinSurface
                 dataStream.Close()
 
                 If retV = -1 Then
-                    retV = finiliseN()
+                    retV = ComputeConvexHull()
                 End If
 
                 addTinPoints = retV
@@ -1006,7 +1006,7 @@ Partial Public Class TinSurface
 
                 ' Any negative result from ReadBreakLines counts as success here, not only -1.
                 If retV < 0 Then
-                    retV = finiliseN()
+                    retV = ComputeConvexHull()
                 End If
 
                 createTinLines = retV
@@ -1075,7 +1075,7 @@ Partial Public Class TinSurface
                 End If
 
                 ' Only an exact "Hard" is read. Any other breakType leaves returnVal at 0, which
-                ' skips finiliseN and returns 0, the same value as the no-overlap result.
+                ' skips ComputeConvexHull and returns 0, the same value as the no-overlap result.
                 If breakType = "Hard" Then
                     returnVal = ReadSoftLines(binReader, dataLength, offBlock, dTol, edgeSide, breakType, frmProg)
                 End If
@@ -1085,7 +1085,7 @@ Partial Public Class TinSurface
                 dataStream.Close()
 
                 If returnVal < 0 Then
-                    returnVal = finiliseN()
+                    returnVal = ComputeConvexHull()
                 End If
 
                 addHardLines = returnVal

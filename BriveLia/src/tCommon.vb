@@ -646,7 +646,7 @@ Public Module tCommon
             bok = cTin.readTin(sInTinFullName, PF)      ' read the TIN from a .tin file
             If bok Then
                 ' breakType picks exactly one add routine: empty for points, "HARD_CELLS" or
-                ' "SOFT_LINES" for lines. Any other value leaves lRes at 0, so finiliseN and
+                ' "SOFT_LINES" for lines. Any other value leaves lRes at 0, so ComputeConvexHull and
                 ' writeTin are skipped, two "Problem" entries are logged, and 0 is returned.
                 If breakType = String.Empty Then
                     lRes = cTin.addTinPoints(binFileName, dFuzzy, PF)      ' add all points
@@ -661,11 +661,11 @@ Public Module tCommon
                 ET_WriteLogEntry("Could not read into ESRI TIN - tiModifyESRITin", "Problem", False)
             End If
 
-            ' finiliseN runs only after the add step returned a negative result. writeTin runs
-            ' only if finiliseN also returns a negative result. A failure at either step is logged
+            ' ComputeConvexHull runs only after the add step returned a negative result. writeTin runs
+            ' only if ComputeConvexHull also returns a negative result. A failure at either step is logged
             ' and its code passed through.
             If lRes < 0 Then
-                lRes = cTin.finiliseN() 'fix dup N scores in TIN .tin format
+                lRes = cTin.ComputeConvexHull() 'fix dup N scores in TIN .tin format
             Else
                 ET_WriteLogEntry("Could not add points or lines to ESRI TIN - tiModifyESRITin", "Problem", False)
             End If
@@ -720,7 +720,7 @@ Public Module tCommon
                 lRes = cTin.addTinPoints(binFileNameFC, dFuzzy1, PF)         ' add new points from Feature Class
             End If
             If lRes < 0 Then
-                lRes = cTin.finiliseN() 'fix dup N scores in TIN .tin format
+                lRes = cTin.ComputeConvexHull() 'fix dup N scores in TIN .tin format
             Else
                 gok = ET_WriteLogEntry("Could not add points or lines to ESRI TIN - tiModifyESRITin", "Problem", False)
             End If
