@@ -364,15 +364,15 @@ Partial Public Class TinSurface
     End Function
 
     ''' <summary>
-    ''' Walks from the element xyo holding np toward element v along the segment np to endPt.
-    ''' Returns the points where that segment crosses edges on the way. An empty list means v
+    ''' Walks from the element startLocation holding segStart toward element endLocation along the segment segStart to segEnd.
+    ''' Returns the points where that segment crosses edges on the way. An empty list means endLocation
     ''' already touches the start element. Nothing means no crossing was found or an exception
-    ''' occurred. v is compared by reference, so it may be a triangle, half-edge or vertex.
+    ''' occurred. endLocation is compared by reference, so it may be a triangle, half-edge or vertex.
     ''' </summary>
-    Private Function CollectNeighbourPoints(ByRef np As clsPoint, ByRef endPt As clsPoint, ByRef xyo As Object, ByRef v As Object) As List(Of clsPoint)
+    Private Function CollectNeighbourPoints(ByRef segStart As clsPoint, ByRef segEnd As clsPoint, ByRef startLocation As Object, ByRef endLocation As Object) As List(Of clsPoint)
         Dim stopAt As Boolean
         Dim hTmp As clsHEdge
-        Dim lnh As New List(Of clsPoint)
+        Dim vlist As New List(Of clsPoint)
         Dim hp As clsPoint
         hp = Nothing
         Dim hitV As clsVertex
@@ -390,124 +390,124 @@ Partial Public Class TinSurface
             Dim doneIt As Boolean
             Dim p1 As clsPoint
 
-            If (TypeOf xyo Is clsTriangle) Then
-                t = CType(xyo, clsTriangle)
+            If (TypeOf startLocation Is clsTriangle) Then
+                t = CType(startLocation, clsTriangle)
                 hTmp = t.he
 
-                If (v Is hTmp Or v Is hTmp.nextHE Or v Is hTmp.nextHE.nextHE) Then
-                    Return lnh
+                If (endLocation Is hTmp Or endLocation Is hTmp.nextHE Or endLocation Is hTmp.nextHE.nextHE) Then
+                    Return vlist
                 End If
-                If (v Is hTmp.twinHE Or v Is hTmp.nextHE.twinHE Or v Is hTmp.nextHE.nextHE.twinHE) Then
-                    Return lnh
+                If (endLocation Is hTmp.twinHE Or endLocation Is hTmp.nextHE.twinHE Or endLocation Is hTmp.nextHE.nextHE.twinHE) Then
+                    Return vlist
                 End If
 
                 hv1 = _vList(hTmp.DestinationVertex - 1)
                 hv2 = _vList(hTmp.nextHE.DestinationVertex - 1)
                 hv3 = _vList(hTmp.nextHE.nextHE.DestinationVertex - 1)
-                If (v Is hv1 Or v Is hv2 Or v Is hv3) Then
-                    Return lnh
+                If (endLocation Is hv1 Or endLocation Is hv2 Or endLocation Is hv3) Then
+                    Return vlist
                 End If
 
                 hitV = Nothing
-                hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
 
                 If (hp Is Nothing) Then
                     hTmp = hTmp.nextHE
-                    hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                    hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
                     If (hp Is Nothing) Then
                         hTmp = hTmp.nextHE
-                        hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                        hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
                     End If
                 End If
 
-            ElseIf (TypeOf xyo Is clsHEdge) Then
+            ElseIf (TypeOf startLocation Is clsHEdge) Then
 
-                startHE = CType(xyo, clsHEdge)
+                startHE = CType(startLocation, clsHEdge)
 
                 ' Both triangles sharing the edge, all their edges and all four corners count as
                 ' touching the start.
-                If (v Is startHE.triangle Or v Is startHE.twinHE.triangle) Then
-                    Return lnh
+                If (endLocation Is startHE.triangle Or endLocation Is startHE.twinHE.triangle) Then
+                    Return vlist
                 End If
-                If (v Is startHE.twinHE) Then
-                    Return lnh
+                If (endLocation Is startHE.twinHE) Then
+                    Return vlist
                 End If
-                If (v Is startHE.nextHE Or v Is startHE.nextHE.twinHE) Then
-                    Return lnh
+                If (endLocation Is startHE.nextHE Or endLocation Is startHE.nextHE.twinHE) Then
+                    Return vlist
                 End If
-                If (v Is startHE.nextHE.nextHE Or v Is startHE.nextHE.nextHE.twinHE) Then
-                    Return lnh
+                If (endLocation Is startHE.nextHE.nextHE Or endLocation Is startHE.nextHE.nextHE.twinHE) Then
+                    Return vlist
                 End If
-                If (v Is startHE.twinHE.nextHE Or v Is startHE.twinHE.nextHE.twinHE) Then
-                    Return lnh
+                If (endLocation Is startHE.twinHE.nextHE Or endLocation Is startHE.twinHE.nextHE.twinHE) Then
+                    Return vlist
                 End If
-                If (v Is startHE.twinHE.nextHE.nextHE Or v Is startHE.twinHE.nextHE.nextHE.twinHE) Then
-                    Return lnh
+                If (endLocation Is startHE.twinHE.nextHE.nextHE Or endLocation Is startHE.twinHE.nextHE.nextHE.twinHE) Then
+                    Return vlist
                 End If
 
                 hv1 = _vList(startHE.DestinationVertex - 1)
                 hv2 = _vList(startHE.nextHE.DestinationVertex - 1)
                 hv3 = _vList(startHE.nextHE.nextHE.DestinationVertex - 1)
-                If (v Is hv1 Or v Is hv2 Or v Is hv3) Then
-                    Return lnh
+                If (endLocation Is hv1 Or endLocation Is hv2 Or endLocation Is hv3) Then
+                    Return vlist
                 End If
 
                 hv3 = _vList(startHE.twinHE.nextHE.DestinationVertex - 1)
-                If (v Is hv3) Then
-                    Return lnh
+                If (endLocation Is hv3) Then
+                    Return vlist
                 End If
 
                 hitV = Nothing
                 hTmp = startHE.nextHE
-                hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
 
                 If (hp Is Nothing) Then
                     hTmp = hTmp.nextHE
-                    hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                    hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
                     If (hp Is Nothing) Then
                         ' The segment may leave on either side of the starting edge, so the twin
                         ' triangle's two other edges are tried after this triangle's.
                         hTmp = startHE.twinHE.nextHE
-                        hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                        hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
                         If (hp Is Nothing) Then
                             hTmp = hTmp.nextHE
-                            hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                            hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
                         End If
                     End If
                 End If
 
-            ElseIf (TypeOf xyo Is clsVertex) Then
+            ElseIf (TypeOf startLocation Is clsVertex) Then
 
-                vtx = CType(xyo, clsVertex)
+                vtx = CType(startLocation, clsVertex)
                 ' Rotates around the vertex, testing one edge of each fan triangle. Coming back to
                 ' startHE without a crossing returns Nothing.
                 startHE = vtx.he.twinHE.nextHE
                 hTmp = startHE
                 ' From a vertex, the segment is tested from the vertex's own coordinates, not from
-                ' np.
+                ' segStart.
                 p1 = New clsPoint(vtx.x, vtx.y, vtx.z)
                 doneIt = False
                 Do Until (doneIt)
-                    If (v Is hTmp.triangle) Then
-                        Return lnh
+                    If (endLocation Is hTmp.triangle) Then
+                        Return vlist
                     End If
-                    If (v Is hTmp Or v Is hTmp.twinHE) Then
-                        Return lnh
+                    If (endLocation Is hTmp Or endLocation Is hTmp.twinHE) Then
+                        Return vlist
                     End If
-                    If (v Is hTmp.nextHE Or v Is hTmp.nextHE.twinHE) Then
-                        Return lnh
+                    If (endLocation Is hTmp.nextHE Or endLocation Is hTmp.nextHE.twinHE) Then
+                        Return vlist
                     End If
-                    If (v Is hTmp.nextHE.nextHE Or v Is hTmp.nextHE.nextHE.twinHE) Then
-                        Return lnh
+                    If (endLocation Is hTmp.nextHE.nextHE Or endLocation Is hTmp.nextHE.nextHE.twinHE) Then
+                        Return vlist
                     End If
 
                     hv1 = _vList(hTmp.DestinationVertex - 1)
                     hv2 = _vList(hTmp.nextHE.nextHE.DestinationVertex - 1)
-                    If (v Is hv1 Or v Is hv2) Then
-                        Return lnh
+                    If (endLocation Is hv1 Or endLocation Is hv2) Then
+                        Return vlist
                     End If
 
-                    hp = EdgeIntersectionPoint(p1, endPt, hTmp, hitV)
+                    hp = EdgeIntersectionPoint(p1, segEnd, hTmp, hitV)
 
                     If (hp Is Nothing) Then
                         hTmp = hTmp.nextHE.twinHE.nextHE
@@ -527,28 +527,28 @@ Partial Public Class TinSurface
                 Return Nothing
             End If
 
-            lnh.Add(hp)
+            vlist.Add(hp)
 
             Do Until (stopAt)
 
                 ' No vertex was hit, so the walk crosses the last edge and tests the two other
                 ' edges of the next triangle, unless that triangle, its far corner or its edges
-                ' are already v.
+                ' are already endLocation.
                 If (hitV Is Nothing) Then
-                    If (v Is hTmp.twinHE.triangle) Then
+                    If (endLocation Is hTmp.twinHE.triangle) Then
                         stopAt = True
-                    ElseIf (v Is _vList(hTmp.twinHE.nextHE.DestinationVertex - 1)) Then
+                    ElseIf (endLocation Is _vList(hTmp.twinHE.nextHE.DestinationVertex - 1)) Then
                         stopAt = True
-                    ElseIf (v Is hTmp.twinHE.nextHE Or v Is hTmp.twinHE.nextHE.twinHE) Then
+                    ElseIf (endLocation Is hTmp.twinHE.nextHE Or endLocation Is hTmp.twinHE.nextHE.twinHE) Then
                         stopAt = True
-                    ElseIf (v Is hTmp.twinHE.nextHE.nextHE Or v Is hTmp.twinHE.nextHE.nextHE.twinHE) Then
+                    ElseIf (endLocation Is hTmp.twinHE.nextHE.nextHE Or endLocation Is hTmp.twinHE.nextHE.nextHE.twinHE) Then
                         stopAt = True
                     Else
                         hTmp = hTmp.twinHE.nextHE
-                        hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                        hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
                         If (hp Is Nothing) Then
                             hTmp = hTmp.nextHE
-                            hp = EdgeIntersectionPoint(np, endPt, hTmp, hitV)
+                            hp = EdgeIntersectionPoint(segStart, segEnd, hTmp, hitV)
                         End If
                     End If
 
@@ -562,31 +562,31 @@ Partial Public Class TinSurface
                     Dim p2 As clsPoint = New clsPoint(vtx.x, vtx.y, vtx.z)
                     foundIt = False
                     Do Until (foundIt)
-                        If (v Is hTmp.triangle) Then
+                        If (endLocation Is hTmp.triangle) Then
                             stopAt = True
                             Exit Do
                         End If
-                        If (v Is hTmp Or v Is hTmp.twinHE) Then
+                        If (endLocation Is hTmp Or endLocation Is hTmp.twinHE) Then
                             stopAt = True
                             Exit Do
                         End If
-                        If (v Is hTmp.nextHE Or v Is hTmp.nextHE.twinHE) Then
+                        If (endLocation Is hTmp.nextHE Or endLocation Is hTmp.nextHE.twinHE) Then
                             stopAt = True
                             Exit Do
                         End If
-                        If (v Is hTmp.nextHE.nextHE Or v Is hTmp.nextHE.nextHE.twinHE) Then
+                        If (endLocation Is hTmp.nextHE.nextHE Or endLocation Is hTmp.nextHE.nextHE.twinHE) Then
                             stopAt = True
                             Exit Do
                         End If
 
                         hv1 = _vList(hTmp.DestinationVertex - 1)
                         hv2 = _vList(hTmp.nextHE.nextHE.DestinationVertex - 1)
-                        If (v Is hv1 Or v Is hv2) Then
+                        If (endLocation Is hv1 Or endLocation Is hv2) Then
                             stopAt = True
                             Exit Do
                         End If
 
-                        hp = EdgeIntersectionPoint(p2, endPt, hTmp, hitV)
+                        hp = EdgeIntersectionPoint(p2, segEnd, hTmp, hitV)
 
                         If (hp Is Nothing) Then
                             hTmp = hTmp.nextHE.twinHE.nextHE
@@ -601,15 +601,15 @@ Partial Public Class TinSurface
                 End If
 
                 ' Points are added only while the walk continues, so the crossing already stored
-                ' is not repeated when v is reached.
+                ' is not repeated when endLocation is reached.
                 If (stopAt = False) Then
                     If (hp IsNot Nothing) Then
-                        lnh.Add(hp)
+                        vlist.Add(hp)
                     End If
                 End If
             Loop
 
-            Return lnh
+            Return vlist
 
         Catch ex As Exception
             Return Nothing
