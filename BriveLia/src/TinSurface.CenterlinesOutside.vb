@@ -8,7 +8,7 @@ Partial Public Class TinSurface
     Public Function wCenterlinesOut(ByVal outFileName As String, ByVal minWidth As Double, ByVal maxWidth As Double, ByRef frmProg As frmRun) As Integer
         ' write out all centreline vectors
 
-        Dim srm As System.IO.BinaryWriter = Nothing
+        Dim mBW As System.IO.BinaryWriter = Nothing
         '
         Dim sNewLine As Boolean = False
         Dim bShowProgress As Boolean
@@ -27,7 +27,7 @@ Partial Public Class TinSurface
         '
         bShowProgress = False
         Try
-            srm = New System.IO.BinaryWriter(System.IO.File.Open(outFileName, IO.FileMode.Create))
+            mBW = New System.IO.BinaryWriter(System.IO.File.Open(outFileName, IO.FileMode.Create))
             If frmProg IsNot Nothing Then
                 bShowProgress = True
             End If
@@ -442,13 +442,13 @@ Partial Public Class TinSurface
                                             ' twice as the extra pair the count includes. A
                                             ' 3-point line writes 4, three X/Y pairs, then the two
                                             ' _dZero values.
-                                            srm.Write(ptL.Count + 1)
+                                            mBW.Write(ptL.Count + 1)
                                             For Each pt As clsPoint In ptL
-                                                srm.Write(pt.X)
-                                                srm.Write(pt.Y)
+                                                mBW.Write(pt.X)
+                                                mBW.Write(pt.Y)
                                             Next
-                                            srm.Write(_dZero)
-                                            srm.Write(_dZero)
+                                            mBW.Write(_dZero)
+                                            mBW.Write(_dZero)
                                             iEdgeCount += 1
                                         End If
                                         '
@@ -484,13 +484,13 @@ Partial Public Class TinSurface
                                         ptL = dictEdges.Item(sKey)
                                         ptL.Add(ptAve)
                                         If ptL.Count > 1 Then
-                                            srm.Write(ptL.Count + 1)
+                                            mBW.Write(ptL.Count + 1)
                                             For Each pt As clsPoint In ptL
-                                                srm.Write(pt.X)
-                                                srm.Write(pt.Y)
+                                                mBW.Write(pt.X)
+                                                mBW.Write(pt.Y)
                                             Next
-                                            srm.Write(_dZero)
-                                            srm.Write(_dZero)
+                                            mBW.Write(_dZero)
+                                            mBW.Write(_dZero)
                                             iEdgeCount += 1
                                         End If
                                         '
@@ -509,13 +509,13 @@ Partial Public Class TinSurface
                 ptL = kvp.Value
                 If ptL IsNot Nothing Then
                     If ptL.Count > 1 Then
-                        srm.Write(ptL.Count + 1)
+                        mBW.Write(ptL.Count + 1)
                         For Each pt As clsPoint In ptL
-                            srm.Write(pt.X)
-                            srm.Write(pt.Y)
+                            mBW.Write(pt.X)
+                            mBW.Write(pt.Y)
                         Next
-                        srm.Write(_dZero)
-                        srm.Write(_dZero)
+                        mBW.Write(_dZero)
+                        mBW.Write(_dZero)
                         iEdgeCount += 1
                     End If
                 End If
@@ -690,13 +690,13 @@ Partial Public Class TinSurface
             For Each ptL In ptLines
                 If ptL Is Nothing Then
                 ElseIf ptL.Count > 1 Then
-                    srm.Write(ptL.Count + 1)
+                    mBW.Write(ptL.Count + 1)
                     For Each pt As clsPoint In ptL
-                        srm.Write(pt.X)
-                        srm.Write(pt.Y)
+                        mBW.Write(pt.X)
+                        mBW.Write(pt.Y)
                     Next
-                    srm.Write(_dZero)
-                    srm.Write(_dZero)
+                    mBW.Write(_dZero)
+                    mBW.Write(_dZero)
                     iEdgeCount += 1
                 End If
             Next
@@ -799,13 +799,13 @@ Partial Public Class TinSurface
             For Each ptL In ptLines
                 If ptL Is Nothing Then
                 ElseIf ptL.Count > 1 Then
-                    srm.Write(ptL.Count + 1)
+                    mBW.Write(ptL.Count + 1)
                     For Each pt As clsPoint In ptL
-                        srm.Write(pt.X)
-                        srm.Write(pt.Y)
+                        mBW.Write(pt.X)
+                        mBW.Write(pt.Y)
                     Next
-                    srm.Write(_dZero)
-                    srm.Write(_dZero)
+                    mBW.Write(_dZero)
+                    mBW.Write(_dZero)
                     iEdgeCount += 1
                 End If
             Next
@@ -848,7 +848,7 @@ Partial Public Class TinSurface
                     End If
                 End If
             Next i1
-            srm.Close()
+            mBW.Close()
             ' 
             wCenterlinesOut = 0 - iEdgeCount
             Exit Function
@@ -860,7 +860,7 @@ Partial Public Class TinSurface
             wCenterlinesOut = 1000099
             GoTo sub_exit
         Finally
-            If srm IsNot Nothing Then srm.Close()
+            If mBW IsNot Nothing Then mBW.Close()
         End Try
         '
 sub_exit:
