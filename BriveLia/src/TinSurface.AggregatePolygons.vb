@@ -43,7 +43,7 @@ Partial Public Class TinSurface
         Dim firstVtx As clsVertex
         Dim lastVertex As clsVertex
         Dim aggLoopNumber As Integer
-        Dim vth As Integer
+        Dim loopKey As Integer
         Dim kvp, nkvp As KeyValuePair(Of Integer, List(Of clsHEdge))
         Dim ctr3 As Integer
         Dim hed As clsHEdge
@@ -560,14 +560,14 @@ nxtq:
                         ' second loop below.
                         If aggLoops.Count > 1 Then
                             For Each kvp In aggLoops
-                                vth = kvp.Key
+                                loopKey = kvp.Key
                                 ' DestinationVertex numbers are one-based against _vList, hence
                                 ' the minus one here and in the writes below.
-                                lastVertex = _vList(vth - 1)
+                                lastVertex = _vList(loopKey - 1)
 
                                 noGo = False
                                 For Each nkvp In aggLoops
-                                    If nkvp.Key = vth Then Continue For
+                                    If nkvp.Key = loopKey Then Continue For
                                     aggLoop = nkvp.Value
                                     If ContainsPoint(lastVertex, aggLoop) Then
                                         aggLoopNumber = nkvp.Key
@@ -576,12 +576,12 @@ nxtq:
                                     End If
                                 Next
                                 If Not noGo Then
-                                    aggLoopNumber = vth
+                                    aggLoopNumber = loopKey
                                     Exit For
                                 End If
                             Next
 
-                            If aggLoopNumber = 0 Then aggLoopNumber = vth
+                            If aggLoopNumber = 0 Then aggLoopNumber = loopKey
 
                         End If
 
