@@ -129,13 +129,13 @@ Partial Public Class Tin
                 ' The result may be a triangle, a half-edge, a vertex or an Integer status, and
                 ' each is handled differently below. Any other result, including Nothing, inserts
                 ' nothing, but the record still counts toward progress.
-                Dim cts As Object = Me.LocateContainingTriangle(x, y)
+                Dim location As Object = Me.LocateContainingTriangle(x, y)
                 pt1 = New clsPoint(x, y, z)
                 Dim tt As clsTriangle = Nothing
                 Dim thE As clsHEdge = Nothing
                 Dim v1 As clsVertex = Nothing
-                If (TypeOf cts Is clsTriangle) = True Then
-                    tt = cts
+                If (TypeOf location Is clsTriangle) = True Then
+                    tt = location
                     If (tt Is Nothing = False) Then
                         inserted = Me.TryInsertPoint(pt1, tt, -1)
                         If (inserted = False) Then
@@ -143,8 +143,8 @@ Partial Public Class Tin
                             Exit Function
                         End If
                     End If
-                ElseIf (TypeOf cts Is clsHEdge) = True Then
-                    thE = cts
+                ElseIf (TypeOf location Is clsHEdge) = True Then
+                    thE = location
                     If (thE Is Nothing = False) Then
                         inserted = Me.TryInsertOnEdge(pt1, thE, -1)
                         If (inserted = False) Then
@@ -152,15 +152,15 @@ Partial Public Class Tin
                             Exit Function
                         End If
                     End If
-                ElseIf (TypeOf (cts) Is clsVertex) = True Then
+                ElseIf (TypeOf (location) Is clsVertex) = True Then
                     ' A vertex already sits at this location, so no point is inserted. Only
                     ' _lastTriangle is moved to that vertex's triangle.
-                    v1 = CType(cts, clsVertex)
+                    v1 = CType(location, clsVertex)
                     Me._lastTriangle = v1.Edge.triangle
-                ElseIf (TypeOf cts Is Integer) = True Then
+                ElseIf (TypeOf location Is Integer) = True Then
                     ' An Integer result from the search is returned unchanged as this function's
                     ' result.
-                    ReadPointRecords = CInt(cts) : Exit Function
+                    ReadPointRecords = CInt(location) : Exit Function
                 End If
                 recordsRead = recordsRead + 1
             Next
@@ -240,13 +240,13 @@ Partial Public Class Tin
                     _zmin = Math.Min(_zmin, z)
                     MaxZ = Math.Max(MaxZ, z)
                 End If
-                Dim cts As Object = Me.LocateContainingTriangle(x, y)
+                Dim location As Object = Me.LocateContainingTriangle(x, y)
                 pt1 = New clsPoint(x, y, z)
                 Dim tt As clsTriangle = Nothing
                 Dim thE As clsHEdge = Nothing
                 Dim v1 As clsVertex = Nothing
-                If (TypeOf cts Is clsTriangle) = True Then
-                    tt = cts
+                If (TypeOf location Is clsTriangle) = True Then
+                    tt = location
                     If (tt Is Nothing = False) Then
                         inserted = Me.TryInsertPoint(pt1, tt, -1) '' check if new point does not exist in the tin
                         If (inserted = False) Then
@@ -258,8 +258,8 @@ Partial Public Class Tin
                             i = i + 1
                         End If
                     End If
-                ElseIf (TypeOf cts Is clsHEdge) = True Then
-                    thE = cts
+                ElseIf (TypeOf location Is clsHEdge) = True Then
+                    thE = location
                     If (thE Is Nothing = False) Then
                         inserted = Me.TryInsertOnEdge(pt1, thE, -1)
                         If (inserted = False) Then
@@ -269,11 +269,11 @@ Partial Public Class Tin
                             i = i + 1
                         End If
                     End If
-                ElseIf (TypeOf (cts) Is clsVertex) = True Then
-                    v1 = CType(cts, clsVertex)
+                ElseIf (TypeOf (location) Is clsVertex) = True Then
+                    v1 = CType(location, clsVertex)
                     Me._lastTriangle = v1.Edge.triangle
-                ElseIf (TypeOf cts Is Integer) = True Then
-                    ReadPointRecordsCounted = CInt(cts) : Exit Function
+                ElseIf (TypeOf location Is Integer) = True Then
+                    ReadPointRecordsCounted = CInt(location) : Exit Function
                 End If
                 recordsRead = recordsRead + 1
             Next
