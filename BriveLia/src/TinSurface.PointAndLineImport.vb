@@ -75,7 +75,7 @@ Partial Public Class TinSurface
             Dim x, y As Double
             Dim z As Single
             Dim i As Integer
-            Dim followVal As Object
+            Dim location As Object
             Dim pE As clsHEdge
             Dim pT As clsTriangle
             Dim pVx As clsVertex
@@ -133,7 +133,7 @@ Partial Public Class TinSurface
                     MaxZ = Math.Max(MaxZ, z)
                 End If
                 ' find triangle containing point
-                followVal = LocatePoint(x, y)
+                location = LocatePoint(x, y)
 
                 p = New clsPoint(x, y, z)
                 pT = Nothing
@@ -143,8 +143,8 @@ Partial Public Class TinSurface
                 ' half-edge inserts p, a vertex inserts nothing, an Integer ends the read. Any
                 ' other result, Nothing included, matches no branch and the record is counted as
                 ' read without being inserted.
-                If TypeOf followVal Is clsTriangle Then
-                    pT = CType(followVal, clsTriangle)
+                If TypeOf location Is clsTriangle Then
+                    pT = CType(location, clsTriangle)
                     If Not pT Is Nothing Then
                         ' follow triangle
                         bInTin = InsertPointInTriangle(p, pT)
@@ -153,8 +153,8 @@ Partial Public Class TinSurface
                             Exit Function
                         End If
                     End If
-                ElseIf TypeOf followVal Is clsHEdge Then
-                    pE = CType(followVal, clsHEdge)
+                ElseIf TypeOf location Is clsHEdge Then
+                    pE = CType(location, clsHEdge)
                     If Not pE Is Nothing Then
                         ' follow edge
                         bInTin = InsertPointOnEdge(p, pE)
@@ -163,13 +163,13 @@ Partial Public Class TinSurface
                             Exit Function
                         End If
                     End If
-                ElseIf TypeOf followVal Is clsVertex Then
+                ElseIf TypeOf location Is clsVertex Then
                     ' A coincident vertex keeps its own z; the z just read is not applied to it.
-                    pVx = CType(followVal, clsVertex)
+                    pVx = CType(location, clsVertex)
                     _lastTriangle = pVx.he.triangle
-                ElseIf TypeOf followVal Is Integer Then
+                ElseIf TypeOf location Is Integer Then
                     ' The Integer is returned unchanged as this function's result.
-                    InsertPointStream = CInt(followVal)
+                    InsertPointStream = CInt(location)
                     Exit Function
                 End If
 
@@ -263,7 +263,7 @@ Partial Public Class TinSurface
             Dim x, y As Double
             Dim z As Single
             Dim i As Integer
-            Dim followVal As Object
+            Dim location As Object
             Dim pE As clsHEdge
             Dim pT As clsTriangle
             Dim pVx As clsVertex
@@ -309,14 +309,14 @@ Partial Public Class TinSurface
                     MaxZ = Math.Max(MaxZ, z)
                 End If
                 ' find triangle containing point
-                followVal = LocatePoint(x, y)
+                location = LocatePoint(x, y)
 
                 p = New clsPoint(x, y, z)
                 pT = Nothing
                 pE = Nothing
                 pVx = Nothing
-                If TypeOf followVal Is clsTriangle Then
-                    pT = CType(followVal, clsTriangle)
+                If TypeOf location Is clsTriangle Then
+                    pT = CType(location, clsTriangle)
                     If Not pT Is Nothing Then
                         ' follow triangle
                         bInTin = InsertPointInTriangle(p, pT)
@@ -329,8 +329,8 @@ Partial Public Class TinSurface
                             nPts += 1
                         End If
                     End If
-                ElseIf TypeOf followVal Is clsHEdge Then
-                    pE = CType(followVal, clsHEdge)
+                ElseIf TypeOf location Is clsHEdge Then
+                    pE = CType(location, clsHEdge)
                     If Not pE Is Nothing Then
                         ' follow edge
                         bInTin = InsertPointOnEdge(p, pE)
@@ -341,11 +341,11 @@ Partial Public Class TinSurface
                             nPts += 1
                         End If
                     End If
-                ElseIf TypeOf followVal Is clsVertex Then
-                    pVx = CType(followVal, clsVertex)
+                ElseIf TypeOf location Is clsVertex Then
+                    pVx = CType(location, clsVertex)
                     _lastTriangle = pVx.he.triangle
-                ElseIf TypeOf followVal Is Integer Then
-                    InsertPointStreamCounted = CInt(followVal)
+                ElseIf TypeOf location Is Integer Then
+                    InsertPointStreamCounted = CInt(location)
                     Exit Function
                 End If
 
