@@ -259,17 +259,17 @@ Partial Public Class TinSurface
         Dim v As clsVertex = Nothing
         Try
             hp = New clsPoint(x, y, z)
-            Dim xyo As Object
+            Dim found As Object
             Dim firstT As clsTriangle
             Dim lastHE As clsHEdge
             Dim lastV As clsVertex
-            xyo = LocatePoint(x, y)
+            found = LocatePoint(x, y)
             firstT = Nothing
             lastHE = Nothing
             lastV = Nothing
 
-            If (TypeOf xyo Is clsTriangle) Then
-                firstT = CType(xyo, clsTriangle)
+            If (TypeOf found Is clsTriangle) Then
+                firstT = CType(found, clsTriangle)
 
                 If (firstT Is Nothing = False) Then
                     bc = InsertPointInTriangle(hp, firstT)
@@ -281,8 +281,8 @@ Partial Public Class TinSurface
                 ' routines must append it there.
                 v = _vList(_vList.Count - 1)
 
-            ElseIf (TypeOf xyo Is clsHEdge) Then
-                lastHE = CType(xyo, clsHEdge)
+            ElseIf (TypeOf found Is clsHEdge) Then
+                lastHE = CType(found, clsHEdge)
 
                 If (lastHE Is Nothing = False) Then
                     bc = InsertPointOnEdge(hp, lastHE)
@@ -292,8 +292,8 @@ Partial Public Class TinSurface
                 End If
                 v = _vList(_vList.Count - 1)
 
-            ElseIf (TypeOf xyo Is clsVertex) Then
-                lastV = CType(xyo, clsVertex)
+            ElseIf (TypeOf found Is clsVertex) Then
+                lastV = CType(found, clsVertex)
 
                 ' _lastTriangle is kept current even though nothing is inserted.
                 _lastTriangle = lastV.he.triangle
@@ -318,41 +318,41 @@ Partial Public Class TinSurface
     ''' </summary>
     Private Function LocateElement(ByRef x As Double, ByRef y As Double, ByRef z As Single) As Object
         Try
-            Dim xyo As Object
+            Dim found As Object
             Dim firstT As clsTriangle
             Dim lastHE As clsHEdge
             Dim lastV As clsVertex
 
-            xyo = LocatePoint(x, y)
+            found = LocatePoint(x, y)
             firstT = Nothing
             lastHE = Nothing
             lastV = Nothing
 
-            If (TypeOf xyo Is clsTriangle) Then
-                firstT = CType(xyo, clsTriangle)
+            If (TypeOf found Is clsTriangle) Then
+                firstT = CType(found, clsTriangle)
                 If (firstT IsNot Nothing) Then
                     z = InterpolateTriangleZ(firstT, x, y)
                     _lastTriangle = firstT
-                    LocateElement = xyo
+                    LocateElement = found
                 Else
                     LocateElement = Nothing
                 End If
-            ElseIf (TypeOf xyo Is clsHEdge) Then
-                lastHE = CType(xyo, clsHEdge)
+            ElseIf (TypeOf found Is clsHEdge) Then
+                lastHE = CType(found, clsHEdge)
                 If (lastHE IsNot Nothing) Then
                     z = InterpolateEdgeZ(lastHE, x, y)
                     _lastTriangle = lastHE.triangle
-                    LocateElement = xyo
+                    LocateElement = found
                 Else
                     LocateElement = Nothing
                 End If
-            ElseIf (TypeOf xyo Is clsVertex) Then
-                lastV = CType(xyo, clsVertex)
+            ElseIf (TypeOf found Is clsVertex) Then
+                lastV = CType(found, clsVertex)
                 x = lastV.x
                 y = lastV.y
                 z = lastV.z
                 _lastTriangle = lastV.he.triangle
-                LocateElement = xyo
+                LocateElement = found
             Else
                 LocateElement = Nothing
             End If
