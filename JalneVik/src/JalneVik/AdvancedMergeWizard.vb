@@ -78,13 +78,13 @@ Public Class AdvancedMergeWizard
         Dim pApp As IApplication = CType(App.AppContext.MxApplication, IApplication)
         Dim pDoc As IMxDocument = pApp.Document
         Dim pMap As IMap = pDoc.FocusMap
-        Dim longMin As Double
+        Dim fuzzyTolerance As Double
         Dim f As App.ResultLogoForm = Nothing
         Try
             Dim sMsgs As String = Me.Text
-            Dim sLayCible As String = Me.cmbLay.Text '"Source_Layer"
-            Dim HowOverLap As String = Me._cmbLay2.Text
-            Dim NoCoincident As String = Me.m_Layer.fullName
+            Dim targetLayerName As String = Me.cmbLay.Text '"Source_Layer"
+            Dim mergeLayerName As String = Me._cmbLay2.Text
+            Dim outputName As String = Me.m_Layer.fullName
             ' validate if the result layer is file based
             If (Me.m_Layer.classReplace = True) Then
                 If (Not App.AppContext.IsFileBased(Me.m_Layer.locationPath, m_Layer.baseName, _
@@ -97,27 +97,27 @@ Public Class AdvancedMergeWizard
                 End If
             End If
             '--------------------
-            longMin = CType(Me._txtFuzzy.Text, Double)
+            fuzzyTolerance = CType(Me._txtFuzzy.Text, Double)
             ' The options map None to -1, Low to 0, Same to 1 and High to 2. If none is checked,
-            ' hor keeps its default of 0.
-            Dim hor As Short
+            ' priority keeps its default of 0.
+            Dim priority As Short
             If (Me._opErase.Checked) Then
-                hor = -1
+                priority = -1
             ElseIf (Me._opLow.Checked) Then
-                hor = 0
+                priority = 0
             ElseIf (Me._opSame.Checked) Then
-                hor = 1
+                priority = 1
             Else
-                If (Me._opHigh.Checked) Then hor = 2
+                If (Me._opHigh.Checked) Then priority = 2
             End If
             Dim sErrorMsg As String
             sErrorMsg = String.Empty
             f = New App.ResultLogoForm
             f.Text = sMsgs
             Dim pFeatureClass As IFeatureClass = Nothing
-            Dim pLayerTarget As IFeatureLayer = App.LayerLookup.gFLayer(sLayCible)
+            Dim pLayerTarget As IFeatureLayer = App.LayerLookup.gFLayer(targetLayerName)
             Dim pFeatCls1 As IFeatureClass = pLayerTarget.FeatureClass
-            Dim pLayerJoin As IFeatureLayer = App.LayerLookup.gFLayer(HowOverLap)
+            Dim pLayerJoin As IFeatureLayer = App.LayerLookup.gFLayer(mergeLayerName)
             Dim pFeatCls2 As IFeatureClass = pLayerJoin.FeatureClass
             ' If ValidaSincronizada rejects the pair of classes, its message is shown and the
             ' wizard closes without merging.
@@ -145,9 +145,9 @@ Public Class AdvancedMergeWizard
                 Me.Finalize()
                 Exit Sub
             End If
-            ' NoCoincident carries the result layer's full name from m_Layer, and HowOverLap is
+            ' outputName carries the result layer's full name from m_Layer, and mergeLayerName is
             ' the name of the join layer.
-            pFeatureClass = App.FeatureMerger.Advanced_Merge(pFeatCls1, pFeatCls2, NoCoincident, longMin, hor)
+            pFeatureClass = App.FeatureMerger.Advanced_Merge(pFeatCls1, pFeatCls2, outputName, fuzzyTolerance, priority)
             If Not (pFeatureClass Is Nothing) Then
                 App.LayerLookup.AddToMap(pFeatureClass, pMap)
                 f.ResultLabel.Text = App.ResourceLoader.GetString(137087)
@@ -264,13 +264,13 @@ Public Class AdvancedMergeWizard
     Private Sub btnFuzzyReset_Click(sender As System.Object, e As System.EventArgs) Handles _btnFuzzyReset.Click
         Dim iFeatCls2 As IFeatureClass
         Dim iFeatLay2 As IFeatureLayer
-        Dim longTopTol2 As Double
+        Dim xyTolerance As Double
 
         If (Me.cmbLay.SelectedIndex <> -1) Then
             iFeatLay2 = App.LayerLookup.gFLayer(Me.cmbLay.Text)
             iFeatCls2 = iFeatLay2.FeatureClass
-            longTopTol2 = App.NativeMethods.XY_Tolerance(iFeatCls2)
-            Me._txtFuzzy.Text = longTopTol2.ToString("#######0.00##########")
+            xyTolerance = App.NativeMethods.XY_Tolerance(iFeatCls2)
+            Me._txtFuzzy.Text = xyTolerance.ToString("#######0.00##########")
         End If
         '---- final change Text Box in Page 02
         finalChangeTextBoxPage2()
