@@ -15,7 +15,7 @@ Public Class CalibrateRoutesWizard
     ''' fullName is shown in txtResult only when SelectOutputClass returns True. Because Next needs txtResult to
     ''' be non-empty, Finish reads fullName after a successful SelectOutputClass.
     ''' </summary>
-    Private psfField As App.AppContext.DatasetNameInfo
+    Private outputClass As App.AppContext.DatasetNameInfo
     Private sr As ISpatialReference
 
     Sub New()
@@ -90,7 +90,7 @@ Public Class CalibrateRoutesWizard
         Dim pFClassLine As IFeatureClass = Nothing
         Dim pFClassEvents As IFeatureClass = Nothing
 
-        Dim sefText As String
+        Dim formTitle As String
         Dim inputRealLines As Boolean
         Dim pflTmp1 As IFeatureLayer
         Dim pflTmp2 As IFeatureLayer
@@ -110,17 +110,17 @@ Public Class CalibrateRoutesWizard
             pflTmp2 = LayerLookup.GrabLayer(RouteLayerCombo.Text)
             pFClassEvents = pflTmp2.FeatureClass
 
-            sefText = Me.Text
+            formTitle = Me.Text
             inputEventLayer = LayerCombo.Text
             inputIdField = cmbIdField.Text
-            outputFullName = psfField.fullName
+            outputFullName = outputClass.fullName
 
             ' When classReplace is set, DeleteExistingClass must return True before anything is written. Otherwise
             ' the red message is shown and Finish stops.
-            If psfField.classReplace Then
-                If App.AppContext.DeleteExistingClass(psfField.locationPath, psfField.baseName, psfField.locationCategory) Then
+            If outputClass.classReplace Then
+                If App.AppContext.DeleteExistingClass(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) Then
                 Else
-                    MainWizard.labDescription.Text = ResourceLoader.ane(203465) & psfField.fullName & ResourceLoader.ane(203500)
+                    MainWizard.labDescription.Text = ResourceLoader.ane(203465) & outputClass.fullName & ResourceLoader.ane(203500)
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
                     Exit Sub
@@ -178,13 +178,13 @@ Public Class CalibrateRoutesWizard
 
             Dim fMain As ResultLogoForm
             fMain = New ResultLogoForm
-            fMain.Text = sefText
+            fMain.Text = formTitle
 
             pfcResultLayer = Nothing
 
             Dim specstr As String = ResourceLoader.ane(155480)
 
-            Call DialogHelper.ShowMessage(specstr, sefText, True)
+            Call DialogHelper.ShowMessage(specstr, formTitle, True)
 
             ' Ejecutando método directamente:
             pfcResultLayer = RouteBuilder.CalibrateRoutesWithPoints(pFClassLine, pFClassEvents, outputFullName, inputIdField, inputEventId, _
@@ -196,7 +196,7 @@ Public Class CalibrateRoutesWizard
                 Call LayerLookup.AddFeatureClassToMap(pfcResultLayer, pMap)
 
                 fMain.ResultLabel.Text = ResourceLoader.ane(137087)
-                Call DialogHelper.ShowMessage(ResourceLoader.ane(54127), sefText, True)
+                Call DialogHelper.ShowMessage(ResourceLoader.ane(54127), formTitle, True)
                 Call DialogHelper.ShowMessage(ResourceLoader.ane(54036), String.Empty, False)
             Else
                 If pErrMsg = String.Empty Then
@@ -205,7 +205,7 @@ Public Class CalibrateRoutesWizard
                     fMain.ResultLabel.Text = pErrMsg
                 End If
 
-                Call DialogHelper.ShowMessage(ResourceLoader.ane(54021), sefText, True)
+                Call DialogHelper.ShowMessage(ResourceLoader.ane(54021), formTitle, True)
                 Call DialogHelper.ShowMessage(ResourceLoader.ane(54036), String.Empty, False)
             End If
 
@@ -282,8 +282,8 @@ Public Class CalibrateRoutesWizard
 
         s = ResourceLoader.ane(203880)
 
-        If App.AppContext.SelectOutputClass(s, psfField, Me) Then
-            txtResult.Text = psfField.fullName
+        If App.AppContext.SelectOutputClass(s, outputClass, Me) Then
+            txtResult.Text = outputClass.fullName
         Else
             txtResult.Text = String.Empty
         End If
