@@ -11,7 +11,7 @@ Public Class DispersePointsWizard
     ''' <summary>
     ''' Filled only by the save dialog in cmdResultShape_Click and read on Finish.
     ''' </summary>
-    Private retDispGwgr As AppContext.DatasetNameInfo
+    Private outputClass As AppContext.DatasetNameInfo
 
 #Region "Windows Form Designer generated code "
     Public Sub New()
@@ -108,18 +108,18 @@ Public Class DispersePointsWizard
         Dim RedistDistance As Double
         Dim tmpStr1, tmpStr2 As String, Inserted As Boolean
         Dim pFName As String, strQuester As String
-        Dim prggress As ResultLogoForm = Nothing
+        Dim resultForm As ResultLogoForm = Nothing
         Try
             tmpStr1 = Me.Text
             tmpStr2 = Me.LayerComboBox.Text
 
-            pFName = retDispGwgr.fullName
+            pFName = outputClass.fullName
             ' The coordinate system is checked only when classReplace is set. On failure the
             ' wizard stays open with a red message so the user can pick another target.
-            If retDispGwgr.classReplace Then
-                If Not AppContext.isPrjDefined(retDispGwgr.locationPath, retDispGwgr.baseName, retDispGwgr.locationCategory) Then
+            If outputClass.classReplace Then
+                If Not AppContext.isPrjDefined(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) Then
                     WizardControl.labDescription.Text = "It is not possible to give distance information to files " & _
-                            retDispGwgr.fullName & " with unknown geographysystem"
+                            outputClass.fullName & " with unknown geographysystem"
                     WizardControl.labDescription.ForeColor = System.Drawing.Color.Red
                     Me.txtResult.Text = ""
                     Exit Sub
@@ -138,8 +138,8 @@ Public Class DispersePointsWizard
             strQuester = String.Empty
 
 
-            prggress = New ResultLogoForm
-            prggress.Text = tmpStr1
+            resultForm = New ResultLogoForm
+            resultForm.Text = tmpStr1
             Dim ptDispFClass As IFeatureClass = Nothing
             Dim pFCLSel As ESRI.ArcGIS.Carto.IFeatureLayer
             Dim pFc As ESRI.ArcGIS.Geodatabase.IFeatureClass
@@ -151,15 +151,15 @@ Public Class DispersePointsWizard
             If KeyTable.isGeographicCoordinate(pFc, strQuester, Nothing) = False Then
                 ' When the coordinate check fails, strQuester holds the message to show, and the
                 ' wizard closes without creating output.
-                prggress.ResultLabel.Text = strQuester
-                prggress.StartPosition = FormStartPosition.Manual
+                resultForm.ResultLabel.Text = strQuester
+                resultForm.StartPosition = FormStartPosition.Manual
                 ' Placed 20 pixels up and left of the wizard, unlike the summary dialog below,
                 ' which is aligned with it.
-                prggress.Left = Me.Left - 20
-                prggress.Top = Me.Top - 20
-                prggress.Owner = Owner
+                resultForm.Left = Me.Left - 20
+                resultForm.Top = Me.Top - 20
+                resultForm.Owner = Owner
                 Dim frd As DialogResult
-                frd = prggress.ShowDialog
+                frd = resultForm.ShowDialog
                 Me.Close()
                 Me.Finalize()
                 Exit Sub
@@ -187,7 +187,7 @@ Public Class DispersePointsWizard
             ' strQuester if the coordinate check filled it.
             If ptDispFClass IsNot Nothing Then
                 LayerLookup.returnFeatureLayer(ptDispFClass, pMap)
-                prggress.ResultLabel.Text = "Summary:"
+                resultForm.ResultLabel.Text = "Summary:"
                 HistoryString = "Operation ended"
                 reply1 = DialogHelper.StringWarning(HistoryString, tmpStr1, True)
                 HistoryString = "--------------------"
@@ -196,8 +196,8 @@ Public Class DispersePointsWizard
             Else
 
                 If strQuester = String.Empty Then
-                    prggress.ResultLabel.Text = "no changings are done"
-                Else : prggress.ResultLabel.Text = strQuester
+                    resultForm.ResultLabel.Text = "no changings are done"
+                Else : resultForm.ResultLabel.Text = strQuester
                 End If
                 HistoryString = "the operation failed"
                 reply1 = DialogHelper.StringWarning(HistoryString, tmpStr1, True)
@@ -205,21 +205,21 @@ Public Class DispersePointsWizard
                 DialogHelper.StringWarning(HistoryString, "", False)
             End If
 
-            prggress.StartPosition = FormStartPosition.Manual
-            prggress.Left = Me.Left
-            prggress.Top = Me.Top
-            prggress.Owner = Owner
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Owner
             Dim th As DialogResult
 
-            th = prggress.ShowDialog
+            th = resultForm.ShowDialog
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
             DialogHelper.StringWarning("--------------------", "", False)
             MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
         Finally
-            If prggress IsNot Nothing Then
-                prggress.Dispose()
+            If resultForm IsNot Nothing Then
+                resultForm.Dispose()
             End If
             ' The document and map references are shared with the host and are left for it to manage.
         End Try
@@ -265,8 +265,8 @@ Public Class DispersePointsWizard
 
 
             ' A cancelled dialog clears the path, which turns Next off again.
-            If AppContext.openRetSaveGWGR(strFillCaption, retDispGwgr, Me) Then
-                txtResult.Text = retDispGwgr.fullName
+            If AppContext.openRetSaveGWGR(strFillCaption, outputClass, Me) Then
+                txtResult.Text = outputClass.fullName
             Else : txtResult.Text = String.Empty
             End If
             dispEnableNext()
