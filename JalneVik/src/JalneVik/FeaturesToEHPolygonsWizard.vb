@@ -7,7 +7,7 @@ Public Class FeaturesToEHPolygonsWizard
     ''' Filled by the save dialog; Finish reads its path, name, location category and replace flag,
     ''' so it must be set before Finish can run.
     ''' </summary>
-    Private cNewL As App.AppContext.DatasetNameInfo
+    Private outputClass As App.AppContext.DatasetNameInfo
     Private sFunction As String
 
     Public Sub New(ByVal sFun As String)
@@ -186,15 +186,15 @@ Public Class FeaturesToEHPolygonsWizard
 
             sTitle = Me.Text
             sLay = cmbLay.Text
-            sOutFile = cNewL.fullName
+            sOutFile = outputClass.fullName
 
             'Check if output feature class exists and can be overwritten
-            bClass = cNewL.classReplace
+            bClass = outputClass.classReplace
             ' When the user chose to replace an existing output, it is deleted first. If deletion
             ' fails, the wizard stays open with a red message so another path can be picked.
             If bClass = True Then
-                If App.AppContext.DeleteFeatureClass(cNewL.locationPath, cNewL.baseName, cNewL.locationCategory) = False Then
-                    Me.Wizard.labDescription.Text = ResourceLoader.GetString(203465) & cNewL.fullName & ResourceLoader.GetString(203500)
+                If App.AppContext.DeleteFeatureClass(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) = False Then
+                    Me.Wizard.labDescription.Text = ResourceLoader.GetString(203465) & outputClass.fullName & ResourceLoader.GetString(203500)
                     Me.Wizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
                     enableFinish()
@@ -354,11 +354,11 @@ Public Class FeaturesToEHPolygonsWizard
 
         Dim bDialog As Boolean
 
-        ' On success cNewL holds the chosen output. On cancel the text is cleared, which keeps
+        ' On success outputClass holds the chosen output. On cancel the text is cleared, which keeps
         ' Finish disabled.
-        bDialog = App.AppContext.ShowSaveDialog("Save Results Shape", cNewL, Me)
+        bDialog = App.AppContext.ShowSaveDialog("Save Results Shape", outputClass, Me)
         If bDialog = True Then
-            txtResult.Text = cNewL.fullName
+            txtResult.Text = outputClass.fullName
         Else
             txtResult.Text = String.Empty
         End If
