@@ -15,7 +15,7 @@ Namespace JalneVik
 ''' </summary>
 Public Class CreateRoutesWizard
 
-  Private pFC2CFC As App.AppContext.DatasetNameInfo
+  Private outputClass As App.AppContext.DatasetNameInfo
 
   Private pSR As ISpatialReference
 
@@ -98,13 +98,13 @@ Public Class CreateRoutesWizard
       Dim fcOut As String = MyBase.Text
       Dim idField As String = cmbIdField.Text
 
-      Dim outFc As String = pFC2CFC.fullName
+      Dim outFc As String = outputClass.fullName
 
       ' When the user chose to replace an existing class, it must be removed first. On failure
       ' txtResult is cleared so CheckWizard keeps Next disabled until a new output is picked.
-      If pFC2CFC.classReplace Then
-        If Not App.AppContext.DeleteExistingClass(pFC2CFC.locationPath, pFC2CFC.baseName, pFC2CFC.locationCategory) Then
-          MainWizard.labDescription.Text = App.ResourceLoader.ane(203465) + pFC2CFC.fullName + App.ResourceLoader.ane(203500)
+      If outputClass.classReplace Then
+        If Not App.AppContext.DeleteExistingClass(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) Then
+          MainWizard.labDescription.Text = App.ResourceLoader.ane(203465) + outputClass.fullName + App.ResourceLoader.ane(203500)
           MainWizard.labDescription.ForeColor = Color.Red
           txtResult.Text = ""
           Exit Sub
@@ -260,8 +260,8 @@ Public Class CreateRoutesWizard
       Exit Sub
     End If
 
-    If App.AppContext.SelectOutputClass(App.ResourceLoader.ane(203880), pFC2CFC, Me) Then
-      txtResult.Text = pFC2CFC.fullName
+    If App.AppContext.SelectOutputClass(App.ResourceLoader.ane(203880), outputClass, Me) Then
+      txtResult.Text = outputClass.fullName
     Else
       txtResult.Text = String.Empty
     End If
