@@ -99,7 +99,7 @@ Public Class ESRITINToPolygonZWizard
 
         Try
 
-            Dim TTitl As String = Me.Text
+            Dim formTitle As String = Me.Text
             Dim LayName As String = cmbLay.Text
 
             ' The layer is found again by the combo text. If it is no longer in the map, a red
@@ -137,16 +137,16 @@ Public Class ESRITINToPolygonZWizard
             Dim Alti As Double = Convert.ToDouble(AltitudeBox.Text)
 
             Dim LForm5 As New ResultLogoForm
-            LForm5.Text = TTitl
+            LForm5.Text = formTitle
 
             Dim a_ErrorString As String = String.Empty
-            DialogHelper.Call_Data_Tools(ResourceLoader.Message(155480), TTitl, True)
+            DialogHelper.Call_Data_Tools(ResourceLoader.Message(155480), formTitle, True)
             ' Nothing means failure, and a_ErrorString may or may not have been set.
             Dim LPoly As IFeatureClass = AppPaths.GMTinToPolygonZ(patName, pInputCS, resShapeName, Azim, Alti, a_ErrorString)
             If Not LPoly Is Nothing Then
                 LayerLookup.DisplayInMXD(LPoly, pMap)
                 LForm5.ResultLabel.Text = ResourceLoader.Message(137087)
-                DialogHelper.Call_Data_Tools(ResourceLoader.Message(54127), TTitl, True)
+                DialogHelper.Call_Data_Tools(ResourceLoader.Message(54127), formTitle, True)
                 DialogHelper.Call_Data_Tools(ResourceLoader.Message(54036), "", False)
             Else
                 ' An empty error string falls back to the generic failure message.
@@ -155,7 +155,7 @@ Public Class ESRITINToPolygonZWizard
                 Else
                     LForm5.ResultLabel.Text = a_ErrorString
                 End If
-                DialogHelper.Call_Data_Tools(ResourceLoader.Message(54021) & a_ErrorString, TTitl, True)
+                DialogHelper.Call_Data_Tools(ResourceLoader.Message(54021) & a_ErrorString, formTitle, True)
                 DialogHelper.Call_Data_Tools(ResourceLoader.Message(54036), "", False)
             End If
             ' The result form opens at the wizard's top-left corner, under the same owner.
