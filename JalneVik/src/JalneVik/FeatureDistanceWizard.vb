@@ -82,7 +82,7 @@ Public Class FeatureDistanceWizard
         Dim outputName As String
         Dim fm As ResultLogoForm
         Dim lyrFeatureLayer As IFeatureLayer
-        Dim pindfcls As IFeatureClass
+        Dim inputFC As IFeatureClass
 
         Try
 
@@ -114,19 +114,19 @@ Public Class FeatureDistanceWizard
             fm.Text = Description
 
 
-            Dim pfcls As IFeatureClass
-            pfcls = Nothing
+            Dim resultFC As IFeatureClass
+            resultFC = Nothing
             Dim RemFeat As Boolean
 
             lyrFeatureLayer = LayerLookup.GetSourceLayerForLayerCombo(layers)
-            pindfcls = lyrFeatureLayer.FeatureClass
+            inputFC = lyrFeatureLayer.FeatureClass
             DialogHelper.MsgAltFormFieldValues(ResourceLoader.GetString(155480), Description, True)
             ' A result of Nothing means no output class was produced. The else branch then reports
             ' the outcome without adding anything to the map.
-            pfcls = BufferBuilder.SearchFeaturesInDistanceBuffer(pindfcls, outputName, searchDistance)
-            If pfcls IsNot Nothing Then
+            resultFC = BufferBuilder.SearchFeaturesInDistanceBuffer(inputFC, outputName, searchDistance)
+            If resultFC IsNot Nothing Then
 
-                Call LayerLookup.AddFeatureClassToMap(pfcls, pMap)
+                Call LayerLookup.AddFeatureClassToMap(resultFC, pMap)
                 fm.ResultLabel.Text = ResourceLoader.GetString(137087)
                 RemFeat = DialogHelper.MsgAltFormFieldValues(ResourceLoader.GetString(54127), Description, True)
                 RemFeat = DialogHelper.MsgAltFormFieldValues("Remarks", "", False)
