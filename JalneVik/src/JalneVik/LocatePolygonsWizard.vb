@@ -118,8 +118,8 @@ Public Class LocatePolygonsWizard
             ' message.
             errorMessage = String.Empty
 
-            Dim frmpr As New App.ResultLogoForm
-            frmpr.Text = formTitle
+            Dim resultForm As New App.ResultLogoForm
+            resultForm.Text = formTitle
             ShowTitle = App.ResourceLoader.GetString(155480)
             ' Every run writes an opening task entry. Both outcomes below then write their own
             ' entry and close with a False entry.
@@ -128,15 +128,15 @@ Public Class LocatePolygonsWizard
             res11 = App.RouteBuilder.FindObjectLocatePolygons(Opt, layer1Name, ids, Classname, Methodo, Map, errorMessage)
 
             If res11 = True Then
-                frmpr.ResultLabel.Text = App.ResourceLoader.GetString(137087)
+                resultForm.ResultLabel.Text = App.ResourceLoader.GetString(137087)
                 res11 = App.DialogHelper.writeAppxmlDoctask(App.ResourceLoader.GetString(54127), formTitle, True)
                 res11 = App.DialogHelper.writeAppxmlDoctask(App.ResourceLoader.GetString(54036), "", False)
             Else
                 ' A non-empty errorMessage after the call is shown as the failure text.
                 If errorMessage = String.Empty Then
-                    frmpr.ResultLabel.Text = App.ResourceLoader.GetString(203690)
+                    resultForm.ResultLabel.Text = App.ResourceLoader.GetString(203690)
                 Else
-                    frmpr.ResultLabel.Text = errorMessage
+                    resultForm.ResultLabel.Text = errorMessage
                 End If
                 ShowTitle = App.ResourceLoader.GetString(54021)
                 res11 = App.DialogHelper.writeAppxmlDoctask(ShowTitle, formTitle, True)
@@ -144,12 +144,12 @@ Public Class LocatePolygonsWizard
             End If
 
             ' The result form opens at the wizard's position, with the wizard's owner.
-            frmpr.StartPosition = FormStartPosition.Manual
-            frmpr.Left = Me.Left
-            frmpr.Top = Me.Top
-            frmpr.Owner = Me.Owner
-            frmpr.ShowDialog()
-            frmpr.Dispose()
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
+            resultForm.ShowDialog()
+            resultForm.Dispose()
 
             Me.Close()
             Me.Finalize()
