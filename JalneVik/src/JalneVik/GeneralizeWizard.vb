@@ -119,7 +119,7 @@ Public Class GeneralizeWizard
             End If
 
 
-            Dim FP As ResultLogoForm
+            Dim resultForm As ResultLogoForm
             Dim TextFC As String
             Dim tol1 As Double
 
@@ -127,9 +127,9 @@ Public Class GeneralizeWizard
 
             TextFC = String.Empty
 
-            FP = New ResultLogoForm
+            resultForm = New ResultLogoForm
 
-            FP.Text = frmCaption
+            resultForm.Text = frmCaption
 
             Dim IPoutFC As IFeatureClass = Nothing
             Dim pLayer As IFeatureLayer = LayerLookup.GetFeatureLayerByName(InputName)
@@ -140,14 +140,14 @@ Public Class GeneralizeWizard
             If Not IPoutFC Is Nothing Then
                 ' Success is reported only after geoprocessing has finished adding the output.
                 LayerLookup.WaitForGeoProcessFinished(IPoutFC, pMap)
-                FP.ResultLabel.Text = "Features successfully generalized!"
+                resultForm.ResultLabel.Text = "Features successfully generalized!"
                 DialogHelper.getXValue("FuncParameters", frmCaption, True)
                 DialogHelper.getXValue("FPstrResultTxt", "", False)
             Else
                 If TextFC = String.Empty Then
-                    FP.ResultLabel.Text = "Failed to generalize features."
+                    resultForm.ResultLabel.Text = "Failed to generalize features."
                 Else
-                    FP.ResultLabel.Text = TextFC
+                    resultForm.ResultLabel.Text = TextFC
                 End If
 
                 DialogHelper.getXValue("FPstrResultLbl", frmCaption, True)
@@ -155,12 +155,12 @@ Public Class GeneralizeWizard
             End If
 
             ' The result dialog opens at the wizard's top-left corner.
-            FP.StartPosition = FormStartPosition.Manual
-            FP.Left = Me.Left
-            FP.Top = Me.Top
-            FP.Owner = Owner
-            FP.ShowDialog()
-            FP.Dispose()
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Owner
+            resultForm.ShowDialog()
+            resultForm.Dispose()
             Me.Close()
             MyBase.Finalize()
         Catch ex As Exception
