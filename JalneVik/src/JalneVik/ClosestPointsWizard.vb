@@ -113,14 +113,14 @@ Public Class ClosestPointsWizard
         Try
             Dim aTitel As String = Me.Text
             Dim sLay1 As String = Me.cmbLay.Text
-            ' cHelp is only filled by cmdResultShape_Click. Finish is enabled only after txtResult
+            ' outputClass is only filled by cmdResultShape_Click. Finish is enabled only after txtResult
             ' is set there, because txtResult is disabled for typing.
-            Dim m_sOutputFeatureClassName As String = Me.cHelp.fullName
+            Dim m_sOutputFeatureClassName As String = Me.outputClass.fullName
             ' When an existing class is to be replaced, it must still exist. Otherwise the error
             ' is shown in red and the wizard stays open.
-            If Me.cHelp.classReplace = True Then
-                If AppContext.ET_GeoDB_Fileobject_Exist(Me.cHelp.locationPath, Me.cHelp.baseName, Me.cHelp.locationCategory) = False Then
-                    Me.WizardControl.labDescription.Text = ET_LanguageString("MsgText36") & Me.cHelp.fullName & ET_LanguageString("MsgText37")
+            If Me.outputClass.classReplace = True Then
+                If AppContext.ET_GeoDB_Fileobject_Exist(Me.outputClass.locationPath, Me.outputClass.baseName, Me.outputClass.locationCategory) = False Then
+                    Me.WizardControl.labDescription.Text = ET_LanguageString("MsgText36") & Me.outputClass.fullName & ET_LanguageString("MsgText37")
                     Me.WizardControl.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
                     Exit Sub
@@ -258,7 +258,7 @@ Public Class ClosestPointsWizard
     ''' <summary>
     ''' Set by AppContext.GetShapeName and read in ET_OK for the output name and replace check.
     ''' </summary>
-    Dim cHelp As AppContext.DatasetNameInfo
+    Dim outputClass As AppContext.DatasetNameInfo
     '*****************************************************************************
     Private Sub cmdResultShape_Click(ByVal sender As Object, ByVal e As EventArgs) Handles cmdResultShape.Click
 
@@ -270,8 +270,8 @@ Public Class ClosestPointsWizard
         Dim sLayer As String = ET_LanguageString("Titel24")
 
         ' If selection fails or is cancelled, txtResult is cleared, which disables Finish.
-        If AppContext.GetShapeName(sLayer, cHelp, Me) = True Then
-            Me.txtResult.Text = Me.cHelp.fullName
+        If AppContext.GetShapeName(sLayer, outputClass, Me) = True Then
+            Me.txtResult.Text = Me.outputClass.fullName
         Else
             Me.txtResult.Text = String.Empty
         End If
