@@ -19,7 +19,7 @@ Public Class CogoInverseWizard
     ''' Filled by the browse dialog. Finish reads fullName, classReplace and the location fields
     ''' from it.
     ''' </summary>
-    Dim pDLsave As AppContext.DatasetNameInfo
+    Dim outputClass As AppContext.DatasetNameInfo
     Dim pDLspck As AppContext.DatasetNameInfo
 #End Region
 #Region "New"
@@ -106,15 +106,15 @@ Public Class CogoInverseWizard
             pLayer = LayerLookup.GetLayerFromName(cmbLay.Text)
             pFeatureClass = pLayer.FeatureClass
             Dim sOLDTITLE As String = Me.Text
-            Dim strNewFC As String = pDLsave.fullName
-            Dim blnNewResultClass As Boolean = pDLsave.classReplace
+            Dim strNewFC As String = outputClass.fullName
+            Dim blnNewResultClass As Boolean = outputClass.classReplace
             ' When classReplace is set, the target must already exist. Otherwise the form shows a
             ' red message, clears the result path and stays open.
             If blnNewResultClass = True Then
-                If AppContext.DatasetExists(pDLsave.locationPath, _
-                                              pDLsave.baseName, _
-                                              pDLsave.locationCategory) = False Then
-                    MainWizard.labDescription.Text = DeclarationsIn.NOFC92374 & pDLsave.fullName & "."
+                If AppContext.DatasetExists(outputClass.locationPath, _
+                                              outputClass.baseName, _
+                                              outputClass.locationCategory) = False Then
+                    MainWizard.labDescription.Text = DeclarationsIn.NOFC92374 & outputClass.fullName & "."
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
                     Exit Sub
@@ -279,8 +279,8 @@ Public Class CogoInverseWizard
         DialogString = DeclarationsIn.ResultFC203867
         Dim pOwnerForm As System.Windows.Forms.Form = Me
         ' Cancelling the browse clears the path, and that turns Next off again.
-        If AppContext.BrowseForGeodatabaseClass_Method(DialogString, pDLsave, pOwnerForm) = True Then
-            txtResult.Text = pDLsave.fullName
+        If AppContext.BrowseForGeodatabaseClass_Method(DialogString, outputClass, pOwnerForm) = True Then
+            txtResult.Text = outputClass.fullName
         Else
             txtResult.Text = String.Empty
         End If
