@@ -12,7 +12,7 @@ Imports App
 Namespace JalneVik
 Public Class LocatePointsWizard
 
-    Dim _Fcc As AppContext.DatasetNameInfo
+    Dim outputClass As AppContext.DatasetNameInfo
     Dim _outputRef As ISpatialReference
 
     ''' <summary>
@@ -113,10 +113,10 @@ Public Class LocatePointsWizard
             Dim Answer As Microsoft.VisualBasic.MsgBoxResult
             Answer = MsgBox(ResourceLoader.GetString(205145), MsgBoxStyle.OkOnly, ResourceLoader.GetString(148))
         Else
-            If AppContext.SelectDataset(ResourceLoader.GetString(253059), Me._Fcc, Me) Then
-                ' _Fcc is filled by SelectDataset. Its fullName, classReplace, locationPath,
+            If AppContext.SelectDataset(ResourceLoader.GetString(253059), Me.outputClass, Me) Then
+                ' outputClass is filled by SelectDataset. Its fullName, classReplace, locationPath,
                 ' baseName and locationCategory are read at Finish.
-                txtResult.Text = (Me._Fcc.fullName)
+                txtResult.Text = (Me.outputClass.fullName)
             Else
                 ' A cancelled selection empties the path, which keeps Next disabled.
                 txtResult.Text = String.Empty
@@ -182,16 +182,16 @@ Public Class LocatePointsWizard
             lay1 = cmbLay.Text
             lay2 = cmbLay1.Text
             Idfield = cmbIdField.Text
-            outlay = Me._Fcc.fullName
+            outlay = Me.outputClass.fullName
             Dim ofc As Boolean
-            ofc = Me._Fcc.classReplace
+            ofc = Me.outputClass.classReplace
             ' When the chosen dataset is not marked for replacement, an existing class with the
             ' same name stops the run. The output path is cleared so the user has to choose again.
             If Not ofc Then ' The Output Feature Class Name is unique
                 Dim ofc1 As Boolean
-                ofc1 = AppContext.FCexists(Me._Fcc.locationPath, Me._Fcc.baseName, Me._Fcc.locationCategory)
+                ofc1 = AppContext.FCexists(Me.outputClass.locationPath, Me.outputClass.baseName, Me.outputClass.locationCategory)
                 If ofc1 Then
-                    Me.MainWizard.labDescription.Text = "The outputs Feature Class name """ & Me._Fcc.fullName & """ already exist. Choose a new one."
+                    Me.MainWizard.labDescription.Text = "The outputs Feature Class name """ & Me.outputClass.fullName & """ already exist. Choose a new one."
                     Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     Me.txtResult.Text = ""
                     Exit Sub
