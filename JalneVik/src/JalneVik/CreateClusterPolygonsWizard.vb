@@ -113,16 +113,16 @@ Partial Public Class CreateClusterPolygonsWizard
             Dim pFlayer As IFeatureLayer = App.LayerLookup.GetFeatureLayer(field)
             pFClassInput = pFlayer.FeatureClass
 
-            ' oFC1 is filled by the browse button's save dialog.
-            fullName = oFC1.fullName
+            ' outputClass is filled by the browse button's save dialog.
+            fullName = outputClass.fullName
 
 
             ' When classReplace is set, the target must already exist; otherwise the wizard stays
             ' open with a red message.
-            If oFC1.classReplace = True Then
-                If App.AppContext.FileExists(oFC1.locationPath, oFC1.baseName, oFC1.locationCategory) = False Then
+            If outputClass.classReplace = True Then
+                If App.AppContext.FileExists(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) = False Then
 
-                    Me.MainWizard.labDescription.Text = "Please enter valid output feature class name.  File   " & oFC1.fullName & "   does not exist."
+                    Me.MainWizard.labDescription.Text = "Please enter valid output feature class name.  File   " & outputClass.fullName & "   does not exist."
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
 
@@ -252,7 +252,7 @@ Partial Public Class CreateClusterPolygonsWizard
     'Salvare fisier Result Point
 
 
-    Private oFC1 As App.AppContext.DatasetNameInfo
+    Private outputClass As App.AppContext.DatasetNameInfo
 
     Private Sub cmdResultShape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResultShape.Click
 
@@ -264,9 +264,9 @@ Partial Public Class CreateClusterPolygonsWizard
         End If
 
         Dim FilterIndex As String = "ShapeFile"
-        If App.AppContext.SaveFeatureFile(FilterIndex, oFC1, Me) = True Then
+        If App.AppContext.SaveFeatureFile(FilterIndex, outputClass, Me) = True Then
 
-            Me.txtResult.Text = oFC1.fullName
+            Me.txtResult.Text = outputClass.fullName
 
         Else
             ' A cancelled or failed save clears the path, which disables Next.
