@@ -107,7 +107,7 @@ Public Class OverlayEventsWizard
         Try
             Dim layDef As String = SourceCombo.Text
             Dim sTitlePrc As String = Me.Text
-            Dim sPathCapa As String = TargetCombo.Text
+            Dim targetLayerName As String = TargetCombo.Text
             Dim nImageName As String = m_resultLayerStruct.fullName
 
             ' When classReplace is set and the check returns False, the wizard stays open with a
@@ -146,7 +146,7 @@ Public Class OverlayEventsWizard
             ' StatusFailure, then StatusReset with an empty title.
             foundFile = App.DialogHelper.CheckFile("StatusStart", sTitlePrc, True)
 
-            Dim retVal As Boolean = App.RouteBuilder.spatialDeformationEvents(layDef, sPathCapa, nImageName, bIntersect, sOP, pMap1)
+            Dim retVal As Boolean = App.RouteBuilder.spatialDeformationEvents(layDef, targetLayerName, nImageName, bIntersect, sOP, pMap1)
 
 
             If retVal = True Then
