@@ -43,12 +43,12 @@ Public Class DissolveEventsWizard
         names = LayerLookup.getMaplayers(ResourceLoader.GetString(9338))
 
         If names Is Nothing Then
-            Dim VNTxt As MsgBoxResult = _
+            Dim answer As MsgBoxResult = _
                 MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
             Me.Close()
         Else
             If names.Count = 0 Then
-                Dim VNTxt As MsgBoxResult = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, _
+                Dim answer As MsgBoxResult = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, _
                                                    ResourceLoader.GetString(203980))
                 Me.Close()
                 Exit Sub
@@ -77,21 +77,21 @@ Public Class DissolveEventsWizard
     Private Sub DissolveEventsWizard_KeyDown(ByVal sender As Object, ByVal e As System.Windows.Forms.KeyEventArgs) Handles _
         MyBase.KeyDown
         If e.KeyCode = Keys.F1 Then
-            Dim temvar As Integer = Me.Handle.ToInt32
+            Dim windowHandle As Integer = Me.Handle.ToInt32
             Dim str As String = ResourceLoader.GetString(252986)
-            HelpNative.ShowHtmlHelp(temvar, str)
+            HelpNative.ShowHtmlHelp(windowHandle, str)
         End If
     End Sub
 
     Private Sub MainWizard_HelpClick() Handles MainWizard.HelpClick
-        Dim temvar As Integer = Me.Handle.ToInt32
+        Dim windowHandle As Integer = Me.Handle.ToInt32
         Dim str As String = ResourceLoader.GetString(252986)
-        HelpNative.ShowHtmlHelp(temvar, str)
+        HelpNative.ShowHtmlHelp(windowHandle, str)
     End Sub
 
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick
-        Dim VNTxt As MsgBoxResult = MsgBox(ResourceLoader.GetString(203355), MsgBoxStyle.Question + MsgBoxStyle.YesNo, ResourceLoader.GetString(203440))
-        If VNTxt = MsgBoxResult.Yes Then Me.Close()
+        Dim answer As MsgBoxResult = MsgBox(ResourceLoader.GetString(203355), MsgBoxStyle.Question + MsgBoxStyle.YesNo, ResourceLoader.GetString(203440))
+        If answer = MsgBoxResult.Yes Then Me.Close()
     End Sub
 
     ''' <summary>
@@ -217,7 +217,7 @@ Public Class DissolveEventsWizard
 
         ' An output cannot be chosen before a layer.
         If LayerComboBox.SelectedIndex < 0 Then
-            Dim VNTxt As MsgBoxResult = MsgBox(ResourceLoader.GetString(205145), MsgBoxStyle.OkOnly, ResourceLoader.GetString(148))
+            Dim answer As MsgBoxResult = MsgBox(ResourceLoader.GetString(205145), MsgBoxStyle.OkOnly, ResourceLoader.GetString(148))
             Exit Sub
         End If
 
