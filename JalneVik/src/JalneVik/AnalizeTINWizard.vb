@@ -223,8 +223,8 @@ Public Class AnalizeTINWizard
         Dim LcInLay As ESRI.ArcGIS.Carto.IFeatureLayer
         LcInLay = App.LayerLookup.GrabLayer(LayerComboBox.Text)
         LcInFc = LcInLay.FeatureClass
-        Dim GEOINDs As ESRI.ArcGIS.Geodatabase.IGeoDataset = LcInFc
-        Dim SREF As ESRI.ArcGIS.Geometry.ISpatialReference2 = GEOINDs.SpatialReference
+        Dim inputGeoDataset As ESRI.ArcGIS.Geodatabase.IGeoDataset = LcInFc
+        Dim SREF As ESRI.ArcGIS.Geometry.ISpatialReference2 = inputGeoDataset.SpatialReference
         UpdateNextButton()
     End Sub
 
