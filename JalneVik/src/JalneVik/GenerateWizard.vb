@@ -631,11 +631,11 @@ Public Class GenerateWizard
                 ' Rows.Add.
                 FieldGrid.Rows.Clear()
                 orow = 0
-                Dim frowcout As Integer
+                Dim newRowIndex As Integer
                 Dim sName As String
                 Dim sValue As String
                 For Each ItemData As String In FieldDictionary.Keys
-                    frowcout = FieldGrid.Rows.Add
+                    newRowIndex = FieldGrid.Rows.Add
                     sName = ItemData
                     sValue = FieldDictionary(ItemData)
 
