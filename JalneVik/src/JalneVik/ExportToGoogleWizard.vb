@@ -363,7 +363,7 @@ Public Class ExportToGoogleWizard
     ''' </summary>
     Private Function getLayers(ByVal filterType As String) As Collection
 
-        Dim targToC As Integer
+        Dim transDirection As Integer
         Dim pApp As ESRI.ArcGIS.Framework.IApplication = CType(App.AppContext.MxApplication, ESRI.ArcGIS.Framework.IApplication)
 
         Dim eFeatureLayerCln As ESRI.ArcGIS.Carto.IEnumLayer
@@ -447,9 +447,9 @@ Public Class ExportToGoogleWizard
                             layerInfo.projectionType = ResourceLoader.ane(75630)
                         ElseIf NativeMethods.CanProject(pSpatRef, spGCS) = False Then
                             'try a direct conversion to WGS84
-                            layerInfo.transParam = NativeMethods.TransformationAttributes(pSpatRef, spGCS, targToC)
+                            layerInfo.transParam = NativeMethods.TransformationAttributes(pSpatRef, spGCS, transDirection)
                             layerInfo.projectionType = ResourceLoader.ane(75694)
-                            layerInfo.transDirection = targToC
+                            layerInfo.transDirection = transDirection
                         Else
                             'no need for a conversion of the features to WGS1984
                             layerInfo.transParam = Nothing
