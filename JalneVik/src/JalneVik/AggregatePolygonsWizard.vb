@@ -135,20 +135,20 @@ Public Class AggregatePolygonsWizard
             End If
         End If
 
-        Dim dAllowHoles As Double
+        Dim aggregationDistance As Double
 
         ' This reads the search distance from ToleranceTextBox; it becomes the distance argument,
         ' while the hole area comes from AreaTextBox.
-        dAllowHoles = Convert.ToDouble(Me.ToleranceTextBox.Text)
+        aggregationDistance = Convert.ToDouble(Me.ToleranceTextBox.Text)
 
-        Dim dMiimumExtentDistance As Double
+        Dim dAreaTolerance As Double
         If Me.AreaTextBox.Text = String.Empty Then
             ' An empty area box falls back to twice the squared distance, e.g. a distance of 5
             ' gives 5 * 5 * 2 = 50 square map units. The box starts as "0", so this only applies
             ' when the user clears it.
-            dMiimumExtentDistance = (dAllowHoles * dAllowHoles * 2)
+            dAreaTolerance = (aggregationDistance * aggregationDistance * 2)
         Else
-            dMiimumExtentDistance = Convert.ToDouble(Me.AreaTextBox.Text)
+            dAreaTolerance = Convert.ToDouble(Me.AreaTextBox.Text)
         End If
 
         Dim sErr As String = String.Empty
@@ -192,8 +192,8 @@ Public Class AggregatePolygonsWizard
 
         m_pOutFeatClass = App.AppPaths.CreateOverlappingRegionsOrSplitAreas(m_pFeatClass, _
                                                  sOut, _
-                                                 dAllowHoles, _
-                                                 dMiimumExtentDistance, _
+                                                 aggregationDistance, _
+                                                 dAreaTolerance, _
                                                  sErr)
 
         If Not m_pOutFeatClass Is Nothing Then
