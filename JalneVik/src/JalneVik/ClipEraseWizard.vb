@@ -10,7 +10,7 @@ Imports App
 Namespace JalneVik
 Public Class ClipEraseWizard
     Private pInLay As String
-    Private dblInMeanSal As Double
+    Private dblInXYTolerance As Double
     Private pInLayPath As App.AppContext.DatasetNameInfo
     Private pClipPath As App.AppContext.DatasetNameInfo
     Private wizardFunction As String
@@ -126,8 +126,8 @@ Public Class ClipEraseWizard
             ' Otherwise the error is shown in red, the dialog stays open, and Exit Sub still runs
             ' the Finally block below.
             If pInLayPath.classReplace = True Then
-                Dim bade As Boolean = App.AppContext.BoundaryExit(pInLayPath.locationPath, pInLayPath.baseName, pInLayPath.locationCategory)
-                If bade = False Then
+                Dim classDeleted As Boolean = App.AppContext.BoundaryExit(pInLayPath.locationPath, pInLayPath.baseName, pInLayPath.locationCategory)
+                If classDeleted = False Then
                     MainWizard.labDescription.Text = msError4986 & pInLayPath.fullName & msERROR4987
                     MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
@@ -239,10 +239,10 @@ Public Class ClipEraseWizard
 
         pInputFLayer = LayerLookup.GetLayerByName(Me.LayerComboBox.Text)
         pInputFClass = pInputFLayer.FeatureClass
-        dblInMeanSal = NativeMethods.GetFeatureHorDensInCM(pInputFClass)
+        dblInXYTolerance = NativeMethods.GetFeatureHorDensInCM(pInputFClass)
         ' Assigning the text raises TextChanged, so the tolerance is validated here, before
         ' EnableWizardButtons runs.
-        Me.FuzzyTextBox.Text = dblInMeanSal.ToString(msLandXY)
+        Me.FuzzyTextBox.Text = dblInXYTolerance.ToString(msLandXY)
         InputGDataset = pInputFClass
         pInSpRF = InputGDataset.SpatialReference
         ' The units label follows the input layer's spatial reference, so the tolerance is read in
@@ -297,13 +297,13 @@ Public Class ClipEraseWizard
     Private Sub btnFuzzyReset_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles FuzzyResetButton.Click
         ' With no input layer the default cannot be computed, so this only revalidates.
         If Not Me.LayerComboBox.SelectedIndex = -1 Then
-            Dim dblMeanSal As Double
+            Dim dblXYTolerance As Double
             Dim pInputFClass As IFeatureClass
             Dim pInputFLayer As IFeatureLayer
             pInputFLayer = LayerLookup.GetLayerByName(Me.LayerComboBox.Text)
             pInputFClass = pInputFLayer.FeatureClass
-            dblMeanSal = NativeMethods.GetFeatureHorDensInCM(pInputFClass)
-            Me.FuzzyTextBox.Text = dblMeanSal.ToString(msLandXY)
+            dblXYTolerance = NativeMethods.GetFeatureHorDensInCM(pInputFClass)
+            Me.FuzzyTextBox.Text = dblXYTolerance.ToString(msLandXY)
         End If
         FindBufferDistanceFromLayer()
     End Sub
