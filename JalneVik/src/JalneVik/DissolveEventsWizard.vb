@@ -150,9 +150,9 @@ Public Class DissolveEventsWizard
 
             Dim WizardShape As String = String.Empty
 
-            Dim apageX As New ResultLogoForm
+            Dim resultForm As New ResultLogoForm
 
-            apageX.Text = strpage3title
+            resultForm.Text = strpage3title
             Dim dissolveDone As Boolean
             ' The start entry is logged before the dissolve runs, and a success or failure entry
             ' plus a closing entry follow it.
@@ -160,14 +160,14 @@ Public Class DissolveEventsWizard
             dissolveDone = RouteBuilder.Dissolve_Lines(pFeatureLayerstr, DissolveFieldOutpathstr, _IdField, sMulti, sStyle, myFocusMap)
 
             If dissolveDone = True Then
-                apageX.ResultLabel.Text = ResourceLoader.GetString(137087)
+                resultForm.ResultLabel.Text = ResourceLoader.GetString(137087)
                 DialogHelper.CommitLog(ResourceLoader.GetString(54127), strpage3title, True)
                 DialogHelper.CommitLog(ResourceLoader.GetString(54036), "", False)
             Else
                 If WizardShape = String.Empty Then
-                    apageX.ResultLabel.Text = ResourceLoader.GetString(203690)
+                    resultForm.ResultLabel.Text = ResourceLoader.GetString(203690)
                 Else
-                    apageX.ResultLabel.Text = WizardShape
+                    resultForm.ResultLabel.Text = WizardShape
                 End If
                 DialogHelper.CommitLog(ResourceLoader.GetString(54021), strpage3title, True)
                 DialogHelper.CommitLog(ResourceLoader.GetString(54036), "", False)
@@ -175,11 +175,11 @@ Public Class DissolveEventsWizard
 
             ' The result form opens over the wizard's top-left corner with the same owner; the
             ' wizard closes only after that form is dismissed.
-            apageX.StartPosition = FormStartPosition.Manual
-            apageX.Left = Me.Left
-            apageX.Top = Me.Top
-            apageX.Owner = Owner
-            apageX.ShowDialog()
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Owner
+            resultForm.ShowDialog()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
