@@ -136,8 +136,8 @@ Public Class ESRITINToPolygonZWizard
             Dim Azim As Double = Convert.ToDouble(AzimuthBox.Text)
             Dim Alti As Double = Convert.ToDouble(AltitudeBox.Text)
 
-            Dim LForm5 As New ResultLogoForm
-            LForm5.Text = formTitle
+            Dim resultForm As New ResultLogoForm
+            resultForm.Text = formTitle
 
             Dim a_ErrorString As String = String.Empty
             DialogHelper.Call_Data_Tools(ResourceLoader.Message(155480), formTitle, True)
@@ -145,27 +145,27 @@ Public Class ESRITINToPolygonZWizard
             Dim LPoly As IFeatureClass = AppPaths.GMTinToPolygonZ(patName, pInputCS, resShapeName, Azim, Alti, a_ErrorString)
             If Not LPoly Is Nothing Then
                 LayerLookup.DisplayInMXD(LPoly, pMap)
-                LForm5.ResultLabel.Text = ResourceLoader.Message(137087)
+                resultForm.ResultLabel.Text = ResourceLoader.Message(137087)
                 DialogHelper.Call_Data_Tools(ResourceLoader.Message(54127), formTitle, True)
                 DialogHelper.Call_Data_Tools(ResourceLoader.Message(54036), "", False)
             Else
                 ' An empty error string falls back to the generic failure message.
                 If a_ErrorString = String.Empty Then
-                    LForm5.ResultLabel.Text = ResourceLoader.Message(203690)
+                    resultForm.ResultLabel.Text = ResourceLoader.Message(203690)
                 Else
-                    LForm5.ResultLabel.Text = a_ErrorString
+                    resultForm.ResultLabel.Text = a_ErrorString
                 End If
                 DialogHelper.Call_Data_Tools(ResourceLoader.Message(54021) & a_ErrorString, formTitle, True)
                 DialogHelper.Call_Data_Tools(ResourceLoader.Message(54036), "", False)
             End If
             ' The result form opens at the wizard's top-left corner, under the same owner.
-            LForm5.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-            LForm5.Left = Me.Left
-            LForm5.Top = Me.Top
-            LForm5.Owner = Me.Owner
+            resultForm.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
             ' The result form is modal, so the wizard closes only after it is dismissed.
-            Dim ret As DialogResult = LForm5.ShowDialog()
-            LForm5.Dispose()
+            Dim ret As DialogResult = resultForm.ShowDialog()
+            resultForm.Dispose()
             Close()
             Finalize()
         Catch ex As Exception
