@@ -148,8 +148,8 @@ Public Class MergeLayersWizard
 
       Dim LmsgResult As String = String.Empty
 
-      Dim LofMergeForm As New ResultLogoForm
-      LofMergeForm.Text = LsWindowstitle
+      Dim resultForm As New ResultLogoForm
+      resultForm.Text = LsWindowstitle
 
       ' The target is looked up again by its combo text, so it must still be in the map at this
       ' point.
@@ -165,29 +165,29 @@ Public Class MergeLayersWizard
         ' The merged class is added to the focus map only when mergeLayers returns a class.
         LayerLookup.loadFeatureClassInTheMap(LpFClass, LpMap)
 
-        LofMergeForm.ResultLabel.Text = ResourceLoader.getString(137087)
+        resultForm.ResultLabel.Text = ResourceLoader.getString(137087)
 
         Call DialogHelper.addMsg(ResourceLoader.getString(54127), LsWindowstitle, True)
         Call DialogHelper.addMsg(ResourceLoader.getString(54036), "", False)
       Else
         If LmsgResult = String.Empty Then
-          LofMergeForm.ResultLabel.Text = ResourceLoader.getString(203690)
+          resultForm.ResultLabel.Text = ResourceLoader.getString(203690)
         Else
-          LofMergeForm.ResultLabel.Text = LmsgResult
+          resultForm.ResultLabel.Text = LmsgResult
         End If
         Call DialogHelper.addMsg(ResourceLoader.getString(54021), LsWindowstitle, True)
         Call DialogHelper.addMsg(ResourceLoader.getString(54036), "", False)
       End If
 
       'Launch the dialogbox 
-      LofMergeForm.StartPosition = FormStartPosition.Manual
-      LofMergeForm.Left = Me.Left
-      LofMergeForm.Top = Me.Top
-      LofMergeForm.Owner = Me.Owner
+      resultForm.StartPosition = FormStartPosition.Manual
+      resultForm.Left = Me.Left
+      resultForm.Top = Me.Top
+      resultForm.Owner = Me.Owner
 
       ' ShowDialog blocks until the result form closes; only then does the wizard close.
-      Dim LDialogResult As DialogResult = LofMergeForm.ShowDialog()
-      LofMergeForm.Dispose()
+      Dim LDialogResult As DialogResult = resultForm.ShowDialog()
+      resultForm.Dispose()
 
       Me.Close()
       Me.Finalize()
