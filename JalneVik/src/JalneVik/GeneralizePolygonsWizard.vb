@@ -6,7 +6,7 @@ Imports ESRI.ArcGIS.Geometry
 Namespace JalneVik
 Public Class GeneralizePolygonsWizard
 
-    Private locationPresent_para As App.AppContext.DatasetNameInfo
+    Private outputClass As App.AppContext.DatasetNameInfo
     Private fcToProcess_para As App.AppContext.DatasetNameInfo
 
     Public Sub New()
@@ -96,13 +96,13 @@ Public Class GeneralizePolygonsWizard
         Try
             Dim titleString As String = MyBase.Text
             Dim selectedLayer As String = Me.cmbLay.Text
-            Dim locationOuput As String = locationPresent_para.fullName
-            If locationPresent_para.classReplace = True Then
+            Dim locationOuput As String = outputClass.fullName
+            If outputClass.classReplace = True Then
                 ' The name check runs only when classReplace is True. On False the wizard stays
                 ' open with a red message and an empty output box, so the user can choose another
                 ' name.
-                If App.AppContext.DeleteExistingClass(locationPresent_para.locationPath, locationPresent_para.baseName, locationPresent_para.locationCategory) = False Then
-                    MainWizard.labDescription.Text = "Change the name of the file. A file with name " & locationPresent_para.fullName & " already exists."
+                If App.AppContext.DeleteExistingClass(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) = False Then
+                    MainWizard.labDescription.Text = "Change the name of the file. A file with name " & outputClass.fullName & " already exists."
                     MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     Me.txtResult.Text = ""
                     Exit Sub
@@ -237,13 +237,13 @@ Public Class GeneralizePolygonsWizard
         Dim retValue As Boolean
         Dim dsName As String = "Intersect"
 
-        ' SelectOutputClass fills locationPresent_para. Finish later reads its fullName, classReplace,
+        ' SelectOutputClass fills outputClass. Finish later reads its fullName, classReplace,
         ' locationPath, baseName and locationCategory, so Finish relies on this call having
         ' returned True.
-        retValue = App.AppContext.SelectOutputClass(dsName, locationPresent_para, Me)
+        retValue = App.AppContext.SelectOutputClass(dsName, outputClass, Me)
 
         If retValue = True Then
-            Me.txtResult.Text = locationPresent_para.fullName
+            Me.txtResult.Text = outputClass.fullName
         Else
             Me.txtResult.Text = String.Empty
         End If
