@@ -13,7 +13,7 @@ Namespace JalneVik
 Public Class InterpolateContoursWizard
 
     Inherits System.Windows.Forms.Form
-    Private passedValue As AppContext.DatasetNameInfo
+    Private outputClass As AppContext.DatasetNameInfo
     Private passedValue2 As AppContext.DatasetNameInfo
 
     Public Sub New()
@@ -98,14 +98,14 @@ Public Class InterpolateContoursWizard
             'Input shape.
             Dim lname0 As String = cmbLay.Text
             'Output shape.
-            Dim lname1 As String = passedValue.fullName
+            Dim lname1 As String = outputClass.fullName
 
             'Feature class replacement.
-            If passedValue.classReplace = True Then
+            If outputClass.classReplace = True Then
                 ' Only reached when classReplace is set. A False result stops Finish with the
                 ' wizard still open so another name can be picked.
-                If Not AppContext.DeleteExistingClass(passedValue.locationPath, passedValue.baseName, passedValue.locationCategory) Then
-                    MainWizard.labDescription.Text = "Copying " & passedValue.fullName & " will overwrite an existing feature class." & _
+                If Not AppContext.DeleteExistingClass(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) Then
+                    MainWizard.labDescription.Text = "Copying " & outputClass.fullName & " will overwrite an existing feature class." & _
                     " Specify a new feature class."
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
@@ -243,8 +243,8 @@ Public Class InterpolateContoursWizard
             Return
         End If
 
-        If AppContext.SelectOutputClass("Output Line File", Me.passedValue, Me) Then
-            Me.txtResult.Text = passedValue.fullName
+        If AppContext.SelectOutputClass("Output Line File", Me.outputClass, Me) Then
+            Me.txtResult.Text = outputClass.fullName
         Else
             Me.txtResult.Text = String.Empty
         End If
