@@ -14,7 +14,7 @@ Imports ESRI.ArcGIS.esriSystem
 Namespace JalneVik
 Public Class CreateCenterlinesWizard
 
-    Private fiStructure As App.AppContext.DatasetNameInfo
+    Private outputClass As App.AppContext.DatasetNameInfo
     Private fiStructure2 As App.AppContext.DatasetNameInfo
 
     Public Sub New()
@@ -93,13 +93,13 @@ Public Class CreateCenterlinesWizard
             strInput = cmbLay.Text 'layer name
             pFeatLyr = App.LayerLookup.GetLayer(strInput) 'pass layer name and get feature layer back
             pInFClass = pFeatLyr.FeatureClass 'get feature class from feature layer
-            strPath = fiStructure.fullName 'get the location of the output feature class
+            strPath = outputClass.fullName 'get the location of the output feature class
 
             ' When the output would replace an existing class, stop unless isSameFeatureClass
             ' returns True. The message goes in red to the wizard's description line, and the
             ' output path is cleared.
-            If fiStructure.classReplace AndAlso App.AppContext.isSameFeatureClass(fiStructure.locationPath, fiStructure.baseName, fiStructure.locationCategory) = False Then
-                Me.WizardControl.labDescription.Text = "Feature class with name " & fiStructure.fullName & " is already open for editing in ArcMap; cannot overwrite feature class"
+            If outputClass.classReplace AndAlso App.AppContext.isSameFeatureClass(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) = False Then
+                Me.WizardControl.labDescription.Text = "Feature class with name " & outputClass.fullName & " is already open for editing in ArcMap; cannot overwrite feature class"
                 Me.WizardControl.labDescription.ForeColor = Color.Red
                 txtResult.Text = ""
                 Exit Sub
@@ -238,9 +238,9 @@ Public Class CreateCenterlinesWizard
 
         Dim strCaption As String = "ArcGIS Open Save dialog"
         'Get the folder to start searching from
-        If App.AppContext.GetLocationD(strCaption, fiStructure, Me) Then
+        If App.AppContext.GetLocationD(strCaption, outputClass, Me) Then
             ' On cancel the path is cleared, so FinishEvaluate keeps Next disabled.
-            txtResult.Text = fiStructure.fullName
+            txtResult.Text = outputClass.fullName
         Else
             txtResult.Text = String.Empty
         End If
