@@ -11,7 +11,7 @@ Namespace JalneVik
 Public Class ClipEraseWizard
     Private pInLay As String
     Private dblInXYTolerance As Double
-    Private pInLayPath As App.AppContext.DatasetNameInfo
+    Private outputClass As App.AppContext.DatasetNameInfo
     Private pClipPath As App.AppContext.DatasetNameInfo
     Private wizardFunction As String
     Public Sub New(ByVal sFun As String)
@@ -121,14 +121,14 @@ Public Class ClipEraseWizard
             Dim outPath As String
             sTarget = Me.LayerComboBox.Text
             sTarClipLay = Me.TargetLayerComboBox.Text
-            Dim strLayer As String = pInLayPath.fullName
+            Dim strLayer As String = outputClass.fullName
             ' When the output replaces an existing class, BoundaryExit must return True first.
             ' Otherwise the error is shown in red, the dialog stays open, and Exit Sub still runs
             ' the Finally block below.
-            If pInLayPath.classReplace = True Then
-                Dim classDeleted As Boolean = App.AppContext.BoundaryExit(pInLayPath.locationPath, pInLayPath.baseName, pInLayPath.locationCategory)
+            If outputClass.classReplace = True Then
+                Dim classDeleted As Boolean = App.AppContext.BoundaryExit(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory)
                 If classDeleted = False Then
-                    MainWizard.labDescription.Text = msError4986 & pInLayPath.fullName & msERROR4987
+                    MainWizard.labDescription.Text = msError4986 & outputClass.fullName & msERROR4987
                     MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
                     Exit Sub
@@ -261,8 +261,8 @@ Public Class ClipEraseWizard
 
         Dim shpType As String = msGeoToolPolygonClass
         ' A cancelled save clears the path, which keeps Next disabled.
-        If App.AppContext.GetSaveAsFile(shpType, pInLayPath, Me) Then
-            Me.txtResult.Text = pInLayPath.fullName
+        If App.AppContext.GetSaveAsFile(shpType, outputClass, Me) Then
+            Me.txtResult.Text = outputClass.fullName
         Else
             Me.txtResult.Text = String.Empty
         End If
