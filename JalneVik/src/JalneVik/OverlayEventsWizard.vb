@@ -105,10 +105,10 @@ Public Class OverlayEventsWizard
         Dim pMap1 As ESRI.ArcGIS.Carto.IMap = pMxDoc1.FocusMap
 
         Try
-            Dim layDef As String = SourceCombo.Text
+            Dim sourceLayerName As String = SourceCombo.Text
             Dim sTitlePrc As String = Me.Text
             Dim targetLayerName As String = TargetCombo.Text
-            Dim nImageName As String = m_resultLayerStruct.fullName
+            Dim outputName As String = m_resultLayerStruct.fullName
 
             ' When classReplace is set and the check returns False, the wizard stays open with a
             ' red message and an empty output box.
@@ -146,7 +146,7 @@ Public Class OverlayEventsWizard
             ' StatusFailure, then StatusReset with an empty title.
             foundFile = App.DialogHelper.CheckFile("StatusStart", sTitlePrc, True)
 
-            Dim retVal As Boolean = App.RouteBuilder.spatialDeformationEvents(layDef, targetLayerName, nImageName, bIntersect, sOP, pMap1)
+            Dim retVal As Boolean = App.RouteBuilder.spatialDeformationEvents(sourceLayerName, targetLayerName, outputName, bIntersect, sOP, pMap1)
 
 
             If retVal = True Then
