@@ -183,14 +183,14 @@ Public Class LocatePointsWizard
             lay2 = cmbLay1.Text
             Idfield = cmbIdField.Text
             outlay = Me.outputClass.fullName
-            Dim ofc As Boolean
-            ofc = Me.outputClass.classReplace
+            Dim replaceOutput As Boolean
+            replaceOutput = Me.outputClass.classReplace
             ' When the chosen dataset is not marked for replacement, an existing class with the
             ' same name stops the run. The output path is cleared so the user has to choose again.
-            If Not ofc Then ' The Output Feature Class Name is unique
-                Dim ofc1 As Boolean
-                ofc1 = AppContext.FCexists(Me.outputClass.locationPath, Me.outputClass.baseName, Me.outputClass.locationCategory)
-                If ofc1 Then
+            If Not replaceOutput Then ' The Output Feature Class Name is unique
+                Dim outputExists As Boolean
+                outputExists = AppContext.FCexists(Me.outputClass.locationPath, Me.outputClass.baseName, Me.outputClass.locationCategory)
+                If outputExists Then
                     Me.MainWizard.labDescription.Text = "The outputs Feature Class name """ & Me.outputClass.fullName & """ already exist. Choose a new one."
                     Me.MainWizard.labDescription.ForeColor = System.Drawing.Color.Red
                     Me.txtResult.Text = ""
