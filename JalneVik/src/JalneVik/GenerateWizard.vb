@@ -153,8 +153,8 @@ Public Class GenerateWizard
                 End If
             End If
             Dim returnMsg As String = String.Empty
-            Dim wd As New ResultLogoForm
-            wd.Text = formText
+            Dim resultForm As New ResultLogoForm
+            resultForm.Text = formText
             sMessage = GetETString(155480)
             bFlg = True
             DialogHelper.gf_PopMessagebox(sMessage, formText, bFlg)
@@ -163,7 +163,7 @@ Public Class GenerateWizard
             pFeatCls = BufferBuilder.GenerateTable(sourcepath, tableName, geotype, Multifile, IsRename, FieldDictionary, TableTypeValue, m_pSpatialRef)
             If Not pFeatCls Is Nothing Then
                 LayerLookup.LoadFeatureClassToMap(pFeatCls, pMap)
-                wd.ResultLabel.Text = GetETString(137087)
+                resultForm.ResultLabel.Text = GetETString(137087)
                 sMessage = GetETString(54127)
                 bFlg = True
                 DialogHelper.gf_PopMessagebox(sMessage, formText, bFlg)
@@ -173,9 +173,9 @@ Public Class GenerateWizard
                 DialogHelper.gf_PopMessagebox(sMessage, sCaption, bFlg)
             Else
                 If returnMsg = String.Empty Then
-                    wd.ResultLabel.Text = GetETString(203690)
+                    resultForm.ResultLabel.Text = GetETString(203690)
                 Else
-                    wd.ResultLabel.Text = returnMsg
+                    resultForm.ResultLabel.Text = returnMsg
                 End If
                 sMessage = GetETString(54021)
                 bFlg = True
@@ -185,14 +185,14 @@ Public Class GenerateWizard
                 bFlg = False
                 DialogHelper.gf_PopMessagebox(sMessage, sCaption, bFlg)
             End If
-            wd.StartPosition = FormStartPosition.Manual
-            wd.Left = Me.Left
-            wd.Top = Me.Top
-            wd.Owner = Me.Owner
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
 
             Dim bhelp As DialogResult
-            bhelp = wd.ShowDialog
-            wd.Dispose()
+            bhelp = resultForm.ShowDialog
+            resultForm.Dispose()
 
             Me.Close()
             Me.Finalize()
