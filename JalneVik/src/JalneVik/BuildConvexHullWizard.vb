@@ -98,8 +98,8 @@ Public Class BuildConvexHullWizard
             Else
                 dbuffer = 0
             End If
-            Dim pInputFC As App.ResultLogoForm = New App.ResultLogoForm
-            pInputFC.Text = sFrmTitle
+            Dim resultForm As App.ResultLogoForm = New App.ResultLogoForm
+            resultForm.Text = sFrmTitle
             Dim hullFC As IFeatureClass = Nothing
             Dim slayertoProcess As String = ""
             Dim pFlayer As IFeatureLayer = App.LayerLookup.getFeaturelayer(sSelLayer)
@@ -111,14 +111,14 @@ Public Class BuildConvexHullWizard
             hullFC = App.BufferBuilder.getConvexHull(pFc, ssaveAs, dbuffer)
             If Not hullFC Is Nothing Then
                 App.LayerLookup.add2MAp(hullFC, pMap)
-                pInputFC.ResultLabel.Text = App.ResourceLoader.GetString(137087)
+                resultForm.ResultLabel.Text = App.ResourceLoader.GetString(137087)
                 App.DialogHelper.AddToArray(App.ResourceLoader.GetString(54127), sFrmTitle, True)
                 App.DialogHelper.AddToArray(App.ResourceLoader.GetString(54036), "", False)
             Else
                 If slayertoProcess = String.Empty Then
-                    pInputFC.ResultLabel.Text = App.ResourceLoader.GetString(203690)
+                    resultForm.ResultLabel.Text = App.ResourceLoader.GetString(203690)
                 Else
-                    pInputFC.ResultLabel.Text = slayertoProcess
+                    resultForm.ResultLabel.Text = slayertoProcess
                 End If
                 App.DialogHelper.AddToArray(App.ResourceLoader.GetString(54021), sFrmTitle, True)
                 App.DialogHelper.AddToArray(App.ResourceLoader.GetString(54036), "", False)
@@ -128,12 +128,12 @@ Public Class BuildConvexHullWizard
 
             ' The result dialog opens at the wizard's position and shares its owner, so it takes
             ' the wizard's place on screen.
-            pInputFC.StartPosition = FormStartPosition.Manual
-            pInputFC.Left = Me.Left
-            pInputFC.Top = Me.Top
-            pInputFC.Owner = Me.Owner
-            Dim j4 As DialogResult = pInputFC.ShowDialog
-            pInputFC.Dispose()
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
+            Dim j4 As DialogResult = resultForm.ShowDialog
+            resultForm.Dispose()
             Me.Close()
             Me.Finalize()
 
