@@ -118,8 +118,8 @@ Public Class FlipPolylineZWizard
             If Me.DownRadio.Checked Then bUp = True Else bUp = False
 
             Dim resultString As String = String.Empty
-            Dim formLoad As New ResultLogoForm
-            formLoad.Text = strFName
+            Dim resultForm As New ResultLogoForm
+            resultForm.Text = strFName
 
             DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(155480), strFName, True)
 
@@ -131,26 +131,26 @@ Public Class FlipPolylineZWizard
             ' Nothing here means no output was produced, so nothing is added to the map.
             If Not flippedFC Is Nothing Then
                 LayerLookup.LoadResultIntoArcMap(flippedFC, pMap)
-                formLoad.ResultLabel.Text = ResourceLoader.GetString(137087)
+                resultForm.ResultLabel.Text = ResourceLoader.GetString(137087)
                 DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(54127), strFName, True)
                 DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(54036), "", False)
             Else
                 If resultString = String.Empty Then
-                    formLoad.ResultLabel.Text = ResourceLoader.GetString(203690)
+                    resultForm.ResultLabel.Text = ResourceLoader.GetString(203690)
                 Else
-                    formLoad.ResultLabel.Text = resultString
+                    resultForm.ResultLabel.Text = resultString
                 End If
                 DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(54021), strFName, True)
                 DialogHelper.ShowCreateLoadLayer(ResourceLoader.GetString(54036), "", False)
             End If
-            formLoad.StartPosition = FormStartPosition.Manual
-            formLoad.Left = Me.Left
-            formLoad.Top = Me.Top
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
             ' Shown modally over the wizard. The wizard only closes after the result dialog is
             ' dismissed.
-            formLoad.Owner = Owner
-            Dim DResult As DialogResult = formLoad.ShowDialog
-            formLoad.Dispose()
+            resultForm.Owner = Owner
+            Dim DResult As DialogResult = resultForm.ShowDialog
+            resultForm.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
