@@ -134,22 +134,22 @@ Public Class FlipPolylinesWizard
 
             Dim errMsg As String = String.Empty
 
-            Dim wizProgress As New App.ResultLogoForm
-            wizProgress.Text = wizname
+            Dim resultForm As New App.ResultLogoForm
+            resultForm.Text = wizname
 
             App.DialogHelper.WriteLog(App.ResourceLoader.GetString(155480), wizname, True)
             Dim outFC As ESRI.ArcGIS.Geodatabase.IFeatureClass = App.FeatureClassBuilder.FLIP_POLYLINEFEATURES(inFC, path, tagName, errMsg)
             If outFC IsNot Nothing Then
-                wizProgress.ResultLabel.Text = App.ResourceLoader.GetString(137087)
+                resultForm.ResultLabel.Text = App.ResourceLoader.GetString(137087)
                 App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54127), wizname, True)
                 App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
                 App.LayerLookup.ADD_TO_MAP(outFC, pMap)
             Else
                 ' A failure with no message from the builder falls back to a generic result text.
                 If errMsg = String.Empty Then
-                    wizProgress.ResultLabel.Text = App.ResourceLoader.GetString(203690)
+                    resultForm.ResultLabel.Text = App.ResourceLoader.GetString(203690)
                 Else
-                    wizProgress.ResultLabel.Text = errMsg
+                    resultForm.ResultLabel.Text = errMsg
                 End If
                 App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54021), wizname, True)
                 App.DialogHelper.WriteLog(App.ResourceLoader.GetString(54036), "", False)
@@ -157,12 +157,12 @@ Public Class FlipPolylinesWizard
 
             ' The result dialog opens modally over the wizard's position and shares its owner. The
             ' wizard closes only after the user dismisses it.
-            wizProgress.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-            wizProgress.Left = Me.Left
-            wizProgress.Top = Me.Top
-            wizProgress.Owner = Me.Owner
-            wizProgress.ShowDialog()
-            wizProgress.Dispose()
+            resultForm.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
+            resultForm.ShowDialog()
+            resultForm.Dispose()
 
             Me.Close()
             Me.Finalize()
