@@ -82,8 +82,8 @@ Public Class MultipointToPointWizard
             Dim keepZM As Boolean = ZmCheckBox.Checked
             Dim imsg As String = String.Empty
 
-            Dim frmTimer As New ResultLogoForm
-            frmTimer.Text = txtSecondCaption
+            Dim resultForm As New ResultLogoForm
+            resultForm.Text = txtSecondCaption
             Call DialogHelper.ShowStatus(cmsg0106, txtSecondCaption, True)
 
 
@@ -99,7 +99,7 @@ Public Class MultipointToPointWizard
                 ' Try skips the failure message below.
                 If outputFeatureClass Is Nothing = False Then
                     addLayerToArcMap(outputFeatureClass, pMap)
-                    frmTimer.ResultLabel.Text = cmsg0088
+                    resultForm.ResultLabel.Text = cmsg0088
                     Call DialogHelper.ShowStatus(cmsg0051, txtSecondCaption, True)
                     Call DialogHelper.ShowStatus("", "", False)
                     Exit Try
@@ -107,9 +107,9 @@ Public Class MultipointToPointWizard
 
 
                 If imsg = String.Empty Then
-                    frmTimer.ResultLabel.Text = cmsg0119
+                    resultForm.ResultLabel.Text = cmsg0119
                 Else
-                    frmTimer.ResultLabel.Text = imsg
+                    resultForm.ResultLabel.Text = imsg
                 End If
 
                 Call DialogHelper.ShowStatus(cmsg0037, txtSecondCaption, True)
@@ -117,7 +117,7 @@ Public Class MultipointToPointWizard
 
 
             Catch ex As Exception
-                frmTimer.ResultLabel.Text = cmsg0119
+                resultForm.ResultLabel.Text = cmsg0119
                 Call DialogHelper.ShowStatus("", "", False)
                 MsgBox(ex.Message, MsgBoxStyle.OkOnly, Me.Text)
             Finally
@@ -129,12 +129,12 @@ Public Class MultipointToPointWizard
 
             ' The result form opens modally at the wizard's top-left corner. The wizard closes
             ' only after the user dismisses it.
-            frmTimer.StartPosition = FormStartPosition.Manual
-            frmTimer.Left = Me.Left
-            frmTimer.Top = Me.Top
-            frmTimer.Owner = Me.Owner
-            Dim getMsgBoxResult As DialogResult = frmTimer.ShowDialog
-            frmTimer.Dispose()
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
+            Dim getMsgBoxResult As DialogResult = resultForm.ShowDialog
+            resultForm.Dispose()
             Me.Close()
             Me.Finalize()
 
