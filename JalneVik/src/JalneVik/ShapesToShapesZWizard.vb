@@ -35,12 +35,12 @@ Public Class ShapesToShapesZWizard
         ' A null and an empty list are handled the same way: the message is shown and the form
         ' closes before any layer is listed.
         If lstLayerNames Is Nothing Then
-            Dim myVar As MsgBoxResult = MsgBox(App.ResourceLoader.GetText(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.GetText(203980))
+            Dim answer As MsgBoxResult = MsgBox(App.ResourceLoader.GetText(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.GetText(203980))
             Me.Close()
             Return
         End If
         If lstLayerNames.Count = 0 Then
-            Dim myVar As MsgBoxResult = MsgBox(App.ResourceLoader.GetText(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.GetText(203980))
+            Dim answer As MsgBoxResult = MsgBox(App.ResourceLoader.GetText(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.GetText(203980))
             Me.Close()
             Return
         End If
@@ -77,8 +77,8 @@ Public Class ShapesToShapesZWizard
     End Sub
 
     Private Sub MainWizard_CancelClick() Handles MainWizard.CancelClick
-        Dim ui As MsgBoxResult = MsgBox(App.ResourceLoader.GetText(203355), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, App.ResourceLoader.GetText(203440))
-        If ui = MsgBoxResult.Yes Then Me.Close()
+        Dim answer As MsgBoxResult = MsgBox(App.ResourceLoader.GetText(203355), MsgBoxStyle.YesNo Or MsgBoxStyle.Question, App.ResourceLoader.GetText(203440))
+        If answer = MsgBoxResult.Yes Then Me.Close()
     End Sub
 
     Private Sub MainWizard_OnMoveNext(ByVal sender As NorlaTro.WizardPage) Handles MainWizard.OnMoveNext
@@ -91,7 +91,7 @@ Public Class ShapesToShapesZWizard
     Private Sub cmdResultShape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResultShape.Click
         ' The output dialog needs a layer chosen first.
         If cmbLay.SelectedIndex < 0 Then
-            Dim ui As MsgBoxResult = MsgBox(App.ResourceLoader.GetText(205145), MsgBoxStyle.OkOnly, App.ResourceLoader.GetText(148))
+            Dim answer As MsgBoxResult = MsgBox(App.ResourceLoader.GetText(205145), MsgBoxStyle.OkOnly, App.ResourceLoader.GetText(148))
             Exit Sub
         End If
         Dim gcFilter As String = App.ResourceLoader.GetText(203880)
@@ -154,7 +154,7 @@ Public Class ShapesToShapesZWizard
         Dim pMxDoc As IMxDocument = pMxApp.Document
         Dim pMap As IMap = pMxDoc.FocusMap
         Try
-            Dim nearSearch As String = Me.Text
+            Dim wizardTitle As String = Me.Text
             Dim fromName As String = Me.cmbLay.Text
             Dim newName1 As String = resultClass.fullName
 
@@ -172,47 +172,47 @@ Public Class ShapesToShapesZWizard
             End If
             Dim zFieldName As String = Me.cmbZ.Text
             Dim chkMbln As Boolean = Me.MatchCheck.Checked
-            Dim analyst As String = String.Empty
-            Dim notList As New App.ResultLogoForm
-            notList.Text = nearSearch
+            Dim errorMessage As String = String.Empty
+            Dim resultForm As New App.ResultLogoForm
+            resultForm.Text = wizardTitle
 
-            Dim recycleString As String = App.ResourceLoader.GetText(155480)
-            App.DialogHelper.SetGeoProcLog(recycleString, nearSearch, True)
-            Dim retString As IFeatureClass = Nothing
+            Dim logText As String = App.ResourceLoader.GetText(155480)
+            App.DialogHelper.SetGeoProcLog(logText, wizardTitle, True)
+            Dim resultFeatureClass As IFeatureClass = Nothing
             ' Get Layers From TOC
-            Dim nearLayer As IFeatureLayer = App.LayerLookup.GetLayerFromTOC(fromName)
-            Dim lineFeatureClass As IFeatureClass = nearLayer.FeatureClass
+            Dim inputLayer As IFeatureLayer = App.LayerLookup.GetLayerFromTOC(fromName)
+            Dim lineFeatureClass As IFeatureClass = inputLayer.FeatureClass
             ' A result of Nothing means the class was not created; that branch reports failure
             ' instead of adding a layer.
-            retString = App.FeatureClassBuilder2.CreateShapeToShapeZ(lineFeatureClass, newName1, App.ResourceLoader.GetText(54199), zFieldName, chkMbln)
-            If retString Is Nothing = False Then
-                Call App.LayerLookup.AddDataToTOC(retString, pMap)
-                notList.ResultLabel.Text = App.ResourceLoader.GetText(137087)
+            resultFeatureClass = App.FeatureClassBuilder2.CreateShapeToShapeZ(lineFeatureClass, newName1, App.ResourceLoader.GetText(54199), zFieldName, chkMbln)
+            If resultFeatureClass Is Nothing = False Then
+                Call App.LayerLookup.AddDataToTOC(resultFeatureClass, pMap)
+                resultForm.ResultLabel.Text = App.ResourceLoader.GetText(137087)
                 ' Set Log Successful
-                recycleString = App.ResourceLoader.GetText(54127)
-                App.DialogHelper.SetGeoProcLog(recycleString, nearSearch, True)
-                recycleString = App.ResourceLoader.GetText(54036)
+                logText = App.ResourceLoader.GetText(54127)
+                App.DialogHelper.SetGeoProcLog(logText, wizardTitle, True)
+                logText = App.ResourceLoader.GetText(54036)
                 ' The same closing log entry is written whether the run succeeded or failed.
-                App.DialogHelper.SetGeoProcLog(recycleString, "", False)
+                App.DialogHelper.SetGeoProcLog(logText, "", False)
             Else
-                If analyst = String.Empty Then
-                    notList.ResultLabel.Text = App.ResourceLoader.GetText(203690)
+                If errorMessage = String.Empty Then
+                    resultForm.ResultLabel.Text = App.ResourceLoader.GetText(203690)
                 Else
-                    notList.ResultLabel.Text = analyst
+                    resultForm.ResultLabel.Text = errorMessage
                 End If
                 ' Set Log Not Successful
-                recycleString = App.ResourceLoader.GetText(54021)
-                App.DialogHelper.SetGeoProcLog(recycleString, nearSearch, True)
-                recycleString = App.ResourceLoader.GetText(54036)
-                App.DialogHelper.SetGeoProcLog(recycleString, "", False)
+                logText = App.ResourceLoader.GetText(54021)
+                App.DialogHelper.SetGeoProcLog(logText, wizardTitle, True)
+                logText = App.ResourceLoader.GetText(54036)
+                App.DialogHelper.SetGeoProcLog(logText, "", False)
             End If
             ' The result form opens at the wizard's top-left corner and shares its owner.
-            notList.StartPosition = FormStartPosition.Manual
-            notList.Left = Me.Left
-            notList.Top = Me.Top
-            notList.Owner = Me.Owner
-            Dim nStr As System.Windows.Forms.DialogResult = notList.ShowDialog()
-            notList.Dispose()
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
+            Dim formResult As System.Windows.Forms.DialogResult = resultForm.ShowDialog()
+            resultForm.Dispose()
 
             ' The wizard closes only after the result form is dismissed.
             Me.Close()
@@ -231,14 +231,14 @@ Public Class ShapesToShapesZWizard
 
 #Region " Wizard Functions "
 
-    Private Sub FillAttribsFloatOnly(ByVal nestString As String)
+    Private Sub FillAttribsFloatOnly(ByVal layerName As String)
         Dim sourceLayer As IFeatureLayer
         Dim layerField As IField = Nothing
         ' Get Layers From TOC
-        sourceLayer = App.LayerLookup.GetLayerFromTOC(nestString)
+        sourceLayer = App.LayerLookup.GetLayerFromTOC(layerName)
         Dim layerFields As IFields = Nothing
-        Dim nameClass As IFeatureClass = sourceLayer.FeatureClass
-        layerFields = nameClass.Fields
+        Dim sourceClass As IFeatureClass = sourceLayer.FeatureClass
+        layerFields = sourceClass.Fields
         Try
             cmbZ.Items.Clear()
             ' Buscar el Campo Numerico
@@ -256,7 +256,7 @@ Public Class ShapesToShapesZWizard
             ' Released even if reading the fields fails; layerField holds only the last field
             ' read.
             App.NativeMethods.ReleaseComObject(sourceLayer)
-            App.NativeMethods.ReleaseComObject(nameClass)
+            App.NativeMethods.ReleaseComObject(sourceClass)
             App.NativeMethods.ReleaseComObject(layerFields)
             App.NativeMethods.ReleaseComObject(layerField)
         End Try
