@@ -95,8 +95,8 @@ Public Class PointGridsInPolygonsWizard
                 ' Removes the existing dataset before it is created again. If this fails, the red
                 ' message is shown and txtResult is cleared, so Next stays disabled until a new
                 ' output is chosen.
-                Dim fg As Boolean = AppContext.ReplaceDataset(pResult.locationPath, pResult.baseName, pResult.locationCategory)
-                If Not fg Then
+                Dim replaced As Boolean = AppContext.ReplaceDataset(pResult.locationPath, pResult.baseName, pResult.locationCategory)
+                If Not replaced Then
                     MainWizard.labDescription.Text = ResourceLoader.GetString(203465) & pResult.fullName & ResourceLoader.GetString(203500)
                     MainWizard.labDescription.ForeColor = Color.Red
                     txtResult.Text = ""
@@ -108,43 +108,43 @@ Public Class PointGridsInPolygonsWizard
             pFLay = LayerLookup.GetFeatureLayer(lay)
 
             Dim pFC As IFeatureClass = pFLay.FeatureClass
-            Dim Orientation As String = String.Empty
-            Dim OrientChecked As Boolean = SizeCheckBox.Checked
-            Dim Abstand As Double
-            ' With "Use field" checked the field name travels in Orientation and Abstand is 0;
-            ' otherwise Orientation is empty and the typed spacing is used. CreatePointGrids gets
+            Dim distanceField As String = String.Empty
+            Dim useDistanceField As Boolean = SizeCheckBox.Checked
+            Dim distance As Double
+            ' With "Use field" checked the field name travels in distanceField and distance is 0;
+            ' otherwise distanceField is empty and the typed spacing is used. CreatePointGrids gets
             ' only one of the two.
-            If OrientChecked = True Then
-                Orientation = WidthList.Text
-                Abstand = 0
+            If useDistanceField = True Then
+                distanceField = WidthList.Text
+                distance = 0
             Else
-                Orientation = String.Empty
-                Abstand = CDbl(WidthTextBox.Text)
+                distanceField = String.Empty
+                distance = CDbl(WidthTextBox.Text)
             End If
 
-            Dim IdSelectionOption As String = AngleOptionCombo.Text
+            Dim angleOption As String = AngleOptionCombo.Text
             ' An empty option text is treated as the first option, which takes its value from
             ' AngleTextBox.
-            If IdSelectionOption = "" Then
-                IdSelectionOption = ResourceLoader.GetString(56010)
+            If angleOption = "" Then
+                angleOption = ResourceLoader.GetString(56010)
             End If
-            Dim IdValue As Double = 0
-            Dim IDField As String = ""
-            If IdSelectionOption = ResourceLoader.GetString(56010) Then
+            Dim angle As Double = 0
+            Dim angleField As String = ""
+            If angleOption = ResourceLoader.GetString(56010) Then
                 ' Non-numeric text gives 0 here instead of raising an error.
                 If IsNumeric(AngleTextBox.Text) Then
-                    IdValue = AngleTextBox.Text
+                    angle = AngleTextBox.Text
                 Else
-                    IdValue = 0
+                    angle = 0
                 End If
-            ElseIf IdSelectionOption = ResourceLoader.GetString(61216) Then
-                IDField = AngleFieldCombo.Text
+            ElseIf angleOption = ResourceLoader.GetString(61216) Then
+                angleField = AngleFieldCombo.Text
                 ' A blank or unknown field ends Finish without showing the result form or any
                 ' message.
-                If Len(Trim(IDField)) = 0 Then Exit Sub
-                If pFC.FindField(IDField) = -1 Then Exit Sub
-            ElseIf IdSelectionOption = ResourceLoader.GetString(61237) Then
-            ElseIf IdSelectionOption = ResourceLoader.GetString(61262) Then
+                If Len(Trim(angleField)) = 0 Then Exit Sub
+                If pFC.FindField(angleField) = -1 Then Exit Sub
+            ElseIf angleOption = ResourceLoader.GetString(61237) Then
+            ElseIf angleOption = ResourceLoader.GetString(61262) Then
             End If
 
 
@@ -184,9 +184,9 @@ Public Class PointGridsInPolygonsWizard
 
             ' Nothing means no output was created. The result form then shows whatever text
             ' CheckInput left in genstring, or a general message if that is empty.
-            Dim pRasterDataset As IFeatureClass = FeatureClassFactory.CreatePointGrids(pFC, LocationPath, Orientation, Abstand, IdSelectionOption, IdValue, IDField)
-            If Not pRasterDataset Is Nothing Then
-                LayerLookup.AddFeatureClassToMap(pRasterDataset, pMap)
+            Dim pResultFC As IFeatureClass = FeatureClassFactory.CreatePointGrids(pFC, LocationPath, distanceField, distance, angleOption, angle, angleField)
+            If Not pResultFC Is Nothing Then
+                LayerLookup.AddFeatureClassToMap(pResultFC, pMap)
                 ErgebnisForm.ResultLabel.Text = ResourceLoader.GetString(137087)
                 DialogHelper.SetStatus(ResourceLoader.GetString(54127), Titel, True)
                 DialogHelper.SetStatus(ResourceLoader.GetString(54036), "", False)
@@ -381,12 +381,12 @@ Public Class PointGridsInPolygonsWizard
                 Exit Sub
             End If
         ElseIf AngleOptionCombo.Text = ResourceLoader.GetString(61216) Then
-            Dim IDField As String = AngleFieldCombo.Text
-            If Len(Trim(IDField)) = 0 Then
+            Dim angleField As String = AngleFieldCombo.Text
+            If Len(Trim(angleField)) = 0 Then
                 MainWizard.CurrentPage.FinishEnabled = False
                 Exit Sub
             End If
-            If pFeatClass.FindField(IDField) = -1 Then
+            If pFeatClass.FindField(angleField) = -1 Then
                 MainWizard.CurrentPage.FinishEnabled = False
                 Exit Sub
             End If
