@@ -109,7 +109,7 @@ Public Class SmoothPolylinesWizard
             Dim sT As String = Me.Text
             Dim layName As String
             layName = cmbLay.Text
-            Dim prefix As String = pVarName.fullName
+            Dim outputName As String = pVarName.fullName
 
             ' When the chosen output replaces an existing class, a false result from DeleteExistingClass keeps the
             ' wizard open with a red message. It also clears the output name, so it has to be
@@ -142,32 +142,32 @@ Public Class SmoothPolylinesWizard
 
             ' Both combos are DropDownList with values 2 to 20 and 3 to 10, so Int16 always holds
             ' them. Parameter 2 is still read and passed when Bezier hides it.
-            Dim nPar1 As Short = Convert.ToInt16(Parameter1Combo.Text)
-            Dim nPar2 As Short = Convert.ToInt16(Parameter2Combo.Text)
+            Dim nSmoothness As Short = Convert.ToInt16(Parameter1Combo.Text)
+            Dim nFreedom As Short = Convert.ToInt16(Parameter2Combo.Text)
 
             ' The value is 0 when the option is unchecked or the box is blank. Otherwise
             ' mCheckFinishButton has already rejected blank and zero, so a checked box gives a
             ' non-zero tolerance.
-            Dim nTol As Double
+            Dim nDensify As Double
             If DensifyCheck.Checked Then
                 If DensifyTextBox.Text = String.Empty Then
-                    nTol = 0
+                    nDensify = 0
                 Else
-                    nTol = System.Convert.ToDouble(DensifyTextBox.Text)
+                    nDensify = System.Convert.ToDouble(DensifyTextBox.Text)
                 End If
             Else
-                nTol = 0
+                nDensify = 0
             End If
 
-            Dim nTol2 As Double
+            Dim nGeneralize As Double
             If GeneralizeCheck.Checked Then
                 If GeneralizeTextBox.Text = String.Empty Then
-                    nTol2 = 0
+                    nGeneralize = 0
                 Else
-                    nTol2 = System.Convert.ToDouble(GeneralizeTextBox.Text)
+                    nGeneralize = System.Convert.ToDouble(GeneralizeTextBox.Text)
                 End If
             Else
-                nTol2 = 0
+                nGeneralize = 0
             End If
             Dim warnings As String = String.Empty
 
@@ -221,7 +221,7 @@ Public Class SmoothPolylinesWizard
 
             ' A Nothing result means the build failed. Warnings is only filled by ew above, so a
             ' failure here usually shows the generic message.
-            pFCSmoothed = App.FeatureClassBuilder.SmoothLines(pFC, prefix, type, nPar1, nPar2, chkNetwork, nTol, nTol2)
+            pFCSmoothed = App.FeatureClassBuilder.SmoothLines(pFC, outputName, type, nSmoothness, nFreedom, chkNetwork, nDensify, nGeneralize)
 
             If Not pFCSmoothed Is Nothing Then
                 App.LayerLookup.AddFeatureClassToMap(pFCSmoothed, pMap)
