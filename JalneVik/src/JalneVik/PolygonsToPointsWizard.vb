@@ -92,7 +92,7 @@ Public Class PolygonsToPointsWizard
         Try
 
             Dim sFrmTit As String = Me.Text
-            Dim myIn As String = cmbLay.Text
+            Dim inputLayerName As String = cmbLay.Text
 
             Dim myResName As String = pResult.fullName
             ' The output is checked only when it replaces an existing class. On failure the wizard
@@ -105,45 +105,45 @@ Public Class PolygonsToPointsWizard
                     Exit Sub
                 End If
             End If
-            Dim Mytipo As String
-            If VerticesRadio.Checked Then Mytipo = "Centers"
-            If LabelsRadio.Checked Then Mytipo = "Labels"
-            If CentersRadio.Checked Then Mytipo = "Vertices"
-            If CentersInRadio.Checked Then Mytipo = "All"
-            ' Mytipo starts as Nothing, and in Visual Basic Nothing = "" is True, so Deepest Point
+            Dim pointOption As String
+            If VerticesRadio.Checked Then pointOption = "Centers"
+            If LabelsRadio.Checked Then pointOption = "Labels"
+            If CentersRadio.Checked Then pointOption = "Vertices"
+            If CentersInRadio.Checked Then pointOption = "All"
+            ' pointOption starts as Nothing, and in Visual Basic Nothing = "" is True, so Deepest Point
             ' is chosen only when none of the four radios above is checked. The strings come from
             ' this mapping, not from the control names.
-            If Mytipo = "" Then Mytipo = "Deepest Point"
+            If pointOption = "" Then pointOption = "Deepest Point"
             Dim multipart As Boolean = DuplicatesCheck.Checked
             Dim addunfill As Boolean = PositionCheck.Checked
-            Dim Exists As String = String.Empty
+            Dim errorMessage As String = String.Empty
             Dim keepZM As Boolean = ZmCheck.Checked
-            Dim msgS As New App.ResultLogoForm
-            msgS.Text = sFrmTit
+            Dim resultForm As New App.ResultLogoForm
+            resultForm.Text = sFrmTit
             App.DialogHelper.etFWA("Started at: ", sFrmTit, True)
             Dim myVertices As IFeatureClass = Nothing
 
-            Dim myChkLayer As IFeatureLayer = App.LayerLookup.getLayerByName(myIn)
+            Dim myChkLayer As IFeatureLayer = App.LayerLookup.getLayerByName(inputLayerName)
             Dim myFCL As IFeatureClass = myChkLayer.FeatureClass
-            If Mytipo = "Deepest Point" Then
+            If pointOption = "Deepest Point" Then
                 ' Deepest point goes through LineRasterizer instead of fromPolysToPoints, so the
                 ' multipart, Z and POS options are never passed on for it.
                 myVertices = App.LineRasterizer.fromPolysCentersIn2(myFCL, myResName, sFrmTit, "Works 1 of ", 20000)
             Else
-                myVertices = App.FeatureClassBuilder2.fromPolysToPoints(myFCL, myResName, Mytipo, multipart, "vertices", sFrmTit, "Works 1 of ", addunfill, keepZM)
+                myVertices = App.FeatureClassBuilder2.fromPolysToPoints(myFCL, myResName, pointOption, multipart, "vertices", sFrmTit, "Works 1 of ", addunfill, keepZM)
             End If
             ' A Nothing result is reported as failure.
             If Not myVertices Is Nothing Then
 
                 App.LayerLookup.zoomToLayer(myVertices, myMap)
-                msgS.ResultLabel.Text = "Operation successful."
+                resultForm.ResultLabel.Text = "Operation successful."
                 App.DialogHelper.etFWA("Finished at: ", sFrmTit, True)
                 App.DialogHelper.etFWA("Elapsed: ", "", False)
             Else
-                If Exists = String.Empty Then
-                    msgS.ResultLabel.Text = "The operation was unsuccessful."
+                If errorMessage = String.Empty Then
+                    resultForm.ResultLabel.Text = "The operation was unsuccessful."
                 Else
-                    msgS.ResultLabel.Text = Exists
+                    resultForm.ResultLabel.Text = errorMessage
                 End If
                 App.DialogHelper.etFWA("Operation unsuccessful at: ", sFrmTit, True)
                 App.DialogHelper.etFWA("Finished at: ", "", False)
@@ -151,12 +151,12 @@ Public Class PolygonsToPointsWizard
             End If
             ' The result dialog opens modally at the wizard's top-left corner, and the wizard
             ' closes after it.
-            msgS.StartPosition = FormStartPosition.Manual
-            msgS.Left = Me.Left
-            msgS.Top = Me.Top
-            msgS.Owner = Owner
-            Dim msg As DialogResult = msgS.ShowDialog
-            msgS.Dispose()
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Owner
+            Dim msg As DialogResult = resultForm.ShowDialog
+            resultForm.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
@@ -197,9 +197,9 @@ Public Class PolygonsToPointsWizard
     Private Sub cmdResultShape_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles cmdResultShape.Click
         If cmbLay.SelectedIndex < 0 Then MsgBox("You must provide an input layer.", MsgBoxStyle.OkOnly, "Operation canceled") : Exit Sub
 
-        Dim wSt As String = String.Empty
+        Dim dialogTitle As String = String.Empty
 
-        If App.AppContext.SelectNewLayer(wSt, pResult, Me) Then
+        If App.AppContext.SelectNewLayer(dialogTitle, pResult, Me) Then
             Me.txtResult.Text = pResult.fullName
         Else
             ' A cancelled picker clears the name, so CheckFinished turns Next off again.
