@@ -90,15 +90,15 @@ Public Class ZCharsWizard
             Dim inLay As String = LayerComboBox.Text
             ' The texts convert implicitly. The digit-only key filter and updateButtons keep
             ' Finish disabled while either box is empty or zero.
-            Dim lin As Integer = LinearTextBox.Text
-            Dim ang As Integer = AngleTextBox.Text
+            Dim linearPrecision As Integer = LinearTextBox.Text
+            Dim anglePrecision As Integer = AngleTextBox.Text
 
-            Dim res As Double
+            Dim noDataValue As Double
             ' Non-numeric no-data text falls back to 999999, the same value the designer puts in
             ' the box.
             If IsNumeric(NoDataTextBox.Text) Then
-                res = NoDataTextBox.Text
-            Else : res = 999999
+                noDataValue = NoDataTextBox.Text
+            Else : noDataValue = 999999
 
             End If
             ' True means a new dataset. The flag is passed to ZCharacteristic and also decides
@@ -170,7 +170,7 @@ Public Class ZCharsWizard
 
             ' pRCurr goes in as Nothing. After the call, only a non-Nothing value is put on the
             ' map.
-            Dim success As Boolean = App.FeatureClassBuilder.ZCharacteristic(pFC, createNewDataset, outLay, pRCurr, wTitle, lin, ang, res)
+            Dim success As Boolean = App.FeatureClassBuilder.ZCharacteristic(pFC, createNewDataset, outLay, pRCurr, wTitle, linearPrecision, anglePrecision, noDataValue)
             Dim msgStr As String
             Dim emptyStr As String
 
