@@ -20,24 +20,24 @@ Public Class UngenerateWizard
         'This call is required by the Windows Form Designer.
         InitializeComponent()
         Dim cIncr As Integer
-        Dim pFe As New Collection
-        Dim pic As MsgBoxResult
+        Dim layerNames As New Collection
+        Dim answer As MsgBoxResult
         ' A Nothing result and an empty collection get the same message, and the form closes
         ' before the combo box is filled.
-        pFe = LayerLookup.FillPolygonLayers(ResourceLoader.ReturnString(111004))
-        If pFe Is Nothing Then
+        layerNames = LayerLookup.FillPolygonLayers(ResourceLoader.ReturnString(111004))
+        If layerNames Is Nothing Then
             MsgBox(ResourceLoader.ReturnString(203921), , ResourceLoader.ReturnString(203980))
             Me.Close()
             Exit Sub
         End If
-        If pFe.Count = 0 Then
-            pic = MsgBox(ResourceLoader.ReturnString(203921), , ResourceLoader.ReturnString(203980))
+        If layerNames.Count = 0 Then
+            answer = MsgBox(ResourceLoader.ReturnString(203921), , ResourceLoader.ReturnString(203980))
             Me.Close()
             Exit Sub
         End If
         ' Collection indexes start at 1, so the loop runs 1 to Count.
-        For cIncr = 1 To pFe.Count
-            cmbLay.Items.Add(pFe.Item(cIncr))
+        For cIncr = 1 To layerNames.Count
+            cmbLay.Items.Add(layerNames.Item(cIncr))
         Next
         FirstPage.HelpText = ResourceLoader.ReturnString(248610)
         ' Both pages show the same help text.
@@ -75,11 +75,11 @@ Public Class UngenerateWizard
         Dim sFileOutput As String
         Dim sLayerName As String
         Dim sFileOutput1 As String
-        Dim sComma As String
+        Dim sSeparator As String
         Dim bIncludeEnvelope As Boolean
         Dim bAttributesList As Boolean
         Dim bFromLayer As Boolean
-        Dim pPath As IFeatureClass
+        Dim pInputFC As IFeatureClass
         Dim pLay As IFeatureLayer
 
         pApp = AppContext.MxApplication
@@ -94,11 +94,11 @@ Public Class UngenerateWizard
             bIncludeEnvelope = EnvelopeCheck.Checked
             ' Tab is the fallback whenever neither Comma nor Space is checked.
             If CommaRadio.Checked = True Then
-                sComma = ","
+                sSeparator = ","
             ElseIf SpaceRadio.Checked = True Then
-                sComma = " "
+                sSeparator = " "
             Else
-                sComma = vbTab
+                sSeparator = vbTab
             End If
             ' True means coordinates come from the feature geometry; false means the data frame,
             ' which is why pMap is passed along.
@@ -113,11 +113,11 @@ Public Class UngenerateWizard
             ' The layer is looked up by the display text of the combo box, so the name shown must
             ' match the map layer name.
             pLay = LayerLookup.FindLayer(sLayerName)
-            pPath = pLay.FeatureClass
+            pInputFC = pLay.FeatureClass
             Dim sMsg As String = ResourceLoader.ReturnString(155480)
             DialogHelper.LogToolInit(sMsg, sWinTxt, True)
-            Dim test As Boolean = BufferBuilder.CoverageToExcel(pPath, sFileOutput1, bIncludeEnvelope, bAttributesList, bFromLayer, sComma, pMap)
-            If test = True Then
+            Dim exported As Boolean = BufferBuilder.CoverageToExcel(pInputFC, sFileOutput1, bIncludeEnvelope, bAttributesList, bFromLayer, sSeparator, pMap)
+            If exported = True Then
                 frm.ResultLabel.Text = ResourceLoader.ReturnString(137087)
                 sMsg = ResourceLoader.ReturnString(54127)
                 DialogHelper.LogToolInit(sMsg, sWinTxt, True)
