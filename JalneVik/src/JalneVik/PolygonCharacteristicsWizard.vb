@@ -79,7 +79,7 @@ Public Class PolygonCharacteristicsWizard
 
     Private Sub Wizard1_FinishClick() Handles MainWizard.FinishClick
         Dim sSWindowCaption As String
-        Dim sSL1 As String
+        Dim sInputLayerName As String
         Dim sSaveFeatureClass As String
         Dim utilApp As ESRI.ArcGIS.Framework.IApplication
         utilApp = CType(AppContext.MxApplication, ESRI.ArcGIS.Framework.IApplication)
@@ -90,7 +90,7 @@ Public Class PolygonCharacteristicsWizard
 
         Try
             sSWindowCaption = Me.Text 'Get formname for statusbarprogressor
-            sSL1 = cmbLay.Text
+            sInputLayerName = cmbLay.Text
             ' SameOptionButton drives bCaldepth. True means the input layer itself is updated.
             ' False means the results go into the new dataset named by pGWCat.
             If SameOptionButton.Checked = True Then bCaldepth = True Else bCaldepth = False
@@ -120,7 +120,7 @@ Public Class PolygonCharacteristicsWizard
 
             pResultFeatClass = Nothing
 
-            Dim clayer As IFeatureLayer = LayerLookup.Pick_Featurelayer_from_Combobox(sSL1)
+            Dim clayer As IFeatureLayer = LayerLookup.Pick_Featurelayer_from_Combobox(sInputLayerName)
             Dim pInputFeatClass As IFeatureClass = clayer.FeatureClass
 
             ' If the path check fails, sOutPath holds the message to show, and the run ends before
