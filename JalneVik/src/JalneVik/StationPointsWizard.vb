@@ -55,8 +55,8 @@ Partial Public Class StationPointsWizard
         App.HelpNative.ShowHelp(Me.Handle.ToInt32, "Define_stations.htm")
     End Sub
     Private Sub cmdCancel_Click() Handles MainWizard.CancelClick
-        Dim solve As MsgBoxResult = MsgBox(App.ResourceLoader.GetString(203355), MsgBoxStyle.Question + MsgBoxStyle.YesNo, App.ResourceLoader.GetString(203440))
-        If solve = MsgBoxResult.Yes Then
+        Dim answer As MsgBoxResult = MsgBox(App.ResourceLoader.GetString(203355), MsgBoxStyle.Question + MsgBoxStyle.YesNo, App.ResourceLoader.GetString(203440))
+        If answer = MsgBoxResult.Yes Then
             Me.Close()
         End If
     End Sub
@@ -73,7 +73,7 @@ Partial Public Class StationPointsWizard
         Dim pMap As IMap = pMxDoc.FocusMap
 
         Try
-            Dim EVENTname As String = Me.Text
+            Dim wizardTitle As String = Me.Text
             Dim Layername As String = Me.LayerComboBox.Text
             Dim ResultClass As String = Me.filDefinition.fullName
 
@@ -88,20 +88,20 @@ Partial Public Class StationPointsWizard
                 End If
             End If
 
-            Dim t As Double = Convert.ToDouble(Me.DistanceTextBox.Text)
+            Dim stepDistance As Double = Convert.ToDouble(Me.DistanceTextBox.Text)
             Dim resulttext As String = String.Empty
 
             Dim frmres As New App.ResultLogoForm
-            frmres.Text = EVENTname
+            frmres.Text = wizardTitle
             Dim retResultClass As IFeatureClass = Nothing
-            Dim ply As IFeatureLayer = App.LayerLookup.GetLayer_Containing_Objectclass(Layername)
-            Dim layclass As IFeatureClass = ply.FeatureClass
-            App.DialogHelper.RaiseString(App.ResourceLoader.GetString(155480), EVENTname, True)
-            retResultClass = App.OutputBuilder.PointStationProcessing(layclass, ResultClass, t, SpatialRef)
+            Dim inputLayer As IFeatureLayer = App.LayerLookup.GetLayer_Containing_Objectclass(Layername)
+            Dim layclass As IFeatureClass = inputLayer.FeatureClass
+            App.DialogHelper.RaiseString(App.ResourceLoader.GetString(155480), wizardTitle, True)
+            retResultClass = App.OutputBuilder.PointStationProcessing(layclass, ResultClass, stepDistance, SpatialRef)
             If retResultClass IsNot Nothing Then
                 App.LayerLookup.AddGdbObjectClassTable(retResultClass, pMap)
                 frmres.ResultLabel.Text = App.ResourceLoader.GetString(137087)
-                App.DialogHelper.RaiseString(App.ResourceLoader.GetString(54127), EVENTname, True)
+                App.DialogHelper.RaiseString(App.ResourceLoader.GetString(54127), wizardTitle, True)
                 App.DialogHelper.RaiseString(App.ResourceLoader.GetString(54036), "", False)
             Else
                 If Not resulttext = String.Empty Then
@@ -109,7 +109,7 @@ Partial Public Class StationPointsWizard
                 Else
                     frmres.ResultLabel.Text = App.ResourceLoader.GetString(203690)
                 End If
-                App.DialogHelper.RaiseString(App.ResourceLoader.GetString(54021), EVENTname, True)
+                App.DialogHelper.RaiseString(App.ResourceLoader.GetString(54021), wizardTitle, True)
                 App.DialogHelper.RaiseString(App.ResourceLoader.GetString(54036), "", False)
             End If
 
@@ -120,7 +120,7 @@ Partial Public Class StationPointsWizard
                 ' The result dialog takes this wizard's own Owner, so both share one parent
                 ' window.
                 .Owner = Owner
-                Dim erg As DialogResult = frmres.ShowDialog
+                Dim formResult As DialogResult = frmres.ShowDialog
             End With
             frmres.Dispose()
             Me.Close()
@@ -133,8 +133,8 @@ Partial Public Class StationPointsWizard
         End Try
     End Sub
     Private Sub cmbLay_SelectedIndexChanged(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles LayerComboBox.SelectedIndexChanged
-        Dim ply As IFeatureLayer = App.LayerLookup.GetLayer_Containing_Objectclass(Me.LayerComboBox.Text)
-        Dim layclass As IFeatureClass = ply.FeatureClass
+        Dim inputLayer As IFeatureLayer = App.LayerLookup.GetLayer_Containing_Objectclass(Me.LayerComboBox.Text)
+        Dim layclass As IFeatureClass = inputLayer.FeatureClass
         Dim spatialrefer As ISpatialReference = CType(layclass, IGeoDataset).SpatialReference
         Me.SpatialRefNameLabel.Text = spatialrefer.Name
         Me.SpatialRefDetailLabel.Text = App.NativeMethods.GetUnitFromSpatialReference(spatialrefer)
@@ -187,8 +187,8 @@ Partial Public Class StationPointsWizard
         IsReadyFinish()
     End Sub
     Private Sub cmdSRef_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles SpatialRefButton.Click
-        Dim ply As IFeatureLayer = App.LayerLookup.GetLayer_Containing_Objectclass(Me.LayerComboBox.Text)
-        Dim layclass As IFeatureClass = ply.FeatureClass
+        Dim inputLayer As IFeatureLayer = App.LayerLookup.GetLayer_Containing_Objectclass(Me.LayerComboBox.Text)
+        Dim layclass As IFeatureClass = inputLayer.FeatureClass
         Dim spatialrefer As ISpatialReference = CType(layclass, IGeoDataset).SpatialReference
         ' The picked reference is kept only if IsSameSpatialRef accepts it against the layer's own
         ' reference; otherwise the layer's reference is restored, a red message is shown and Next
