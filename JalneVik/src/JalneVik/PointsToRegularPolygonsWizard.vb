@@ -98,14 +98,14 @@ Public Class PointsToRegularPolygonsWizard
             layerNameInput = Me.cmbLay.Text
             resultLayerPath = resultFileInfo.fullName
 
-            Dim oInputDisIsValid As Boolean
+            Dim existingDeleted As Boolean
             ' Only when classReplace is set is the target checked. A false result leaves the
             ' wizard open with a red description and an empty result path, so Next is disabled
             ' again.
             If resultFileInfo.classReplace Then
-                oInputDisIsValid = App.AppContext.DeleteExistingClass(resultFileInfo.locationPath, resultFileInfo.baseName, resultFileInfo.locationCategory)
+                existingDeleted = App.AppContext.DeleteExistingClass(resultFileInfo.locationPath, resultFileInfo.baseName, resultFileInfo.locationCategory)
 
-                If oInputDisIsValid = False Then
+                If existingDeleted = False Then
                     WizardControl.labDescription.Text = "Result Shapefile: " & resultFileInfo.fullName & " already exists"
                     WizardControl.labDescription.ForeColor = System.Drawing.Color.Red
                     txtResult.Text = ""
