@@ -619,21 +619,21 @@ Public Class SplitPolylineBasicWizard
         MainWizard.labDescription.Text = MainWizard.CurrentPage.HelpText
         MainWizard.labDescription.ForeColor = SystemColors.ControlText
         For i As Integer = 0 To FieldGrid.Rows.Count - 1 Step 1
-            Dim FeatureClassField As String = FieldGrid.Item(1, i).Value.ToString
-            Dim containsin As String = FieldGrid.Item(0, i).Value.ToString
+            Dim command As String = FieldGrid.Item(1, i).Value.ToString
+            Dim rowFieldName As String = FieldGrid.Item(0, i).Value.ToString
             Dim pairedfield As String = String.Empty
-            If FeatureClassField = rm.GetString("LayerDensity_createsize_fixedvalue_label") Or FeatureClassField = rm.GetString("LayerDensity_density_byMinValue_label") Then
+            If command = rm.GetString("LayerDensity_createsize_fixedvalue_label") Or command = rm.GetString("LayerDensity_density_byMinValue_label") Then
                 If Not (FieldGrid.Item(2, i).Value Is Nothing) Then pairedfield = FieldGrid.Item(2, i).Value.ToString
                 For k As Integer = 0 To FieldGrid.Rows.Count - 1 Step 1
                     If Not k = i Then
-                        Dim Pairedfield1 As String = FieldGrid.Item(0, k).Value.ToString
+                        Dim otherFieldName As String = FieldGrid.Item(0, k).Value.ToString
                         ' An empty partner matches no row here, because field names are never
                         ' empty. Such rows are caught by the second pass instead.
-                        If Pairedfield1 = pairedfield Then
-                            Dim fieldvalue As String = FieldGrid.Item(1, k).Value.ToString
-                            Dim fieldvalue1 As String = FieldGrid.Item(2, k).Value.ToString
-                            If Not fieldvalue = FeatureClassField Or Not fieldvalue1 = containsin Then
-                                MainWizard.labDescription.Text = rm.GetString("validatefieldselected1_label") + containsin
+                        If otherFieldName = pairedfield Then
+                            Dim otherCommand As String = FieldGrid.Item(1, k).Value.ToString
+                            Dim otherPartner As String = FieldGrid.Item(2, k).Value.ToString
+                            If Not otherCommand = command Or Not otherPartner = rowFieldName Then
+                                MainWizard.labDescription.Text = rm.GetString("validatefieldselected1_label") + rowFieldName
                                 MainWizard.labDescription.ForeColor = Color.Red
                                 MainWizard.CurrentPage.FinishEnabled = False
                                 Exit Sub
@@ -654,14 +654,14 @@ Public Class SplitPolylineBasicWizard
             End If
         Next
         For i As Integer = 0 To FieldGrid.Rows.Count - 1 Step 1
-            Dim FeatureClassField As String = FieldGrid.Item(1, i).Value.ToString
-            If FeatureClassField = rm.GetString("LayerDensity_createsize_fixedvalue_label") Or FeatureClassField = rm.GetString("LayerDensity_density_byMinValue_label") Then
-                Dim containsin As String = FieldGrid.Item(0, i).Value.ToString
+            Dim command As String = FieldGrid.Item(1, i).Value.ToString
+            If command = rm.GetString("LayerDensity_createsize_fixedvalue_label") Or command = rm.GetString("LayerDensity_density_byMinValue_label") Then
+                Dim rowFieldName As String = FieldGrid.Item(0, i).Value.ToString
                 Dim pairedfield As String = String.Empty
                 If Not (FieldGrid.Item(2, i).Value Is Nothing) Then pairedfield = FieldGrid.Item(2, i).Value.ToString
                 If pairedfield = String.Empty Then
                     MainWizard.CurrentPage.FinishEnabled = False
-                    MainWizard.labDescription.Text = rm.GetString("validatefieldselected1_label") + containsin
+                    MainWizard.labDescription.Text = rm.GetString("validatefieldselected1_label") + rowFieldName
                     MainWizard.labDescription.ForeColor = Color.Red
                     MainWizard.CurrentPage.FinishEnabled = False
                     Exit Sub
