@@ -32,25 +32,25 @@ Partial Friend Class ResultWizardForm
         ' Add any initialization after the InitializeComponent() call.
         Me.sFun = sFun
 
-        Dim colM As New Collection
+        Dim graphicLayerNames As New Collection
         Dim sLayerType As String = ResourceLoader.GetString(129704)
-        colM = ShapeLoader.list_graphic_layers(sLayerType)
+        graphicLayerNames = ShapeLoader.list_graphic_layers(sLayerType)
         ' Both a Nothing result and an empty list give the same warning and leave the combo box
         ' unfilled.
-        If colM Is Nothing Then
+        If graphicLayerNames Is Nothing Then
             Dim vReturn As MsgBoxResult = MsgBox("You don't have any map layer in active view.", MsgBoxStyle.OkOnly, "Missing requirement")
             AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
-        If colM.Count() = 0 Then
+        If graphicLayerNames.Count() = 0 Then
             Dim vReturn As MsgBoxResult = MsgBox("You don't have any map layer in active view.", MsgBoxStyle.OkOnly, "Missing requirement")
             AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
 
         ' Collection is 1-based, so items run from 1 to Count.
-        For i As Integer = 1 To colM.Count
-            LayoutComboBox.Items.Add(colM.Item(i))
+        For i As Integer = 1 To graphicLayerNames.Count
+            LayoutComboBox.Items.Add(graphicLayerNames.Item(i))
         Next
 
 
