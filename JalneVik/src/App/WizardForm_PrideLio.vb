@@ -98,8 +98,8 @@ Partial Friend Class WizardForm
                 ' the fill steps run before the click handlers are attached.
                 clickedRowIndex = -1
             End If
-            Dim bizHelp = ResourceLoader.ane(140482) & DirectoryPath & ResourceLoader.ane(152370)
-            HelpBrowser.Navigate(bizHelp)
+            Dim helpUrl = ResourceLoader.ane(140482) & DirectoryPath & ResourceLoader.ane(152370)
+            HelpBrowser.Navigate(helpUrl)
 
             Dim currentScreen = AppServices.ComputerInstance.Screen.Bounds
             Dim maxScreenWidth As Integer = currentScreen.Width
