@@ -88,7 +88,7 @@ Public Class SmoothPolygonsWizard
         Dim pMap As IMap = pMxDoc.FocusMap
         Dim bSimplify As Boolean
         Dim dTolerance, dDensify As Double
-        Dim sinString As String
+        Dim sMethod As String
         Dim sWizardName, sLayerName, sResultShape As String
         Try
             sWizardName = Me.Text
@@ -107,26 +107,26 @@ Public Class SmoothPolygonsWizard
             End If
 
             If OptionBezierRadio.Checked Then
-                sinString = App.ResourceLoader.GetString(60282)
+                sMethod = App.ResourceLoader.GetString(60282)
             ElseIf OptionBottomRadio.Checked Then
-                sinString = App.ResourceLoader.GetString(59409)
+                sMethod = App.ResourceLoader.GetString(59409)
             ElseIf OptionTopRadio.Checked Then
-                sinString = App.ResourceLoader.GetString(60267)
+                sMethod = App.ResourceLoader.GetString(60267)
             Else
                 ' This fallback applies when none of the three method buttons is checked.
-                sinString = App.ResourceLoader.GetString(117545)
+                sMethod = App.ResourceLoader.GetString(117545)
             End If
 
             ' bSimplify is always False here, so the PolygonGeneralizer branch below is the one
             ' taken.
             bSimplify = False
 
-            Dim osp1, osp2 As Short
+            Dim nSmoothness, nFreedom As Short
             ' Both boxes are DropDownList lists filled only with small whole numbers, so the text
             ' always converts to Short. Parameter 2 is read even when hidden for Bezier, which
             ' keeps its default of 3.
-            osp1 = Convert.ToInt16(Me.Parameter1ComboBox.Text)
-            osp2 = Convert.ToInt16(Me.Parameter2ComboBox.Text)
+            nSmoothness = Convert.ToInt16(Me.Parameter1ComboBox.Text)
+            nFreedom = Convert.ToInt16(Me.Parameter2ComboBox.Text)
 
             ' An unchecked option or an empty box both pass 0 as the tolerance. The text converts
             ' with the current culture's decimal separator.
@@ -191,9 +191,9 @@ Public Class SmoothPolygonsWizard
 
             Dim pFCSimplified As IFeatureClass
             If bSimplify Then
-                pFCSimplified = App.FeatureClassBuilder.BuildSmoothedFeatureClass(pFcPolygons, sResultShape, sinString, osp1, osp2, False, dDensify, dTolerance)
+                pFCSimplified = App.FeatureClassBuilder.BuildSmoothedFeatureClass(pFcPolygons, sResultShape, sMethod, nSmoothness, nFreedom, False, dDensify, dTolerance)
             Else
-                pFCSimplified = App.PolygonGeneralizer.SmoothPolygons(pFcPolygons, sResultShape, sinString, osp1, osp2, dDensify, dTolerance)
+                pFCSimplified = App.PolygonGeneralizer.SmoothPolygons(pFcPolygons, sResultShape, sMethod, nSmoothness, nFreedom, dDensify, dTolerance)
             End If
 
 
