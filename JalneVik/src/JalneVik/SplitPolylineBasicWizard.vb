@@ -498,15 +498,15 @@ Public Class SplitPolylineBasicWizard
                 Dim listTop As Integer = Me.MainWizard.Top + Me.OptionsPage.Top + FieldGrid.Top + cellRect.Top
                 Dim getsize As Drawing.Size = FieldGrid.Item(cellColumnX, cellRowX).Size
                 Dim listWidth As Integer = getsize.Width
-                ' The two lists differ only in their second entry. Numeric fields get anotherlist1
-                ' and string fields get anotherlist.
-                Dim anotherlist() As String = {rm.GetString("LayerDensity_none_unknown_label"), rm.GetString("LayerDensity_density_byvalues_label"), rm.GetString("LayerDensity_createsize_fixedvalue_label"), rm.GetString("LayerDensity_density_byMinValue_label")}
-                Dim anotherlist1() As String = {rm.GetString("LayerDensity_none_unknown_label"), rm.GetString("LayerDensity_density_byvalues2_label"), rm.GetString("LayerDensity_createsize_fixedvalue_label"), rm.GetString("LayerDensity_density_byMinValue_label")}
+                ' The two lists differ only in their second entry. Numeric fields get numericChoices
+                ' and string fields get stringChoices.
+                Dim stringChoices() As String = {rm.GetString("LayerDensity_none_unknown_label"), rm.GetString("LayerDensity_density_byvalues_label"), rm.GetString("LayerDensity_createsize_fixedvalue_label"), rm.GetString("LayerDensity_density_byMinValue_label")}
+                Dim numericChoices() As String = {rm.GetString("LayerDensity_none_unknown_label"), rm.GetString("LayerDensity_density_byvalues2_label"), rm.GetString("LayerDensity_createsize_fixedvalue_label"), rm.GetString("LayerDensity_density_byMinValue_label")}
                 Select Case fieldtype
                     Case rm.GetString("getfieldtype_numeric_label")
-                        Me.ChoiceListBox.DataSource = anotherlist1
+                        Me.ChoiceListBox.DataSource = numericChoices
                     Case rm.GetString("getfieldtype_string_label")
-                        Me.ChoiceListBox.DataSource = anotherlist
+                        Me.ChoiceListBox.DataSource = stringChoices
                 End Select
                 Dim listHeight As Integer
                 ' Up to five items get 15 pixels each, and more are capped at 80. The four-item
