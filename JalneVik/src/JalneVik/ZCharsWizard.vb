@@ -28,26 +28,26 @@ Public Class ZCharsWizard
         InitializeComponent()
 
         ' Modify the initial page of the wizard
-        Dim L0op As Integer
-        Dim layN As New Collection
+        Dim i As Integer
+        Dim layerNames As New Collection
         ' When the lookup returns Nothing or an empty collection, the user gets a message and the
         ' form closes from inside the constructor.
-        layN = App.LayerLookup.GetLayerList(App.ResourceLoader.GetString(9338))
+        layerNames = App.LayerLookup.GetLayerList(App.ResourceLoader.GetString(9338))
 
-        If layN Is Nothing Then
+        If layerNames Is Nothing Then
             Dim Response As MsgBoxResult = MsgBox(App.ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.GetString(203980))
             Close()
             Exit Sub
         End If
-        If layN.Count = 0 Then
+        If layerNames.Count = 0 Then
             Dim Response As MsgBoxResult = MsgBox(App.ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, App.ResourceLoader.GetString(203980))
             Close()
             Exit Sub
         End If
 
         ' Collection is 1-based, so the loop runs from 1 to Count.
-        For L0op = 1 To layN.Count
-            LayerComboBox.Items.Add(layN.Item(L0op))
+        For i = 1 To layerNames.Count
+            LayerComboBox.Items.Add(layerNames.Item(i))
         Next
         MainPage.HelpText = App.ResourceLoader.GetString(300413)
 
