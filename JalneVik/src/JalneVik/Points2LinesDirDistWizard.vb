@@ -90,7 +90,7 @@ Public Class Points2LinesDirDistWizard
         Try
             Dim strWTx As String = Me.Text
 
-            Dim outLPN As String = ResultShapeFile.fullName
+            Dim outputName As String = ResultShapeFile.fullName
 
             ' When replacing an existing class, the run stops if identifyLayerExist returns False.
             ' The output name is cleared so the user must choose it again.
@@ -185,7 +185,7 @@ Public Class Points2LinesDirDistWizard
             ' The distance field text is passed before the direction field text, the reverse of
             ' the local order. Then come the direction format and the unit token. Keep this order
             ' if the signature changes.
-            ipLyr = App.FeatureClassBuilder2.calcu4points2LinesDirDist(testlyr, outLPN, cmbDistText, cmbDirText, shpDirVal, shpDistVal)
+            ipLyr = App.FeatureClassBuilder2.calcu4points2LinesDirDist(testlyr, outputName, cmbDistText, cmbDirText, shpDirVal, shpDistVal)
 
 
             If Not ipLyr Is Nothing Then
@@ -340,12 +340,12 @@ Public Class Points2LinesDirDistWizard
         e.Handled = App.NativeMethods.IsValidChar(TI, KeyChar)
     End Sub
     '/////
-    Private Sub fillAttributeCombo(ByVal inLN As String)
+    Private Sub fillAttributeCombo(ByVal layerName As String)
         Dim pFeatureLayer1 As ESRI.ArcGIS.Carto.IFeatureLayer
         Dim i, m As Integer
         Dim pField As ESRI.ArcGIS.Geodatabase.IField = Nothing
         Dim pFields As ESRI.ArcGIS.Geodatabase.IFields
-        pFeatureLayer1 = App.LayerLookup.getFeatureLayer(inLN)
+        pFeatureLayer1 = App.LayerLookup.getFeatureLayer(layerName)
         pFields = pFeatureLayer1.FeatureClass.Fields
 
 
