@@ -24,39 +24,39 @@ Public Class PerpendicularsWizard
         System.Windows.Forms.Application.DoEvents()
         InitializeComponent()
 
-        Dim ITLayers As New Collection
+        Dim layerNames As New Collection
         Dim Result, i As Integer
-        ITLayers = LayerLookup.pageLayers(JalneVik.etgLayersType.eFeatPolygon)
+        layerNames = LayerLookup.pageLayers(JalneVik.etgLayersType.eFeatPolygon)
         ' A missing or empty list of polygon layers ends the wizard before any page is filled. The
         ' line layer list below is checked the same way.
-        If ITLayers Is Nothing Then
+        If layerNames Is Nothing Then
             MsgBox(sSPGeoWzdLayers, MsgBoxStyle.OkOnly, sGeoWzdMessages)
             Me.Close()
             Exit Sub
         End If
-        If ITLayers.Count = 0 Then
+        If layerNames.Count = 0 Then
             MsgBox(sSPGeoWzdLayers, MsgBoxStyle.OkOnly, sGeoWzdMessages)
             Me.Close()
             Exit Sub
         End If
-        For i = 1 To ITLayers.Count
-            cmbLay.Items.Add(ITLayers.Item(i))
+        For i = 1 To layerNames.Count
+            cmbLay.Items.Add(layerNames.Item(i))
         Next
 
-        ITLayers = LayerLookup.pageLayers(JalneVik.etgLayersType.eFeatPolyline)
-        If ITLayers Is Nothing Then
+        layerNames = LayerLookup.pageLayers(JalneVik.etgLayersType.eFeatPolyline)
+        If layerNames Is Nothing Then
             MsgBox(sSPGeoWzdLayers, MsgBoxStyle.OkOnly, sGeoWzdMessages)
             Me.Close()
             Exit Sub
         End If
-        If ITLayers.Count = 0 Then
+        If layerNames.Count = 0 Then
             MsgBox(sSPGeoWzdLayers, MsgBoxStyle.OkOnly, sGeoWzdMessages)
             Me.Close()
             Exit Sub
         End If
         With cmbLay1
-            For i = 1 To ITLayers.Count
-                Result = cmbLay1.Items.Add(ITLayers.Item(i))
+            For i = 1 To layerNames.Count
+                Result = cmbLay1.Items.Add(layerNames.Item(i))
             Next
         End With
 
@@ -132,7 +132,7 @@ Public Class PerpendicularsWizard
             Dim sinLayerFeatClName1 As String = String.Empty
             Dim FormMsg As New ResultLogoForm()
             FormMsg.Text = sCaption
-            Dim pluLayer As IFeatureClass = Nothing
+            Dim pResultFC As IFeatureClass = Nothing
             Dim pFeatClass1 As IFeatureClass = (LayerLookup.getLayerByName(sLayerName1)).FeatureClass
             Dim pFeatClass2 As IFeatureClass = (LayerLookup.getLayerByName(sLayerName2)).FeatureClass
             ' If validation fails, the result form shows sinLayerFeatClName1 and the wizard closes
@@ -169,11 +169,11 @@ Public Class PerpendicularsWizard
                 Me.Finalize()
                 Exit Sub
             End If
-            pluLayer = OutputBuilder.makeEdgeFeatures(pFeatClass1, pFeatClass2, sPath_2, sMinLen)
+            pResultFC = OutputBuilder.makeEdgeFeatures(pFeatClass1, pFeatClass2, sPath_2, sMinLen)
             ' A Nothing result shows either the cancelled text or sinLayerFeatClName1, whichever
             ' applies, instead of adding a layer.
-            If Not pluLayer Is Nothing Then
-                LayerLookup.showLayerName(pluLayer, pMap)
+            If Not pResultFC Is Nothing Then
+                LayerLookup.showLayerName(pResultFC, pMap)
                 FormMsg.ResultLabel.Text = sWizardFinished
                 sMessage = sSpdcWizMsgEnd & ControlChars.CrLf & ControlChars.CrLf
                 bShow = True
