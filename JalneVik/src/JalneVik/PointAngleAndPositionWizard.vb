@@ -122,7 +122,7 @@ Public Class PointAngleAndPositionWizard
             strMissLay = String.Empty
             formDMsg = New ResultLogoForm()
             formDMsg.Text = batchTitle
-            Dim BaseDataSest As IFeatureClass = Nothing
+            Dim pResultFC As IFeatureClass = Nothing
             'check for missing layers
             Dim pFeatureClass, pFeatureClass1 As IFeatureClass
             pFeatureLayer = LayerLookup.GrabLayer(snap_point)
@@ -162,12 +162,12 @@ Public Class PointAngleAndPositionWizard
                 Exit Sub
             End If
             'call module to process
-            BaseDataSest = OutputBuilder.PointAngleAndPosition(pFeatureClass, pFeatureClass1, result_shape, toler)
+            pResultFC = OutputBuilder.PointAngleAndPosition(pFeatureClass, pFeatureClass1, result_shape, toler)
             ' Nothing means no dataset was built. The message falls back to a generic text when
             ' strMissLay is empty.
-            If Not BaseDataSest Is Nothing Then
+            If Not pResultFC Is Nothing Then
                 'add result layer to map
-                LayerLookup.AddFeatureClassToMap(BaseDataSest, pMap)
+                LayerLookup.AddFeatureClassToMap(pResultFC, pMap)
                 formDMsg.ResultLabel.Text = ResourceLoader.ane(137087)
                 DialogHelper.ShowMessage(ResourceLoader.ane(54127), batchTitle, True)
                 DialogHelper.ShowMessage(ResourceLoader.ane(54036), "", False)
@@ -248,10 +248,10 @@ Public Class PointAngleAndPositionWizard
             Dim pFeatLyr As IFeatureLayer, pFeatLyr1 As IFeatureLayer
             Dim ipFeatClass As IFeatureClass
             Dim ipEnvelope, ipEnv1 As IEnvelope
-            Dim wd As Double
+            Dim dTolerance As Double
             Dim pSpatialReferenceOrig As ISpatialReference
             Dim pSpatialReference As ISpatialReference
-            Dim sTypText As String
+            Dim sUnits As String
 
             pFeatLyr = LayerLookup.GrabLayer(LayerComboBox.Text)
             ipFeatClass = pFeatLyr.FeatureClass
@@ -285,15 +285,15 @@ Public Class PointAngleAndPositionWizard
             ' The suggested tolerance is one fiftieth of the longer side of the combined extent.
             ' For example, a union 10,000 wide and 4,000 high gives 200.
             If ipEnvelope.Width > ipEnvelope.Height Then
-                wd = ipEnvelope.Width / 50
+                dTolerance = ipEnvelope.Width / 50
             Else
-                wd = ipEnvelope.Height / 50
+                dTolerance = ipEnvelope.Height / 50
             End If
-            sTypText = NativeMethods.GetUnits(pSpatialReference)
+            sUnits = NativeMethods.GetUnits(pSpatialReference)
             ' With the "#.#" format, a value that rounds to zero becomes an empty string, and
             ' CheckNext2 then keeps Finish disabled. For example, 0.04 gives "".
-            ToleranceTextBox.Text = wd.ToString("#.#")
-            UnitsLabel.Text = sTypText
+            ToleranceTextBox.Text = dTolerance.ToString("#.#")
+            UnitsLabel.Text = sUnits
             ToleranceTextBox.Visible = True
             labTolerance.Visible = True
             UnitsLabel.Visible = True
