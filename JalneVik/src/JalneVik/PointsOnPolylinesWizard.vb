@@ -102,8 +102,8 @@ Public Class PointsOnPolylinesWizard
             Dim strFormTitle = Me.Text
             Dim strLayer = LayerComboBox.Text
             Dim strFeatureClassName = outputClassInfo.fullName
-            Dim lngStationDistIn As Double
             Dim lngToleranceIn As Double
+            Dim lngStationDistIn As Double
 
 
             'Check whether feature class exists
@@ -119,13 +119,12 @@ Public Class PointsOnPolylinesWizard
             End If
 
             If ToleranceTextBox.Text <> String.Empty Then
-                ' The names are crossed: lngStationDistIn holds the tolerance and lngToleranceIn
-                ' holds the station position. An empty tolerance box counts as 0.
-                lngStationDistIn = CType(ToleranceTextBox.Text, Double)
-            Else : lngStationDistIn = 0
+                ' An empty tolerance box counts as 0.
+                lngToleranceIn = CType(ToleranceTextBox.Text, Double)
+            Else : lngToleranceIn = 0
             End If
 
-            lngToleranceIn = CType(StationDistanceTextBox.Text, Double)
+            lngStationDistIn = CType(StationDistanceTextBox.Text, Double)
             Dim strSide As String
             If Side0Option.Checked Then
                 strSide = ResourceLoader.ane(55840)
@@ -176,7 +175,7 @@ Public Class PointsOnPolylinesWizard
 
             ' The station value is passed third and the tolerance last, matching the crossed names
             ' above. Keep this order if either variable is renamed.
-            returnFeatClass = OutputBuilder.PointsAlongLinesWithOffset(pIFclass, strFeatureClassName, lngToleranceIn, strSide, lngStationDistIn)
+            returnFeatClass = OutputBuilder.PointsAlongLinesWithOffset(pIFclass, strFeatureClassName, lngStationDistIn, strSide, lngToleranceIn)
             If returnFeatClass IsNot Nothing Then
                 LayerLookup.AddFeatureClassToMap(returnFeatClass, Map)
                 frm.ResultLabel.Text = ResourceLoader.ane(137087)
