@@ -19,21 +19,21 @@ Public Class PolygonToMaxInscribedWizard
         'La chiamata è richiesta da Progettazione Windows Form.
         InitializeComponent()
 
-        Dim ind As Integer
-        Dim coll As New Collection
-        coll = LayerLookup.getPolyLayColl(layerFilter)
+        Dim i As Integer
+        Dim layerNames As New Collection
+        layerNames = LayerLookup.getPolyLayColl(layerFilter)
         ' Both a Nothing collection and an empty one show the same message and close the wizard.
-        If coll Is Nothing Then
+        If layerNames Is Nothing Then
             Dim Msg As MsgBoxResult = MsgBox(ermNoPolyLayers, , erm1NoPolyLayers_t)
             Me.Close()
         Else
-            If coll.Count = 0 Then
+            If layerNames.Count = 0 Then
                 MsgBox(ermNoPolyLayers, , erm1NoPolyLayers_t)
                 Me.Close()
             Else
                 ' VB Collection indexes start at 1.
-                For ind = 1 To coll.Count
-                    cmbLay.Items.Add(coll.Item(ind))
+                For i = 1 To layerNames.Count
+                    cmbLay.Items.Add(layerNames.Item(i))
                 Next
                 Me.PageWizard.HelpTitle = ttlPolyToMaxCircle
                 Me.FirstPage.HelpText = "hlpPolyCent"
@@ -73,8 +73,8 @@ Public Class PolygonToMaxInscribedWizard
         Dim pMap As IMap = pMxDoc.FocusMap
         Try
             Dim ET10 As String = Me.Text
-            Dim Src As String = cmbLay.Text
-            Dim Dst As String = paramResult.fullName
+            Dim inputLayerName As String = cmbLay.Text
+            Dim outputName As String = paramResult.fullName
             Dim tempShapeFolderExist As Boolean
             Dim Kind As String
 
@@ -89,9 +89,9 @@ Public Class PolygonToMaxInscribedWizard
                     Exit Sub
                 End If
             End If
-            Dim MapName As String = String.Empty
-            Dim frmDest As New ResultLogoForm
-            frmDest.Text = ET10
+            Dim errorMessage As String = String.Empty
+            Dim resultForm As New ResultLogoForm
+            resultForm.Text = ET10
             Dim stmp001 As String = "GeoWizShowFeatureCountMsg"
             Dim stmp002 As Boolean = True
             ' This flag is keyed by the form title and is written before the class is created, so
@@ -100,13 +100,13 @@ Public Class PolygonToMaxInscribedWizard
 
             Dim outFC As IFeatureClass = Nothing
 
-            Dim pPolygonLayer As IFeatureLayer = LayerLookup.getLayerByName(Src)
+            Dim pPolygonLayer As IFeatureLayer = LayerLookup.getLayerByName(inputLayerName)
             Dim pPolygonFC As IFeatureClass = pPolygonLayer.FeatureClass
             ' A Nothing result means creation failed and selects the error branch below.
-            outFC = LineRasterizer.createFC(pPolygonFC, Dst, ET10, defPointFCName)
+            outFC = LineRasterizer.createFC(pPolygonFC, outputName, ET10, defPointFCName)
             If outFC Is Nothing = False Then
                 LayerLookup.addShapeToMap(outFC, pMap)
-                frmDest.ResultLabel.Text = erm4CentsClass
+                resultForm.ResultLabel.Text = erm4CentsClass
                 stmp001 = "GeoWizFinalMsg"
                 stmp002 = True
                 tempShapeFolderExist = DialogHelper.setINIFileString(stmp001, ET10, stmp002)
@@ -118,10 +118,10 @@ Public Class PolygonToMaxInscribedWizard
                 tempShapeFolderExist = DialogHelper.setINIFileString(stmp001, Kind, stmp002)
 
             Else
-                If MapName = String.Empty Then
-                    frmDest.ResultLabel.Text = erm5CreateClassError
+                If errorMessage = String.Empty Then
+                    resultForm.ResultLabel.Text = erm5CreateClassError
                 Else
-                    frmDest.ResultLabel.Text = MapName
+                    resultForm.ResultLabel.Text = errorMessage
                 End If
                 stmp001 = "GeoWizCreateClassError"
                 stmp002 = True
@@ -132,14 +132,14 @@ Public Class PolygonToMaxInscribedWizard
                 tempShapeFolderExist = DialogHelper.setINIFileString(stmp001, Kind, stmp002)
             End If
 
-            frmDest.StartPosition = FormStartPosition.Manual
-            frmDest.Left = Me.Left
-            frmDest.Top = Me.Top
-            frmDest.Owner = Me.Owner
+            resultForm.StartPosition = FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
             ' The result form opens modally at the wizard's top-left corner under the same owner,
             ' so the wizard closes only after the user dismisses it.
-            frmDest.ShowDialog()
-            frmDest.Dispose()
+            resultForm.ShowDialog()
+            resultForm.Dispose()
             Me.Close()
             Me.Finalize()
         Catch ex As Exception
@@ -171,9 +171,9 @@ Public Class PolygonToMaxInscribedWizard
             Dim Msg As MsgBoxResult = MsgBox(erm13SelectLayer, , erm10SelectLayer_t)
             Exit Sub
         End If
-        Dim tit As String = erm20ResultShape
+        Dim dialogTitle As String = erm20ResultShape
         ' On cancel the path text is cleared, which disables Finish.
-        If App.AppContext.eFormA(tit, paramResult, Me) Then
+        If App.AppContext.eFormA(dialogTitle, paramResult, Me) Then
             txtResult.Text = paramResult.fullName
         Else
             txtResult.Text = String.Empty
