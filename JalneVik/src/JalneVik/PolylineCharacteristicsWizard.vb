@@ -98,7 +98,7 @@ Public Class PolylineCharacteristicsWizard
         Dim pMap As IMap
         Dim pMxDoc As IMxDocument = CType(pApp.Document, IMxDocument)
         pMap = pMxDoc.FocusMap
-        Dim IfIsTemp As Boolean
+        Dim sameDataset As Boolean
         Dim doFractal As Boolean
         Dim updated As Boolean
         Dim NewFC As App.ResultLogoForm
@@ -106,27 +106,27 @@ Public Class PolylineCharacteristicsWizard
         Dim pFeatCl As IFeatureClass
         Dim pFC As IFeatureClass
         Dim Titel As String
-        Dim CBoxStr As String
+        Dim sLayerName As String
         Dim outFile As String
-        Dim MsgTex As String
+        Dim sOutputName As String
         Dim limitShown As Boolean
         Dim MsgBoxText As String
         Dim Dresult As DialogResult
 
         Try
             Titel = Me.Text
-            CBoxStr = cmbLay.Text
+            sLayerName = cmbLay.Text
             If Me.SameOption.Checked = True Then
-                IfIsTemp = True
+                sameDataset = True
             Else
-                IfIsTemp = False
+                sameDataset = False
             End If
             ' Captured before branching because CreateLineAttributeClass takes this full name as
             ' the output dataset.
-            MsgTex = outFC.fullName
+            sOutputName = outFC.fullName
 
             'check if the name is ok
-            If IfIsTemp = False AndAlso outFC.classReplace = True AndAlso App.AppContext.CheckFeatureClassName(outFC.locationPath, outFC.baseName, outFC.locationCategory) = False Then
+            If sameDataset = False AndAlso outFC.classReplace = True AndAlso App.AppContext.CheckFeatureClassName(outFC.locationPath, outFC.baseName, outFC.locationCategory) = False Then
                 ' Only new-dataset output with classReplace set is name-checked. On failure the
                 ' wizard stays open with a red message so another name can be picked.
                 Me.MainWizard.labDescription.Text = SharedResources.xmlFileUtilities.readString("StringError0") & outFC.fullName & SharedResources.xmlFileUtilities.readString("StringError2")
@@ -143,7 +143,7 @@ Public Class PolylineCharacteristicsWizard
 
             NewFC.Text = Titel
             pFC = Nothing
-            pFLayer = App.LayerLookup.GetFeatureLayerByName(CBoxStr)
+            pFLayer = App.LayerLookup.GetFeatureLayerByName(sLayerName)
             pFeatCl = pFLayer.FeatureClass
 
             ' When this check fails, outFile carries the text to show. The result form opens at
@@ -182,7 +182,7 @@ Public Class PolylineCharacteristicsWizard
 
             ' UpdateLineAttributes and CreateLineAttributeClass are both passed 5; change them
             ' together so both outputs stay comparable.
-            If IfIsTemp Then
+            If sameDataset Then
                 'update the same table
                 updated = App.FeatureClassBuilder.UpdateLineAttributes(pFeatCl, doFractal, 5)
                 If updated Then
@@ -205,7 +205,7 @@ Public Class PolylineCharacteristicsWizard
                     Call App.DialogHelper.ReportStatus(MsgBoxText, "", False)
                 End If
             Else
-                pFC = App.FeatureClassBuilder.CreateLineAttributeClass(pFeatCl, MsgTex, doFractal, 5)
+                pFC = App.FeatureClassBuilder.CreateLineAttributeClass(pFeatCl, sOutputName, doFractal, 5)
                 If pFC IsNot Nothing Then
                     ' The new class is added to the focus map only when it was created.
                     Call App.LayerLookup.AddToMap(pFC, pMap)
@@ -263,16 +263,16 @@ Public Class PolylineCharacteristicsWizard
     End Sub
 
     Private Sub cmdResultShape_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles cmdResultShape.Click
-        Dim tFC As String
+        Dim sDialogTitle As String
 
         ' Browsing needs a chosen input layer first.
         If cmbLay.SelectedIndex < 0 Then
             MsgBox(SharedResources.xmlFileUtilities.readString("SelectFeatureClass"), MsgBoxStyle.OkOnly, "Error")
             Exit Sub
         End If
-        tFC = SharedResources.xmlFileUtilities.readString("PolylineChars")
+        sDialogTitle = SharedResources.xmlFileUtilities.readString("PolylineChars")
         ' A cancelled dialog clears the text so Finish is disabled again for new-dataset output.
-        If App.AppContext.ShowSaveDialog(tFC, outFC, Me) = True Then
+        If App.AppContext.ShowSaveDialog(sDialogTitle, outFC, Me) = True Then
             Me.txtResult.Text = outFC.fullName
         Else
             Me.txtResult.Text = String.Empty
