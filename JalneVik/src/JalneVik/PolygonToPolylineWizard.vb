@@ -126,7 +126,7 @@ Public Class PolygonToPolylineWizard
         ' look the layer up.
         Dim pFlay As IFeatureLayer = LayerLookup.getLayer(sFclassName)
         Dim pFClass As IFeatureClass = pFlay.FeatureClass
-        Dim sGridName As String = resClass.fullName
+        Dim sOutputName As String = resClass.fullName
         Dim sMsg As String
         ' When an existing class is to be replaced, the in-memory check must pass. Otherwise the
         ' error is shown in red, txtResult is cleared and the dialog stays open.
@@ -147,12 +147,12 @@ Public Class PolygonToPolylineWizard
         ' resFClass is reset so that an unmatched FunFlag falls into the failure branch.
         resFClass = Nothing
         If FunFlag = ResourceLoader.getLANG(141416) Then
-            resFClass = FeatureClassBuilder2.PolygonToPolyline(pFClass, sGridName, ResourceLoader.getLANG(54199))
+            resFClass = FeatureClassBuilder2.PolygonToPolyline(pFClass, sOutputName, ResourceLoader.getLANG(54199))
         ElseIf FunFlag = ResourceLoader.getLANG(141814) Then
             ' The Ex variant takes one extra argument, passed here as an empty string.
-            resFClass = FeatureClassBuilder2.PolygonToPolylineEx(pFClass, sGridName, ResourceLoader.getLANG(54199), "")
+            resFClass = FeatureClassBuilder2.PolygonToPolylineEx(pFClass, sOutputName, ResourceLoader.getLANG(54199), "")
         ElseIf FunFlag = ResourceLoader.getLANG(141803) Then
-            resFClass = FeatureClassBuilder2.PolygonToPolylineAlt(pFClass, sGridName, ResourceLoader.getLANG(54199))
+            resFClass = FeatureClassBuilder2.PolygonToPolylineAlt(pFClass, sOutputName, ResourceLoader.getLANG(54199))
         End If
         If Not resFClass Is Nothing Then
             LayerLookup.RemoveLayerFromMap(resFClass, pMap)
