@@ -88,7 +88,7 @@ Public Class PolylinesToPointsWizard
 
             Dim theTitle As String = Me.Text
 
-            Dim inPoly As String = cmbLay.Text
+            Dim inputLayerName As String = cmbLay.Text
 
             Dim outPoint As String = gResultShape.fullName
             ' When replacing an existing class, stop before any work if it is not there. Clearing
@@ -142,30 +142,30 @@ Public Class PolylinesToPointsWizard
             ' A hidden checkbox keeps its Checked state. This value and withPos are read whatever
             ' their visibility.
             Dim keepZM As Boolean = ZmCheck.Checked
-            Dim outFeas As String = String.Empty
+            Dim errorMessage As String = String.Empty
 
             Dim form As New ResultLogoForm
             form.Text = theTitle
             Dim logMessage As String = "Start creation of point features from polylines"
             DialogHelper.writeLog(logMessage, theTitle, True)
 
-            Dim Poly2Points As IFeatureClass = Nothing
+            Dim pResultFC As IFeatureClass = Nothing
 
-            Dim pFlay As IFeatureLayer = LayerLookup.getFeatLayer(inPoly)
+            Dim pFlay As IFeatureLayer = LayerLookup.getFeatLayer(inputLayerName)
             Dim inFeat As IFeatureClass = pFlay.FeatureClass
-            Poly2Points = FeatureClassBuilder2.PolyFC2Points(inFeat, outPoint, verts, withAng, fromWhere, withDupl, withPos, keepZM)
-            If Not Poly2Points Is Nothing Then
-                LayerLookup.addFCtoMap(Poly2Points, pMap)
+            pResultFC = FeatureClassBuilder2.PolyFC2Points(inFeat, outPoint, verts, withAng, fromWhere, withDupl, withPos, keepZM)
+            If Not pResultFC Is Nothing Then
+                LayerLookup.addFCtoMap(pResultFC, pMap)
                 form.ResultLabel.Text = "The point features were successfully created."
                 logMessage = "Added the result features to the map."
                 DialogHelper.writeLog(logMessage, theTitle, True)
                 logMessage = "The operation was completed."
                 DialogHelper.writeLog(logMessage, "", False)
             Else
-                If outFeas = String.Empty Then
+                If errorMessage = String.Empty Then
                     form.ResultLabel.Text = "The point feature class was not successfully created."
                 Else
-                    form.ResultLabel.Text = outFeas
+                    form.ResultLabel.Text = errorMessage
                 End If
                 logMessage = ResourceLoader.GetString(54021)
                 DialogHelper.writeLog(logMessage, theTitle, True)
