@@ -16,7 +16,7 @@ Public Class RemoveExactDuplicatesWizard
     ''' Filled by IsSaveASNotCreateFGDB in cmdResultShape_Click. FinishClick reads its fullName,
     ''' baseName and replace flag.
     ''' </summary>
-    Private pClsTbxCreateGeodatabase As AppContext.DatasetNameInfo
+    Private outputClass As AppContext.DatasetNameInfo
 
     Public Sub New()
         Application.DoEvents()
@@ -79,13 +79,13 @@ Public Class RemoveExactDuplicatesWizard
 
             Dim strForm As String = Me.Text
             Dim strlay As String = cmbLay.Text
-            Dim strRes As String = pClsTbxCreateGeodatabase.fullName
+            Dim strRes As String = outputClass.fullName
 
             ' If the existing output cannot be replaced, the error is shown in red and the wizard
             ' stays open so another path can be chosen.
-            If pClsTbxCreateGeodatabase.classReplace = True Then
-                If AppContext.CheckTable3(pClsTbxCreateGeodatabase.locationPath, pClsTbxCreateGeodatabase.baseName, pClsTbxCreateGeodatabase.locationCategory) = False Then
-                    Me.MainWizard.labDescription.Text = ResourceLoader.GetString(203465) & pClsTbxCreateGeodatabase.fullName & ResourceLoader.GetString(203500)
+            If outputClass.classReplace = True Then
+                If AppContext.CheckTable3(outputClass.locationPath, outputClass.baseName, outputClass.locationCategory) = False Then
+                    Me.MainWizard.labDescription.Text = ResourceLoader.GetString(203465) & outputClass.fullName & ResourceLoader.GetString(203500)
                     Me.MainWizard.labDescription.ForeColor = Color.Red
                     Me.txtResult.Text = ""
                     Call SetFinish()
@@ -181,10 +181,10 @@ Public Class RemoveExactDuplicatesWizard
             .Text = strLayName
 
             Dim pFeatureClass As IFeatureClass = pLayer.FeatureClass
-            Dim shpgeo As String = NativeMethods.GetGeometryType(pFeatureClass)
+            Dim geometryType As String = NativeMethods.GetGeometryType(pFeatureClass)
             ' For this geometry type, the message is shown, the second-layer list is cleared and
             ' Finish is disabled.
-            If shpgeo = ResourceLoader.GetString(68506) Then
+            If geometryType = ResourceLoader.GetString(68506) Then
                 Call MsgBox(ResourceLoader.GetString(230495), , ResourceLoader.GetString(148))
                 cmbLay1.Items.Clear()
                 cmbLay1.Text = String.Empty
@@ -197,7 +197,7 @@ Public Class RemoveExactDuplicatesWizard
             ' Cleared first so that layers listed for a previous input do not remain.
             cmbLay1.Items.Clear()
             cmbLay1.Text = String.Empty
-            pColl = LayerLookup.GetLayers(shpgeo)
+            pColl = LayerLookup.GetLayers(geometryType)
             If Not pColl Is Nothing Then
 
                 Dim ii As Integer
@@ -224,8 +224,8 @@ Public Class RemoveExactDuplicatesWizard
             Exit Sub
         End If
 
-        If AppContext.IsSaveASNotCreateFGDB(ResourceLoader.GetString(203880), pClsTbxCreateGeodatabase, Me) Then
-            Me.txtResult.Text = pClsTbxCreateGeodatabase.fullName
+        If AppContext.IsSaveASNotCreateFGDB(ResourceLoader.GetString(203880), outputClass, Me) Then
+            Me.txtResult.Text = outputClass.fullName
 
         Else : Me.txtResult.Text = String.Empty
         End If
