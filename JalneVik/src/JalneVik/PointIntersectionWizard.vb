@@ -106,7 +106,7 @@ Public Class PointIntersectionWizard
         Try
             'global declarations
             Dim FirstInFuncText As String = Me.Text
-            Dim file1 As String = Me.cmbLay.Text
+            Dim layerName1 As String = Me.cmbLay.Text
 
             Dim resultname As String = resultpath.fullName
             ' With classReplace set, the target class must already exist at its location.
@@ -120,7 +120,7 @@ Public Class PointIntersectionWizard
                     Exit Sub
                 End If
             End If
-            Dim file2 As String = cmbLay1.Text
+            Dim layerName2 As String = cmbLay1.Text
             Dim distance As Double
             If Me.FuzzyTextBox.Text <> String.Empty Then
                 distance = Convert.ToDouble(Me.FuzzyTextBox.Text)
@@ -133,9 +133,9 @@ Public Class PointIntersectionWizard
             statusForm.Text = FirstInFuncText
 
             Dim OutFC As IFeatureClass = Nothing
-            Dim FeatureLayerobj As IFeatureLayer = LayerLookup.GrabLayer(file1)
+            Dim FeatureLayerobj As IFeatureLayer = LayerLookup.GrabLayer(layerName1)
             Dim inFeatureClass As IFeatureClass = FeatureLayerobj.FeatureClass
-            Dim FeatureLayerobj1 As IFeatureLayer = LayerLookup.GrabLayer(file2)
+            Dim FeatureLayerobj1 As IFeatureLayer = LayerLookup.GrabLayer(layerName2)
             Dim inFeatureClass1 As IFeatureClass = FeatureLayerobj1.FeatureClass
 
             ' On failure ew leaves its reason in errorMsg. The status form opens 20 pixels up and
@@ -229,29 +229,29 @@ Public Class PointIntersectionWizard
         Dim pSpatialReference As ESRI.ArcGIS.Geometry.ISpatialReference
 
         Dim lc As Integer
-        Dim Coll As New Collection
+        Dim layerNames As New Collection
 
         ' Clearing sets cmbLay1.SelectedIndex to -1, so Finish stays off until a second layer is
         ' picked again.
         cmbLay1.Items.Clear()
         cmbLay1.Text = String.Empty
-        Coll = LayerLookup.GetLayerNames(ResourceLoader.ane(129682))
-        If Coll IsNot Nothing Then
-            For lc = 1 To Coll.Count
+        layerNames = LayerLookup.GetLayerNames(ResourceLoader.ane(129682))
+        If layerNames IsNot Nothing Then
+            For lc = 1 To layerNames.Count
                 ' Matching is by display text, so every layer named like the first one is left out
                 ' of the second list.
-                If Not cmbLay.Text = Coll(lc).ToString Then
-                    Dim ad As Integer = cmbLay1.Items.Add(Coll(lc))
+                If Not cmbLay.Text = layerNames(lc).ToString Then
+                    Dim ad As Integer = cmbLay1.Items.Add(layerNames(lc))
                 End If
             Next lc
         End If
 
         pFeatureLayer = LayerLookup.GrabLayer(Me.cmbLay.Text)
         pFeatureClass = pFeatureLayer.FeatureClass
-        Dim FBoxValmax As Double = NativeMethods.XYTolerance(pFeatureClass)
+        Dim dXYTolerance As Double = NativeMethods.XYTolerance(pFeatureClass)
         ' Any distance already typed is overwritten. Setting Text raises TextChanged and reruns
         ' the Finish check.
-        Me.FuzzyTextBox.Text = FBoxValmax.ToString(ResourceLoader.ane(227366))
+        Me.FuzzyTextBox.Text = dXYTolerance.ToString(ResourceLoader.ane(227366))
         pGeoDataset = CType(pFeatureClass, IGeoDataset)
         pSpatialReference = pGeoDataset.SpatialReference
 
