@@ -245,7 +245,7 @@ Public Class SnapPolylineWizard
         Dim pFLOutput As IFeatureLayer
         Dim pGeoDs As IGeoDataset
         Dim pSpatialReference As ISpatialReference
-        Dim ft As String
+        Dim sUnits As String
 
         Dim pFeatureLayer1 As IFeatureLayer
 
@@ -253,7 +253,7 @@ Public Class SnapPolylineWizard
         pOutputFtrSet = pFLOutput.FeatureClass
         pGeoDs = pOutputFtrSet
         pSpatialReference = pGeoDs.SpatialReference
-        ft = NativeMethods.GetSpatialUnit(pSpatialReference)
+        sUnits = NativeMethods.GetSpatialUnit(pSpatialReference)
 
         pFeatureLayer1 = LayerLookup.GetLayerFromList(SecondLayerCombo.Text)
 
@@ -282,7 +282,7 @@ Public Class SnapPolylineWizard
 
         ' The second layer and output controls stay hidden until a first layer is picked. That
         ' keeps the second combo handler from running before a first layer is chosen.
-        UnitsLabel.Text = ft
+        UnitsLabel.Text = sUnits
         SecondLayerLabel.Visible = True
         SecondLayerCombo.Visible = True
         ResultLabel.Visible = True
