@@ -336,9 +336,9 @@ Public Class SnapPolygonsWizard
             MsgBox(ResourceLoader.GetString(205145), MsgBoxStyle.OkOnly, ResourceLoader.GetString(148))
             Exit Sub
         End If
-        Dim opt As String = ResourceLoader.GetString(203880)
+        Dim dialogTitle As String = ResourceLoader.GetString(203880)
 
-        If AppContext.SelectOutputPath(opt, cPath, Me) Then
+        If AppContext.SelectOutputPath(dialogTitle, cPath, Me) Then
             txtResult.Text = cPath.fullName
         Else
             txtResult.Text = String.Empty
