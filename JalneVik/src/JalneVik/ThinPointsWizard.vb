@@ -38,26 +38,26 @@ Public Class ThinPointsWizard
         'This call is required by the Windows Form Designer.
         InitializeComponent()
 
-        Dim resp As New Collection
+        Dim layerNames As New Collection
         Dim lstStr As String
         Dim mIndex As Integer
         lstStr = App.ResourceLoader.GetString(16459)
-        resp = App.LayerLookup.ListValidFeatureLayers(lstStr)
+        layerNames = App.LayerLookup.ListValidFeatureLayers(lstStr)
         ' With no candidate layers, whether the result is Nothing or empty, tell the user and
         ' close.
-        If resp Is Nothing Then
+        If layerNames Is Nothing Then
             Dim rax As MsgBoxResult = MsgBox(My.Resources.StartEditingAndValidLayer, MsgBoxStyle.OkOnly, My.Resources.msgNoValidData)
             Me.Close()
             Exit Sub
         Else
-            If resp.Count = 0 Then
+            If layerNames.Count = 0 Then
                 Dim rax As MsgBoxResult = MsgBox(My.Resources.StartEditingAndValidLayer, MsgBoxStyle.OkOnly, My.Resources.msgNoValidData)
                 Me.Close()
                 Exit Sub
             End If
             ' Collection items are 1-based.
-            For mIndex = 1 To resp.Count
-                Dim oo As Integer = cmbLay.Items.Add(resp.Item(mIndex))
+            For mIndex = 1 To layerNames.Count
+                Dim oo As Integer = cmbLay.Items.Add(layerNames.Item(mIndex))
             Next
             LayerPage.HelpText = My.Resources.labHelpText
             TolerancePage.HelpText = LayerPage.HelpText
@@ -105,7 +105,7 @@ Public Class ThinPointsWizard
             'Do all the needed work on this step
             Dim resTxt As String
             Dim lyrNam As String
-            Dim inNam As String
+            Dim outNam As String
             Dim resNam As String
 
 
@@ -114,7 +114,7 @@ Public Class ThinPointsWizard
             lyrNam = cmbLay.Text
 
 
-            inNam = gpResultLocation.fullName
+            outNam = gpResultLocation.fullName
 
             ' When replacing, the target class must already exist. Otherwise show the message in
             ' red, clear the result name and leave the dialog open.
@@ -136,7 +136,7 @@ Public Class ThinPointsWizard
 
             ' The builder gets the text box value. cmdResultShape_Click sets it from
             ' gpResultLocation.fullName or clears it.
-            inNam = txtResult.Text
+            outNam = txtResult.Text
 
             Dim createBack As Boolean = BackLinkCheckBox.Checked
 
@@ -179,7 +179,7 @@ Public Class ThinPointsWizard
                 Exit Sub
             End If
 
-            resFClass = App.OutputBuilder.after10231_CreateThinPoints(inFClass, inNam, myBackTolerance, createBack, fldName)
+            resFClass = App.OutputBuilder.after10231_CreateThinPoints(inFClass, outNam, myBackTolerance, createBack, fldName)
             If Not (resFClass Is Nothing) Then
                 App.LayerLookup.MxDocumentAddLayer(resFClass, pMap)
 
