@@ -132,7 +132,7 @@ Public Class ZMToPlainWizard
                     Exit Sub
                 End If
             End If
-            Dim stIgnore As String = String.Empty
+            Dim errorMessage As String = String.Empty
 
             'Create the result form
             Dim resultForm As New ResultLogoForm
@@ -164,10 +164,10 @@ Public Class ZMToPlainWizard
 
             Else
 
-                If stIgnore = String.Empty Then
+                If errorMessage = String.Empty Then
                     resultForm.ResultLabel.Text = "Cancelled by the User."
                 Else
-                    resultForm.ResultLabel.Text = stIgnore
+                    resultForm.ResultLabel.Text = errorMessage
                 End If
 
                 'Add the label text
