@@ -74,7 +74,7 @@ Public Class PointsToPointsZMWizard
         Dim sHeader As String
         Dim m_pPLayer As IFeatureLayer
         Dim sResultClass As String
-        Dim sShapeZM As String
+        Dim sLayerName As String
         Dim pDocument As IMxDocument
         Dim pMap As IMap
         Dim pFClass As IFeatureClass
@@ -86,7 +86,7 @@ Public Class PointsToPointsZMWizard
 
         Try
             sHeader = Me.Text
-            sShapeZM = cmbLay.Text
+            sLayerName = cmbLay.Text
             ' g_ResultFeatureClass is filled only by cmdResultShape_Click, and Finish stays
             ' disabled until txtResult holds its name.
             sResultClass = g_ResultFeatureClass.fullName
@@ -117,40 +117,40 @@ Public Class PointsToPointsZMWizard
             Else
                 Exit Sub
             End If
-            Dim strHiResult As String = String.Empty
+            Dim errorMessage As String = String.Empty
             
-            Dim frmProgress As New App.ResultLogoForm
-            frmProgress.Text = sHeader
+            Dim resultForm As New App.ResultLogoForm
+            resultForm.Text = sHeader
             Dim userCancelled As Boolean = App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(155480), sHeader, True)
             Dim pFClass1 As IFeatureClass = Nothing
             ' The layer is looked up by the name shown in cmbLay.
-            m_pPLayer = App.LayerLookup.GetLayerByName(sShapeZM)
+            m_pPLayer = App.LayerLookup.GetLayerByName(sLayerName)
             pFClass = m_pPLayer.FeatureClass
             ' A Nothing result takes the failure branch, so no layer is added to the map.
             pFClass1 = App.FeatureClassBuilder2.CreatePointsFeatureClassZM(pFClass, sResultClass, srz, mm)
             
             If Not pFClass1 Is Nothing Then
                 App.LayerLookup.AddLayerToMap(pFClass1, pMap)
-                frmProgress.ResultLabel.Text = App.ResourceLoader.GetString(137087)
+                resultForm.ResultLabel.Text = App.ResourceLoader.GetString(137087)
                 userCancelled = App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54127), sHeader, True)
                 userCancelled = App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
             Else
-                If strHiResult = String.Empty Then
-                    frmProgress.ResultLabel.Text = App.ResourceLoader.GetString(203690)
+                If errorMessage = String.Empty Then
+                    resultForm.ResultLabel.Text = App.ResourceLoader.GetString(203690)
                 Else
-                    frmProgress.ResultLabel.Text = strHiResult
+                    resultForm.ResultLabel.Text = errorMessage
                 End If
                 userCancelled = App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54021), sHeader, True)
                 App.DialogHelper.UpdateStatus(App.ResourceLoader.GetString(54036), "", False)
             End If
             ' The result form opens at the wizard's top-left with the same owner. ShowDialog
             ' blocks until it is closed, and only then does the wizard close.
-            frmProgress.StartPosition = System.Windows.Forms.FormStartPosition.Manual
-            frmProgress.Left = Me.Left
-            frmProgress.Top = Me.Top
-            frmProgress.Owner = Me.Owner
-            Dim fResult As System.Windows.Forms.DialogResult = frmProgress.ShowDialog
-            frmProgress.Dispose()
+            resultForm.StartPosition = System.Windows.Forms.FormStartPosition.Manual
+            resultForm.Left = Me.Left
+            resultForm.Top = Me.Top
+            resultForm.Owner = Me.Owner
+            Dim fResult As System.Windows.Forms.DialogResult = resultForm.ShowDialog
+            resultForm.Dispose()
             
             Me.Close()
             
@@ -186,9 +186,9 @@ Public Class PointsToPointsZMWizard
             Dim result As MsgBoxResult = MsgBox(App.ResourceLoader.GetString(205145), MsgBoxStyle.OkOnly, App.ResourceLoader.GetString(148))
             Exit Sub
         End If
-        Dim sDefName As String
-        sDefName = App.ResourceLoader.GetString(203880)
-        If App.AppContext.GetDefaultResultFeatureClass(sDefName, g_ResultFeatureClass, Me) = True Then
+        Dim sDialogTitle As String
+        sDialogTitle = App.ResourceLoader.GetString(203880)
+        If App.AppContext.GetDefaultResultFeatureClass(sDialogTitle, g_ResultFeatureClass, Me) = True Then
             txtResult.Text = g_ResultFeatureClass.fullName
         Else
             txtResult.Text = String.Empty
