@@ -116,18 +116,18 @@ Public Class StationLinesWizard
 			Dim v_line_end As Boolean = Length2Option.Checked
 
 
-			Dim v_Up As String = String.Empty
+			Dim v_From As String = String.Empty
 
 			If v_line_start Then
-				v_Up = "START"
+				v_From = "START"
 				' Start and end modes run to the line's own end, so any typed length is dropped
 				' and the offset is sent as 0.
 				v_Offset = 0
 			ElseIf v_line_end Then
-				v_Up = "END"
+				v_From = "END"
 				v_Offset = 0
 			Else
-				v_Up = ResourceLoader.GetString(94100)
+				v_From = ResourceLoader.GetString(94100)
 				If Not (IsNumeric(LengthTextBox.Text)) Then
 					MsgBox(ResourceLoader.GetString(262447), MsgBoxStyle.OkOnly, ResourceLoader.GetString(148))
 					Exit Sub
@@ -179,7 +179,7 @@ Public Class StationLinesWizard
 			End If
 
 
-			v_fcOutput = BufferBuilder.StationLines(v_fClass, v_FullFCName, v_Dist, v_direction, v_Up, v_Offset)
+			v_fcOutput = BufferBuilder.StationLines(v_fClass, v_FullFCName, v_Dist, v_direction, v_From, v_Offset)
 			' A null result counts as failure. The message from v_Ris is shown if one was set,
 			' otherwise a generic one.
 			If Not v_fcOutput Is Nothing Then
