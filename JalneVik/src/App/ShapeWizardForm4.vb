@@ -13,12 +13,12 @@ Partial Class ShapeWizardForm4
 
         ' Aggiungere il codice di inizializzazione dopo la chiamata a InitializeComponent
 
-        Dim SMenuList As New Collection
+        Dim layerNames As New Collection
 
         ' The lookup result replaces the empty Collection created above.
-        SMenuList = LayerLookup.GetLayerNames(ResourceLoader.GetString(129704))
+        layerNames = LayerLookup.GetLayerNames(ResourceLoader.GetString(129704))
         ' A missing list and an empty list both show the same warning and close the form.
-        If SMenuList Is Nothing Then
+        If layerNames Is Nothing Then
             MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
             AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             ' Exiting here skips the handler wiring below, so the closed form reacts to no wizard
@@ -26,7 +26,7 @@ Partial Class ShapeWizardForm4
             Exit Sub
         End If
 
-        If SMenuList.Count = 0 Then
+        If layerNames.Count = 0 Then
             Dim iret As MsgBoxResult
             iret = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
             AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
@@ -34,8 +34,8 @@ Partial Class ShapeWizardForm4
         End If
 
         ' VB Collection indexes start at 1, so the loop runs from 1 to Count.
-        For i As Integer = 1 To SMenuList.Count
-            LayoutComboBox.Items.Add(SMenuList(i))
+        For i As Integer = 1 To layerNames.Count
+            LayoutComboBox.Items.Add(layerNames(i))
         Next
         WizardPage1.HelpText = ResourceLoader.GetString(212670)
         ' The second page reuses the first page's help text.
