@@ -29,18 +29,18 @@ Partial Friend Class ShapeWizardForm
 
         InitializeComponent()
 
-        Dim objArray As New Collection
-        objArray = LayerLookup.GetLayerList(ResourceLoader.GetString(129704))
+        Dim layerNames As New Collection
+        layerNames = LayerLookup.GetLayerList(ResourceLoader.GetString(129704))
 
         ' A missing list and an empty list both get the same warning and close the form; Exit Sub
         ' skips filling the combo box and sizing the grid.
-        If objArray Is Nothing Then
+        If layerNames Is Nothing Then
             Dim reply = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
             AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
         End If
 
-        If objArray.Count = 0 Then
+        If layerNames.Count = 0 Then
             Dim reply = MsgBox(ResourceLoader.GetString(203921), MsgBoxStyle.OkOnly, ResourceLoader.GetString(203980))
             AddHandler Me.Load, Sub(sender As Object, e As System.EventArgs) Me.Close()
             Exit Sub
@@ -48,8 +48,8 @@ Partial Friend Class ShapeWizardForm
 
         Dim x As Integer
         ' VB Collection items are 1-based, so the loop runs from 1 to Count.
-        For x = 1 To objArray.Count
-            Me.LayoutComboBox.Items.Add(objArray.Item(x))
+        For x = 1 To layerNames.Count
+            Me.LayoutComboBox.Items.Add(layerNames.Item(x))
         Next
 
         ' Sizes scale with DisplayScale; at a scale of 1.5, column 1 becomes 150 wide.
