@@ -342,8 +342,8 @@ Public Class TransferPolygonAttributesWizard
         Me.ResultLayerLabel.Visible = True
         Me.SecondLayerCombo.Visible = True
 
-        Dim col_shps As Microsoft.VisualBasic.Collection
-        col_shps = New Microsoft.VisualBasic.Collection
+        Dim layerNames As Microsoft.VisualBasic.Collection
+        layerNames = New Microsoft.VisualBasic.Collection
 
         Dim iterator As Integer
 
@@ -356,13 +356,13 @@ Public Class TransferPolygonAttributesWizard
 
         sSource = msg(9171)
 
-        col_shps = LayerLookup.getListOfPolygonClasses(sSource)
+        layerNames = LayerLookup.getListOfPolygonClasses(sSource)
 
         ' Unlike the constructor, there is no check here for Nothing.
-        For iterator = 1 To col_shps.Count
+        For iterator = 1 To layerNames.Count
             ' The layer chosen as source is left out, so the same layer cannot be picked twice.
-            If FirstLayerCombo.Text <> CStr(col_shps.Item(iterator)) Then
-                shpFields = Me.SecondLayerCombo.Items.Add(col_shps.Item(iterator))
+            If FirstLayerCombo.Text <> CStr(layerNames.Item(iterator)) Then
+                shpFields = Me.SecondLayerCombo.Items.Add(layerNames.Item(iterator))
             End If
 
         Next
