@@ -382,13 +382,13 @@ Partial Public Class PointGridWizard
 
 #Region "Browse Button"
     Private Sub BrowseButton_Click(ByVal eventSender As System.Object, ByVal eventArgs As System.EventArgs) Handles CellYButton.Click, CellXButton.Click
-        Dim ff As New AngleInputForm
-        Dim ds As DialogResult = ff.ShowDialog()
-        If ds = Windows.Forms.DialogResult.OK Then
+        Dim inputForm As New AngleInputForm
+        Dim formResult As DialogResult = inputForm.ShowDialog()
+        If formResult = Windows.Forms.DialogResult.OK Then
             If eventSender Is Me.CellXButton Then
-                Me.CellXTextBox.Text = ff.SelectedValue
+                Me.CellXTextBox.Text = inputForm.SelectedValue
             Else
-                Me.CellYTextBox.Text = ff.SelectedValue
+                Me.CellYTextBox.Text = inputForm.SelectedValue
             End If
         End If
     End Sub
