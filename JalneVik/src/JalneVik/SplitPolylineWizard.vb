@@ -503,11 +503,11 @@ resume_up:
             mCol = e.ColumnIndex
             mRow = e.RowIndex
 
-            Dim s1 As String
-            s1 = FieldGrid.Item(mCol, mRow).Value.ToString
+            Dim cellText As String
+            cellText = FieldGrid.Item(mCol, mRow).Value.ToString
 
-            Dim n As Integer
-            Dim w As Integer
+            Dim listHeight As Integer
+            Dim listWidth As Integer
             Dim x As Integer, y As Integer
 
 
@@ -520,8 +520,8 @@ resume_up:
                 Dim sField As String
                 Dim sLayer As String
 
-                Dim s2 As String
-                Dim s3 As String
+                Dim rowOption As String
+                Dim otherField As String
                 Dim a(3) As String
                 Dim b(3) As String
 
@@ -538,8 +538,8 @@ resume_up:
                     ' equals that of FieldsPage, which holds the grid.
                     x = MainWizard.Left + TolerancePage.Left + FieldGrid.Left + mRectangle.Left
                     y = MainWizard.Top + TolerancePage.Top + FieldGrid.Top + mRectangle.Top
-                    Dim _d As Size = FieldGrid.Item(mCol, mRow).Size
-                    w = _d.Width
+                    Dim cellSize As Size = FieldGrid.Item(mCol, mRow).Size
+                    listWidth = cellSize.Width
 
                     a(0) = ResourceLoader.GetString(54756)
                     a(1) = ResourceLoader.GetString(60667)
@@ -560,47 +560,47 @@ resume_up:
                     ' Each item takes 15 before scaling, up to a cap of 80 for more than five
                     ' items. The four-item lists give 60.
                     If OptionsListBox.Items.Count > 5 Then
-                        n = 80
+                        listHeight = 80
                     Else
-                        n = OptionsListBox.Items.Count * 15
+                        listHeight = OptionsListBox.Items.Count * 15
                     End If
                     OptionsListBox.Location = New System.Drawing.Point(x, y)
 
-                    OptionsListBox.Width = w
-                    OptionsListBox.Height = CInt(n * SharedDefinitions.DisplayScale)
-                    OptionsListBox.SelectedItem = s1
+                    OptionsListBox.Width = listWidth
+                    OptionsListBox.Height = CInt(listHeight * SharedDefinitions.DisplayScale)
+                    OptionsListBox.SelectedItem = cellText
                     OptionsListBox.Visible = True
                 ElseIf mCol = 2 Then
                     mRectangle = FieldGrid.GetCellDisplayRectangle(mCol, mRow, True)
 
                     sField = FieldGrid.Item(0, mRow).Value.ToString
-                    s2 = FieldGrid.Item(1, mRow).Value.ToString
+                    rowOption = FieldGrid.Item(1, mRow).Value.ToString
 
 
-                    If s2 = ResourceLoader.GetString(186611) Or s2 = ResourceLoader.GetString(115611) Then
+                    If rowOption = ResourceLoader.GetString(186611) Or rowOption = ResourceLoader.GetString(115611) Then
                         FieldsListBox.Items.Clear()
                         Dim iRow As Integer
                         ' Partners offered are the other rows whose field displaysOptions reports
                         ' as one of the two numeric kinds. The clicked row is never offered.
                         For iRow = 0 To FieldGrid.Rows.Count - 1
-                            s3 = FieldGrid.Item(0, iRow).Value.ToString
+                            otherField = FieldGrid.Item(0, iRow).Value.ToString
                             If iRow <> mRow Then
                                 sLayer = LayerComboBox.Text
-                                sOption = LayerLookup.displaysOptions(sLayer, s3)
+                                sOption = LayerLookup.displaysOptions(sLayer, otherField)
                                 If sOption = ResourceLoader.GetString(129895) Or sOption = ResourceLoader.GetString(129902) Then 'Numeric fields
-                                    Dim p As Integer = FieldsListBox.Items.Add(s3)
+                                    Dim p As Integer = FieldsListBox.Items.Add(otherField)
                                 End If
                             End If
                         Next
                         x = MainWizard.Left + TolerancePage.Left + FieldGrid.Left + mRectangle.Left
                         y = MainWizard.Top + TolerancePage.Top + FieldGrid.Top + mRectangle.Top
-                        Dim _d As Size = FieldGrid.Item(mCol, mRow).Size
-                        w = _d.Width
-                        n = 80
+                        Dim cellSize As Size = FieldGrid.Item(mCol, mRow).Size
+                        listWidth = cellSize.Width
+                        listHeight = 80
                         FieldsListBox.Location = New System.Drawing.Point(x, y)
-                        FieldsListBox.Width = w
-                        FieldsListBox.Height = CInt(n * SharedDefinitions.DisplayScale)
-                        FieldsListBox.SelectedItem = s1
+                        FieldsListBox.Width = listWidth
+                        FieldsListBox.Height = CInt(listHeight * SharedDefinitions.DisplayScale)
+                        FieldsListBox.SelectedItem = cellText
                         FieldsListBox.Visible = True
 
                     End If
