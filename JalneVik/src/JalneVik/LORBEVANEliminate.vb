@@ -344,10 +344,10 @@ Public Class LORBEVANEliminate
                             ' with the derived fields and polygon shape type.
                             cloneobj = m_Value
                             Dim pTempClassOut As IGPValue = cloneobj.Clone()
-                            Dim laindefeat As IDEFeatureClass
-                            laindefeat = pTempClassOut
-                            laindefeat.ShapeType = esriGeometryType.esriGeometryPolygon
-                            pInDETable = laindefeat
+                            Dim pTempDEFeatureClass As IDEFeatureClass
+                            pTempDEFeatureClass = pTempClassOut
+                            pTempDEFeatureClass.ShapeType = esriGeometryType.esriGeometryPolygon
+                            pInDETable = pTempDEFeatureClass
                             pInDETable.Fields = pOutFieldsEdit
                             pTempClassOut = pInDETable
                             m_GPUtil.PackGPValue(pTempClassOut, paramvar)
@@ -465,7 +465,7 @@ getout:
                 m_Value = m_GPUtil.UnpackGPValue(m_Value)
 
             End If
-            Dim outrasType As String = m_Value.GetAsText
+            Dim sMethod As String = m_Value.GetAsText
 
             paramvar = m_pInArray.Element(4)
 
@@ -474,7 +474,7 @@ getout:
                 m_Value = m_GPUtil.UnpackGPValue(m_Value)
 
             End If
-            Dim outwavsize As String = m_Value.GetAsText
+            Dim sExpression As String = m_Value.GetAsText
 
             paramvar = m_pInArray.Element(5)
             m_Value = paramvar.Value
@@ -483,7 +483,7 @@ getout:
 
             End If
 
-            Dim waveterm As Double
+            Dim dRatio As Double
             ' The threshold is parsed only for methods other than 58242 and is 0 for that method.
             ' For example, text "0.25" becomes 0.25. Both IsNumeric and the conversion use the
             ' current culture.
@@ -495,10 +495,10 @@ getout:
 
                 End If
 
-                waveterm = CType(m_Value.GetAsText, Double)
+                dRatio = CType(m_Value.GetAsText, Double)
 
             Else
-                waveterm = 0
+                dRatio = 0
             End If
             paramvar = m_pInArray.Element(6)
 
@@ -508,12 +508,12 @@ getout:
                 m_Value = m_GPUtil.UnpackGPValue(m_Value)
 
             End If
-            Dim huaclass As String = m_Value.GetAsText
+            Dim sJoinField As String = m_Value.GetAsText
 
             ' For merge type 58424 the field must exist in the input layer. An empty field name
             ' also gives -1 and stops the run.
-            If (outrasType = ResourceLoader.GetString(58424)) Then
-                If (layer.FindField(huaclass) = -1) Then
+            If (sMethod = ResourceLoader.GetString(58424)) Then
+                If (layer.FindField(sJoinField) = -1) Then
                     message.AddError(2, ResourceLoader.GetString(183579))
                     Return
 
@@ -551,7 +551,7 @@ getout:
 
             ' Arguments in order: input layer, output path, method, threshold, merge type,
             ' selection expression text, field name.
-            outlayer = PolygonGeneralizer.Eliminate(layer, outShapeName, Outputtype, waveterm, outrasType, outwavsize, huaclass)
+            outlayer = PolygonGeneralizer.Eliminate(layer, outShapeName, Outputtype, dRatio, sMethod, sExpression, sJoinField)
 
             ' Nothing from Eliminate is treated as failure. An error is added and progress is
             ' closed the same way as on success.
