@@ -329,87 +329,87 @@ Public Class LORBEVANGetZChars
 
                             ' Each statistics field is added as a double only when FindField
                             ' reports -1, so repeated validation passes never add a field twice.
-                            Dim dadfield As Long = DEFieldsnew.FindField(ResourceLoader.GetString(117709))
-                            If dadfield = -1 Then
+                            Dim fieldIndex As Long = DEFieldsnew.FindField(ResourceLoader.GetString(117709))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117709)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117728))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117728))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117728)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
 
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117747))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117747))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117747)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117758))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117758))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117758)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117769))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117769))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117769)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117782))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117782))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117782)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117799))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117799))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117799)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
 
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117808))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117808))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117808)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117821))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117821))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117821)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117838))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117838))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117838)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117859))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117859))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117859)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
                                 DEFieldsnew.AddField(fieldEdit2)
                             End If
-                            dadfield = DEFieldsnew.FindField(ResourceLoader.GetString(117874))
-                            If dadfield = -1 Then
+                            fieldIndex = DEFieldsnew.FindField(ResourceLoader.GetString(117874))
+                            If fieldIndex = -1 Then
                                 Dim fieldEdit2 As IFieldEdit = New ESRI.ArcGIS.Geodatabase.FieldClass
                                 fieldEdit2.Name_2 = ResourceLoader.GetString(117874)
                                 fieldEdit2.Type_2 = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble
@@ -518,8 +518,8 @@ Public Class LORBEVANGetZChars
                 parameters.Add(outFC)
 
                 ' minimum zentimeters
-                Dim dluparm3 As IGPParameterEdit = New GPParameterClass
-                With dluparm3
+                Dim lowerBoundParam As IGPParameterEdit = New GPParameterClass
+                With lowerBoundParam
                     .DataType = New GPLongType
                     .Value = New GPLong()
                     .Direction = esriGPParameterDirection.esriGPParameterDirectionInput
@@ -539,11 +539,11 @@ Public Class LORBEVANGetZChars
                     .Domain = CType(longDomain1, IGPDomain)
 
                 End With
-                parameters.Add(dluparm3)
+                parameters.Add(lowerBoundParam)
 
                 ' maximum zentimeters
-                Dim dluparm4 As IGPParameterEdit = New GPParameterClass
-                With dluparm4
+                Dim upperBoundParam As IGPParameterEdit = New GPParameterClass
+                With upperBoundParam
                     .DataType = New GPLongType
                     .Value = New GPLong()
                     .Direction = esriGPParameterDirection.esriGPParameterDirectionInput
@@ -562,12 +562,12 @@ Public Class LORBEVANGetZChars
                     .Domain = CType(longDomain2, IGPDomain)
 
                 End With
-                parameters.Add(dluparm4)
+                parameters.Add(upperBoundParam)
 
 
                 ' distance for softwired zcharacter percentage
-                Dim uparm7 As IGPParameterEdit = New GPParameterClass
-                With uparm7
+                Dim distanceParam As IGPParameterEdit = New GPParameterClass
+                With distanceParam
                     .DataType = New GPDoubleType
                     .Value = New GPDouble()
                     .Direction = esriGPParameterDirection.esriGPParameterDirectionInput
@@ -579,7 +579,7 @@ Public Class LORBEVANGetZChars
                     .ParameterType = esriGPParameterType.esriGPParameterTypeOptional
 
                 End With
-                parameters.Add(uparm7)
+                parameters.Add(distanceParam)
 
 
                 Return parameters
