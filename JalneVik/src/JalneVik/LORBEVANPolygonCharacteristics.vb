@@ -228,36 +228,36 @@ Public Class LORBEVANPolygonCharacteristics
                             ' Add field to table
                             If Not outTable Is Nothing Then
                                 pOutFields = outTable.Fields()
-                                Dim errnoa As Long
+                                Dim fieldIndex As Long
                                 Dim pOutField As IFieldEdit
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(82458))
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(82458))
 
                                 ' Each field is added only when FindField returns -1. Validate
                                 ' runs repeatedly, and this keeps the schema free of duplicate
                                 ' names.
-                                If errnoa = -1 Then
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(82458)
                                     pOutField.Type = esriFieldType.esriFieldTypeDouble
                                     pOutFields.AddField(pOutField)
                                 End If
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(87578))
-                                If errnoa = -1 Then
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(87578))
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(87578)
                                     pOutField.Type = esriFieldType.esriFieldTypeDouble
                                     pOutFields.AddField(pOutField)
                                 End If
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(111246))
-                                If errnoa = -1 Then
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(111246))
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(111246)
                                     pOutField.Type = esriFieldType.esriFieldTypeDouble
                                     pOutFields.AddField(pOutField)
                                 End If
 
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(111263))
-                                If errnoa = -1 Then
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(111263))
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(111263)
                                     pOutField.Type = esriFieldType.esriFieldTypeDouble
@@ -266,40 +266,40 @@ Public Class LORBEVANPolygonCharacteristics
 
                                 ' The first four fields are Double, the next four Integer, and the
                                 ' last Double again.
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(111278))
-                                If errnoa = -1 Then
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(111278))
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(111278)
                                     pOutField.Type = esriFieldType.esriFieldTypeInteger
                                     pOutFields.AddField(pOutField)
                                 End If
 
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(111295))
-                                If errnoa = -1 Then
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(111295))
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(111295)
                                     pOutField.Type = esriFieldType.esriFieldTypeInteger
                                     pOutFields.AddField(pOutField)
                                 End If
 
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(111312))
-                                If errnoa = -1 Then
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(111312))
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(111312)
                                     pOutField.Type = esriFieldType.esriFieldTypeInteger
                                     pOutFields.AddField(pOutField)
                                 End If
 
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(111333))
-                                If errnoa = -1 Then
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(111333))
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(111333)
                                     pOutField.Type = esriFieldType.esriFieldTypeInteger
                                     pOutFields.AddField(pOutField)
                                 End If
 
-                                errnoa = pOutFields.FindField(ResourceLoader.GetString(111365))
-                                If errnoa = -1 Then
+                                fieldIndex = pOutFields.FindField(ResourceLoader.GetString(111365))
+                                If fieldIndex = -1 Then
                                     pOutField = New Field
                                     pOutField.Name = ResourceLoader.GetString(111365)
                                     pOutField.Type = esriFieldType.esriFieldTypeDouble
