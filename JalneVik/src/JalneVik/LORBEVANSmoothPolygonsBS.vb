@@ -258,8 +258,8 @@ Public Class LORBEVANSmoothPolygonsBS
 
                             ' FindField returns -1 when the field is absent. The integer field is
                             ' then appended, so the output always carries it.
-                            Dim millpos As Long = fieldedit.FindField(ResourceLoader.GetString(64580))
-                            If millpos = -1 Then
+                            Dim fieldIndex As Long = fieldedit.FindField(ResourceLoader.GetString(64580))
+                            If fieldIndex = -1 Then
                                 Dim newField As IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field()
                                 newField.Name = ResourceLoader.GetString(64580)
                                 newField.Type = esriFieldType.esriFieldTypeInteger
