@@ -191,11 +191,11 @@ Public Class LORBEVANCleanPolyline
                             ' Only fill in the suggested tolerance while the user has not edited
                             ' it, so a typed value is never replaced.
                             If para1.Altered = False Then
-                                Dim spkvalue As IGPValue = gpUtil.UnpackGPValue(para1)
+                                Dim toleranceValue As IGPValue = gpUtil.UnpackGPValue(para1)
                                 ' Five decimals, e.g. 0.0012345 becomes "0.00123". The standard
                                 ' checks are then run again so their messages match the new value.
-                                spkvalue.SetAsText(dSHeight.ToString("0.00000"))
-                                gpUtil.PackGPValue(spkvalue, para1)
+                                toleranceValue.SetAsText(dSHeight.ToString("0.00000"))
+                                gpUtil.PackGPValue(toleranceValue, para1)
                                 msgs = gpUtil.InternalValidate(_parameters, paramvalues, updateValues, True, envMgr)
                             End If
                         End If
@@ -377,12 +377,12 @@ Public Class LORBEVANCleanPolyline
             End If
             Dim outputFCview As String = m_value.GetAsText
             'check overwrite and environment
-            Dim ppgeos As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = CType(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
+            Dim pGPSettings As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings = CType(envMgr, ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings)
             ' An existing output is deleted only when overwrite is enabled; otherwise an error is
             ' added to the messages.
             Dim pOutVal As IGPValue = Nothing
             If gpUtil.Exists(m_value) = True Then
-                If ppgeos.OverwriteOutput = True Then
+                If pGPSettings.OverwriteOutput = True Then
                     pOutVal = m_value
                 Else
                     message.AddError(2, outputFCview & " exists. Overwrite is not enabled.")
@@ -390,7 +390,7 @@ Public Class LORBEVANCleanPolyline
                 End If
             End If
             'Get tolerance
-            Dim SpkTloneed As Double
+            Dim dSpikeTolerance As Double
             para = CType(_parameters.Element(2), IGPParameter)
             m_value = para.Value
             If TypeOf m_value Is IGPVariable Then
@@ -398,7 +398,7 @@ Public Class LORBEVANCleanPolyline
             End If
             ' CDbl reads the text using the current culture; an exception here is caught below as
             ' a generation error.
-            SpkTloneed = CDbl(m_value.GetAsText)
+            dSpikeTolerance = CDbl(m_value.GetAsText)
 
             'Get the optional spike error output
             Dim strOutSpikeName As String
@@ -411,7 +411,7 @@ Public Class LORBEVANCleanPolyline
             'check overwrite and environment
             Dim pOutVal2 As IGPValue = Nothing
             If gpUtil.Exists(m_value) = True Then
-                If ppgeos.OverwriteOutput = True Then
+                If pGPSettings.OverwriteOutput = True Then
                     pOutVal2 = m_value
                 Else
                     message.AddError(2, strOutSpikeName & " exists. Overwrite is not enabled.")
@@ -457,7 +457,7 @@ Public Class LORBEVANCleanPolyline
 
             ' SpikeClean returns Nothing on failure; only then is the failure status shown and an
             ' error added.
-            gpDataInput = FeatureClassBuilder.SpikeClean(ipFC, outputFCview, "spikesplit", SpkTloneed, ResourceLoader.GetString(54199), True, TypSel, strOutSpikeName, DataObjec)
+            gpDataInput = FeatureClassBuilder.SpikeClean(ipFC, outputFCview, "spikesplit", dSpikeTolerance, ResourceLoader.GetString(54199), True, TypSel, strOutSpikeName, DataObjec)
             If gpDataInput Is Nothing Then
                 message.AddError(2, ResourceLoader.GetString(153836) & StrPreOpTitle & StrPreOpError)
                 DialogHelper.SetOperationStatus("O6", StrPreOpTitle, True)
