@@ -207,13 +207,13 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
                         ' unchanged and only the copy is packed into the output.
                         Dim clone1 As esriSystem.IClone = CType(v, esriSystem.IClone)
                         Dim v1 As Geodatabase.IGPValue = CType(clone1.Clone(), Geodatabase.IGPValue)
-                        Dim vtablee As Geodatabase.IDETable = gpUtils.DecodeDETable(v1)
+                        Dim deTable As Geodatabase.IDETable = gpUtils.DecodeDETable(v1)
                         Dim findex As Integer
                         Dim updateFields As Geodatabase.IFieldsEdit
                         ' When the value cannot be decoded as a table, the output schema is left
                         ' as it is and validation still returns the messages.
-                        If vtablee IsNot Nothing Then
-                            updateFields = CType(vtablee.Fields, Geodatabase.IFieldsEdit)
+                        If deTable IsNot Nothing Then
+                            updateFields = CType(deTable.Fields, Geodatabase.IFieldsEdit)
 
                             ' Each field is added only when FindField reports it missing. This
                             ' means re-running validation, or an input that already has the field,
@@ -293,7 +293,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
 
                             ' Writing the edited collection back is what makes the added fields
                             ' part of the table description.
-                            vtablee.Fields = CType(updateFields, Geodatabase.IFields)
+                            deTable.Fields = CType(updateFields, Geodatabase.IFields)
                             ' Index 3 is the derived output. Packing the clone there lets later
                             ' tools see the new fields before the tool runs.
                             Dim output As Geoprocessing.IGPParameter = CType(paramvalues.Element(3), Geoprocessing.IGPParameter)
@@ -336,8 +336,8 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
             param = CType(argsArray.Element(1), Geoprocessing.IGPParameter)
             v = param.Value
             If (TypeOf v Is Geodatabase.IGPVariable) Then v = gpUtils.UnpackGPValue(v)
-            Dim LonguerPolylig As Geoprocessing.IGPBoolean = CType(v, Geoprocessing.IGPBoolean)
-            Dim LonguerPolyligV As Boolean = LonguerPolylig.Value
+            Dim gpFractal As Geoprocessing.IGPBoolean = CType(v, Geoprocessing.IGPBoolean)
+            Dim bFractal As Boolean = gpFractal.Value
 
             param = CType(argsArray.Element(2), Geoprocessing.IGPParameter)
             v = param.Value
@@ -371,7 +371,7 @@ Implements Geoprocessing.IGPFunction, Geoprocessing.IGPToolBackground
 
             ' Returns False when processing fails. That case is reported through message, not as
             ' an exception.
-            bRes = App.FeatureClassBuilder.PolylineDescription(updateFeatureClass, LonguerPolyligV, CShort(Nvertices))
+            bRes = App.FeatureClassBuilder.PolylineDescription(updateFeatureClass, bFractal, CShort(Nvertices))
             If bRes = False Then
                 message.AddError(2, App.ResourceLoader.ane(153836) & strInputParameterName & strResultMessage)
                 strStatus = App.ResourceLoader.ane(54021)
