@@ -144,13 +144,13 @@ Public Class LORBEVANVectorGridExtents
                 param2.Name = ResourceLoader.GetString(189368)
                 param2.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
 
-                Dim csd As IGPCodedValueDomain = New GPCodedValueDomain
+                Dim codedDomain As IGPCodedValueDomain = New GPCodedValueDomain
                 ' Value and display text are the same string. Validate maps the first code to
                 ' polygon and the second to polyline, and Execute falls back to the first.
-                csd.AddStringCode(ResourceLoader.GetString(9171), ResourceLoader.GetString(9171))
-                csd.AddStringCode(ResourceLoader.GetString(9338), ResourceLoader.GetString(9338))
+                codedDomain.AddStringCode(ResourceLoader.GetString(9171), ResourceLoader.GetString(9171))
+                codedDomain.AddStringCode(ResourceLoader.GetString(9338), ResourceLoader.GetString(9338))
 
-                param2.Domain = CType(csd, IGPDomain)
+                param2.Domain = CType(codedDomain, IGPDomain)
 
                 gpParams.Add(param2)
 
