@@ -148,7 +148,7 @@ Public Class LORBEVANSpatialIndex
 	
     Private Function Validate(ByVal paramvalues As IArray, ByVal updateValues As Boolean, ByVal envMgr As IGPEnvironmentManager) As IGPMessages Implements IGPFunction.Validate
 
-        Dim ipeatrl As IFeatureClass = Nothing
+        Dim pInputFeatureClass As IFeatureClass = Nothing
         Dim messages As IGPMessages = New GPMessages
         Try
             NativeMethods.Initialize()
@@ -182,7 +182,7 @@ Public Class LORBEVANSpatialIndex
                             If strThis.Contains(ResourceLoader.GetString(53818)) Then
                                 strThis = PathNormalizer.CleanUpString(strThis)
                             End If
-                            pGPUtilities.DecodeFeatureLayer(pInputValue, ipeatrl, Nothing)
+                            pGPUtilities.DecodeFeatureLayer(pInputValue, pInputFeatureClass, Nothing)
 
                             'In case of (reg.)DETable Table and no subtypes,domains or relationships, we just pass through to the layer value
                             'If it gets messy concerning Records etc then the user must use a layer
@@ -191,10 +191,10 @@ Public Class LORBEVANSpatialIndex
                             ' A clone is packed so that the output parameter gets its own copy,
                             ' not the input's value object.
                             Dim ipValue As IGPValue = ipOriginalValue.Clone
-                            Dim detm As IDETable = pGPUtilities.DecodeDETable(ipValue)
+                            Dim pDETable As IDETable = pGPUtilities.DecodeDETable(ipValue)
                             ' When the input decodes as a DETable, the copy is packed into the
                             ' derived output, so the output describes the same data as the input.
-                            If Not detm Is Nothing Then
+                            If Not pDETable Is Nothing Then
                                 Dim ipSecondInput As IGPParameter = paramvalues.Element(1)
                                 pGPUtilities.PackGPValue(ipValue, ipSecondInput)
                             End If
