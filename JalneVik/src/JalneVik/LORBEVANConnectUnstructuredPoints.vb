@@ -167,23 +167,23 @@ Public Class LORBEVANConnectUnstructuredPoints
                         Dim nameFC As String = FieldHelper.GetShapeFileName(outFC)
                         ' The schema is set only when GetShapeFileName returns a non-empty name.
                         If (Not nameFC = String.Empty) Then
-                            Dim pcon As ESRI.ArcGIS.Geodatabase.IFieldsEdit
+                            Dim pFieldsEdit As ESRI.ArcGIS.Geodatabase.IFieldsEdit
                             ' The collection is new and empty, so both FindField calls return -1
                             ' and both fields are always added.
-                            pcon = New ESRI.ArcGIS.Geodatabase.Fields
-                            Dim idx As Long = pcon.FindField(ResourceLoader.getTranslation(54745))
+                            pFieldsEdit = New ESRI.ArcGIS.Geodatabase.Fields
+                            Dim idx As Long = pFieldsEdit.FindField(ResourceLoader.getTranslation(54745))
                             If (idx = -1) Then
                                 Dim pfieldnew As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
                                 pfieldnew.Name = ResourceLoader.getTranslation(54745)
                                 pfieldnew.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeGeometry
-                                pcon.AddField(pfieldnew)
+                                pFieldsEdit.AddField(pfieldnew)
                             End If
-                            idx = pcon.FindField(ResourceLoader.getTranslation(64580))
+                            idx = pFieldsEdit.FindField(ResourceLoader.getTranslation(64580))
                             If idx = -1 Then
                                 Dim pfieldnew As ESRI.ArcGIS.Geodatabase.IFieldEdit = New ESRI.ArcGIS.Geodatabase.Field
                                 pfieldnew.Name = ResourceLoader.getTranslation(64580)
                                 pfieldnew.Type = ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger
-                                pcon.AddField(pfieldnew)
+                                pFieldsEdit.AddField(pfieldnew)
                             End If
                             ' The output value is cloned and given a polyline shape and these
                             ' fields, then packed back into the parameter. Later tools then see
@@ -193,7 +193,7 @@ Public Class LORBEVANConnectUnstructuredPoints
                             Dim pDEFC As ESRI.ArcGIS.Geodatabase.IDEFeatureClass = gpValue
                             pDEFC.ShapeType = ESRI.ArcGIS.Geometry.esriGeometryType.esriGeometryPolyline
                             Dim pdetabl As ESRI.ArcGIS.Geodatabase.IDETable = pDEFC
-                            pdetabl.Fields = pcon
+                            pdetabl.Fields = pFieldsEdit
 
                             gpValue = pdetabl
                             gputilConnUnstructPts.PackGPValue(gpValue, pOtherParam)
