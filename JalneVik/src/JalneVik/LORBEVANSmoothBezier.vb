@@ -279,8 +279,8 @@ Namespace JalneVik
                                 ' The output value is cloned before being changed, and the result
                                 ' is packed back into the parameter instead of editing the value
                                 ' in place.
-                                Dim nignVar2 As IClone = pValue
-                                SourceValueForFC = nignVar2.Clone
+                                Dim pClone As IClone = pValue
+                                SourceValueForFC = pClone.Clone
                                 Dim SourceFC As IDEFeatureClass = SourceValueForFC
                                 ' The output is always declared as polyline, whatever the input's
                                 ' declared type.
