@@ -257,7 +257,7 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 		Try
 			NativeMethods.Initialize()
 			Dim inputPath, cutPath As String
-			Dim JnGeoDs As IGeoDataset
+			Dim pGeoDataset As IGeoDataset
 			Dim InputFSP, outFSP As ISpatialReference
 			Dim m_tfld As IFieldEdit
 			Dim fieldCollnOnoutput As IFields
@@ -319,12 +319,12 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 
 							' Verify that the input and cut features use the same spatial reference.
 							If InputFClass IsNot Nothing Then
-								JnGeoDs = CType(InputFClass, IGeoDataset)
-								InputFSP = JnGeoDs.SpatialReference
+								pGeoDataset = CType(InputFClass, IGeoDataset)
+								InputFSP = pGeoDataset.SpatialReference
 								' OutputFClass holds the cut features decoded from parameter 1
 								' here, not the tool output.
-								JnGeoDs = CType(OutputFClass, IGeoDataset)
-								outFSP = JnGeoDs.SpatialReference
+								pGeoDataset = CType(OutputFClass, IGeoDataset)
+								outFSP = pGeoDataset.SpatialReference
 								If Not NativeMethods.EqualSpatialReference(InputFSP, outFSP) Then
 									pgpmsgCollection.ReplaceError(ip, 2, ResourceLoader.GetString(153277))
 
@@ -640,7 +640,7 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 			Dim outputFieldExitsIdx As Integer
 			Dim fld2 As IField
 			Dim flds As IFields
-			Dim idof, joinFielValue, id As IGPValue
+			Dim outputFieldValue, joinFielValue, id As IGPValue
 			Dim fldOutputExists As IField
 			Dim newgpvaltable As IGPValueTable
 			Dim tmpoverride As ESRI.ArcGIS.Geoprocessing.IGeoProcessorSettings
@@ -724,9 +724,9 @@ Public Class LORBEVANSplitPolylinesWithFeatureClass
 			newgpvaltable = m_BackGroundExec
 
 			For i As Integer = 0 To newgpvaltable.RecordCount - 1
-				idof = newgpvaltable.GetValue(i, 0)
-				If Not idof.IsEmpty() Then
-					newoutputFld = idof.GetAsText()
+				outputFieldValue = newgpvaltable.GetValue(i, 0)
+				If Not outputFieldValue.IsEmpty() Then
+					newoutputFld = outputFieldValue.GetAsText()
 					id = newgpvaltable.GetValue(i, 1)
 					If Not id.IsEmpty() Then
 						strCmpOperator = id.GetAsText()
