@@ -191,17 +191,17 @@ Public Class LORBEVANClosestFeatureDistance
                             Dim v0 As IGPParameter = paramvalues.Element(0)
                             Dim gpValue As IGPValue
                             Dim addfield As IGPValue
-                            Dim Vin_Tv0 As IDETable
+                            Dim pInputDETable As IDETable
                             'get the input geometry
                             gpValue = g_pUtilities.UnpackGPValue(v0)
-                            Vin_Tv0 = g_pUtilities.DecodeDETable(gpValue)
+                            pInputDETable = g_pUtilities.DecodeDETable(gpValue)
                             ' If the input cannot be decoded, validation stops here and the
                             ' distance parameter is not checked.
-                            If Vin_Tv0 Is Nothing Then Return messages
+                            If pInputDETable Is Nothing Then Return messages
 
-                            Dim pInputFeatureClass As IDEFeatureClass = Vin_Tv0
+                            Dim pInputFeatureClass As IDEFeatureClass = pInputDETable
                             ' Clone Output Fields
-                            Dim pOutputFields As ESRI.ArcGIS.Geodatabase.IFieldsEdit = Vin_Tv0.Fields
+                            Dim pOutputFields As ESRI.ArcGIS.Geodatabase.IFieldsEdit = pInputDETable.Fields
                             Dim pClone As ESRI.ArcGIS.esriSystem.IClone = pOutputFields
 
                             ' Fields are added to a clone so that the input's own field set is
