@@ -186,7 +186,7 @@ Public Class LORBEVANBuildThiessen
             Dim bEdgeMatch As Boolean
             Dim gpboolean As IGPBoolean
             Dim dFeatureDataset As IGPParameter
-            Dim dindex As IGPValue
+            Dim edgeMatchValue As IGPValue
             Dim indataset As IDETable
             Dim copyFields As IClone
             Dim fieldIndex As Long
@@ -224,15 +224,15 @@ Public Class LORBEVANBuildThiessen
                             ' Index 4 is read directly here because the loop reaches it only after
                             ' index 1.
                             dFeatureDataset = paramvalues.Element(4)
-                            dindex = m_Utilities.UnpackGPValue(dFeatureDataset)
-                            gpboolean = CType(dindex, IGPBoolean)
+                            edgeMatchValue = m_Utilities.UnpackGPValue(dFeatureDataset)
+                            gpboolean = CType(edgeMatchValue, IGPBoolean)
                             bEdgeMatch = gpboolean.Value
                             ' When true, the output fields are a clone of the input fields, so
                             ' later edits to the output schema leave the input schema unchanged.
                             If bEdgeMatch = True Then
-                                Dim din_feanindataset As IGPParameter = paramvalues.Element(0)
-                                Dim din_feacladataset As IGPValue = m_Utilities.UnpackGPValue(din_feanindataset)
-                                indataset = m_Utilities.DecodeDETable(din_feacladataset)
+                                Dim inputParam As IGPParameter = paramvalues.Element(0)
+                                Dim inputValue As IGPValue = m_Utilities.UnpackGPValue(inputParam)
+                                indataset = m_Utilities.DecodeDETable(inputValue)
                                 Dim indatasetclass As IDEFeatureClass = indataset
                                 Dim inFields As IFieldsEdit = indataset.Fields
                                 copyFields = inFields
