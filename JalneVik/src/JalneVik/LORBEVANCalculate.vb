@@ -208,9 +208,9 @@ Public Class LORBEVANCalculate
                             ' does not exist yet is cast to IDEFeatureClass instead. If that cast
                             ' fails, the outer Catch turns it into an error message.
                             If gpUtil.Exists(input) Then
-                                Dim TT As String = input.GetAsText()
-                                If TT.Contains(ResourceLoader.GetString(53818)) Then
-                                    TT = PathNormalizer.EndProcessGDB(TT)
+                                Dim pathText As String = input.GetAsText()
+                                If pathText.Contains(ResourceLoader.GetString(53818)) Then
+                                    pathText = PathNormalizer.EndProcessGDB(pathText)
                                 End If
                                 gpUtil.DecodeFeatureLayer(input, OutputFC2, Nothing)
                                 If OutputFC2.ShapeType = esriGeometryType.esriGeometryPolyline Then
