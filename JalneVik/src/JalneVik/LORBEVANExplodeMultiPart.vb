@@ -132,12 +132,12 @@ Public Class LORBEVANExplodeMultiPart
                 fieldTypeDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSmallInteger)
                 fieldTypeDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
 
-                Dim ded1 As ESRI.ArcGIS.Geoprocessing.IGPFieldDomain = New ESRI.ArcGIS.Geoprocessing.GPFieldDomain
-                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)
-                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger)
-                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSingle)
-                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
-                ded1.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSmallInteger)
+                Dim fieldDomain As ESRI.ArcGIS.Geoprocessing.IGPFieldDomain = New ESRI.ArcGIS.Geoprocessing.GPFieldDomain
+                fieldDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeDouble)
+                fieldDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeInteger)
+                fieldDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSingle)
+                fieldDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeString)
+                fieldDomain.AddType(ESRI.ArcGIS.Geodatabase.esriFieldType.esriFieldTypeSmallInteger)
 
                 Dim compositeDomain As ESRI.ArcGIS.Geoprocessing.IGPCompositeDomain = New ESRI.ArcGIS.Geoprocessing.GPCompositeDomain
                 compositeDomain.AddDomain(DirectCast(fieldTypeDomain, ESRI.ArcGIS.Geodatabase.IGPDomain))
