@@ -513,12 +513,12 @@ Public Class LORBEVANSquareGridsInPolygons
             If TypeOf pGPValues Is IGPVariable Then
                 pGPValues = gpUtil.UnpackGPValue(pGPValues)
             End If
-            Dim CRR As IGPBoolean
+            Dim gpCreateRotatedRec As IGPBoolean
             ' The optional boolean is read through IGPBoolean. An unset value gives the default of
             ' GPBoolean.
-            CRR = pGPValues
+            gpCreateRotatedRec = pGPValues
             Dim isCreateRotatedRec As Boolean
-            isCreateRotatedRec = CRR.Value
+            isCreateRotatedRec = gpCreateRotatedRec.Value
             Dim bMessageShown As Boolean
             ' If this sum of table entries is not 10, the tool shows resource message 148 and
             ' stops before any output is created. No geoprocessing error is added, so the run ends
