@@ -315,11 +315,11 @@ Public Class LORBEVANDeleteMultipleFields
                             ' output carries the expected schema.
                             Dim newClsid As IClone = m_ParamValue
                             Dim OutputVariantParam As IGPValue = newClsid.Clone
-                            Dim Ol As IDEFeatureClass = OutputVariantParam
+                            Dim outputDEFeatureClass As IDEFeatureClass = OutputVariantParam
 
-                            Ol.ShapeType = InputFeatureClass.ShapeType
+                            outputDEFeatureClass.ShapeType = InputFeatureClass.ShapeType
 
-                            UnknownTable = Ol
+                            UnknownTable = outputDEFeatureClass
                             UnknownTable.Fields = Field_FeatureClass_Copy
                             OutputVariantParam = UnknownTable
                             'Pack the GPValue back into the GPVariant object
