@@ -219,7 +219,7 @@ Public Class LORBEVANBatchDropZM
 
     Private Sub IGPFunction_Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements IGPFunction.Execute
         Dim pfd As IFeatureClass = Nothing
-        Dim pfs As IFeatureClass = Nothing
+        Dim pFeatureClass As IFeatureClass = Nothing
         Dim bStatusShown As Boolean = False
         Try
             ' A local _paramArray holds the run's values; the field shared with Validate keeps the
@@ -256,8 +256,8 @@ Public Class LORBEVANBatchDropZM
 
                         ' Only the feature class is kept. The returned query filter is not passed
                         ' on to RemoveZm.
-                        gp.DecodeFeatureLayer(value, pfs, pQf)
-                        pFcArray(i) = pfs
+                        gp.DecodeFeatureLayer(value, pFeatureClass, pQf)
+                        pFcArray(i) = pFeatureClass
 
                     End If
 
