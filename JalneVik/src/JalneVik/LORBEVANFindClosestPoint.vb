@@ -213,17 +213,17 @@ Public Class LORBEVANFindClosestPoint
                     If (i = 0) Then
                         'check to make sure that the value exists, if not don't check anything else
                         If gp.Exists(pGPPoint) Then
-                            Dim rg As String = pGPPoint.GetAsText
-                            If rg.Contains(ResourceLoader.GetString(53818)) Then
-                                rg = PathNormalizer.Normalize(rg)
+                            Dim pathText As String = pGPPoint.GetAsText
+                            If pathText.Contains(ResourceLoader.GetString(53818)) Then
+                                pathText = PathNormalizer.Normalize(pathText)
                             End If
                         End If
                     ElseIf (i = 1) Then
-                        Dim rg As String = pGPPoint.GetAsText
-                        If rg.Contains(ResourceLoader.GetString(53818)) Then
-                            rg = PathNormalizer.Normalize(rg)
+                        Dim pathText As String = pGPPoint.GetAsText
+                        If pathText.Contains(ResourceLoader.GetString(53818)) Then
+                            pathText = PathNormalizer.Normalize(pathText)
                         End If
-                        Dim fClass As String = FieldHelper.GetObjectName(rg)
+                        Dim fClass As String = FieldHelper.GetObjectName(pathText)
 
                         ' An empty object name leaves the output description untouched.
                         If fClass <> String.Empty Then
