@@ -410,13 +410,13 @@ Public Class LORBEVANEsriTINToPolygonZ
             oData = pGPParam.Value
             If TypeOf oData Is IGPVariable Then oData = pGPUtilities.UnpackGPValue(oData)
             Dim sOutData As String = oData.GetAsText
-            Dim psGP As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
+            Dim pGPSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
 
             ' Existing output is deleted only when the environment allows overwriting, with a
             ' warning logged first. Otherwise an error is added and execution stops.
             Dim pOutVal As IGPValue = Nothing
             If pGPUtilities.Exists(oData) Then ' -> check it's existence
-                If psGP.OverwriteOutput = True Then
+                If pGPSettings.OverwriteOutput = True Then
                     pOutVal = oData
                 Else
                     message.AddError(2, sOutData + "ETGWGPAreaCommon_FmMessage_HasBeenExists")
