@@ -387,13 +387,13 @@ Public Class LORBEVANSpiderDiagram
                 m_gvrValue = m_gpUtils.UnpackGPValue(m_gvrValue)
             End If
             Dim sTableLoc As String = m_gvrValue.GetAsText
-            Dim moverwriteout As IGeoProcessorSettings = envMgr
+            Dim pGPSettings As IGeoProcessorSettings = envMgr
             ' If the table already exists and overwrite flag is set to true then delete the table then proceed 
             ' Or else return the error message.
             ' The table is deleted once the checks below have passed.
             Dim pOutVal As IGPValue = Nothing
             If (m_gpUtils.Exists(m_gvrValue)) Then
-                If (moverwriteout.OverwriteOutput = True) Then
+                If (pGPSettings.OverwriteOutput = True) Then
                     pOutVal = m_gvrValue
                 Else
                     message.AddError(2, (sTableLoc & ResourceLoader.GetResourceString(153605)))
