@@ -442,8 +442,8 @@ fine:
                 pGPUtilities2.Delete(pOutVal)
             End If
 
-            Dim ssg As String
-            ssg = ResourceLoader.GetString(155425)
+            Dim sMessageEnd As String
+            sMessageEnd = ResourceLoader.GetString(155425)
             Dim toolTitle As String
             toolTitle = DisplayName
             Dim statusText As String = ResourceLoader.GetString(155480)
@@ -459,7 +459,7 @@ fine:
             ' Nothing signals failure. The error is logged and the same two dialog calls as on
             ' success are made, the last one with an empty title and False.
             If pFclassoutput Is Nothing Then
-                message.AddError(2, ResourceLoader.GetString(153836) & toolTitle & ssg)
+                message.AddError(2, ResourceLoader.GetString(153836) & toolTitle & sMessageEnd)
                 statusText = ResourceLoader.GetString(54021)
                 bmp = True
                 DialogHelper.SetTextShow(statusText, toolTitle, bmp)
