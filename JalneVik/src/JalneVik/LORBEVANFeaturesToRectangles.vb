@@ -370,7 +370,7 @@ Public Class LORBEVANFeaturesToRectangles
                 m_gpUtilities.Delete(pOutVal)
             End If
 
-            Dim sid As String = App.ResourceLoader.ane(155425)
+            Dim sMessageEnd As String = App.ResourceLoader.ane(155425)
             Dim toolTitle As String = DisplayName
 
             Dim done As Boolean = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(155480), toolTitle, True)
@@ -383,7 +383,7 @@ Public Class LORBEVANFeaturesToRectangles
             ' On failure, the error message is added before the status calls and the routine exits
             ' early.
             If pOutGEO Is Nothing Then
-                message.AddError(2, App.ResourceLoader.ane(153836) & toolTitle & sid)
+                message.AddError(2, App.ResourceLoader.ane(153836) & toolTitle & sMessageEnd)
                 done = App.DialogHelper.ShowMessage(App.ResourceLoader.ane(54021), toolTitle, True)
                 ' The call with an empty text and False is made on both the failure and success
                 ' paths, so each exit must keep it.
