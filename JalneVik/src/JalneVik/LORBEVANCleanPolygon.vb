@@ -396,8 +396,8 @@ Public Class LORBEVANCleanPolygon
             End If
 
             Dim FCName As IFeatureClass = Nothing
-            Dim mondelcode, FieldName As String
-            mondelcode = ResourceLoader.GetString(155425)
+            Dim sMessageEnd, FieldName As String
+            sMessageEnd = ResourceLoader.GetString(155425)
             FieldName = Me.IGPFunction_DisplayName
 
             ' This step opens progress for the run. Both outcomes below post a result step and
@@ -410,7 +410,7 @@ Public Class LORBEVANCleanPolygon
             ' A Nothing result means the cleaning failed, which is reported as an error on the
             ' tool.
             If returnFeatureClass Is Nothing Then
-                message.AddError(2, ResourceLoader.GetString(153836) & FieldName & mondelcode)
+                message.AddError(2, ResourceLoader.GetString(153836) & FieldName & sMessageEnd)
                 Call DialogHelper.RunEditStep(ResourceLoader.GetString(54021), FieldName, True)
                 Call DialogHelper.RunEditStep(ResourceLoader.GetString(54036), "", False)
                 Exit Sub
