@@ -372,7 +372,7 @@ Public Class LORBEVANGeneralizePolygons
                 pGPUtilities.Delete(pOutVal)
             End If
 
-            Dim ioTask As String = ResourceLoader.PermanentStrings(155425)
+            Dim sMessageEnd As String = ResourceLoader.PermanentStrings(155425)
             Dim retMes As String
             retMes = Me.DisplayName
 
@@ -400,7 +400,7 @@ Public Class LORBEVANGeneralizePolygons
             ' below run before returning, so the dialog ends the same way on failure as on
             ' success.
             If pfcOut Is Nothing Then
-                message.AddError(2, ResourceLoader.PermanentStrings(153836) & retMes & ioTask)
+                message.AddError(2, ResourceLoader.PermanentStrings(153836) & retMes & sMessageEnd)
                 errWarn = ResourceLoader.PermanentStrings(54021)
                 incrementOnMax = True
                 DialogHelper.ShowMsg(errWarn, retMes, incrementOnMax)
