@@ -272,30 +272,30 @@ Public Class LORBEVANPolygonCoordinates
 
                             ' FindField returns -1 when the field is absent, so fields are added
                             ' only once even though Validate runs repeatedly.
-                            Dim fldis As Integer = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8683))
-                            If (fldis = -1) Then
+                            Dim fieldIndex As Integer = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8683))
+                            If (fieldIndex = -1) Then
                                 pField = New Field
                                 pField.Name = OutputFeature & ResourceLoader.GetString(8683)
                                 pField.Type = esriFieldType.esriFieldTypeDouble
                                 pfieldEdit.AddField(pField)
                             End If
-                            fldis = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8688))
-                            If (fldis = -1) Then
+                            fieldIndex = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8688))
+                            If (fieldIndex = -1) Then
                                 pField = New Field
                                 pField.Name = OutputFeature & ResourceLoader.GetString(8688)
                                 pField.Type = esriFieldType.esriFieldTypeDouble
                                 pfieldEdit.AddField(pField)
                             End If
                         ElseIf (CordiFrm = ResourceLoader.GetString(8149)) Then
-                            Dim fldis As Integer = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8693))
-                            If (fldis = -1) Then
+                            Dim fieldIndex As Integer = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8693))
+                            If (fieldIndex = -1) Then
                                 pField = New Field
                                 pField.Name = OutputFeature & ResourceLoader.GetString(8693)
                                 pField.Type = esriFieldType.esriFieldTypeDouble
                                 pfieldEdit.AddField(pField)
                             End If
-                            fldis = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8702))
-                            If (fldis = -1) Then
+                            fieldIndex = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8702))
+                            If (fieldIndex = -1) Then
                                 pField = New Field
                                 pField.Name = OutputFeature & ResourceLoader.GetString(8702)
                                 pField.Type = esriFieldType.esriFieldTypeDouble
@@ -303,15 +303,15 @@ Public Class LORBEVANPolygonCoordinates
                             End If
                         ElseIf (CordiFrm = ResourceLoader.GetString(63830)) Then
 
-                            Dim fldis As Integer = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8693))
-                            If (fldis = -1) Then
+                            Dim fieldIndex As Integer = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8693))
+                            If (fieldIndex = -1) Then
                                 pField = New Field
                                 pField.Name = OutputFeature & ResourceLoader.GetString(8693)
                                 pField.Type = esriFieldType.esriFieldTypeDouble
                                 pfieldEdit.AddField(pField)
                             End If
-                            fldis = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8702))
-                            If (fldis = -1) Then
+                            fieldIndex = pfieldEdit.FindField(OutputFeature & ResourceLoader.GetString(8702))
+                            If (fieldIndex = -1) Then
                                 pField = New Field
                                 pField.Name = OutputFeature & ResourceLoader.GetString(8702)
                                 pField.Type = esriFieldType.esriFieldTypeDouble
