@@ -383,7 +383,7 @@ Public Class LORBEVANUniformPointsInPolygons
         Dim nMinPOI As Double
         Dim InitialPT As Integer
         Dim gpInFc As IFeatureClass = Nothing
-        Dim pTargtement As IFeatureClass
+        Dim pResultFC As IFeatureClass
         Dim gpParam As IGPParameter
         Dim gpInFCQFilter As IQueryFilter
         Dim gpOutFC As String
@@ -514,10 +514,10 @@ Public Class LORBEVANUniformPointsInPolygons
             bWriteLogFile = DialogHelper.BeginnigTheLogFiles("Uniform Points in Polygon", sToolName, True)
             bLogOpen = True
             ' Nothing returned here is the only failure signal from the point builder.
-            pTargtement = FeatureClassFactory.CYVOVOUniformPointsinPolygon(gpInFc, gpOutFC, pInText, InitialPT, strdis, nMaxPOI, PoiCNTField, nMinPOI)
+            pResultFC = FeatureClassFactory.CYVOVOUniformPointsinPolygon(gpInFc, gpOutFC, pInText, InitialPT, strdis, nMaxPOI, PoiCNTField, nMinPOI)
 
             ' A failure still closes the log with the failed and closing entries before leaving.
-            If pTargtement Is Nothing Then
+            If pResultFC Is Nothing Then
                 message.AddError(2, "Uniform Points in Polygon " & sToolName & sFailed)
                 DialogHelper.BeginnigTheLogFiles(ResourceLoader.GetString(54021), sToolName, True)
                 DialogHelper.BeginnigTheLogFiles(ResourceLoader.GetString(54036), "", False)
