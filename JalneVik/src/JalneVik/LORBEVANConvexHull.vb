@@ -235,7 +235,7 @@ Namespace JalneVik
                                 Dim pFieldsClone As IFieldsEdit
                                 Dim pClonePath As IClone
                                 Dim pOutputFields As IFields
-                                Dim pOutello As IGPValue
+                                Dim pOutClone As IGPValue
                                 Dim pOGPParam As IGPParameter
                                 Dim pOutDEFC As IDEFeatureClass
                                 Dim pOutDETable As IDETable
@@ -281,9 +281,9 @@ Namespace JalneVik
                                 ' be set on a copy. The parameter changes only when PackGPValue
                                 ' writes the copy back.
                                 pClonePath = CType(pInputGPVal, IClone)
-                                pOutello = CType(pClonePath.Clone, IGPValue)
+                                pOutClone = CType(pClonePath.Clone, IGPValue)
 
-                                pOutDEFC = CType(pOutello, IDEFeatureClass)
+                                pOutDEFC = CType(pOutClone, IDEFeatureClass)
                                 ' The output is always polygon, whatever geometry type the input
                                 ' has.
                                 pOutDEFC.ShapeType = esriGeometryType.esriGeometryPolygon
