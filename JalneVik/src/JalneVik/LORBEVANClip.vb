@@ -187,9 +187,9 @@ Public Class LORBEVANClip : Implements IGPFunction, IGPToolBackground
                             ' The cell size is filled in from the input only while the user has
                             ' not edited it, so a typed value is never overwritten.
                             If Not paramCellsize.Altered Then
-                                Dim pValmit As IGPValue = m_gpUtilities.UnpackGPValue(paramCellsize)
-                                Dim pMError As IGPMessage = pValmit.SetAsText(dcell.ToString(ResourceLoader.GetString(176148)))
-                                Call m_gpUtilities.PackGPValue(pValmit, paramCellsize)
+                                Dim pCellSizeValue As IGPValue = m_gpUtilities.UnpackGPValue(paramCellsize)
+                                Dim pMError As IGPMessage = pCellSizeValue.SetAsText(dcell.ToString(ResourceLoader.GetString(176148)))
+                                Call m_gpUtilities.PackGPValue(pCellSizeValue, paramCellsize)
                                 ' Store off any error 
                                 pMsgAll = m_gpUtilities.InternalValidate(pParameters, paramvalues, updateValues, True, envMgr)
                             End If
