@@ -171,14 +171,14 @@ Public Class LORBEVANAnalyzeTIN
                         If Not pValidate = String.Empty Then
                             Dim pInputParam As IGPParameter = paramvalues.Element(0)
                             pSRandElevValue = m_GPUtilities.UnpackGPValue(pInputParam)
-                            Dim pDeside As IDETable = m_GPUtilities.DecodeDETable(pSRandElevValue)
+                            Dim pInputDETable As IDETable = m_GPUtilities.DecodeDETable(pSRandElevValue)
                             ' If the input cannot be read as a table, validation stops without an
                             ' error for the output.
-                            If pDeside Is Nothing Then Exit For
-                            Dim pFeat As IDEFeatureClass = pDeside
+                            If pInputDETable Is Nothing Then Exit For
+                            Dim pFeat As IDEFeatureClass = pInputDETable
                             ' The input's fields are cloned so the schema edits below never touch
                             ' the input layer.
-                            Dim pFieldsEdit As IFieldsEdit = pDeside.Fields, pClone As IClone = pFieldsEdit, pGPCloneFields As IFieldsEdit = pClone.Clone
+                            Dim pFieldsEdit As IFieldsEdit = pInputDETable.Fields, pClone As IClone = pFieldsEdit, pGPCloneFields As IFieldsEdit = pClone.Clone
                             Dim pNewOutShapeFields As IFields = Nothing
                             If pValidate = ResourceLoader.GetString(62093) Then
                                 pNewOutShapeFields = FieldHelper.RemoveNullFields(CType(pGPCloneFields, IFields), Nothing)
