@@ -498,11 +498,11 @@ Public Class LORBEVANPointToMultipoint
 
             ' Argument order differs from parameter order: parameter 2, then parameter 5, a fixed
             ' resource string, then parameters 3, 4 and 6.
-            Dim pmzpMfeatOutFC As IFeatureClass = FeatureClassBuilder2.PointToMultiPoint(inputFeatsFC, outputFC, text, ZFN, ResourceLoader.GetString(54208), XFN, YFN, SIDFN)
+            Dim pMultipointFC As IFeatureClass = FeatureClassBuilder2.PointToMultiPoint(inputFeatsFC, outputFC, text, ZFN, ResourceLoader.GetString(54208), XFN, YFN, SIDFN)
 
             ' A Nothing result is the only failure signal from the builder. An error is added and
             ' the progress dialog gets its closing updates.
-            If pmzpMfeatOutFC Is Nothing Then
+            If pMultipointFC Is Nothing Then
                 message.AddError(2, ResourceLoader.GetString(153836) & strRetName & retString)
                 DialogHelper.UpdateMessage(ResourceLoader.GetString(54021), strRetName, True)
                 DialogHelper.UpdateMessage(ResourceLoader.GetString(54036), "", False)
