@@ -267,7 +267,7 @@ Public Class LORBEVANPolygonToPolyline
     End Function
 
     Private Sub Execute(ByVal paramvalues As IArray, ByVal trackcancel As ITrackCancel, ByVal envMgr As IGPEnvironmentManager, ByVal message As IGPMessages) Implements ESRI.ArcGIS.Geoprocessing.IGPFunction.Execute
-        Dim pFext As IFeatureClass = Nothing
+        Dim pInputFC As IFeatureClass = Nothing
         Dim bStatusShown As Boolean = False
         Try
             Dim pParamArray As IArray = paramvalues
@@ -285,7 +285,7 @@ Public Class LORBEVANPolygonToPolyline
 
             ' The input layer is decoded into its feature class, which is then used to create the
             ' output.
-            pGpUtilities.DecodeFeatureLayer(pGpValue, pFext, pQf)
+            pGpUtilities.DecodeFeatureLayer(pGpValue, pInputFC, pQf)
 
             pParam = CType(pParamArray.Element(1), IGPParameter)
             pGpValue = pParam.Value
@@ -338,7 +338,7 @@ Public Class LORBEVANPolygonToPolyline
 
             ' ConvertPolygonToPolyline returning Nothing means the output could not be made. An error is
             ' added and the status is closed before leaving.
-            pTempFc = FeatureClassBuilder2.ConvertPolygonToPolyline(pFext, pStr, ResourceLoader.GetString(54199))
+            pTempFc = FeatureClassBuilder2.ConvertPolygonToPolyline(pInputFC, pStr, ResourceLoader.GetString(54199))
             If pTempFc Is Nothing Then
                 message.AddError(2, String.Concat(ResourceLoader.GetString(153836), str23, pTitle)) '  Could not open """ & str23 & """ dataset. Can not create output dataset.
                 DialogHelper.AppendStatus(ResourceLoader.GetString(54021), str23, True) '05 - Could not open ...
