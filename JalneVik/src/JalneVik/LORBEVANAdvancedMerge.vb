@@ -399,7 +399,7 @@ Implements IGPFunction, IGPToolBackground
             End If
             Dim pNewDEFC As String = m_valueTable.GetAsText()
             Dim pGEO As IGeoProcessorSettings = envMgr
-            Dim pMag As String
+            Dim sMethod As String
             ' An existing output is deleted only when overwriting is enabled. Otherwise execution
             ' stops with an error before any work is done.
             Dim pOutVal As IGPValue = Nothing
@@ -417,7 +417,7 @@ Implements IGPFunction, IGPToolBackground
             If TypeOf m_valueTable Is IGPVariable Then   ' If it came from the toolbox, then is an IGPVariable
                 m_valueTable = m_gp.UnpackGPValue(m_valueTable)
             End If
-            pMag = m_valueTable.GetAsText
+            sMethod = m_valueTable.GetAsText
 
             pVRPar = m_paramvalues_Renamed.Element(4)
             m_valueTable = pVRPar.Value
@@ -429,7 +429,7 @@ Implements IGPFunction, IGPToolBackground
 
             Dim flddata As Short
             ' If the method matches none of these strings, flddata keeps its default of 0.
-            Dim method As String = UCase(pMag)
+            Dim method As String = UCase(sMethod)
             If method = ResourceLoader.GetString(56406) Then
                 flddata = -1
             ElseIf method = ResourceLoader.GetString(57940) Then
