@@ -610,7 +610,7 @@ Public Class LORBEVANCleanPseudo
             End If
 
             'Editable fields with default rule
-            Dim Str_c_V As Dictionary(Of String, String) = New Dictionary(Of String, String)
+            Dim updateRules As Dictionary(Of String, String) = New Dictionary(Of String, String)
             Dim inputFields As IFields = fc.Fields
 
             Dim i As Integer
@@ -620,7 +620,7 @@ Public Class LORBEVANCleanPseudo
                 ' parameter only override these entries. Non-editable fields never get an entry
                 ' here.
                 If inlyrFld.Editable Then
-                    Str_c_V.Add(inlyrFld.Name, (ResourceLoader.GetString(58231)))
+                    updateRules.Add(inlyrFld.Name, (ResourceLoader.GetString(58231)))
                 End If
             Next i
 
@@ -631,12 +631,12 @@ Public Class LORBEVANCleanPseudo
                 m_ParamValue = (m_GPUtilities.UnpackGPValue(m_ParamValue))
             End If
 
-            Dim cVs_list As Dictionary(Of String, String) = New Dictionary(Of String, String)
-            Dim Str_tc_V_Str As String = String.Empty
+            Dim partnerFields As Dictionary(Of String, String) = New Dictionary(Of String, String)
+            Dim partnerFieldName As String = String.Empty
             Dim fieldGPVta2 As IGPValueTable = m_ParamValue
             Dim alnGP, typeGP, matchGP As IGPValue
             Dim a_fld, typeText As String
-            Dim Cv_Vlu As IField
+            Dim partnerField As IField
             For i = 0 To fieldGPVta2.RecordCount - 1
                 alnGP = fieldGPVta2.GetValue(i, 0)
                 If Not alnGP.IsEmpty Then
@@ -649,42 +649,42 @@ Public Class LORBEVANCleanPseudo
                         If typeText = ResourceLoader.GetString(186611) Or typeText = ResourceLoader.GetString(115611) Then
                             matchGP = fieldGPVta2.GetValue(i, 2)
                             If Not matchGP.IsEmpty Then
-                                Str_tc_V_Str = matchGP.GetAsText
-                                Dim pos As Integer = fc.FindField(Str_tc_V_Str)
+                                partnerFieldName = matchGP.GetAsText
+                                Dim pos As Integer = fc.FindField(partnerFieldName)
                                 If Not pos = (-1) Then
-                                    Cv_Vlu = fc.Fields.Field(pos)
+                                    partnerField = fc.Fields.Field(pos)
                                     ' The name is taken from the input class, so its stored
                                     ' spelling is passed on rather than the text entered.
-                                    Str_tc_V_Str = Cv_Vlu.Name
+                                    partnerFieldName = partnerField.Name
                                     ' A field already taken as the partner of another rule cannot
                                     ' get a paired rule of its own. Example: a row for A with
                                     ' partner B stores A as the rule text, the separator and B. B
                                     ' is then removed from the rule map, so a later row for B is
                                     ' ignored.
-                                    If Not cVs_list.ContainsKey(a_fld) Then
-                                        typeText = typeText & ResourceLoader.GetString(63065) & Str_tc_V_Str
-                                        If Str_c_V.ContainsKey(a_fld) Then
-                                            Str_c_V(a_fld) = typeText
-                                            ' The partner is recorded in cVs_list and removed from
-                                            ' Str_c_V, so it is not written as a separate field
+                                    If Not partnerFields.ContainsKey(a_fld) Then
+                                        typeText = typeText & ResourceLoader.GetString(63065) & partnerFieldName
+                                        If updateRules.ContainsKey(a_fld) Then
+                                            updateRules(a_fld) = typeText
+                                            ' The partner is recorded in partnerFields and removed from
+                                            ' updateRules, so it is not written as a separate field
                                             ' with its own rule.
-                                            cVs_list(Str_tc_V_Str) = ResourceLoader.GetString(118570)
-                                            If Str_c_V.ContainsKey(Str_tc_V_Str) Then
-                                                Str_c_V.Remove(Str_tc_V_Str)
+                                            partnerFields(partnerFieldName) = ResourceLoader.GetString(118570)
+                                            If updateRules.ContainsKey(partnerFieldName) Then
+                                                updateRules.Remove(partnerFieldName)
                                             End If
                                         End If
                                     End If
                                 Else
                                     ' If the partner cannot be found, the field stays on the
                                     ' default rule.
-                                    Str_c_V(a_fld) = ResourceLoader.GetString(58231)
+                                    updateRules(a_fld) = ResourceLoader.GetString(58231)
                                 End If
                             End If
                         Else
                             ' Rules are applied only to fields already in the map. These are the
                             ' editable input fields that are not partners of a paired rule.
-                            If Str_c_V.ContainsKey(a_fld) Then
-                                Str_c_V(a_fld) = typeText
+                            If updateRules.ContainsKey(a_fld) Then
+                                updateRules(a_fld) = typeText
                             End If
                         End If
                     End If
@@ -714,7 +714,7 @@ Public Class LORBEVANCleanPseudo
             bProgressOpen = True
             ' Receives the input class, output path, kept field names and the per-field rule map.
             ' Nothing means the output could not be created.
-            outFc = FeatureClassBuilder.CreateOutput(fc, outParam, fldItemList, Str_c_V)
+            outFc = FeatureClassBuilder.CreateOutput(fc, outParam, fldItemList, updateRules)
             ' On failure, the status shows the failure and the status display is then closed.
             If outFc Is Nothing Then
                 message.AddError(2, ResourceLoader.GetString(153836) & toolName & errText)
