@@ -462,7 +462,7 @@ Public Class LORBEVANSnapPolylines
                 gp.Delete(pOutVal)
             End If
 
-            Dim mess As String = ResourceLoader.GetResourcesEnglish(155425)
+            Dim sMessageEnd As String = ResourceLoader.GetResourcesEnglish(155425)
             Dim toolname As String = IGPFunction_DisplayName
             ' The tool name is recorded before snapping starts, so the stored status shows a run
             ' in progress even if snapping throws.
@@ -474,7 +474,7 @@ Public Class LORBEVANSnapPolylines
             ' Both outcomes store the tool name under their own key and clear the same shared
             ' setting afterwards.
             If CHK Is Nothing Then
-                message.AddError(2, ResourceLoader.GetResourcesEnglish(153836) & toolname & mess)
+                message.AddError(2, ResourceLoader.GetResourcesEnglish(153836) & toolname & sMessageEnd)
                 DialogHelper.SaveSetting(ResourceLoader.GetResourcesEnglish(54021), toolname, True)
                 DialogHelper.SaveSetting(ResourceLoader.GetResourcesEnglish(54036), "", False)
             Else
