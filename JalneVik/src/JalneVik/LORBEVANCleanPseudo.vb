@@ -576,11 +576,11 @@ Public Class LORBEVANCleanPseudo
 
             Dim outParam As String = m_ParamValue.GetAsText
 
-            Dim SelearySet As IGeoProcessorSettings = envMgr
+            Dim pGPSettings As IGeoProcessorSettings = envMgr
             ' An existing output is deleted only when the geoprocessing overwrite setting is on.
             Dim pOutVal As IGPValue = Nothing
             If m_GPUtilities.Exists(m_ParamValue) Then
-                If SelearySet.OverwriteOutput = True Then
+                If pGPSettings.OverwriteOutput = True Then
                     pOutVal = m_ParamValue
                 Else
                     message.AddError(2, (outParam & ResourceLoader.GetString(153605)))

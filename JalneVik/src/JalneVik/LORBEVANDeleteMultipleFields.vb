@@ -447,13 +447,13 @@ Public Class LORBEVANDeleteMultipleFields
                 End If
                 outputTempName = Output_Table.GetAsText()
 
-                Dim Checkerenv As IGeoProcessorSettings = envMgr
+                Dim pGPSettings As IGeoProcessorSettings = envMgr
 
                 Dim CheckDeleteVariants As Boolean = gpUtility.Exists(Output_Table)
                 ' An existing output is deleted only when overwrite output is on. Otherwise an
                 ' error is added.
                 If CheckDeleteVariants Then
-                    If Checkerenv.OverwriteOutput Then
+                    If pGPSettings.OverwriteOutput Then
                         pOutVal = Output_Table
                     Else
                         message.AddError(2, outputTempName + NameConste.Geoprocessing_Already_Exists)

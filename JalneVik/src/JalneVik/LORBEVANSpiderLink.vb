@@ -529,13 +529,13 @@ Public Class LORBEVANSpiderLink
 
             Dim spider_link As String = m_value.GetAsText()
 
-            Dim MvEnv As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
+            Dim pGPSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when the OverwriteOutput environment is on, once
             ' the checks below have passed. Otherwise an error is added and the run stops.
             Dim pOutVal As IGPValue = Nothing
             If m_gpUtilities2.Exists(m_value) Then
 
-                If MvEnv.OverwriteOutput Then
+                If pGPSettings.OverwriteOutput Then
                     pOutVal = m_value
                 Else
                     message.AddError(2, spider_link & ResourceLoader.GetString(153605))

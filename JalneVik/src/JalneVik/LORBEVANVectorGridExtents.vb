@@ -373,12 +373,12 @@ Public Class LORBEVANVectorGridExtents
                 m_Param = pGPUtils.UnpackGPValue(m_Param)
             End If
             Dim gpFCToFIX As String = m_Param.GetAsText
-            Dim setsub1 As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
+            Dim pGPSettings As IGeoProcessorSettings = CType(envMgr, IGeoProcessorSettings)
             ' An existing output is deleted only when overwrite is enabled, once the checks below
             ' have passed. Otherwise an error is added and the run stops.
             Dim pOutVal As IGPValue = Nothing
             If pGPUtils.Exists(m_Param) Then
-                If setsub1.OverwriteOutput = True Then
+                If pGPSettings.OverwriteOutput = True Then
                     pOutVal = m_Param
                 Else
                     message.AddError(2, gpFCToFIX & ResourceLoader.GetString(153605))
