@@ -103,15 +103,15 @@ Public Class LORBEVANBuildThiessen
                 Dim arparameters As IArray = New ESRI.ArcGIS.esriSystem.Array
 
                 ' Index 0: input point layer, read by Execute with DecodeFeatureLayer.
-                Dim paraoutfeafile As IGPParameterEdit = New GPParameter
-                paraoutfeafile.DataType = New GPFeatureLayerType
-                paraoutfeafile.Value = New GPFeatureLayer
-                paraoutfeafile.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
-                paraoutfeafile.DisplayName = "代码文件"
-                paraoutfeafile.Name = "in_codefeatureclass"
-                paraoutfeafile.Enabled = True
-                paraoutfeafile.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
-                arparameters.Add(paraoutfeafile)
+                Dim paraInputLayer As IGPParameterEdit = New GPParameter
+                paraInputLayer.DataType = New GPFeatureLayerType
+                paraInputLayer.Value = New GPFeatureLayer
+                paraInputLayer.Direction = esriGPParameterDirection.esriGPParameterDirectionInput
+                paraInputLayer.DisplayName = "代码文件"
+                paraInputLayer.Name = "in_codefeatureclass"
+                paraInputLayer.Enabled = True
+                paraInputLayer.ParameterType = esriGPParameterType.esriGPParameterTypeRequired
+                arparameters.Add(paraInputLayer)
 
                 ' Index 1: output feature class. Validate rewrites its schema and Execute deletes
                 ' it when it exists and overwriting is allowed.
