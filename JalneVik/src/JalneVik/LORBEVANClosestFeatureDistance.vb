@@ -376,9 +376,9 @@ Public Class LORBEVANClosestFeatureDistance
                 g_pUtilities.Delete(pOutVal)
             End If
 
-            Dim op As String = App.ResourceLoader.ETStringArrayList(155425)
-            Dim ltype As String = Me.IGPFunction_DisplayName
-            App.DialogHelper.ETSetAddOns(App.ResourceLoader.ETStringArrayList(155480), ltype, True)
+            Dim sMessageEnd As String = App.ResourceLoader.ETStringArrayList(155425)
+            Dim toolTitle As String = Me.IGPFunction_DisplayName
+            App.DialogHelper.ETSetAddOns(App.ResourceLoader.ETStringArrayList(155480), toolTitle, True)
             bProgressOpen = True
 
             Dim pNewFeatureClass As IFeatureClass = App.BufferBuilder.ETClosestFeatureDistanceToFeatureClass(pInputFeatureClass, pOutputName, DisTo)
@@ -386,10 +386,10 @@ Public Class LORBEVANClosestFeatureDistance
             ' A Nothing result means no output was created; the error names the tool and the
             ' operation.
             If pNewFeatureClass Is Nothing Then
-                message.AddError(2, App.ResourceLoader.ETStringArrayList(153836) & ltype & op)
+                message.AddError(2, App.ResourceLoader.ETStringArrayList(153836) & toolTitle & sMessageEnd)
                 Dim pOp As String = App.ResourceLoader.ETStringArrayList(54021)
                 Dim bExp As Boolean = True
-                App.DialogHelper.ETSetAddOns(pOp, ltype, bExp)
+                App.DialogHelper.ETSetAddOns(pOp, toolTitle, bExp)
                 Dim key As String = App.ResourceLoader.ETStringArrayList(54036)
                 Dim Value As String = ""
                 bExp = False
@@ -402,7 +402,7 @@ Public Class LORBEVANClosestFeatureDistance
             Dim skey As String = App.ResourceLoader.ETStringArrayList(54127)
             Dim sValue As String
             Dim bExpand As Boolean = True
-            App.DialogHelper.ETSetAddOns(skey, ltype, bExpand)
+            App.DialogHelper.ETSetAddOns(skey, toolTitle, bExpand)
 
             skey = App.ResourceLoader.ETStringArrayList(54036)
             sValue = ""

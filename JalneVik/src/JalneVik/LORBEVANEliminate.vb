@@ -539,7 +539,7 @@ getout:
             End If
 
             Dim outlayer As IFeatureClass
-            Dim gcname As String = ResourceLoader.GetString(155425)
+            Dim sMessageEnd As String = ResourceLoader.GetString(155425)
             Dim gwname As String = Me.IGPFunction_DisplayName
             Dim tstring As String = ResourceLoader.GetString(155480)
 
@@ -557,7 +557,7 @@ getout:
             ' closed the same way as on success.
             If outlayer Is Nothing Then
 
-                message.AddError(2, ResourceLoader.GetString(153836) + gwname + gcname)
+                message.AddError(2, ResourceLoader.GetString(153836) + gwname + sMessageEnd)
 
                 tstring = ResourceLoader.GetString(54021)
                 titled = True

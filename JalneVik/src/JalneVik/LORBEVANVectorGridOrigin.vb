@@ -422,10 +422,10 @@ Public Class LORBEVANVectorGridOrigin
                 m_pGPUtilities.Delete(pOutVal)
             End If
 
-            Dim str11 As String = ResourceLoader.GetString(155425)
-            Dim str12 As String = DisplayName
+            Dim sMessageEnd As String = ResourceLoader.GetString(155425)
+            Dim toolTitle As String = DisplayName
             Dim str13 As String = ResourceLoader.GetString(155480)
-            Dim bSuccess As Boolean = DialogHelper.WriteSetting(str13, str12, True)
+            Dim bSuccess As Boolean = DialogHelper.WriteSetting(str13, toolTitle, True)
             bSettingWritten = True
 
 
@@ -433,15 +433,15 @@ Public Class LORBEVANVectorGridOrigin
             ' error rather than an exception.
             Dim pFClass As IFeatureClass = FeatureClassFactory.CreateVectorGridOrigin(sOutFC, pSR, sType, nXMin, nYMin, nNoRows, nNoCols, nCellWidth, nCellHeight)
             If pFClass Is Nothing Then
-                message.AddError(2, ResourceLoader.GetString(153836) & str12 & str11)
+                message.AddError(2, ResourceLoader.GetString(153836) & toolTitle & sMessageEnd)
                 ' Both the failure and success paths write a setting with the display name and
                 ' then clear the entry under resource 54036, so that entry holds no value after
                 ' either outcome.
-                Call DialogHelper.WriteSetting(ResourceLoader.GetString(54021), str12, True)
+                Call DialogHelper.WriteSetting(ResourceLoader.GetString(54021), toolTitle, True)
                 Call DialogHelper.WriteSetting(ResourceLoader.GetString(54036), "", False)
                 Exit Sub
             End If
-            Call DialogHelper.WriteSetting(ResourceLoader.GetString(54127), str12, True)
+            Call DialogHelper.WriteSetting(ResourceLoader.GetString(54127), toolTitle, True)
             Call DialogHelper.WriteSetting(ResourceLoader.GetString(54036), "", False)
             Return
         Catch ex As Exception
