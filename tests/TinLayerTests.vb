@@ -20,8 +20,7 @@ Public Class TinLayerTests
 
     ''' <summary>
     ''' The TIN folder "square": the corners of a 10 x 10 square on the plane z = x (slope 45, falling
-    ''' to the west), two triangles sharing the diagonal, none masked. The engine writes no folder it
-    ''' reads (Tin.writeTin names its files node.adf, .$sk, .vor), so the files are written here in
+    ''' to the west), two triangles sharing the diagonal, none masked. The files are written here in
     ''' the layout Tin.LoadWithProgress reads: big-endian, vertex ids from 1.
     ''' </summary>
     Public Sub New()
@@ -114,6 +113,19 @@ Public Class TinLayerTests
         Dim pFC = AppPaths.CreateTinToPoly3D(Path.Combine(ds.Workspace.PathName, ds.BrowseName) & Path.DirectorySeparatorChar, CType(layer.Dataset, IGeoDataset).SpatialReference,
                                              Path.Combine(m_Folder, "tri.shp"), 315, 45, sPath)
         AssertSquareTriangles(pFC)
+    End Sub
+
+    ''' <summary>The square loaded by the engine and saved with Tin.writeTin in a folder of its own loads back from that folder, with the same triangles.</summary>
+    <Fact>
+    Public Sub ATinSavedByTheEngineLoadsBackFromItsFolder()
+        Dim sCopy As String = Path.Combine(m_Folder, "copy") & Path.DirectorySeparatorChar
+        Dim oTin As New JalneVik.Tin
+        Assert.True(oTin.LoadWithProgress(m_Tin & Path.DirectorySeparatorChar, Nothing))
+        Assert.Equal(-1, oTin.writeTin(sCopy, Nothing))
+        ' The index file's name is hidden (resource 198990) and reads as a placeholder here, so it is given the name LoadWithProgress reads.
+        File.Copy(sCopy & ResourceLoader.GetString(198990), sCopy & "tinmsx.adf")
+        Dim sErr As String = String.Empty
+        AssertSquareTriangles(AppPaths.CreateTinToPoly3D(sCopy, Nothing, Path.Combine(m_Folder, "tri.shp"), 315, 45, sErr))
     End Sub
 
     ''' <summary>The engine joins its file names to the TIN's name: the bare name (the browse name alone) finds no files.</summary>

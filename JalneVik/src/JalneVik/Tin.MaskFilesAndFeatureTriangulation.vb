@@ -46,7 +46,7 @@ Partial Public Class Tin
     '**********************************************************************
 
     Dim msxFileName As String = fName & ResourceLoader.GetString(198990)
-    Dim mskFileName As String = fName & ".$sk"
+    Dim mskFileName As String = fName & "tinmsk.adf"
     Dim msxwriter As BinaryWriter = Nothing
     Dim mskwriter As BinaryWriter = Nothing
 
@@ -171,7 +171,7 @@ Partial Public Class Tin
   ''' </summary>
   Private Function SaveHullList(ByVal fName As String) As Boolean
 
-    Dim vorFileName As String = fName & ".vor"
+    Dim vorFileName As String = fName & "hull.adf"
 
     Try
       Using vorwriter As New BinaryWriter(File.Open(vorFileName, FileMode.Create))

@@ -576,7 +576,7 @@ Partial Public Class Tin
 
 #Region "NODE Write Functions"
     Private Function WriteHeader(ByVal SName As String) As Boolean
-        Dim nodePath As String = SName & "node.adf"
+        Dim nodePath As String = SName & "tinn.adf"
         Try
             ' Writes the same 104-byte layout that LoadHeader reads, with zeros in every support
             ' slot.
