@@ -163,7 +163,7 @@ Partial Public Class TinSurface
     ''' from the .msq file.
     ''' </summary>
     Private Function LoadTriangles(ByVal bName As String) As Boolean
-        Dim indName As String = bName & ".mse"
+        Dim indName As String = bName & ".msa"
         Dim diaName As String = bName & ".msq"
         Dim fs As FileStream = Nothing
         Dim fsInd As FileStream = Nothing
