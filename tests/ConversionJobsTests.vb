@@ -72,6 +72,24 @@ Public Class ConversionJobsTests
         Assert.True(pZ.Fields.FindField("POS") < 0)
     End Sub
 
+    ''' <summary>The points to points ZM wizard with only its measure box ticked: M from the field, no Z.</summary>
+    <Fact>
+    Public Sub PointsToPointsZMWizardTakesTheMeasureFieldAsMOnly()
+        ShowInMap(MakeClass(Out("zm"), Pt, "H:D,MV:D", False, Row({1, 2}, 5.5, 7.5)))
+        Using wiz As New JalneVik.PointsToPointsZMWizard
+            wiz.Show()
+            SetOutput(wiz, "g_ResultFeatureClass", Out("zm_m"))
+            wiz.txtResult.Text = Out("zm_m")
+            wiz.cmbLay.SelectedIndex = 0
+            wiz.MeasureCheckBox.Checked = True
+            wiz.MeasureComboBox.SelectedItem = "MV"
+            WhileModal(Sub(f) f.Close(), Sub() wiz.MainWizard.cmdFinish.PerformClick())
+        End Using
+        Dim pFC As IFeatureClass = CType(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(m_Folder, 0), IFeatureWorkspace).OpenFeatureClass("zm_m")
+        Assert.False(NativeMethods.hasZ(pFC))
+        Assert.Equal(7.5, CType(Feats(pFC).Single().Shape, IPoint).M, 6)
+    End Sub
+
     <Fact>
     Public Sub PolylinesToPointsGiveNodesMidpointsAndTheToolsAngleAndPosFields()
         Dim pIn As IFeatureClass = Lines("pl")

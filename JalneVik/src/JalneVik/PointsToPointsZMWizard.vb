@@ -105,7 +105,7 @@ Public Class PointsToPointsZMWizard
             Dim srz As String = String.Empty
             Dim mm As String = String.Empty
             ' Both boxes checked passes the elevation field as srz and the measure field as mm.
-            ' Only measure checked passes the measure field as srz and leaves mm empty. Neither
+            ' Only measure checked passes the measure field as mm and leaves srz empty. Neither
             ' checked leaves without building anything.
             If (Me.ElevationCheckBox.Checked = True And Me.MeasureCheckBox.Checked = True) Then
                 srz = Me.ElevationComboBox.Text
@@ -113,7 +113,7 @@ Public Class PointsToPointsZMWizard
             ElseIf Me.ElevationCheckBox.Checked = True Then
                 srz = Me.ElevationComboBox.Text
             ElseIf Me.MeasureCheckBox.Checked = True Then
-                srz = Me.MeasureComboBox.Text
+                mm = Me.MeasureComboBox.Text
             Else
                 Exit Sub
             End If
