@@ -72,6 +72,25 @@ Public Class ConversionJobsTests
         Assert.True(pZ.Fields.FindField("POS") < 0)
     End Sub
 
+    ''' <summary>The polygons to points wizard's box that reads "Add Z coordinate value", ticked: Z kept, no POS field.</summary>
+    <Fact>
+    Public Sub PolygonsToPointsWizardKeepsZForItsZBox()
+        ShowInMap(MakeClass(Out("pz"), Pg, "NAME:S", True, Row({0, 0, 1, 0, 10, 2, 10, 10, 3, 10, 0, 4}, "z")))
+        Using wiz As New JalneVik.PolygonsToPointsWizard
+            wiz.Show()
+            SetOutput(wiz, "pResult", Out("pz_pts"))
+            wiz.txtResult.Text = Out("pz_pts")
+            wiz.cmbLay.SelectedIndex = 0
+            wiz.WizardControl.cmdNext.PerformClick()
+            wiz.CentersInRadio.Checked = True
+            wiz.SecondPage.Controls.OfType(Of System.Windows.Forms.CheckBox)().Single(Function(c) c.Text.StartsWith("Add Z")).Checked = True
+            WhileModal(Sub(f) f.Close(), Sub() wiz.WizardControl.cmdFinish.PerformClick())
+        End Using
+        Dim pFC As IFeatureClass = CType(New ESRI.ArcGIS.DataSourcesFile.ShapefileWorkspaceFactory().OpenFromFile(m_Folder, 0), IFeatureWorkspace).OpenFeatureClass("pz_pts")
+        Assert.True(pFC.Fields.FindField("POS") < 0)
+        Assert.Equal({"0 0 1", "0 10 2", "10 10 3", "10 0 4"}, Where(pFC, True).ToArray())
+    End Sub
+
     ''' <summary>The points to points ZM wizard with only its measure box ticked: M from the field, no Z.</summary>
     <Fact>
     Public Sub PointsToPointsZMWizardTakesTheMeasureFieldAsMOnly()

@@ -175,7 +175,7 @@ Partial Class PolygonsToPointsWizard
         Me.ZmCheck.Name = "ZmCheck"
         Me.ZmCheck.Size = New System.Drawing.Size(93, 17)
         Me.ZmCheck.TabIndex = 5
-        Me.ZmCheck.Text = "Add POS field"
+        Me.ZmCheck.Text = "Add Z coordinate value (if 3D geometry)"
         Me.ZmCheck.UseVisualStyleBackColor = True
         Me.ZmCheck.Visible = False
         '
@@ -186,7 +186,7 @@ Partial Class PolygonsToPointsWizard
         Me.PositionCheck.Name = "PositionCheck"
         Me.PositionCheck.Size = New System.Drawing.Size(222, 17)
         Me.PositionCheck.TabIndex = 4
-        Me.PositionCheck.Text = "Add Z coordinate value (if 3D geometry)"
+        Me.PositionCheck.Text = "Add POS field"
         Me.PositionCheck.UseVisualStyleBackColor = True
         '
         'DuplicatesCheck
