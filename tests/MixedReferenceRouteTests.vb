@@ -74,4 +74,32 @@ Public Class MixedReferenceRouteTests
         Assert.Equal({Math.Round(pEnd.X, 9), Math.Round(pEnd.Y, 9)}, {Math.Round(CType(l.Last().Shape, IPoint).X, 9), Math.Round(CType(l.Last().Shape, IPoint).Y, 9)})
     End Sub
 
+    ''' <summary>The reference button's dialog answered with the .prj of the WGS 84 class "wgs" of the folder.</summary>
+    Private Sub PickWgs84(ByVal f As Form)
+        f.Controls.OfType(Of TextBox)().First().Text = Path.ChangeExtension(Out("wgs"), ".prj")
+        f.DialogResult = DialogResult.OK
+    End Sub
+
+    <Fact>
+    Public Sub CreateRoutesWizardGoesOnAfterAReferenceIsChosenAndWritesInIt()
+        MakeClassIn(Wgs84, Out("wgs"), Pt, "NAME:S", False, Row({500000, 4649776}, "a"))
+        ShowInMap(MakeClassIn(Utm33N, Out("cl"), Ln, "RID:S", False, Row({500000, 4649776, 500100, 4649776}, "r1")))
+        Using wiz As New JalneVik.CreateRoutesWizard
+            wiz.Show()
+            wiz.cmbLay.SelectedItem = "cl"
+            wiz.cmbIdField.SelectedItem = "RID"
+            SetOutput(wiz, "outputClass", Out("cl_out"))
+            wiz.txtResult.Text = Out("cl_out")
+            WhileModal(AddressOf PickWgs84, Sub() wiz.SpatialRefButton.PerformClick())
+            wiz.MainWizard.cmdNext.PerformClick()
+            wiz.MethodNoneRadio.PerformClick()
+            wiz.MainWizard.cmdNext.PerformClick()
+            WhileModal(Sub(f) f.Close(), Sub() wiz.MainWizard.cmdFinish.PerformClick())
+        End Using
+        Dim pOut As IFeatureClass = FieldHelper.GetFCFromPath(Out("cl_out"))
+        Assert.NotNull(pOut)
+        Assert.Equal(Wgs84.Name, CType(pOut, IGeoDataset).SpatialReference.Name)
+        Assert.Equal(15.0, Math.Round(FeatureClassBuilder2.Vertices(Feats(pOut).Single().Shape).First().X, 6))
+    End Sub
+
 End Class

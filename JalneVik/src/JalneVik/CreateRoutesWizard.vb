@@ -331,7 +331,7 @@ Public Class CreateRoutesWizard
       SpatialRefLabel.Text = sref.Name
     End If
 
-    MethodPage_Activate()
+    CheckWizard()
   End Sub
 
   ''' <summary>
