@@ -102,4 +102,31 @@ Public Class MixedReferenceRouteTests
         Assert.Equal(15.0, Math.Round(FeatureClassBuilder2.Vertices(Feats(pOut).Single().Shape).First().X, 6))
     End Sub
 
+    <Fact>
+    Public Sub CalibrateRoutesWizardGoesOnAfterAReferenceIsChosenAndWritesInIt()
+        MakeClassIn(Wgs84, Out("wgs"), Pt, "NAME:S", False, Row({500000, 4649776}, "a"))
+        ShowInMap(MakeClassIn(Utm33N, Out("cal"), Ln, "RID:S", False, Row({500000, 4649776, 500100, 4649776}, "r1")),
+                  MakeClassIn(Utm33N, Out("calp"), Pt, "RID:S,MV:D", False, Row({500000, 4649777}, "r1", 1000.0), Row({500100, 4649777}, "r1", 2000.0)))
+        Using wiz As New JalneVik.CalibrateRoutesWizard
+            wiz.Show()
+            wiz.LayerCombo.SelectedItem = "cal"
+            wiz.cmbIdField.SelectedItem = "RID"
+            SetOutput(wiz, "outputClass", Out("cal_out"))
+            wiz.txtResult.Text = Out("cal_out")
+            WhileModal(AddressOf PickWgs84, Sub() wiz.SRefButton.PerformClick())
+            wiz.MainWizard.cmdNext.PerformClick()
+            wiz.RouteLayerCombo.SelectedItem = "calp"
+            wiz.cmbPointId.SelectedItem = "RID"
+            wiz.MeasureCombo.SelectedItem = "MV"
+            wiz.DistanceTextBox.Text = "0.0001"
+            wiz.MainWizard.cmdNext.PerformClick()
+            WhileModal(Sub(f) f.Close(), Sub() wiz.MainWizard.cmdFinish.PerformClick())
+        End Using
+        Dim pOut As IFeatureClass = FieldHelper.GetFCFromPath(Out("cal_out"))
+        Assert.NotNull(pOut)
+        Assert.Equal(Wgs84.Name, CType(pOut, IGeoDataset).SpatialReference.Name)
+        Dim pts As List(Of IPoint) = FeatureClassBuilder2.Vertices(Feats(pOut).Single().Shape)
+        Assert.Equal({15.0, 1000.0, 2000.0}, {Math.Round(pts.First().X, 6), Math.Round(pts.First().M, 3), Math.Round(pts.Last().M, 3)})
+    End Sub
+
 End Class

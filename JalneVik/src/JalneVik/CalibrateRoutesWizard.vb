@@ -352,7 +352,7 @@ Public Class CalibrateRoutesWizard
             sr = pSpatialReference2
         End If
 
-        Call Me.determinarEnableV2()
+        Call Me.determinarEnableV1()
 
     End Sub
 
