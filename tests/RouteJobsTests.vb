@@ -55,6 +55,18 @@ Public Class RouteJobsTests
     End Sub
 
     <Fact>
+    Public Sub CalibrateRoutesMeasuresBeyondItsPointsOnlyWhereItsBoxesAsk()
+        JobData.MakeClass(Out("calp"), JobData.Pt, "RID:S,MV:D", False, JobData.Row({1012, 1011}, "r1", 100.0), JobData.Row({1016, 1011}, "r1", 500.0))
+        ' All three boxes (7): between the points and beyond both ends; the first only (1): the ends keep their lengths.
+        Dim measures As Double()() = {7, 1}.Select(Function(o9)
+                                                   Dim f As IFeature = JobData.Feats(RouteBuilder.CalibrateRoutesWithPoints(Route(), Out("calp"), Out("cal" & o9), "RID", "RID", False, "MV", True, o9, False, 2.0)).Single()
+                                                   Return New Double() {MAtX(f, 1010), MAtX(f, 1015), MAtX(f, 1020)}
+                                               End Function).ToArray()
+        Assert.Equal({-100.0, 400.0, 900.0}, measures(0))
+        Assert.Equal({0.0, 400.0, 10.0}, measures(1))
+    End Sub
+
+    <Fact>
     Public Sub LocatePointsTakesTheRoutesFirst()
         JobData.MakeClass(Out("pts"), JobData.Pt, "NAME:S", False, JobData.Row({1015, 1011}, "a"))
         Assert.True(RouteBuilder.LocatePoints(Route(), Out("pts"), "RID", Out("loc"), 2.0, "CONTAINED", Nothing))

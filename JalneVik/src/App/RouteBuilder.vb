@@ -159,8 +159,9 @@ Friend Module RouteBuilder
     ''' <summary>
     ''' Calibrates routes with points: each route (sIdField) is measured again through the points
     ''' of the same id (sEventId) within dBuffer, taking their sMeasureField values at their places
-    ''' along it, linearly between them and beyond the first and last; in pSR (the wizard's chosen
-    ''' reference) when given, else in the lines' reference.
+    ''' along it, linearly between them (o9 bit 1) and beyond the first (bit 2) and last (bit 4), as
+    ''' the wizard's three check boxes add them; a vertex whose bit is not set keeps its length as its
+    ''' measure; in pSR (the wizard's chosen reference) when given, else in the lines' reference.
     ''' </summary>
     Public Function CalibrateRoutesWithPoints(ByVal vLines As Object, ByVal vPoints As Object, ByVal sOutFName As String, ByVal sIdField As String, ByVal sEventId As String, ByVal o6 As Object, ByVal sMeasureField As String, ByVal o8 As Object, ByVal o9 As Object, ByVal o10 As Object, ByVal dBuffer As Object, Optional ByVal pSR As ISpatialReference = Nothing) As IFeatureClass
         Dim pts As List(Of IFeature) = GeometryHelper.FeatureList(GeometryHelper.AsClass(vPoints), If(CObj(pSR), GeometryHelper.AsClass(vLines)))
@@ -177,6 +178,7 @@ Friend Module RouteBuilder
                                                                                                                        If cal.Count >= 2 Then pRoute = Measured(grp.Select(Function(f) f.ShapeCopy), Function(d, t)
                                                                                                                                                                                                           Dim k As Integer = Math.Max(0, Math.Min(cal.Count - 2, cal.FindLastIndex(Function(c) c.A <= d)))
                                                                                                                                                                                                           Dim c0 = cal(k), c1 = cal(k + 1)
+                                                                                                                                                                                                          If (CInt(o9) And If(d < cal(0).A, 2, If(d > cal(cal.Count - 1).A, 4, 1))) = 0 Then Return d
                                                                                                                                                                                                           Return c0.M + (c1.M - c0.M) * If(c1.A = c0.A, 0, (d - c0.A) / (c1.A - c0.A))
                                                                                                                                                                                                       End Function)
                                                                                                                        Return New Object() {pRoute, grp.Key}
