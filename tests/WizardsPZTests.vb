@@ -134,4 +134,26 @@ Public Class WizardsPZTests
         Assert.All(l, Sub(f) Assert.InRange(CType(f.Shape, ESRI.ArcGIS.Geometry.IPoint).X, 960000, 985000))
     End Sub
 
+    ''' <summary>Only selected polylines ticked: the selected line alone is split and written.</summary>
+    <Fact>
+    Public Sub SplitPolylinesSplitOnlyTheSelectedLinesWhenSoTicked()
+        Dim folder As String = JobData.NewFolder("wzsp")
+        Dim pFC As IFeatureClass = JobData.MakeClass(Path.Combine(folder, "roads.shp"), JobData.Ln, "NAME:S", False, JobData.Row({0.0, 0.0, 10.0, 0.0, 20.0, 0.0}, "a"), JobData.Row({0.0, 5.0, 10.0, 5.0, 20.0, 5.0}, "b"))
+        JobData.ShowInMap(pFC)
+        CType(LayerLookup.GrabLayer("roads"), IFeatureSelection).SelectionSet.Add(JobData.Feats(pFC)(1).OID)
+        Using wiz As New JalneVik.SplitPolylineBasicWizard
+            wiz.Show()
+            JobData.SetOutput(wiz, "pFLayerpaired", Path.Combine(folder, "split.shp"))
+            wiz.txtResult.Text = Path.Combine(folder, "split.shp")
+            wiz.cmbLay.SelectedItem = "roads"
+            wiz.MainWizard.cmdNext.PerformClick()
+            ' Split at every vertex, the default choice.
+            wiz.SelectionCheck.Checked = True
+            wiz.MainWizard.cmdNext.PerformClick()
+            JobData.WhileModal(Sub(f) f.Close(), Sub() wiz.MainWizard.cmdFinish.PerformClick())
+        End Using
+        Dim pOut As IFeatureClass = CType(New ShapefileWorkspaceFactory().OpenFromFile(folder, 0), IFeatureWorkspace).OpenFeatureClass("split")
+        Assert.Equal({"b", "b"}, JobData.Feats(pOut).Select(Function(f) CStr(JobData.Val(f, "NAME"))))
+    End Sub
+
 End Class

@@ -633,10 +633,20 @@ Friend Module FeatureClassBuilder
     ''' Cuts every part of every line at the distances fCuts gives along it. Each piece takes its
     ''' feature's values, with the split rules of updateRules: 60646 (or the tool's sum rule) a
     ''' share of the value in proportion to the piece's length, 60667 empty, any other a copy.
+    ''' With pSelSet only the lines in that selection are cut and written.
     ''' </summary>
-    Private Function SplitLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal fCuts As Func(Of List(Of IPoint), IEnumerable(Of Double)), ByVal updateRules As IDictionary(Of String, String)) As IFeatureClass
-        Dim pieces As New List(Of LinePiece)
-        For Each l As LinePiece In PiecesOf(pInFC)
+    Private Function SplitLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal fCuts As Func(Of List(Of IPoint), IEnumerable(Of Double)), ByVal updateRules As IDictionary(Of String, String), Optional ByVal pSelSet As ISelectionSet = Nothing) As IFeatureClass
+        Dim pieces As New List(Of LinePiece), ids As HashSet(Of Integer) = Nothing
+        If pSelSet IsNot Nothing Then
+            Dim pCursor As ICursor = Nothing
+            ids = New HashSet(Of Integer)
+            pSelSet.Search(Nothing, False, pCursor)
+            Dim pRow As IFeature = CType(pCursor, IFeatureCursor).NextFeature
+            Do While pRow IsNot Nothing
+                ids.Add(pRow.OID) : pRow = CType(pCursor, IFeatureCursor).NextFeature
+            Loop
+        End If
+        For Each l As LinePiece In PiecesOf(pInFC).Where(Function(x) ids Is Nothing OrElse ids.Contains(x.Source.OID))
             Dim total As Double = LengthOf(l.Pts), whole As Double = CType(l.Source.Shape, ICurve).Length
             Dim cuts As List(Of Double) = fCuts(l.Pts).Where(Function(d) d > 0.000000001 AndAlso d < total - 0.000000001).Distinct().OrderBy(Function(d) d).ToList()
             cuts.Add(total)
@@ -669,8 +679,9 @@ Friend Module FeatureClassBuilder
     ''' tool's free method), at every dValue-th vertex, into dValue parts of equal length, into parts
     ''' of about dValue length (equal) or of exactly dValue (the rest last), at vertices turning by at
     ''' least dValue degrees (the tool's angle methods), dValue from each end, or at the middle.
+    ''' With pSelSet (the wizard's only-selected option) only the lines selected in it.
     ''' </summary>
-    Public Function SplitPolylines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMethod As String, ByVal dValue As Double, ByVal updateRules As IDictionary(Of String, String), ByVal fldPairs As Object) As IFeatureClass
+    Public Function SplitPolylines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMethod As String, ByVal dValue As Double, ByVal updateRules As IDictionary(Of String, String), ByVal fldPairs As Object, Optional ByVal pSelSet As ISelectionSet = Nothing) As IFeatureClass
         Dim method = Function(sName As String) sMethod = ResourceLoader.GetString(sName)
         Return SplitLines(pInFC, sOutFName, Function(pts)
                                                  Dim at As List(Of Double) = VertexDistances(pts), total As Double = at(at.Count - 1)
@@ -685,7 +696,7 @@ Friend Module FeatureClassBuilder
                                                  If sMethod = My.Resources.strMethodparams4PolylineEnds Then Return {dValue, total - dValue}
                                                  If sMethod = My.Resources.strMethodparams5PolylineMiddle Then Return {total / 2}
                                                  Return at
-                                             End Function, updateRules)
+                                             End Function, updateRules, pSelSet)
     End Function
     Public Function ETMultiSegmentPolylines10(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal sMethod As String, ByVal dValue As Double, ByVal updateRules As IDictionary(Of String, String), ByVal fldPairs As Object) As IFeatureClass
         Return SplitPolylines(pInFC, sOutFName, sMethod, dValue, updateRules, fldPairs)

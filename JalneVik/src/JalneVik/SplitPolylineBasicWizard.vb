@@ -146,7 +146,8 @@ Public Class SplitPolylineBasicWizard
             End If
 
             Dim onlySelected As Boolean
-            onlySelected = SelectionCheck.Checked
+            ' A box left ticked stays so when a layer without a selection disables it.
+            onlySelected = SelectionCheck.Checked And SelectionCheck.Enabled
 
             Dim fieldPairs As New Dictionary(Of String, String)
             Dim pairedCounts As New Dictionary(Of String, String)
@@ -229,7 +230,7 @@ Public Class SplitPolylineBasicWizard
                 Dim pOutputFeatureClass As IFeatureClass
                 ' Returns Nothing when no output was produced. The result message then falls back
                 ' to checkMessage, or to the "no features" text when checkMessage is empty.
-                pOutputFeatureClass = App.FeatureClassBuilder.SplitPolylines(inputClass, outputName, splitMethod, splitValue, fieldPairs, pairedCounts)
+                pOutputFeatureClass = App.FeatureClassBuilder.SplitPolylines(inputClass, outputName, splitMethod, splitValue, fieldPairs, pairedCounts, If(onlySelected, CType(inputLayer, IFeatureSelection).SelectionSet, Nothing))
                 If Not pOutputFeatureClass Is Nothing Then
                     App.LayerLookup.AddFeatureClassToMap(pOutputFeatureClass, pMap)
                     resultForm.ResultLabel.Text = rm.GetString("progressbar_featuresadded_caption")
