@@ -21,9 +21,9 @@ Public Class SplitByLocationWizard
         Dim i As Integer
         Dim pColls As New Collection
         '
-        'code to load the feature layers
-        pColls = LayerLookup.LoadFeatLayers(FILTER_POLYGON)
-        ' With no polygon layers the form is closed before either combo box is filled.
+        'code to load the feature layers (of any geometry: points, lines and polygons can be split)
+        pColls = LayerLookup.LoadFeatLayers("")
+        ' With no feature layers the form is closed before either combo box is filled.
         If pColls Is Nothing Then
             MsgBox(JalneVik.FEAT_LYR_ERRMSG, MsgBoxStyle.OkOnly, JalneVik.INF_MSG9)
             Me.Close()
