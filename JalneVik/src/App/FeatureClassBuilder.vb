@@ -636,16 +636,7 @@ Friend Module FeatureClassBuilder
     ''' With pSelSet only the lines in that selection are cut and written.
     ''' </summary>
     Private Function SplitLines(ByVal pInFC As IFeatureClass, ByVal sOutFName As String, ByVal fCuts As Func(Of List(Of IPoint), IEnumerable(Of Double)), ByVal updateRules As IDictionary(Of String, String), Optional ByVal pSelSet As ISelectionSet = Nothing) As IFeatureClass
-        Dim pieces As New List(Of LinePiece), ids As HashSet(Of Integer) = Nothing
-        If pSelSet IsNot Nothing Then
-            Dim pCursor As ICursor = Nothing
-            ids = New HashSet(Of Integer)
-            pSelSet.Search(Nothing, False, pCursor)
-            Dim pRow As IFeature = CType(pCursor, IFeatureCursor).NextFeature
-            Do While pRow IsNot Nothing
-                ids.Add(pRow.OID) : pRow = CType(pCursor, IFeatureCursor).NextFeature
-            Loop
-        End If
+        Dim pieces As New List(Of LinePiece), ids As HashSet(Of Integer) = If(pSelSet Is Nothing, Nothing, GeometryHelper.SelectedIds(pSelSet))
         For Each l As LinePiece In PiecesOf(pInFC).Where(Function(x) ids Is Nothing OrElse ids.Contains(x.Source.OID))
             Dim total As Double = LengthOf(l.Pts), whole As Double = CType(l.Source.Shape, ICurve).Length
             Dim cuts As List(Of Double) = fCuts(l.Pts).Where(Function(d) d > 0.000000001 AndAlso d < total - 0.000000001).Distinct().OrderBy(Function(d) d).ToList()

@@ -65,6 +65,17 @@ Friend Module GeometryHelper
                                                   End Function))
     End Function
 
+    ''' <summary>The object IDs of the features in a selection set.</summary>
+    Friend Function SelectedIds(ByVal pSelSet As ISelectionSet) As HashSet(Of Integer)
+        Dim pCursor As ICursor = Nothing, ids As New HashSet(Of Integer)
+        pSelSet.Search(Nothing, False, pCursor)
+        Dim pRow As IFeature = CType(pCursor, IFeatureCursor).NextFeature
+        Do While pRow IsNot Nothing
+            ids.Add(pRow.OID) : pRow = CType(pCursor, IFeatureCursor).NextFeature
+        Loop
+        Return ids
+    End Function
+
     ''' <summary>
     ''' The features of a class (with a shape), read into a list. With vTo (a class, layer or spatial
     ''' reference) each shape is projected into that reference, as a second layer is brought to the

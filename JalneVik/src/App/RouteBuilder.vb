@@ -98,12 +98,7 @@ Friend Module RouteBuilder
         Dim feats As List(Of IFeature) = GeometryHelper.FeatureList(pInFC, pSR)
         Dim pLayer As ESRI.ArcGIS.Carto.IFeatureLayer = If(bSelected, LayerLookup.MapLayers().OfType(Of ESRI.ArcGIS.Carto.IFeatureLayer)().FirstOrDefault(Function(l) l.FeatureClass Is pInFC), Nothing)
         If pLayer IsNot Nothing Then
-            Dim pCursor As ICursor = Nothing, ids As New HashSet(Of Integer)
-            CType(pLayer, ESRI.ArcGIS.Carto.IFeatureSelection).SelectionSet.Search(Nothing, False, pCursor)
-            Dim pRow As IFeature = CType(pCursor, IFeatureCursor).NextFeature
-            Do While pRow IsNot Nothing
-                ids.Add(pRow.OID) : pRow = CType(pCursor, IFeatureCursor).NextFeature
-            Loop
+            Dim ids As HashSet(Of Integer) = GeometryHelper.SelectedIds(CType(pLayer, ESRI.ArcGIS.Carto.IFeatureSelection).SelectionSet)
             feats = feats.Where(Function(f) ids.Contains(f.OID)).ToList()
         End If
         Dim k As Integer = Array.FindIndex({89029, 89034, 89019, 89024}, Function(n) CStr(If(vLoc, "")) = ResourceLoader.ane(n))

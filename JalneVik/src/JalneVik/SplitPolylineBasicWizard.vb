@@ -146,7 +146,7 @@ Public Class SplitPolylineBasicWizard
             End If
 
             Dim onlySelected As Boolean
-            ' A box left ticked stays so when a layer without a selection disables it.
+            ' A layer without a selection disables the box but leaves it ticked.
             onlySelected = SelectionCheck.Checked And SelectionCheck.Enabled
 
             Dim fieldPairs As New Dictionary(Of String, String)
